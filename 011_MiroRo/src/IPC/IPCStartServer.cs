@@ -1,0 +1,30 @@
+using System.ServiceModel;
+
+namespace MiroRo.IPC
+{
+    /// <summary>
+    /// Ein Startserver für Interprozesskommunikation.
+    /// Die Kommunikation direkt von Server zum Client.
+    /// Es soll sichergestellt sein, dass die Kommunikation für die Zeit der Remoting-Schnittstelle funktioniert
+    /// </summary>
+    public class IPCStartServer
+    {
+        private ServiceHost sH;
+
+        /// <summary>
+        /// Der Konstruktor des Startservers
+        /// </summary>
+        /// <param name="EndPointAdress">Der Endpunkt des eigentlichen Servers</param>
+        public IPCStartServer(string EndPointAdress)
+        {
+            string strEndPointAdress = @"net.pipe:" + EndPointAdress;
+            NetNamedPipeBinding binding = new NetNamedPipeBinding(NetNamedPipeSecurityMode.None);
+            // Creating service host
+            sH = new ServiceHost(typeof(IPCServer));
+            // Add an endpoint to the service.
+            sH.AddServiceEndpoint(typeof(IPCContract), binding, strEndPointAdress);
+            // Launch the service
+            sH.Open();
+        }
+    }
+}

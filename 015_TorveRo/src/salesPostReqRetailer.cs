@@ -1,0 +1,10 @@
+namespace TorveRo
+{
+    /// <summary>
+    /// Request body; all bookings go in the single data array.
+    /// </summary>
+    public class salesPostReqRetailer
+    {
+        public salesArticleStoreSizeReqBodyRetailer[] data { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+namespace TorveRo
+{
+    /// <summary>
+    /// Simple id and value lookup pair, both kept as strings.
+    /// </summary>
+    public class shoebottomObject
+    {
+        public string id { get; set; }
+        public string value { get; set; }
+    }
+}

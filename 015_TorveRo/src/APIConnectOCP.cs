@@ -6,7 +6,6 @@ using Newtonsoft.Json;
 using RestSharp.Authenticators;
 using RestSharp.Deserializers;
 using RestSharp.Extensions;
-using UrlBase64;
 using System.Windows.Forms;
 
 namespace  TorveRo

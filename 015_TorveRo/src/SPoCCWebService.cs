@@ -145,7 +145,7 @@ namespace TorveRo
                 System.Net.WebException wex = new WebException(ex.Message, ex.InnerException);
                 if (m_bDebugAusgaben)
                 {
-                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException.ToString());
+                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException?.ToString());
                 }
                 throw wex;
             }
@@ -188,7 +188,7 @@ namespace TorveRo
                 System.Net.WebException wex = new WebException(ex.Message, ex.InnerException);
                 if (m_bDebugAusgaben)
                 {
-                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException.ToString());
+                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException?.ToString());
                 }
                 throw wex;
             }
@@ -230,7 +230,7 @@ namespace TorveRo
                 System.Net.WebException wex = new WebException(ex.Message, ex.InnerException);
                 if (m_bDebugAusgaben)
                 {
-                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException.ToString());
+                    MessageBox.Show("Exception wird geworfen! " + ex.InnerException?.ToString());
                 }
                 throw wex;
             }
@@ -452,7 +452,7 @@ namespace TorveRo
             // &storeNumber=2675
             if (iStoreNumber > 0)
             {
-                strUrl = strUrl + "&storeNumber=" + iStoreNumber.ToString();
+                strUrl = strUrl + strQuantifier + "storeNumber=" + iStoreNumber.ToString();
             }
 
 
@@ -3880,9 +3880,8 @@ namespace TorveRo
         {
             string strUrl = m_strResourceBase_eccService + "/api/suppliers/";
 
-            // The "list/ " segment ends with a space that stays part of the resource string.
             if (strGLN.Trim().Length == 0)
-                strUrl = strUrl + "list/ ";
+                strUrl = strUrl + "list/";
             else
                 strUrl = strUrl + strGLN;
 

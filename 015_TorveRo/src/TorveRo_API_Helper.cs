@@ -7,8 +7,6 @@ using System.Net;
 using Newtonsoft.Json;
 
 
-using TorveRo.Properties;
-using UrlBase64;
 
 
 

@@ -189,11 +189,11 @@ namespace QualibetOrder20 {
 
                 ShippingStatus shippingStatus = m_OrderHandlingApi.OrdersShippingShippingIdGet(iShippingId);
                 if (shippingStatus.Status == ShippingStatus.StatusEnum.Success) {
-                    // downloadHTTP reports failure only through its bool result, which is ignored
-                    // here, so a failed download still returns Success with the tracking numbers
-                    // filled in.
-                    downloadHTTP(shippingStatus.Path.CombinedDocuments, strVersandDokumentDateiname);
-                    downloadHTTP(shippingStatus.Path.CombinedShipping, strLabelDateiname);
+                    // downloadHTTP reports failure only through its bool result
+                    if (!downloadHTTP(shippingStatus.Path.CombinedDocuments, strVersandDokumentDateiname) || !downloadHTTP(shippingStatus.Path.CombinedShipping, strLabelDateiname)) {
+                        strFehlerTxt = "Versanddokumente konnten nicht geladen werden.";
+                        return null;
+                    }
                     strTracking_Shipping = shippingStatus.Trackings.Shipping;
                     strTracking_Return = shippingStatus.Trackings._Return;
                 }
@@ -421,6 +421,7 @@ namespace QualibetOrder20 {
                 // Dispose on a FileStream does no harm.
                 fileStream.Close();
                 fileStream.Dispose();
+                response.Close();
 
                 return true;
 

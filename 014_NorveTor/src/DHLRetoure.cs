@@ -16,7 +16,7 @@ namespace NorveTor
         /// <summary>
         /// Production endpoint. Each request's Resource is appended to this base.
         /// </summary>
-        private static string strBaseUrl = "https://cig.dhl.de/services/production/rest";
+        private static string strBaseUrl = System.Configuration.ConfigurationManager.AppSettings["DHL_CIG_REST"] ?? "https://cig.dhl.de/services/production/rest";
 
         public static string EUR = "EUR";
         public static string GBP = "GBP";

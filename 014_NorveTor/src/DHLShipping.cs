@@ -37,7 +37,8 @@ namespace NorveTor
         private static GKVAPIServicePortTypeClient makeWEBClient(out Version myVersion)
         {
             GKVAPIServicePortTypeClient c = new GKVAPIServicePortTypeClient("GKVAPISOAP11port0");
-            c.Endpoint.Address = new EndpointAddress("https://cig.dhl.de/services/production/soap");
+            // The setting "DHL_CIG_SOAP" (appSettings) replaces the gateway address, e.g. for a stand-in.
+            c.Endpoint.Address = new EndpointAddress(System.Configuration.ConfigurationManager.AppSettings["DHL_CIG_SOAP"] ?? "https://cig.dhl.de/services/production/soap");
             BasicHttpBinding b11c = new BasicHttpBinding(BasicHttpSecurityMode.Transport);
             b11c.Security.Transport.ClientCredentialType = HttpClientCredentialType.Basic;
             c.Endpoint.Binding = b11c;            
@@ -328,7 +329,7 @@ namespace NorveTor
              string DHL_Teilnahme, string DHL_Benutzer, string DHL_Kennwort,
              Adresse Absender, Adresse Empfänger,
              int weightInKg, int lenInCM, int widthInCM, int heightInCM, string kundenReferenzText,
-             string PDFPath = ".\\", string PDFName = "", string PDFNameRet = "", 
+             string PDFPath = ".", string PDFName = "", string PDFNameRet = "", 
              string DHL_RETOURE_EKP = "", string DHL_RETOURE_Teilnahme = "", string DHL_RETOURE_Referenznummer = "",
              Adresse RücksendeAdresse = null, 
              BankverbindungNachnahme NachnahmeBank = null,
@@ -391,10 +392,9 @@ namespace NorveTor
 
                 ShipmentDetailsTypeType shipmentdetails = new ShipmentDetailsTypeType();
 
-                // DateTime is immutable and the AddDays result is discarded, so the shipment date
-                // sent below is today's date formatted as yyyy-MM-dd.
+                // The shipment date sent below is two days ahead, formatted as yyyy-MM-dd.
                 DateTime tomorrow = DateTime.Today;
-                tomorrow.AddDays(2);
+                tomorrow = tomorrow.AddDays(2);
 
                 shipmentdetails.product = DHL_ProduktCode;
                 shipmentdetails.shipmentDate = tomorrow.ToString(SDF);
@@ -682,9 +682,9 @@ namespace NorveTor
                 {
 
                     // get PDF
-                    if (!PDFPath.EndsWith(@"\"))
+                    if (!PDFPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
                     {
-                        PDFPath += @"\";
+                        PDFPath += System.IO.Path.DirectorySeparatorChar;
                     }
                     string cpdfout = PDFPath;
 
@@ -858,9 +858,9 @@ namespace NorveTor
             GKVAPIServicePortTypeClient c = null;
             resultStructure result = new resultStructure();
 
-            if (!outPath.EndsWith(@"\"))
+            if (!outPath.EndsWith(System.IO.Path.DirectorySeparatorChar.ToString()))
             {
-                outPath += @"\";
+                outPath += System.IO.Path.DirectorySeparatorChar;
             }
 
             try

@@ -232,6 +232,18 @@ namespace NorveTor
 					receiver.Item = pack;
 					break;
 
+				case AdressTypEnum.ParcelShop:
+					ParcelShopType pshop = new ParcelShopType();
+					pshop.parcelShopNumber = Empfänger.AdressID;
+					pshop.streetName = Empfänger.Strasse;
+					pshop.streetNumber = Empfänger.Hausnummer;
+					pshop.zip = Empfänger.PLZ;
+					pshop.city = Empfänger.Ort;
+					pshop.Origin = country;
+
+					receiver.Item = pshop;
+					break;
+
 				case AdressTypEnum.Postfiliale:
 					PostfilialeType post = new PostfilialeType();
 					post.postfilialNumber = Empfänger.AdressID;
@@ -277,7 +289,7 @@ namespace NorveTor
 																string DHL_Kennwort, string strAbsenderref,
 																Adresse Absender, Adresse Empfänger, int weightInKg,
 																int lenInCM, int widthInCM, int heightInCM,
-																string kundenReferenzText, string PDFPath = ".\\",
+																string kundenReferenzText, string PDFPath = ".",
 																string PDFName = "", string PDFNameRet = "",
 																string DHL_RETOURE_EKP = "",
 																string DHL_RETOURE_Teilnahme = "",
@@ -385,7 +397,7 @@ namespace NorveTor
 
 				ShipmentDetailsTypeType shipmentDetails = new ShipmentDetailsTypeType();
 				DateTime tmpDate = DateTime.Today;
-				tmpDate.AddDays(2.0);
+				tmpDate = tmpDate.AddDays(2.0);
 
 				shipmentDetails.product = DHL_ProduktCode;
 				shipmentDetails.shipmentDate = tmpDate.ToString(SDF);
@@ -792,8 +804,8 @@ namespace NorveTor
 				if (response.Status.statusCode == "0")
 				{
 					//get and saveoutput file
-					if (!PDFPath.EndsWith("\\"))
-						PDFPath = PDFPath + "\\";
+					if (!PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString()))
+						PDFPath = PDFPath + Path.DirectorySeparatorChar;
 					string outfilepath = PDFPath;
 
 					if (PdfName == "")

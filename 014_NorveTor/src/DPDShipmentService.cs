@@ -44,9 +44,9 @@ namespace NorveTor
             #region Variabeln
 
 
-            // theResult is never assigned in this method, so callers always receive null, whatever
-            // storeOrders returns.
-            resultStructure theResult = null;
+            // theResult reports whether storeOrders went through; the response content is not
+            // read.
+            resultStructure theResult = new resultStructure();
             //DPD.4.0
             storeOrders DPD_StoreOrders = new storeOrders();
 
@@ -103,17 +103,19 @@ namespace NorveTor
             DPD_StoreOrders.order = new shipmentServiceData[1];
             DPD_StoreOrders.order[0] = DPD_ShipmentServiceData;
 
-            // Any exception from creating the client or from storeOrders is swallowed, so a failed
-            // call and a successful one look the same to the caller.
+            // An exception from creating the client or from storeOrders leaves isOK false and its
+            // message in StatusText.
             try
             {
                 ShipmentService_4_4Client DPD_SSClient = new ShipmentService_4_4Client();
                 //Dies ist der Aufruf zu DPD aktuell 20.06.2014
                 DPD_SSClient.storeOrders(auth,
                     DPD_StoreOrders);
+                theResult.isOK = true;
             }
             catch (Exception Ex)
             {
+                theResult.StatusText = Ex.Message;
 
             }
 
@@ -395,9 +397,9 @@ namespace NorveTor
                         {
                             byte[] labelPDF = Convert.FromBase64String(SSResponse.LabelResponse.LabelPDF);
 
-                            // A trailing backslash is added, so an empty PDFPath turns into "\"
-                            // and points at the root of the current drive.
-                            if (!PDFPath.EndsWith("\\")) { PDFPath = PDFPath + "\\"; }
+                            // A trailing directory separator is added, so an empty PDFPath turns
+                            // into the root directory.
+                            if (!PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
                             string PdfFull = PDFPath;
                             // Without a PDFName the file is named after the parcel number.
                             // Example: parcel 0123 in C:\Labels gives C:\Labels\0123.pdf. An

@@ -230,7 +230,7 @@ namespace NorveTor
                         {
                             byte[] labelPDF = Convert.FromBase64String(SSResponse.LabelResponse.LabelPDF);
 
-                            if (!PDFPath.EndsWith("\\")) { PDFPath = PDFPath + "\\"; }
+                            if (!PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
                             string PdfFull = PDFPath;
                             // An empty PDFName means the label is named after the parcel number,
                             // and any existing file with that name is overwritten.

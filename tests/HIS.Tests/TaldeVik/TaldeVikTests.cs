@@ -1,0 +1,198 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Text;
+using TaldeVik;
+using Xunit;
+
+namespace HIS.Tests.TaldeVik
+{
+	/// <summary>
+	/// Each test builds a data folder in temp (netz.mem, DICTIO, tables) and makes it the working
+	/// directory, where DBCode reads netz.mem; the collection keeps these tests from running side by
+	/// side with others that change the working directory.
+	/// </summary>
+	[Collection("Arbeitsverzeichnis")]
+	public class TaldeVikTests : IDisposable
+	{
+		private readonly string m_strAlt = Environment.CurrentDirectory;
+		private readonly string m_strOrdner;
+		private readonly string m_strDbf;
+
+		public TaldeVikTests()
+		{
+			string d = m_strOrdner = Path.Combine(Path.GetTempPath(), "taldevik-" + Guid.NewGuid().ToString("N"));
+			m_strDbf = Path.Combine(d, "DBF") + "/";
+			Directory.CreateDirectory(m_strDbf + "MEMO");
+			SchreibeMem(Path.Combine(d, "netz.mem"), new Dictionary<string, string> {
+				{ "N_DBF", m_strDbf }, { "N_USER", m_strDbf }, { "N_SCHUH", m_strDbf },
+				{ "N_ARBPLATZ", m_strDbf }, { "N_BILDER", m_strDbf }, { "N_MEMO", m_strDbf + "MEMO/" } });
+			Environment.CurrentDirectory = d;
+			Tabelle("DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 10), F("EXPRESSION", 'C', 100), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) },
+				t => { t.Put("DATEI", "ARTIKEL"); t.Put("NAME", "ARTIKEL1"); t.Put("EXPRESSION", "IARTNR"); });
+			Tabelle("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("NAME", 'C', 20), F("MENGE", 'N', 6), F("PREIS", 'N', 10, 2), F("AKTIV", 'L', 1), F("DATUM", 'D', 8), F("INFO", 'M', 10), F("AZ", 'C', 4), F("AZDAT", 'C', 8) },
+				t => t.Put("IARTNR", "100"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "300"));
+		}
+		public void Dispose()
+		{
+			Environment.CurrentDirectory = m_strAlt;
+			Directory.Delete(m_strOrdner, true);
+		}
+
+		private static FIELD4INFONet F(string n, char t, int l, int d = 0) => new FIELD4INFONet(n, t, l, d, 0);
+		private void Tabelle(string strName, FIELD4INFONet[] felder, params Action<DBDatei>[] saetze)
+		{
+			using (DBDatei t = new DBDatei())
+			{
+				Assert.Equal(0, t.HISCreate(m_strDbf + strName, felder, false));
+				foreach (Action<DBDatei> satz in saetze)
+				{
+					t.appendBlank();
+					satz(t);
+				}
+				t.close();
+			}
+		}
+		/// <summary>
+		/// Clipper .MEM with character variables only.
+		/// </summary>
+		private static void SchreibeMem(string strDatei, Dictionary<string, string> vars)
+		{
+			List<byte> b = new List<byte>();
+			foreach (KeyValuePair<string, string> v in vars)
+			{
+				byte[] h = new byte[32];
+				Encoding.ASCII.GetBytes(v.Key).CopyTo(h, 0);
+				h[11] = (byte)('C' | 0x80);
+				h[16] = (byte)(v.Value.Length + 1);
+				b.AddRange(h);
+				b.AddRange(Encoding.ASCII.GetBytes(v.Value + "\0"));
+			}
+			b.Add(0x1A);
+			File.WriteAllBytes(strDatei, b.ToArray());
+		}
+
+		[Fact]
+		public void OeffnetNachNamenUndSchreibtUndLiestJedenFeldtyp()
+		{
+			using (DBDatei a = new DBDatei("ARTIKEL"))
+			{
+				Assert.True(a.isValid());
+				Assert.Equal(0, a.select("ARTIKEL1"));
+				Assert.Equal(0, a.HISSeek("300"));
+				Assert.True(a.HISLock());
+				a.Put("NAME", "Größe Müller");
+				a.Put("MENGE", 42);
+				a.Put("PREIS", 12.5);
+				a.Put("AKTIV", true);
+				a.PutDatum("DATUM", new DateTime(2024, 2, 29));
+				a.Put("INFO", "Notiz über Ärger");
+				a.unlock();
+				a.flush();
+				Assert.Equal("Größe Müller", a.GetTrim("NAME"));
+				Assert.Equal(20, a.GetStr("NAME").Length);
+				Assert.Equal(42, a.GetInt("MENGE"));
+				Assert.Equal(12.5, a.GetDouble("PREIS"));
+				Assert.True(a.GetBool("AKTIV"));
+				Assert.Equal(new DateTime(2024, 2, 29), a.GetDatum("DATUM"));
+				Assert.Equal("29.02.2024", a.GetDatum4("DATUM"));
+				Assert.Equal("Notiz über Ärger", a.GetStr("INFO"));
+				a.close();
+			}
+			// The table holds OEM text: ü is byte 0x81 in code page 850.
+			Assert.Contains((byte)0x81, File.ReadAllBytes(Directory.GetFiles(m_strDbf, "ARTIKEL.*", SearchOption.TopDirectoryOnly).First(f => f.EndsWith(".dbf", StringComparison.OrdinalIgnoreCase))));
+		}
+
+		[Fact]
+		public void SeekUndSkipGehenUeberGeloeschteSaetze()
+		{
+			using (DBDatei a = new DBDatei("ARTIKEL"))
+			{
+				a.select("ARTIKEL1");
+				Assert.Equal(0, a.seek("200"));
+				int iErster = a.recNo();
+				a.deleteRec();
+				Assert.Equal(0, a.HISSeek("200"));
+				Assert.NotEqual(iErster, a.recNo());
+				Assert.False(a.deleted());
+				Assert.Equal(0, a.HISTop());
+				Assert.Equal("100", a.GetTrim("IARTNR"));
+				Assert.Equal(0, a.HISSkip());
+				Assert.NotEqual(iErster, a.recNo());
+				Assert.Equal("200", a.GetTrim("IARTNR"));
+				Assert.Equal(0, a.HISSkip());
+				Assert.Equal("300", a.GetTrim("IARTNR"));
+				a.close();
+			}
+		}
+
+		[Fact]
+		public void NeuAppendNimmtDenGeloeschtenSatzWiederUndStempeltAZ()
+		{
+			using (DBDatei a = new DBDatei("ARTIKEL"))
+			{
+				a.select("ARTIKEL1");
+				a.HISSeek("300");
+				int iSatz = a.recNo();
+				a.Put("NAME", "alt");
+				Assert.Equal(0, a.LoeschSatz());
+				Assert.True(a.deleted());
+				Assert.Equal(0, a.NeuAppend());
+				Assert.Equal(4, a.recCount());
+				Assert.Equal(iSatz, a.recNo());
+				Assert.False(a.deleted());
+				Assert.Equal("", a.GetTrim("NAME"));
+				Assert.Equal(DateTime.Today.ToString("yyyyMMdd"), a.GetStr("AZDAT"));
+				uint uJetzt = (uint)(DateTime.Now - new DateTime(1992, 1, 1)).TotalSeconds;
+				Assert.InRange(a.GetAZ(), uJetzt - 5, uJetzt);
+				Assert.Equal(0, a.NeuAppend());
+				Assert.Equal(5, a.recCount());
+				a.close();
+			}
+		}
+
+		[Fact]
+		public void MemDateiHinUndZurueck()
+		{
+			DBMem.SetMemStr("TEST.MEM", "P_KND_SYRINEX", "Größe", true);
+			DBMem.SetMemInt("TEST.MEM", "P_FURNART", 7);
+			Assert.Equal("Größe", DBMem.GetMemStr("test.mem", "P_KND_SYRIN"));
+			Assert.Equal(7, DBMem.GetMemInt("TEST.MEM", "p_furnart"));
+			double d = 19;
+			Assert.False(DBMem.GetMemDouble("TEST.MEM", "K_SVER", ref d));
+			Assert.Equal(19, d);
+			Assert.False(DBMem.GetMemBool("TEST.MEM", "P_EORCHETR"));
+		}
+
+		[Fact]
+		public void DBGetTextFuelltDiePlatzhalter()
+		{
+			Tabelle("HISTEXT", new[] { F("PROGNR", 'N', 6), F("DLGNR", 'N', 4), F("TXTNR", 'N', 6), F("TEXT", 'C', 254) },
+				t => { t.Put("PROGNR", 117); t.Put("DLGNR", 10); t.Put("TXTNR", 4); t.Put("TEXT", "Start am {0} um {1}"); });
+			Assert.Equal("Start am 01.02.2024 um 12:00", DBCode.DBGetText(117, 10, 4, "01.02.2024", "12:00"));
+		}
+
+		[Fact]
+		public void EineTabelleDieEsNichtGibtIstNichtGueltig()
+		{
+			using (DBDatei d = new DBDatei("GIBTSNICHT"))
+			{
+				Assert.False(d.isValid());
+				Assert.NotEqual(DBCode.__r4success, d.OpenDatei("GIBTSNICHT"));
+			}
+		}
+
+		[Fact]
+		public void EinFeldDasEsNichtGibtWirftUndHatKeinePosition()
+		{
+			using (DBDatei a = new DBDatei("ARTIKEL"))
+			{
+				a.HISTop();
+				Assert.Equal(0, a.GetFeldPos("GIBTSNICHT"));
+				Assert.Throws<ArgumentException>(() => a.GetStr("GIBTSNICHT"));
+				a.close();
+			}
+		}
+	}
+}

@@ -148,12 +148,12 @@ Partial Public Class HisConnection
 
             cmd.ExecuteNonQuery()
             If newFunction Then
-                cmd.CommandText = "insert into `his.routinen` (`routine`,`version`) values ("
+                cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText += "'getColumnComment'," & Version.ToString
                 cmd.CommandText += ")"
             Else
-                cmd.CommandText = "update `his.routinen` set `version` = " & Version.ToString
-                cmd.CommandText += " where `routine` = 'getColumnComment'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText += " where routine = 'getColumnComment'"
             End If
             cmd.ExecuteNonQuery()
             Return True
@@ -322,12 +322,12 @@ Partial Public Class HisConnection
             cmd.CommandText += vbNewLine + "OWNER TO postgres;"
             cmd.ExecuteNonQuery()
             If newFunction Then
-                cmd.CommandText = "insert into `his.routinen` (`routine`,`version`) values ("
+                cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText += "'val'," & Version.ToString
                 cmd.CommandText += ")"
             Else
-                cmd.CommandText = "update `his.routinen` set `version` = " & Version.ToString
-                cmd.CommandText += " where `routine` = 'val'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText += " where routine = 'val'"
             End If
             cmd.ExecuteNonQuery()
             Return True

@@ -49,13 +49,13 @@ Partial Public Class HisConnection
             ' newFunction picks insert for a first install, update otherwise; an update that
             ' matches no row is not an error.
             If newFunction Then
-                cmd.CommandText = "insert into [his].[routinen] ([routine],[version]) values ("
+                cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText &= "'fabtrim'," & Version.ToString
                 cmd.CommandText &= ")"
 
             Else
-                cmd.CommandText = "update [his].[routinen] set [version] = " & Version.ToString
-                cmd.CommandText &= " where [routine] = 'fabtrim'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText &= " where routine = 'fabtrim'"
             End If
             cmd.ExecuteNonQuery()
             Return True
@@ -190,13 +190,13 @@ Partial Public Class HisConnection
 
 
             If newFunction Then
-                cmd.CommandText = "insert into `his.routinen` (`routine`,`version`) values ("
+                cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText &= "'str'," & Version.ToString
                 cmd.CommandText &= ")"
 
             Else
-                cmd.CommandText = "update `his.routinen` set `version` = " & Version.ToString
-                cmd.CommandText &= " where `routine` = 'str'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText &= " where routine = 'str'"
             End If
             cmd.ExecuteNonQuery()
 
@@ -356,13 +356,13 @@ Partial Public Class HisConnection
             cmd.ExecuteNonQuery()
 
             If newFunction Then
-                cmd.CommandText = "insert into `his.routinen` (`routine`,`version`) values ("
+                cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText &= "'strzero'," & Version.ToString
                 cmd.CommandText &= ")"
 
             Else
-                cmd.CommandText = "update `his.routinen` set `version` = " & Version.ToString
-                cmd.CommandText &= " where `routine` = 'strzero'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText &= " where routine = 'strzero'"
             End If
             cmd.ExecuteNonQuery()
 

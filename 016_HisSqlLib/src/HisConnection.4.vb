@@ -414,7 +414,9 @@ Partial Public Class HisConnection
                 loadDBaseFile = loadDBaseFileSQLServer(dBaseFolder, sourceFile, destinationSchema, destinationTable, deleteExisting)
             Case DBType.MariaDB
                 Return loadDBaseFileMariaDB(dBaseFolder, sourceFile, destinationSchema, destinationTable, deleteExisting)
-            Case Else ' Postgres
+            Case DBType.Postgres
+                Return loadDBaseFilePostgres(dBaseFolder, sourceFile, If(destinationSchema = "", "public", destinationSchema), destinationTable, deleteExisting)
+            Case Else
                 Throw New Exception("Ungültiger Verbindungstyp")
         End Select
     End Function
@@ -446,6 +448,8 @@ Partial Public Class HisConnection
                 Dim values() As Object = dbReader.NextRecord
 
                 csvFile = New IO.StreamWriter(tempFilePath, False)
+                ' CRLF on every system, as the import's line terminator expects.
+                csvFile.NewLine = vbCrLf
                 While Not values Is Nothing
                     zeilennummer += 1
                     If zeilennummer = 589 Then
@@ -461,16 +465,16 @@ Partial Public Class HisConnection
                             s += delimiter
 
                         ElseIf values(spalte) Is DBNull.Value Then
-                            s += "null"
+                            s += "NULL"
                             s += delimiter
                         Else
                             Select Case field.DataTyp
                                 Case DotNetDBF.NativeDbType.Character, DotNetDBF.NativeDbType.Memo 'Text
                                     ' Double quotes and the delimiter are removed from text so
-                                    ' they cannot break a row. Single quotes are
-                                    ' backslash-escaped, and a double or single CRLF becomes a
-                                    ' literal \n. For example, a|b is written as ab.
-                                    s += values(spalte).ToString.Replace(Chr(34), "").Replace(delimiter, "").Replace("'", "\'").Replace(vbCrLf + vbCrLf, "\n").Replace(vbCrLf, "\n")
+                                    ' they cannot break a row. Backslashes are doubled, single
+                                    ' quotes are backslash-escaped, and a double or single CRLF
+                                    ' becomes \n. For example, a|b is written as ab.
+                                    s += values(spalte).ToString.Replace(Chr(34), "").Replace(delimiter, "").Replace("\", "\\").Replace("'", "\'").Replace(vbCrLf + vbCrLf, "\n").Replace(vbCrLf, "\n")
                                     s += delimiter
                                 Case DotNetDBF.NativeDbType.Date
                                     If values(spalte) IsNot Nothing Then
@@ -503,23 +507,23 @@ Partial Public Class HisConnection
                                             s += delimiter
                                     End Select
                                 Case DotNetDBF.NativeDbType.Logical  'Boolean
-                                    ' A Logical value is written as 1 or 0. Null has already been
-                                    ' written as null by the check above.
+                                    ' The bit column takes the field's bytes, so a Logical value
+                                    ' is written as byte 1 or as \0 (NUL). Null has already been
+                                    ' written as NULL (LOAD DATA knows only the capitals) above.
                                     If values(spalte) = True Then
-                                        s += "1"
+                                        s += ChrW(1)
                                     Else
-                                        s += "0"
+                                        s += "\0"
                                     End If
                                     s += delimiter
                                 Case Else
-                                    s += "null"
+                                    s += "NULL"
                                     s += delimiter
                             End Select
                         End If
                     Next
-                    ' Every trailing delimiter character is trimmed, not just the one after the
-                    ' last field.
-                    s = s.TrimEnd(delimiter)
+                    ' Only the delimiter after the last field is cut off.
+                    s = s.Remove(s.Length - delimiter.Length)
                     csvFile.WriteLine(s)
                     values = dbReader.NextRecord()
                 End While

@@ -68,6 +68,8 @@ Partial Public Class HisConnection
                 strLine = String.Empty
                 ' Append is False, so an existing file at this path is overwritten.
                 twSchreiber = New System.IO.StreamWriter(strFileName, False) ' textdateiObjekt für den Export öffnen
+                ' CRLF on every system, as importCSVDatei expects.
+                twSchreiber.NewLine = vbCrLf
 
                 If bMitHeader Then
                     strLine &= drLine.GetName(0)
@@ -88,12 +90,10 @@ Partial Public Class HisConnection
 
                         ' MariaDB type names are matched in upper case exactly as returned. The
                         ' SQL Server branch upper-cases them first.
-                        Select Case drLine.GetDataTypeName(i)
+                        ' NULL goes to Case Else and prints as an empty field, since DBNull's
+                        ' text is "".
+                        Select Case If(drLine.IsDBNull(i), "", drLine.GetDataTypeName(i))
                             Case "DATE"
-                                ' GetDateTime and GetTimeSpan throw on NULL. The Catch then
-                                ' returns False and the lines written so far stay in the file.
-                                ' Other types print NULL as an empty field, since DBNull's text is
-                                ' "".
                                 strLine &= drLine.GetDateTime(i).ToString("yyyy-MM-dd")
                             Case "DATETIME", "TIMESTAMP"
                                 strLine &= drLine.GetDateTime(i).ToString("yyyy-MM-dd HH:mm:ss")
@@ -221,7 +221,7 @@ Partial Public Class HisConnection
                     strLine = String.Empty
                     For i As Integer = 0 To drLine.FieldCount - 1 'alle Felder des Satzes
                         'ab hier in die gleiche Datei
-                        Select Case drLine.GetDataTypeName(i).ToUpper
+                        Select Case If(drLine.IsDBNull(i), "", drLine.GetDataTypeName(i).ToUpper)
                             Case "DATE"
                                 strLine &= drLine.GetDateTime(i).ToString("yyyy-MM-dd")
                             Case "DATETIME", "DATETIME2", "SMALLDATETIME", "TIMESTAMP"

@@ -254,8 +254,10 @@ Partial Public Class HisConnection
                 While Recs IsNot Nothing
 
                     If rowcount Mod batchCount = 0 Then
-                        cmd.CommandText = query
-                        cmd.ExecuteNonQuery()
+                        If rowcount > 0 Then
+                            cmd.CommandText = query
+                            cmd.ExecuteNonQuery()
+                        End If
                         query = "insert into " + destinationSchema + "." + destinationTable + " values ("
                         Thread.Sleep(1)
                     Else
@@ -273,7 +275,7 @@ Partial Public Class HisConnection
                             Select Case field.DataTyp
                                 Case DotNetDBF.NativeDbType.Memo, DotNetDBF.NativeDbType.Char
                                     val2 = (Recs(f)).ToString()
-                                    query += "E'" + val2.Replace(Chr(34), "").Replace("'", "").Replace("|", "").Replace(ChrW(13) & ChrW(10) & ChrW(13) & ChrW(10), "\n").Replace(ChrW(13) & ChrW(10), "\n").Replace("\", "\\") + "'"
+                                    query += "E'" + val2.Replace(Chr(34), "").Replace("'", "").Replace("|", "").Replace("\", "\\").Replace(ChrW(13) & ChrW(10) & ChrW(13) & ChrW(10), "\n").Replace(ChrW(13) & ChrW(10), "\n") + "'"
                                 Case DotNetDBF.NativeDbType.Date
                                     If Recs(f) IsNot Nothing Then
                                         Dim datum As Date = CDate(Recs(f))
@@ -307,7 +309,7 @@ Partial Public Class HisConnection
                     query += ")"
                     Recs = dbreader.NextRecord()
                 End While
-                If rowcount Mod batchCount <> 0 Then
+                If rowcount > 0 Then
                     cmd.CommandText = query
                     cmd.ExecuteNonQuery()
                 End If

@@ -74,14 +74,14 @@ Partial Public Class HisConnection
             Dim connectionName = myINIGlobal("SQL")
             Dim ConnType = myINIGlobal("SQLServer").GetStr("ServerHis", "")
 
-            Dim myINI As IniSection = myINIGlobal(ConnType)
+            Dim myINI As IniFile.Section = myINIGlobal(ConnType)
 
             ' A missing DBTyp yields 0, which reaches Case Else unless a DBType member has that
             ' value.
             _dbType = myINIGlobal(ConnType).GetInt("DBTyp", 0)
             Dim Server As String = myINIGlobal(ConnType).GetStr("Server", "")
             Dim Database As String = myINIGlobal(ConnType).GetStr("Database", "")
-            Dim login As String = myINIGlobal(ConnType).GetStr("Login", "")
+            Dim login As String = myINIGlobal(ConnType).GetStr("Login", "0")
             Dim User As String = myINIGlobal(ConnType).GetStr("User", "")
             Dim Password As String = myINIGlobal(ConnType).GetStr("Password", "")
             Dim port As Integer = myINIGlobal(ConnType).GetInt("Port", 0)
@@ -96,12 +96,12 @@ Partial Public Class HisConnection
                     If port > 0 Then
                         cs.Port = port
                     End If
-                    ' Login 0 selects integrated security. Any other value uses User and the
+                    ' Login 0 (or none) selects integrated security. Any other value uses User and the
                     ' stored Password, decrypted first when CryptedPassword is set.
                     If login = 0 Then
                         cs.IntegratedSecurity = True
                     Else
-                        cs.IntegratedSecurity = False
+                        ' IntegratedSecurity stays False, the default: Connector/NET throws on setting it off Windows
                         cs.UserID = User
                         If CryptedPassword Then
                             cs.Password = QuaneNex.Entschluesselung(Password)
@@ -173,7 +173,14 @@ Partial Public Class HisConnection
             _dbType = Typ
             netzINI = New IniFile(IO.Directory.GetCurrentDirectory + "\netz.ini")
             myINIGlobal = New IniFile(netzINI("ini")("global"))
-            _aidbConnection = New NpgsqlConnection(connectionString)
+            Select Case Typ
+                Case DBType.MariaDB
+                    _aidbConnection = New MySqlConnection(connectionString)
+                Case DBType.SQLServer
+                    _aidbConnection = New SqlConnection(connectionString)
+                Case Else
+                    _aidbConnection = New NpgsqlConnection(connectionString)
+            End Select
         End If
         If autoOpen Then
             open()
@@ -212,7 +219,7 @@ Partial Public Class HisConnection
                 If User = "" Then
                     cs.IntegratedSecurity = True
                 Else
-                    cs.IntegratedSecurity = False
+                    ' IntegratedSecurity stays False, the default: Connector/NET throws on setting it off Windows
                     cs.UserID = User
                     cs.Password = pwd
                 End If
@@ -609,7 +616,7 @@ Partial Public Class HisConnection
                                     Return False
                                 End If
                             End If
-                        Case "strZero"                        ' prüfen, ob Version aktuell, sonst alte Funktion löschen und neu anlegen
+                        Case "strzero"                        ' prüfen, ob Version aktuell, sonst alte Funktion löschen und neu anlegen
                             If Funktion.Value < dbVersionStrZero Then
                                 reader.Close()
                                 If Not dropFunctionMariaDB("strZero", cmd) Then
@@ -765,7 +772,7 @@ Partial Public Class HisConnection
         Try
             cmd.CommandText = "CREATE FUNCTION public.dtos(date)"
             cmd.CommandText &= vbNewLine & "RETURNS text"
-            cmd.CommandText &= vbNewLine & "LANGUAGE 'SQL'"
+            cmd.CommandText &= vbNewLine & "LANGUAGE 'sql'"
             cmd.CommandText &= vbNewLine & "as $BODY$"
             ' The format yields eight digits, yyyymmdd, matching the SQL Server DToS.
             cmd.CommandText &= vbNewLine & "select to_char($1,'yyyymmdd') as result"
@@ -780,8 +787,8 @@ Partial Public Class HisConnection
                 cmd.CommandText = "insert into routinen (routine,version) values ("
                 cmd.CommandText &= "'dtos'," & Version.ToString & ")"
             Else
-                cmd.CommandText = "update `routinen` set `version` = " & Version.ToString
-                cmd.CommandText &= " where `routine` = 'dtos'"
+                cmd.CommandText = "update routinen set version = " & Version.ToString
+                cmd.CommandText &= " where routine = 'dtos'"
 
             End If
 

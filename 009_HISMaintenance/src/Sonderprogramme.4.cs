@@ -6,7 +6,6 @@ using MiroRo.Misc;
 using System;
 using HISForm.Tools;
 using System.Collections.Generic;
-using HISForm.Messages;
 
 namespace HISMaintenance
 {

@@ -2,7 +2,7 @@ Imports System.Windows.Forms
 Imports TaldeVik.DBCode
 Imports TaldeVik.DBDatei
 Imports VeldeLin100.DBDatei
-Imports LanvoVik.Tools
+Imports HISForm.Tools
 Imports TeldaNex
 Imports MiroRo.Misc
 

@@ -77,22 +77,22 @@ namespace MiroRo
 		{
 			// The cast throws InvalidCastException if Exemplar returns an object that is not a
 			// USR_User.
-			return GetIni( rfStrSection, rfStrKey,ptr,iSize,((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName() );
+			return GetIni( rfStrSection, rfStrKey,ptr,iSize,((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName() );
 		}
 
 		public static double GetIniUserApp( string rfStrSection, string rfStrKey, double dDefault )
 		{
-			return GetIni( rfStrSection, rfStrKey,dDefault, ((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
+			return GetIni( rfStrSection, rfStrKey,dDefault, ((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
 		}
 
 		public static int GetIniUserApp( string rfStrSection, string rfStrKey, int lDefault)
 		{
-			return GetIni( rfStrSection, rfStrKey,lDefault , ((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName()) ;
+			return GetIni( rfStrSection, rfStrKey,lDefault , ((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName()) ;
 		}
 
 		public static string GetIniUserApp( string rfStrSection, string rfStrKey, string rfStrDefault )
 		{
-			return GetIni( rfStrSection, rfStrKey,rfStrDefault , ((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName())  ;
+			return GetIni( rfStrSection, rfStrKey,rfStrDefault , ((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName())  ;
 		}
 
 		/// <summary>
@@ -102,13 +102,13 @@ namespace MiroRo
 		[return: MarshalAs( UnmanagedType.U1 )]
 		public static bool SetIniUserApp( System.ValueType ptr, int iSize, string rfStrSection, string rfStrKey)
 		{
-			return SetIni( ptr,iSize,rfStrSection, rfStrKey,((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
+			return SetIni( ptr,iSize,rfStrSection, rfStrKey,((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
 		}
 
 		[return: MarshalAs( UnmanagedType.U1 )]
 		public static bool SetIniUserApp( string rfStr, string rfStrSection, string rfStrKey)
 		{
-			return SetIni( rfStr,rfStrSection, rfStrKey,((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
+			return SetIni( rfStr,rfStrSection, rfStrKey,((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetPfad() + getIniName());
 		}
 
 		[return: MarshalAs( UnmanagedType.U1 )]

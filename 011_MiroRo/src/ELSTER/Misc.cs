@@ -4,9 +4,9 @@ using TaldeVik;
 using MiroRo.Basisdaten;
 using MiroRo.Kasse;
 using MiroRo.Misc;
-using QuareLio;
+using HisUsr;
 using MidaVik;
-using LanvoVik.Tools;
+using HISForm.Tools;
 namespace MiroRo.ELSTER
 {
     public static class Misc

@@ -277,7 +277,7 @@ namespace MiroRo.Inventur
 				return false;
 			}
 			s_writer = new System.IO.BinaryWriter(s_fs);
-			s_writer.Write(((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetId());
+			s_writer.Write(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetId());
 			s_writer.Flush();
 			
 			return true;
@@ -786,13 +786,13 @@ namespace MiroRo.Inventur
 		public bool setLastUser(bool bWrite)
 		{
 
-			return this.setLastUser(((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetId(), bWrite);
+			return this.setLastUser(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetId(), bWrite);
 
 		}	// setLastUser
 
 
 		/// <returns>0: erfolgreich, &lt;0: ein Fehler ist aufgetreten, &gt;0: abgebrochen</returns>
-		public int sicherePreise(DateTime dtDatum, LanvoVik.Tools.AI_WaitForm wait)
+		public int sicherePreise(DateTime dtDatum, HISForm.Tools.AI_WaitForm wait)
 		{
 
 			int iRetVal = 0;
@@ -975,7 +975,7 @@ namespace MiroRo.Inventur
 								m_WINVPLST.PutDatum("STICHTAG", m_dtStichtag);
 							}
 
-							int iLastUser = ((QuareLio.USR_User)QuareLio.USR_HisMandant.Exemplar()).GetId();
+							int iLastUser = ((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetId();
 							if (iLastUser >= 0)
 							{
 								strFormat = String.Format("{{0:D0{0}}}", m_WINVPLST.GetFeldLen("LASTUSER"));

@@ -9,8 +9,6 @@ using TaldeVik;
 using System.Collections;
 using System.Diagnostics;
 using MiroRo = HisModell;
-using HISForm = HISControls.HISForm;
-using HISMsg = HISControls.HISMessageBox;
 using System.Windows.Forms;
 using System.Net;
 

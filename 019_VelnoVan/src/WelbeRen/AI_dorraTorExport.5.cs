@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Net;
 using System.Windows.Forms;
-using HISFORM.Tools;
 using HISForm.Tools;
 using MiroRo.Artikel;
 using MiroRo.Artikel.CSV;

@@ -636,7 +636,7 @@ namespace HisGui.BackOffice
 			}
 		}
 
-		private void ladeWarenverschiebung(ref HisGui.HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, out List<String> listIDs)
+		private void ladeWarenverschiebung(ref HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, out List<String> listIDs)
 		{
 			UltraDataSource uds = new UltraDataSource();
 
@@ -645,14 +645,14 @@ namespace HisGui.BackOffice
 			uds.Dispose();
 		}
 
-		private void ladeWarenverschiebung(ref HisGui.HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, ref UltraDataSource udsWV)
+		private void ladeWarenverschiebung(ref HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, ref UltraDataSource udsWV)
 		{
 			List<String> listIDs;
 
 			ladeWarenverschiebung(ref wait, BackOfficeFilter, false, out listIDs, true, ref udsWV);
 		}
 
-		private void ladeWarenverschiebung(ref HisGui.HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, Boolean bIDListe, out List<String> listIDs, Boolean bDataSource, ref UltraDataSource udsWV)
+		private void ladeWarenverschiebung(ref HISForm.Tools.AI_WaitForm wait, MiroRo.BackOffice.AI_BackOfficeFilter BackOfficeFilter, Boolean bIDListe, out List<String> listIDs, Boolean bDataSource, ref UltraDataSource udsWV)
 		{
 			Boolean bOK, bGebucht = false;
 			if (bIDListe == true)

@@ -872,7 +872,7 @@ namespace VelnoVan.TorveRo
                         listUpdateArtikel_Preise = new List<string>();
                 }
 
-                LanvoVik.Tools.AI_WaitForm oWF = new LanvoVik.Tools.AI_WaitForm(null, true, false);
+                HISForm.Tools.AI_WaitForm oWF = new HISForm.Tools.AI_WaitForm(null, true, false);
                 oWF.StatusControlBox = true;
                 oWF.m_ProgressBar.Style = ProgressBarStyle.Continuous;
                 oWF.Show();
@@ -1050,7 +1050,7 @@ namespace VelnoVan.TorveRo
                 else
                     DB = m_ISHOPART;
 
-                LanvoVik.Tools.AI_WaitForm oWF = new LanvoVik.Tools.AI_WaitForm(null, true, false);
+                HISForm.Tools.AI_WaitForm oWF = new HISForm.Tools.AI_WaitForm(null, true, false);
                 oWF.StatusControlBox = true;
                 oWF.m_ProgressBar.Style = ProgressBarStyle.Continuous;
                 oWF.Show();
@@ -2233,7 +2233,7 @@ namespace VelnoVan.TorveRo
         /// <param name="strDebugDatei">Debugdatei</param>
         /// <returns>Anzahl der geänderten Artikel, 0 wenn Dateien nicht geöffnet werden konnten, oder -1 im Fehlerfall</returns>
         private int pruefeAufGeaenderteArtikel(ref List<string> listUpdateArtikel, ref int iAnzahlSPoCCArtikel,
-            ref List<string> listUpdateArtikel_Stammdaten, ref List<string> listUpdateArtikel_Preise, ref List<string> listUpdateArtikel_Bestand, ref LanvoVik.Tools.AI_WaitForm wait, string strDebugDatei)
+            ref List<string> listUpdateArtikel_Stammdaten, ref List<string> listUpdateArtikel_Preise, ref List<string> listUpdateArtikel_Bestand, ref HISForm.Tools.AI_WaitForm wait, string strDebugDatei)
         {
             leseIni(false);
 

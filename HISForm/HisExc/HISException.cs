@@ -1,0 +1,20 @@
+using System;
+using System.Windows.Forms;
+
+namespace HisExc
+{
+	/// <summary>
+	/// A fault of the program's own data handling; the catching code shows it with DoMessageBox.
+	/// </summary>
+	public class HISException : Exception
+	{
+		public HISException(string strMeldung) : base(strMeldung)
+		{
+		}
+
+		public void DoMessageBox()
+		{
+			MessageBox.Show(Message, "HIS", MessageBoxButtons.OK, MessageBoxIcon.Error);
+		}
+	}
+}

@@ -2,6 +2,7 @@ Module Module1
     Public cgDateiPfad As String
     Public cb As Integer
     Public fiLock As IO.FileInfo
+    Public fsLock As IO.FileStream
     Public ngAnzahlDateien As Integer = 0
 
     <STAThread()> _
@@ -26,7 +27,7 @@ Module Module1
                 ' Opening with FileShare.None is what makes the lock work. Any other instance
                 ' using the same program path, on this PC or another, fails here and exits with
                 ' -3.
-                fiLock.Open(IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                fsLock = fiLock.Open(IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
             Catch ex As Exception
                 System.Windows.Forms.MessageBox.Show("Programm läuft schon auf einem anderen PC !")
                 Main = -3

@@ -410,8 +410,8 @@ WEITER:
 
         For Each strFile In strAlleDateien
             Dim fileinfo1 As New IO.FileInfo(strFile)
-            ' The total is summed in kilobytes, with each file rounded separately.
-            lAllePdfDateien += CLng(fileinfo1.Length / 1024)
+            ' The total is summed in bytes, the unit of the limit.
+            lAllePdfDateien += fileinfo1.Length
         Next strFile
 
         Dim strZiel As String

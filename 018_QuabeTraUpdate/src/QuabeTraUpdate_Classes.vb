@@ -1,5 +1,3 @@
-Imports TALDEVIKNet100
-Imports HisUpdateNet100
 
 ''' <summary>
 ''' Index definitions, one record per table file and index name. Records are found by the key
@@ -177,6 +175,12 @@ Public Class CHISDBUpdate
     ''' </summary>
     Public Sub NeuesFeld(ByVal strDateiName As String, ByVal strName As String, ByVal strTyp As String, ByVal iLaenge As Integer, ByVal iDecimalLaenge As Integer, ByVal bInHauptDB As Boolean, ByVal bInKomplettDB As Boolean, ByVal bInAenderungsDB As Boolean, ByVal bVerkuerzen As Boolean, ByVal strInfo As String)
         NeuesFeld(strDateiName:=strDateiName, strName:=strName, strTyp:=strTyp, iLaenge:=iLaenge, iDecimalLaenge:=iDecimalLaenge, bInHauptDB:=bInHauptDB, bInKomplettDB:=bInKomplettDB, bInAenderungsDB:=bInAenderungsDB, bVerkuerzen:=bVerkuerzen, strInfo:=strInfo, strFunktionNeu:="", strFunktionAenderung:="", strID:="")
+    End Sub
+    ''' <summary>
+    ''' Short form: the field goes into the main database only, not shortened, no info text.
+    ''' </summary>
+    Public Sub NeuesFeld(ByVal strDateiName As String, ByVal strName As String, ByVal strTyp As String, ByVal iLaenge As Integer, ByVal iDecimalLaenge As Integer, Optional ByVal bInHauptDB As Boolean = True, Optional ByVal bInKomplettDB As Boolean = False, Optional ByVal bInAenderungsDB As Boolean = False)
+        NeuesFeld(strDateiName, strName, strTyp, iLaenge, iDecimalLaenge, bInHauptDB, bInKomplettDB, bInAenderungsDB, False, "")
     End Sub
     ''' <summary>
     ''' Insert-only. When the table and field pair already exists, nothing is written, even if type,

@@ -193,7 +193,7 @@ Partial Public Class frmMain
             lblDatenbank.Text = ""
             lblAktion.Text = "Indexdateien ergänzen und prüfen..."
             ' Full index pass over all tables, run only after every structure and data step above.
-            IndexdateienPruefen(True, bUA, False)
+            IndexdateienPruefen(True, bUA, False, Nothing)
 
             ' Prüfen, ob die Sortierreihenfolge von bestimmten Indexdateien korrekt ist
             tabnamen.Clear()
@@ -267,6 +267,7 @@ Partial Public Class frmMain
                                     SchreibeProtokoll("Datensatz mit Kennung " & DBNeu.GetInt("KENNUNG").ToString() & " bereits vorhanden", True)
                                 End If
                             Else
+                                DBAlt.appendStart()
                                 If DBAlt.append() <> DBCode.__r4success Then
                                     SchreibeProtokoll("Fehler bei append " & DBNeu.GetInt("KENNUNG").ToString(), True)
                                 End If

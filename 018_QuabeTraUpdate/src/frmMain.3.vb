@@ -1,8 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports HIS.Interface
-Imports HIS.CAO
 Imports System.IO
 
 Partial Public Class frmMain
@@ -65,7 +63,7 @@ Partial Public Class frmMain
         '<-- 07.07.2020
 
         'DBUPDATE.DBF öffnen
-        Dim dbUpdate As New HIS.DBUpdate.CHISDBUpdate(strDateiDBUPDATE)
+        Dim dbUpdate As New CHISDBUpdate(strDateiDBUPDATE)
         dbUpdate.OeffneDatei(False, cgDateiPfad, True, "", False)
         ' Reindexed on every call, unlike DBUPFLEN, which is reindexed only while
         ' m_bDBUpdateFeldlaenge_Reindex is set.

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports HisUpdateNet100
 Imports System.IO
 
 Partial Public Class frmMain
@@ -54,7 +53,7 @@ Partial Public Class frmMain
             strAltdatei = ""
             strAltfeld = ""
 
-            If myDBUpdateFeldlaenge.Suche(strDateiName.PadRight(myDBUpdateFeldlaenge.FeldDateiname.Length) & strName.PadRight(myDBUpdateFeldlaenge.FeldDateiname.Length)) Then
+            If myDBUpdateFeldlaenge.SucheDateinameFeldname(strDateiName, strName) Then
                 strAltdatei = myDBUpdateFeldlaenge.FeldRefDateiname.ToUpper.Trim
                 strAltfeld = myDBUpdateFeldlaenge.FeldRefFeldname.ToUpper.Trim
             End If

@@ -1,8 +1,6 @@
 Imports System.Collections.Generic
 Imports System.IO
 Imports System.Windows.Forms
-Imports globale_Funktionen
-Imports globale_HIS_Funktionen
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form

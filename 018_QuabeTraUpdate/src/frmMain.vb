@@ -1,4 +1,3 @@
-Imports HisUpdateNet.HisUpdate
 
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Public Class frmMain

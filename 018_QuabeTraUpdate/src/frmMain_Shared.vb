@@ -1,7 +1,5 @@
 Imports System.IO
 Imports Microsoft.VisualBasic.Strings
-Imports CodeBase.DBFUnicode
-Imports common_modules_net.GlobalFormModul
 
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form

@@ -1,0 +1,113 @@
+#!/usr/bin/env python3
+"""Writes the plainest HIS data set: netz.mem, the .MEM files, DICTIO.DBF, the text table HISTEXT
+and the empty tables the update programs (001 SysaZo, 018 QuabeTraUpdate) open.
+
+    python3 make_data.py [target folder]     (default: the folder of this script)
+
+Layout (paths in netz.mem are relative: start the programs from the target folder):
+    netz.mem            N_DBF=DBF/  N_USER=DBF/USER/  N_MEMO=DBF/MEMO/  N_SCHUH=DBF/SCHUH/
+                        N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
+    DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
+    DBF/MEMO/*.MEM      Clipper memory files
+"""
+import datetime
+import os
+import struct
+import sys
+
+FOLDERS = {"N_DBF": "DBF/", "N_USER": "DBF/USER/", "N_MEMO": "DBF/MEMO/", "N_SCHUH": "DBF/SCHUH/",
+           "N_BILDER": "DBF/BILDER/", "N_ARBPLATZ": "DBF/ARBPLATZ/"}
+
+# .MEM variables: name -> value (str: C, bool: L, int/float: N)
+MEM = {
+    "SYSTEM.MEM": {"P_WAEHR": "EUR", "P_EORCHETR": False, "P_FURNART": 0, "P_ISWARGRP": 4},
+    "KALK.MEM": {"K_SVER": 19.0},
+    "ARTIKNR.MEM": {"A_GESLEN": 11, "A_LEN1": 4, "A_MASKE": "9999-99-99999"},
+    "INVENTUR.MEM": {"WINV_ERST": False},
+}
+
+UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP", "C", 1, 0),
+                 ("FELDLAENGE", "N", 4, 0), ("FELDDECLEN", "N", 2, 0), ("INHAUPTDB", "L", 1, 0),
+                 ("INKOMPLDB", "L", 1, 0), ("INAENDDB", "L", 1, 0), ("INFO", "C", 60, 0),
+                 ("VERKUERZEN", "L", 1, 0), ("FKT_NEU", "C", 60, 0), ("FKT_AEND", "C", 60, 0),
+                 ("ID", "C", 10, 0)]
+ATTRI_FIELDS = [("KENNUNG", "N", 6, 0), ("TEXT", "C", 60, 0), ("KURZ", "C", 10, 0)]
+
+# table -> (fields, records)
+TABLES = {
+    "DICTIO": ([("DATEI", "C", 10, 0), ("NAME", "C", 10, 0), ("EXPRESSION", "C", 200, 0),
+                ("FILTER", "C", 100, 0), ("UNIQUE", "L", 1, 0), ("DESCENDING", "L", 1, 0),
+                ("RECYCLING", "N", 1, 0), ("RECNO_OPT", "L", 1, 0), ("IDXMANDANT", "L", 1, 0),
+                ("UEBERGEHEN", "L", 1, 0)],
+               [["DICTIO", "DICTIO", "upper(datei)+upper(name)", "", False, False, 0, False, False, False],
+                ["DBUPDATE", "DBUPDATE", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
+                ["DBUPCHEK", "DBUPCHEK", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
+                ["DBUPFLEN", "DBUPFLEN", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
+                ["HISTEXT", "HISTEXT", "STR(PROGNR,6)+STR(DLGNR,4)+STR(TXTNR,6)", "", False, False, 0, False, False, False]]),
+    "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
+    "DBUPDATE": (UPDATE_FIELDS, []),
+    "DBUPCHEK": (UPDATE_FIELDS, []),
+    "DBUPFLEN": ([("ID", "C", 10, 0), ("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0),
+                  ("REF_DATEI", "C", 10, 0), ("REF_FELD", "C", 10, 0), ("MOD_LAENGE", "N", 4, 0),
+                  ("DEZ_AEND", "L", 1, 0), ("REF_DEZIMP", "N", 2, 0), ("DEZ_IMPLIZ", "N", 2, 0),
+                  ("FKT_AEND", "C", 60, 0)], []),
+    "ARTATTRI": (ATTRI_FIELDS, []),
+    "KUNATTRI": (ATTRI_FIELDS, []),
+    "ARTATNEU": (ATTRI_FIELDS, []),
+    "KUNATNEU": (ATTRI_FIELDS, []),
+}
+
+
+def mem_file(path, variables):
+    out = bytearray()
+    for name, value in variables.items():
+        if isinstance(value, bool):
+            typ, data, ln, dec = b"L", bytes([1 if value else 0]), 1, 0
+        elif isinstance(value, (int, float)):
+            typ, data, ln, dec = b"N", struct.pack("<d", float(value)), 10, 0
+        else:
+            data = value.encode("cp850") + b"\0"
+            typ, ln, dec = b"C", len(data) & 0xFF, len(data) >> 8
+        out += name.upper()[:10].encode("ascii").ljust(11, b"\0") + bytes([typ[0] | 0x80]) + bytes(4)
+        out += bytes([ln, dec]) + bytes(14) + data
+    out += b"\x1a"
+    with open(path, "wb") as f:
+        f.write(out)
+
+
+def cell(value, typ, ln, dec):
+    if typ == "L":
+        return b"T" if value else b"F"
+    if typ == "N":
+        return ("%*.*f" % (ln, dec, value)).encode("ascii")
+    return str(value).encode("cp850")[:ln].ljust(ln)
+
+
+def dbf_file(path, fields, records):
+    today = datetime.date.today()
+    reclen = 1 + sum(f[2] for f in fields)
+    out = bytearray(struct.pack("<BBBBIHH20x", 0x03, today.year - 1900, today.month, today.day,
+                                len(records), 32 + 32 * len(fields) + 1, reclen))
+    for name, typ, ln, dec in fields:
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4)
+        out += bytes([ln, dec]) + bytes(14)
+    out += b"\r"
+    for rec in records:
+        out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))
+    out += b"\x1a"
+    with open(path, "wb") as f:
+        f.write(out)
+
+
+def main(target):
+    for folder in FOLDERS.values():
+        os.makedirs(os.path.join(target, folder), exist_ok=True)
+    mem_file(os.path.join(target, "netz.mem"), FOLDERS)
+    for name, variables in MEM.items():
+        mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
+    for name, (fields, records) in TABLES.items():
+        dbf_file(os.path.join(target, FOLDERS["N_DBF"], name + ".DBF"), fields, records)
+
+
+if __name__ == "__main__":
+    main(sys.argv[1] if len(sys.argv) > 1 else os.path.dirname(os.path.abspath(__file__)))

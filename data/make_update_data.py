@@ -1,0 +1,140 @@
+#!/usr/bin/env python3
+"""Adds to the data set of make_data.py what the update programs 001 SysaZo and 018 QuabeTraUpdate
+read, in its plainest form. Run after make_data.py:
+
+    python3 make_update_data.py [target folder]     (default: the folder of this script)
+
+- DBF/DBUPCHEK.DBF (SysaZo) gets the fields KUNDEN.EMAIL C 60 and UA_UMS.EKPREIS N 10,2, and
+  DBF/DBUPDATE.DBF (QuabeTraUpdate) the field ARTIKEL.FARBE C 10, when they are empty.
+- DBF/KUNDEN.DBF, DBF/UA_UMS.DBF and DBF/ARTIKEL.dbf, the tables these rows name, two records each.
+- Small tables for /HISINVAUF_BITS and the /HISGR* switches, holding the fields the program names.
+- Symbolic links for the other spellings the programs use (X.DBF, X.dbf, dictio.dbf, DBUpdate.dbf),
+  as the data folder must behave like the case-insensitive Windows file system. The real file has
+  the spelling whose file the program measures or replaces: SysaZo takes the size of X.DBF (Mono
+  gives a link's own size), QuabeTraUpdate replaces X.dbf when it adds a field.
+- Debug/QuabeTraUpdate/, the log folder: the programs create it as "Debug\\QuabeTraUpdate", which
+  MONO_IOMAP does not map for Directory.CreateDirectory.
+"""
+import datetime
+import os
+import re
+import struct
+import sys
+
+TABLES = {
+    "KUNDEN": ([("KUNDENNR", "C", 10, 0), ("NAME", "C", 30, 0), ("ORT", "C", 30, 0)],
+               [["1", "Meier", "Kassel"], ["2", "Schulze", "Fulda"]]),
+    "UA_UMS": ([("FILIALE", "C", 3, 0), ("IARTNR", "C", 10, 0), ("MENGE", "N", 6, 0)],
+               [["001", "1000", 3], ["002", "1001", 1]]),
+    "ARTIKEL": ([("IARTNR", "C", 10, 0), ("BEZEICH", "C", 30, 0)],
+                [["1000", "Halbschuh"], ["1001", "Stiefel"]]),
+    # opened by every update run; NUMMER = record number, sizes GR1..GR19
+    "GROESSEN": ([("NUMMER", "N", 6, 0)] + [("GR%d" % i, "C", 4, 0) for i in range(1, 20)],
+                 [[1] + [str(35 + i) for i in range(1, 20)]]),
+    # QuabeTraUpdate adds URL and PORT to FILSTAT; the table holds just these
+    "FILSTAT": ([("URL", "C", 80, 0), ("PORT", "N", 5, 0)], []),
+    # /HISINVAUF_BITS widens the branch fields to 4 and adds the size fields 1-99 after the "1" field
+    "FILIALEN": ([("NUMMER", "C", 3, 0)], [["001"]]),
+    "ARTDAT": ([("FILIALE", "C", 3, 0), ("BGR1", "C", 3, 0)], []),
+    "FIL_PREI": ([("FILIALE", "C", 3, 0)], []),
+    "PPCINV": ([("FILIALE", "C", 3, 0), ("GROESS_BEZ", "C", 5, 0)], []),
+    "GROESUEB": ([("GR1", "C", 4, 0)], []),
+    "GROEZEIG": ([("GR1", "C", 4, 0)], []),
+    # the fields /HISGR4, /HISGR5, /HISGR40, /HISGR19 change ("1" in the column of the switch)
+    "DBUPGRXX": ([("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("HISGR4_5", "C", 1, 0), ("HISGR40_19", "C", 1, 0)], []),
+}
+FILE_NAMES = {"KUNDEN": "KUNDEN.DBF", "UA_UMS": "UA_UMS.DBF"}  # others: NAME.dbf
+# The tables QuabeTraUpdate's NeueDateien creates when their file (spelled as there, e.g. KundExt.dbf)
+# is missing, and then opens and rewrites in upper case (KUNDEXT.dbf). They are written here as
+# NeueDateien would create them (field lists read from its source), as NAME.dbf with the other
+# spelling as a link, so that both names stay one file when the update rewrites the table.
+NEUE_DATEIEN = os.path.join(os.path.dirname(os.path.abspath(__file__)), "..", "018_QuabeTraUpdate", "src", "frmMain_Shared.vb")
+
+
+def created_tables():
+    tables, name = {}, None
+    with open(NEUE_DATEIEN, encoding="utf-8-sig") as f:
+        for line in f:
+            m = re.search(r'cDateiname = "([^"]+)"', line)
+            if m:
+                name = m.group(1)
+            m = re.search(r'NeuesFeld\(fields, cDateiname, "([^"]+)", "([A-Z])", (\d+), (\d+)', line)
+            if m and name.upper() != "DBUPDATE":
+                tables.setdefault(name, []).append((m.group(1).upper(), m.group(2), int(m.group(3)), int(m.group(4))))
+    return tables
+ROWS = {
+    "DBUPCHEK": [{"DATEINAME": "KUNDEN", "FELDNAME": "EMAIL", "FELDTYP": "C", "FELDLAENGE": 60, "INHAUPTDB": True},
+                 {"DATEINAME": "UA_UMS", "FELDNAME": "EKPREIS", "FELDTYP": "N", "FELDLAENGE": 10, "FELDDECLEN": 2, "INHAUPTDB": True}],
+    "DBUPDATE": [{"DATEINAME": "ARTIKEL", "FELDNAME": "FARBE", "FELDTYP": "C", "FELDLAENGE": 10, "INHAUPTDB": True, "ID": "1"}],
+}
+# link name -> existing file (both in DBF/)
+LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupdate.dbf": "DBUPDATE.DBF",
+         "DBUpdate.dbf": "DBUPDATE.DBF", "DBUPFLEN.dbf": "DBUPFLEN.DBF", "dictio.dbf": "DICTIO.DBF",
+         "DICTIO.dbf": "DICTIO.DBF", "KUNDEN.dbf": "KUNDEN.DBF", "UA_UMS.dbf": "UA_UMS.DBF",
+         "groessen.dbf": "GROESSEN.dbf", "artdat.dbf": "ARTDAT.dbf", "groesueb.dbf": "GROESUEB.dbf",
+         "groezeig.dbf": "GROEZEIG.dbf"}
+
+
+
+def cell(value, typ, ln, dec):
+    if typ == "L":
+        return b"T" if value else b"F" if value is not None else b" "
+    if typ == "N":
+        return b" " * ln if value is None else ("%*.*f" % (ln, dec, value)).encode("ascii")
+    return str("" if value is None else value).encode("cp850")[:ln].ljust(ln)
+
+
+def fields_of(data):
+    hlen = struct.unpack_from("<H", data, 8)[0]
+    fields, i = [], 32
+    while data[i] != 0x0D:
+        fields.append((data[i:i + 11].rstrip(b"\0").decode("ascii"), chr(data[i + 11]), data[i + 16], data[i + 17]))
+        i += 32
+    return fields, hlen
+
+
+def write_dbf(path, fields, records):
+    today = datetime.date.today()
+    memo = any(f[1] == "M" for f in fields)
+    if memo:  # empty .dbt: next free block 1, block size 512
+        with open(os.path.splitext(path)[0] + ".dbt", "wb") as f:
+            f.write(struct.pack("<I", 1) + bytes(508) + b"\x1a\x1a" + bytes(2))
+    out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
+                                32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
+    for name, typ, ln, dec in fields:
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
+    out += b"\r"
+    for rec in records:
+        out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))
+    out += b"\x1a"
+    with open(path, "wb") as f:
+        f.write(out)
+
+
+def main(target):
+    dbf = os.path.join(target, "DBF")
+    for name, rows in ROWS.items():
+        path = os.path.join(dbf, name + ".DBF")
+        with open(path, "rb") as f:
+            data = f.read()
+        if struct.unpack_from("<I", data, 4)[0] == 0:
+            fields, _ = fields_of(data)
+            write_dbf(path, fields, [[row.get(f[0]) for f in fields] for row in rows])
+    for name, (fields, records) in TABLES.items():
+        write_dbf(os.path.join(dbf, FILE_NAMES.get(name, name + ".dbf")), fields, records)
+    for name, fields in created_tables().items():
+        write_dbf(os.path.join(dbf, name.upper() + ".dbf"), fields, [])
+        LINKS[name + ".dbf"] = name.upper() + ".dbf"
+    for file in os.listdir(dbf):  # every table also under the other spelling of its extension
+        base, ext = os.path.splitext(file)
+        if ext in (".DBF", ".dbf"):
+            LINKS.setdefault(base + (".dbf" if ext == ".DBF" else ".DBF"), file)
+    for link, file in LINKS.items():
+        if not os.path.lexists(os.path.join(dbf, link)):
+            os.symlink(file, os.path.join(dbf, link))
+    os.makedirs(os.path.join(target, "Debug", "QuabeTraUpdate"), exist_ok=True)
+    open(os.path.join(target, "Debug", "QuabeTraUpdate", ".gitkeep"), "a").close()
+
+
+if __name__ == "__main__":
+    main(sys.argv[1] if len(sys.argv) > 1 else os.path.dirname(os.path.abspath(__file__)))

@@ -1,0 +1,57 @@
+Imports System.IO.Compression
+
+''' <summary>SysaZo.exe run from a data folder the test writes (netz.mem pointing at the folder itself).</summary>
+Public Class SysaZoTests
+
+    Private Shared ReadOnly Exe As String = New Uri(GetType(SysaZo.frmMain).Assembly.CodeBase).LocalPath
+
+    ''' <summary>A1: the table whose estimated size after the update passes 2,000,000,000 bytes is named and counted.</summary>
+    <Fact>
+    Public Sub A1_findet_die_eine_zu_grosse_Tabelle()
+        Dim d As String = NeuerOrdner()
+        SchreibeNetzMem(d)
+        ' Planned: ZUSATZ C 999 for both. BIG: 1,100,000 records of 1 byte -> 2.2 MB * 1000 > 2e9.
+        SchreibeDbf(d & "DBUPCHEK.dbf", DbupdateFelder, {New String() {"BIG", "ZUSATZ", "C", "999", "0", "T"}, New String() {"KLEIN", "ZUSATZ", "C", "999", "0", "T"}})
+        SchreibeDbf(d & "BIG.DBF", {"NAME C 1 0"}, Enumerable.Repeat(New String() {"x"}, 1100000), "BIG.dbf")
+        SchreibeDbf(d & "KLEIN.DBF", {"NAME C 10 0"}, {New String() {"eins"}, New String() {"zwei"}}, "KLEIN.dbf")
+
+        Dim lauf As Lauf = Starte(Exe, d, 180)
+
+        Dim log As String = Protokoll(d, "SysaZoProtokoll_*.txt")
+        Assert.Contains("Datei BIG kann nicht erweitert werden!", log)
+        Assert.DoesNotContain("Datei KLEIN", log)
+        Assert.Equal(1, lauf.ExitCode)
+        Assert.Equal(1, lauf.Dialoge)
+    End Sub
+
+    <Fact>
+    Public Sub A3_zippt_die_Datendateien()
+        Dim d As String = NeuerOrdner()
+        SchreibeNetzMem(d)
+        SchreibeDbf(d & "KUNDEN.dbf", {"NAME C 10 0"}, {New String() {"Meier"}})
+        SchreibeDbf(d & "ARTIKEL.dbf", {"NR C 5 0"}, {New String() {"1"}})
+
+        Dim lauf As Lauf = Starte(Exe, d, 120, "/ZIP_DATEIEN")
+
+        Assert.Equal(0, lauf.ExitCode)
+        Assert.Equal(0, lauf.Dialoge)
+        Dim zip As String = Directory.GetFiles(d & "Backup", "Dateien.zip", SearchOption.AllDirectories).Single()
+        Assert.StartsWith("UpdateMandant_", Path.GetFileName(Path.GetDirectoryName(zip)))
+        Using archiv As ZipArchive = ZipFile.OpenRead(zip)
+            Assert.Equal({"ARTIKEL.dbf", "KUNDEN.dbf"}, archiv.Entries.Select(Function(e) e.FullName).OrderBy(Function(n) n).ToArray())
+        End Using
+    End Sub
+
+    ''' <summary>A4: without netz.mem in the working directory the start stops with -1 after its message.</summary>
+    <Fact>
+    Public Sub A4_ohne_netz_mem_endet_mit_minus_1()
+        Dim d As String = NeuerOrdner()
+
+        Dim lauf As Lauf = Starte(Exe, d, 60)
+
+        Assert.True(lauf.ExitCode = 255, lauf.Ausgabe.ToString()) ' -1 as a process exit code
+        Assert.Equal(1, lauf.Dialoge)
+        Assert.False(File.Exists(d & "QuabeTraDBUpdate.lock"))
+    End Sub
+
+End Class

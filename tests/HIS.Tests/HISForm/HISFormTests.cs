@@ -7,6 +7,7 @@ using HISForm;
 using HISForm.Tools;
 using TaldeVik;
 using Xunit;
+using static HIS.Tests.TestDaten;
 
 namespace HIS.Tests.HISForm
 {
@@ -29,15 +30,9 @@ namespace HIS.Tests.HISForm
 				Directory.CreateDirectory(d);
 				SchreibeNetzMem(d + "netz.mem", d);
 				Environment.CurrentDirectory = d;
-				using (DBDatei t = new DBDatei())
-				{
-					Assert.Equal(0, t.HISCreate(d + "HISTEXT", new[] { new FIELD4INFONet("PROGNR", 'N', 6, 0, 0), new FIELD4INFONet("DLGNR", 'N', 4, 0, 0), new FIELD4INFONet("TXTNR", 'N', 6, 0, 0), new FIELD4INFONet("TEXT", 'C', 254, 0, 0) }, false));
-					t.appendBlank();
-					t.Put("PROGNR", 32); t.Put("DLGNR", 1); t.Put("TXTNR", 10035); t.Put("TEXT", "Weiter");
-					t.appendBlank();
-					t.Put("PROGNR", 117); t.Put("DLGNR", 7); t.Put("TXTNR", 58); t.Put("TEXT", "Datei");
-					t.close();
-				}
+				Tabelle(d + "HISTEXT", new[] { F("PROGNR", 'N', 6), F("DLGNR", 'N', 4), F("TXTNR", 'N', 6), F("TEXT", 'C', 254) },
+					t => { t.Put("PROGNR", 32); t.Put("DLGNR", 1); t.Put("TXTNR", 10035); t.Put("TEXT", "Weiter"); },
+					t => { t.Put("PROGNR", 117); t.Put("DLGNR", 7); t.Put("TXTNR", 58); t.Put("TEXT", "Datei"); });
 				using (AI_Form f = new AI_Form())
 				{
 					AI_Button btnOK = new AI_Button { Text = "OK|32,1,10035" };
@@ -80,28 +75,6 @@ namespace HIS.Tests.HISForm
 				wait.Controls.OfType<Button>().Single().PerformClick();
 				Assert.Equal(!bNoEscape, wait.Cancelled);
 				wait.Close();
-			}
-		}
-
-		/// <summary>
-		/// Clipper .MEM whose folder variables all point at the data folder.
-		/// </summary>
-		private static void SchreibeNetzMem(string strDatei, string strOrdner)
-		{
-			using (MemoryStream b = new MemoryStream())
-			{
-				foreach (string strVar in new[] { "N_DBF", "N_USER", "N_SCHUH", "N_ARBPLATZ", "N_BILDER", "N_MEMO" })
-				{
-					byte[] h = new byte[32];
-					Encoding.ASCII.GetBytes(strVar).CopyTo(h, 0);
-					h[11] = (byte)('C' | 0x80);
-					h[16] = (byte)(strOrdner.Length + 1);
-					b.Write(h, 0, 32);
-					byte[] w = Encoding.ASCII.GetBytes(strOrdner + "\0");
-					b.Write(w, 0, w.Length);
-				}
-				b.WriteByte(0x1A);
-				File.WriteAllBytes(strDatei, b.ToArray());
 			}
 		}
 	}

@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using HisUsr;
 using TaldeVik;
 using Xunit;
+using static HIS.Tests.TestDaten;
 
 namespace HIS.Tests.HisUsr
 {
@@ -26,10 +27,10 @@ namespace HIS.Tests.HisUsr
 			Directory.CreateDirectory(d);
 			SchreibeNetzMem(d + "netz.mem", d);
 			Environment.CurrentDirectory = d;
-			Tabelle("BENUTZER", new[] { F("BENUTZNR", 4), F("NAME", 30), F("PERSNR", 4), F("PASSWORT", 10), F("MANDANT", 3), F("FILIALEN", 40) },
+			Tabelle(d + "BENUTZER", new[] { F("BENUTZNR", 'C', 4), F("NAME", 'C', 30), F("PERSNR", 'C', 4), F("PASSWORT", 'C', 10), F("MANDANT", 'C', 3), F("FILIALEN", 'C', 40) },
 				t => { t.Put("BENUTZNR", "0007"); t.Put("NAME", "Anna Berg"); t.Put("PERSNR", "0012"); t.Put("PASSWORT", "ROSE"); t.Put("MANDANT", "001"); t.Put("FILIALEN", "001,003"); },
 				t => { t.Put("BENUTZNR", "0000"); t.Put("NAME", "SYSPASS_4"); t.Put("PASSWORT", "FALKE"); });
-			Tabelle("BENUMAND", new[] { F("BENUTZER", 4), F("MANDANT", 3) },
+			Tabelle(d + "BENUMAND", new[] { F("BENUTZER", 'C', 4), F("MANDANT", 'C', 3) },
 				t => { t.Put("BENUTZER", "0007"); t.Put("MANDANT", "002"); },
 				t => { t.Put("BENUTZER", "0008"); t.Put("MANDANT", "004"); });
 		}
@@ -86,44 +87,6 @@ namespace HIS.Tests.HisUsr
 			timer.Start();
 			Assert.Equal(bErwartet, HisPasswordForm.SysPass_4());
 			timer.Dispose();
-		}
-
-		private static FIELD4INFONet F(string n, int l) => new FIELD4INFONet(n, 'C', l, 0, 0);
-
-		private void Tabelle(string strName, FIELD4INFONet[] felder, params Action<DBDatei>[] saetze)
-		{
-			using (DBDatei t = new DBDatei())
-			{
-				Assert.Equal(0, t.HISCreate(m_strOrdner + strName, felder, false));
-				foreach (Action<DBDatei> satz in saetze)
-				{
-					t.appendBlank();
-					satz(t);
-				}
-				t.close();
-			}
-		}
-
-		/// <summary>
-		/// Clipper .MEM whose folder variables all point at the data folder.
-		/// </summary>
-		private static void SchreibeNetzMem(string strDatei, string strOrdner)
-		{
-			using (MemoryStream b = new MemoryStream())
-			{
-				foreach (string strVar in new[] { "N_DBF", "N_USER", "N_SCHUH", "N_ARBPLATZ", "N_BILDER", "N_MEMO" })
-				{
-					byte[] h = new byte[32];
-					Encoding.ASCII.GetBytes(strVar).CopyTo(h, 0);
-					h[11] = (byte)('C' | 0x80);
-					h[16] = (byte)(strOrdner.Length + 1);
-					b.Write(h, 0, 32);
-					byte[] w = Encoding.ASCII.GetBytes(strOrdner + "\0");
-					b.Write(w, 0, w.Length);
-				}
-				b.WriteByte(0x1A);
-				File.WriteAllBytes(strDatei, b.ToArray());
-			}
 		}
 	}
 }

@@ -5,6 +5,7 @@ using System.Linq;
 using System.Text;
 using TaldeVik;
 using Xunit;
+using static HIS.Tests.TestDaten;
 
 namespace HIS.Tests.TaldeVik
 {
@@ -29,48 +30,15 @@ namespace HIS.Tests.TaldeVik
 				{ "N_DBF", m_strDbf }, { "N_USER", m_strDbf }, { "N_SCHUH", m_strDbf },
 				{ "N_ARBPLATZ", m_strDbf }, { "N_BILDER", m_strDbf }, { "N_MEMO", m_strDbf + "MEMO/" } });
 			Environment.CurrentDirectory = d;
-			Tabelle("DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 10), F("EXPRESSION", 'C', 100), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) },
+			Tabelle(m_strDbf + "DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 10), F("EXPRESSION", 'C', 100), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) },
 				t => { t.Put("DATEI", "ARTIKEL"); t.Put("NAME", "ARTIKEL1"); t.Put("EXPRESSION", "IARTNR"); });
-			Tabelle("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("NAME", 'C', 20), F("MENGE", 'N', 6), F("PREIS", 'N', 10, 2), F("AKTIV", 'L', 1), F("DATUM", 'D', 8), F("INFO", 'M', 10), F("AZ", 'C', 4), F("AZDAT", 'C', 8) },
+			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("NAME", 'C', 20), F("MENGE", 'N', 6), F("PREIS", 'N', 10, 2), F("AKTIV", 'L', 1), F("DATUM", 'D', 8), F("INFO", 'M', 10), F("AZ", 'C', 4), F("AZDAT", 'C', 8) },
 				t => t.Put("IARTNR", "100"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "300"));
 		}
 		public void Dispose()
 		{
 			Environment.CurrentDirectory = m_strAlt;
 			Directory.Delete(m_strOrdner, true);
-		}
-
-		private static FIELD4INFONet F(string n, char t, int l, int d = 0) => new FIELD4INFONet(n, t, l, d, 0);
-		private void Tabelle(string strName, FIELD4INFONet[] felder, params Action<DBDatei>[] saetze)
-		{
-			using (DBDatei t = new DBDatei())
-			{
-				Assert.Equal(0, t.HISCreate(m_strDbf + strName, felder, false));
-				foreach (Action<DBDatei> satz in saetze)
-				{
-					t.appendBlank();
-					satz(t);
-				}
-				t.close();
-			}
-		}
-		/// <summary>
-		/// Clipper .MEM with character variables only.
-		/// </summary>
-		private static void SchreibeMem(string strDatei, Dictionary<string, string> vars)
-		{
-			List<byte> b = new List<byte>();
-			foreach (KeyValuePair<string, string> v in vars)
-			{
-				byte[] h = new byte[32];
-				Encoding.ASCII.GetBytes(v.Key).CopyTo(h, 0);
-				h[11] = (byte)('C' | 0x80);
-				h[16] = (byte)(v.Value.Length + 1);
-				b.AddRange(h);
-				b.AddRange(Encoding.ASCII.GetBytes(v.Value + "\0"));
-			}
-			b.Add(0x1A);
-			File.WriteAllBytes(strDatei, b.ToArray());
 		}
 
 		[Fact]
@@ -168,7 +136,7 @@ namespace HIS.Tests.TaldeVik
 		[Fact]
 		public void DBGetTextFuelltDiePlatzhalter()
 		{
-			Tabelle("HISTEXT", new[] { F("PROGNR", 'N', 6), F("DLGNR", 'N', 4), F("TXTNR", 'N', 6), F("TEXT", 'C', 254) },
+			Tabelle(m_strDbf + "HISTEXT", new[] { F("PROGNR", 'N', 6), F("DLGNR", 'N', 4), F("TXTNR", 'N', 6), F("TEXT", 'C', 254) },
 				t => { t.Put("PROGNR", 117); t.Put("DLGNR", 10); t.Put("TXTNR", 4); t.Put("TEXT", "Start am {0} um {1}"); });
 			Assert.Equal("Start am 01.02.2024 um 12:00", DBCode.DBGetText(117, 10, 4, "01.02.2024", "12:00"));
 		}

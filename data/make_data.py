@@ -77,20 +77,22 @@ def mem_file(path, variables):
 
 def cell(value, typ, ln, dec):
     if typ == "L":
-        return b"T" if value else b"F"
+        return b"T" if value else b"F" if value is not None else b" "
     if typ == "N":
-        return ("%*.*f" % (ln, dec, value)).encode("ascii")
-    return str(value).encode("cp850")[:ln].ljust(ln)
+        return b" " * ln if value is None else ("%*.*f" % (ln, dec, value)).encode("ascii")
+    return str("" if value is None else value).encode("cp850")[:ln].ljust(ln)
 
 
 def dbf_file(path, fields, records):
     today = datetime.date.today()
-    reclen = 1 + sum(f[2] for f in fields)
-    out = bytearray(struct.pack("<BBBBIHH20x", 0x03, today.year - 1900, today.month, today.day,
-                                len(records), 32 + 32 * len(fields) + 1, reclen))
+    memo = any(f[1] == "M" for f in fields)
+    if memo:  # empty .dbt: next free block 1, block size 512
+        with open(os.path.splitext(path)[0] + ".dbt", "wb") as f:
+            f.write(struct.pack("<I", 1) + bytes(508) + b"\x1a\x1a" + bytes(2))
+    out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
+                                32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
     for name, typ, ln, dec in fields:
-        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4)
-        out += bytes([ln, dec]) + bytes(14)
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
     out += b"\r"
     for rec in records:
         out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))

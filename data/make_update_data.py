@@ -15,11 +15,12 @@ read, in its plainest form. Run after make_data.py:
 - Debug/QuabeTraUpdate/, the log folder: the programs create it as "Debug\\QuabeTraUpdate", which
   MONO_IOMAP does not map for Directory.CreateDirectory.
 """
-import datetime
 import os
 import re
 import struct
 import sys
+
+from make_data import dbf_file
 
 TABLES = {
     "KUNDEN": ([("KUNDENNR", "C", 10, 0), ("NAME", "C", 30, 0), ("ORT", "C", 30, 0)],
@@ -76,14 +77,6 @@ LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupda
 
 
 
-def cell(value, typ, ln, dec):
-    if typ == "L":
-        return b"T" if value else b"F" if value is not None else b" "
-    if typ == "N":
-        return b" " * ln if value is None else ("%*.*f" % (ln, dec, value)).encode("ascii")
-    return str("" if value is None else value).encode("cp850")[:ln].ljust(ln)
-
-
 def fields_of(data):
     hlen = struct.unpack_from("<H", data, 8)[0]
     fields, i = [], 32
@@ -91,24 +84,6 @@ def fields_of(data):
         fields.append((data[i:i + 11].rstrip(b"\0").decode("ascii"), chr(data[i + 11]), data[i + 16], data[i + 17]))
         i += 32
     return fields, hlen
-
-
-def write_dbf(path, fields, records):
-    today = datetime.date.today()
-    memo = any(f[1] == "M" for f in fields)
-    if memo:  # empty .dbt: next free block 1, block size 512
-        with open(os.path.splitext(path)[0] + ".dbt", "wb") as f:
-            f.write(struct.pack("<I", 1) + bytes(508) + b"\x1a\x1a" + bytes(2))
-    out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
-                                32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
-    for name, typ, ln, dec in fields:
-        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
-    out += b"\r"
-    for rec in records:
-        out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))
-    out += b"\x1a"
-    with open(path, "wb") as f:
-        f.write(out)
 
 
 def main(target):
@@ -119,11 +94,11 @@ def main(target):
             data = f.read()
         if struct.unpack_from("<I", data, 4)[0] == 0:
             fields, _ = fields_of(data)
-            write_dbf(path, fields, [[row.get(f[0]) for f in fields] for row in rows])
+            dbf_file(path, fields, [[row.get(f[0]) for f in fields] for row in rows])
     for name, (fields, records) in TABLES.items():
-        write_dbf(os.path.join(dbf, FILE_NAMES.get(name, name + ".dbf")), fields, records)
+        dbf_file(os.path.join(dbf, FILE_NAMES.get(name, name + ".dbf")), fields, records)
     for name, fields in created_tables().items():
-        write_dbf(os.path.join(dbf, name.upper() + ".dbf"), fields, [])
+        dbf_file(os.path.join(dbf, name.upper() + ".dbf"), fields, [])
         LINKS[name + ".dbf"] = name.upper() + ".dbf"
     for file in os.listdir(dbf):  # every table also under the other spelling of its extension
         base, ext = os.path.splitext(file)

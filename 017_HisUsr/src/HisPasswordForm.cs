@@ -8,7 +8,7 @@ namespace HisUsr
 	/// <summary>
 	/// Prompt for a system password. System password N lives in the user table BENUTZER, in the
 	/// record named SYSPASS_N (user number 0, so no user list offers it); the typed password must
-	/// equal its PASSWORT (letter case aside, as passwords are kept in capitals). OK closes the
+	/// equal its PASSWORT. OK closes the
 	/// prompt in either case; there is no password without that record.
 	/// </summary>
 	public class HisPasswordForm : Form
@@ -65,7 +65,7 @@ namespace HisUsr
 					return false;
 				for (dbBenutzer.HISTop(); !dbBenutzer.eof(); dbBenutzer.HISSkip())
 					if (dbBenutzer.GetTrim("NAME") == "SYSPASS_" + iStufe)
-						return dbBenutzer.GetTrim("PASSWORT") != "" && string.Equals(dbBenutzer.GetTrim("PASSWORT"), strPasswort.Trim(), StringComparison.OrdinalIgnoreCase);
+						return dbBenutzer.GetTrim("PASSWORT") != "" && dbBenutzer.GetTrim("PASSWORT") == strPasswort.Trim();
 			}
 			return false;
 		}

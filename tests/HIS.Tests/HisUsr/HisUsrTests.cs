@@ -69,7 +69,7 @@ namespace HIS.Tests.HisUsr
 		}
 
 		[Theory]
-		[InlineData("falke", true)]
+		[InlineData("FALKE", true)]
 		[InlineData("ROSE", false)]
 		public void SystempasswortWirdGegenDieBenutzertabelleGeprueft(string strEingabe, bool bErwartet)
 		{

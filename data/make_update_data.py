@@ -63,6 +63,8 @@ def created_tables():
             if m and name.upper() != "DBUPDATE":
                 tables.setdefault(name, []).append((m.group(1).upper(), m.group(2), int(m.group(3)), int(m.group(4))))
     return tables
+
+
 ROWS = {
     "DBUPCHEK": [{"DATEINAME": "KUNDEN", "FELDNAME": "EMAIL", "FELDTYP": "C", "FELDLAENGE": 60, "INHAUPTDB": True},
                  {"DATEINAME": "UA_UMS", "FELDNAME": "EKPREIS", "FELDTYP": "N", "FELDLAENGE": 10, "FELDDECLEN": 2, "INHAUPTDB": True}],
@@ -74,7 +76,6 @@ LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupda
          "DICTIO.dbf": "DICTIO.DBF", "KUNDEN.dbf": "KUNDEN.DBF", "UA_UMS.dbf": "UA_UMS.DBF",
          "groessen.dbf": "GROESSEN.dbf", "artdat.dbf": "ARTDAT.dbf", "groesueb.dbf": "GROESUEB.dbf",
          "groezeig.dbf": "GROEZEIG.dbf"}
-
 
 
 def fields_of(data):
@@ -108,7 +109,6 @@ def main(target):
         if not os.path.lexists(os.path.join(dbf, link)):
             os.symlink(file, os.path.join(dbf, link))
     os.makedirs(os.path.join(target, "Debug", "QuabeTraUpdate"), exist_ok=True)
-    open(os.path.join(target, "Debug", "QuabeTraUpdate", ".gitkeep"), "a").close()
 
 
 if __name__ == "__main__":

@@ -517,7 +517,7 @@ Partial Public Class HisConnection
                                     End If
                                     s += delimiter
                                 Case Else
-                                    s += "NULL"
+                                    s += "null"
                                     s += delimiter
                             End Select
                         End If

@@ -68,8 +68,6 @@ Partial Public Class HisConnection
                 strLine = String.Empty
                 ' Append is False, so an existing file at this path is overwritten.
                 twSchreiber = New System.IO.StreamWriter(strFileName, False) ' textdateiObjekt für den Export öffnen
-                ' CRLF on every system, as importCSVDatei expects.
-                twSchreiber.NewLine = vbCrLf
 
                 If bMitHeader Then
                     strLine &= drLine.GetName(0)

@@ -101,7 +101,6 @@ Partial Public Class HisConnection
                     If login = 0 Then
                         cs.IntegratedSecurity = True
                     Else
-                        ' IntegratedSecurity stays False, the default: Connector/NET throws on setting it off Windows
                         cs.UserID = User
                         If CryptedPassword Then
                             cs.Password = QuaneNex.Entschluesselung(Password)
@@ -219,7 +218,6 @@ Partial Public Class HisConnection
                 If User = "" Then
                     cs.IntegratedSecurity = True
                 Else
-                    ' IntegratedSecurity stays False, the default: Connector/NET throws on setting it off Windows
                     cs.UserID = User
                     cs.Password = pwd
                 End If

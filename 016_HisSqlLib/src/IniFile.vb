@@ -8,7 +8,7 @@ Imports System.Text
 ''' </summary>
 Public Class IniFile 'Deklaration von WritePrivateProfileStringA() und 
     ' Managed in place of the KERNEL32.DLL functions, same names and arguments: sections and keys
-    ' match without regard to case, a Nothing value deletes the key, a Nothing key the section.
+    ' match without regard to case, a Nothing value deletes the key.
     Private Function WritePrivateProfileStringA(ByVal Section As String, ByVal key As String, ByVal val As String, ByVal filestrFilename As String) As Long 'GetPrivateProfileStringA() aus der 
         Dim lines As New List(Of String)
         If IO.File.Exists(filestrFilename) Then lines.AddRange(IO.File.ReadAllLines(filestrFilename, Encoding.Default))
@@ -18,13 +18,11 @@ Public Class IniFile 'Deklaration von WritePrivateProfileStringA() und
             If t.StartsWith("[") AndAlso t.Contains("]") Then
                 If start >= 0 Then ende = i : Exit For
                 If String.Equals(t.Substring(1, t.IndexOf("]") - 1).Trim(), Section, StringComparison.OrdinalIgnoreCase) Then start = i
-            ElseIf start >= 0 AndAlso key IsNot Nothing AndAlso t.Contains("=") AndAlso String.Equals(t.Substring(0, t.IndexOf("=")).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
+            ElseIf start >= 0 AndAlso t.Contains("=") AndAlso String.Equals(t.Substring(0, t.IndexOf("=")).Trim(), key, StringComparison.OrdinalIgnoreCase) Then
                 zeile = i
             End If
         Next
-        If key Is Nothing Then
-            If start >= 0 Then lines.RemoveRange(start, ende - start)
-        ElseIf val Is Nothing Then
+        If val Is Nothing Then
             If zeile >= 0 Then lines.RemoveAt(zeile)
         ElseIf zeile >= 0 Then
             lines(zeile) = key & "=" & val

@@ -2,19 +2,11 @@
 ' names and arguments of its members are known from frmMain; what each step does to the tables is not
 ' shown anywhere, so every step throws NotImplementedException and the caller's own error path
 ' (the Catch in UpdateDurchfuehren, or the failing switch) reports it.
-Imports System.Windows.Forms
 
 Namespace Global.HisUpdateNet
 
     Public Class DBUpdateClass
-        Private m_txtProtokoll As TextBox
-        Private m_strProtokolldatei As String
-        Private m_progressBar As ProgressBar
-
         Public Sub New(ByVal txtProtokoll As TextBox, ByVal strProtokolldatei As String, ByVal progressBar As ProgressBar)
-            m_txtProtokoll = txtProtokoll
-            m_strProtokolldatei = strProtokolldatei
-            m_progressBar = progressBar
         End Sub
 
         Public Sub DoUpdate2()

@@ -97,17 +97,9 @@ namespace AxSAXZIPLib
 
         static string Pfad(string pfad) => (pfad ?? "").Replace('\\', Path.DirectorySeparatorChar);
 
-        /// <summary>DOS-style mask (* and ?), letter case ignored; several masks separated by ';'.</summary>
-        static bool Passt(string name, string masken)
-        {
-            if (string.IsNullOrEmpty(masken)) return false;
-            foreach (string maske in masken.Split(';'))
-            {
-                string m = maske.Trim();
-                if (m.Length > 0 && Passt(name.ToUpperInvariant(), 0, m.ToUpperInvariant(), 0)) return true;
-            }
-            return false;
-        }
+        /// <summary>DOS-style mask (* and ?), letter case ignored.</summary>
+        static bool Passt(string name, string maske) =>
+            !string.IsNullOrEmpty(maske) && Passt(name.ToUpperInvariant(), 0, maske.ToUpperInvariant(), 0);
 
         static bool Passt(string s, int i, string m, int j)
         {

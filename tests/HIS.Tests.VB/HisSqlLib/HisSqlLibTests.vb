@@ -2,8 +2,15 @@
 ' the current directory, as the program's netz.ini lookup needs: collection "CurrentDirectory".
 <Collection("CurrentDirectory")>
 Public Class HisSqlLibTests
+    Implements IDisposable
     Const MariaDB = HisSqlLib.HisConnection.DBType.MariaDB
     Const Postgres = HisSqlLib.HisConnection.DBType.Postgres
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Ordner.ForEach(Sub(o) Directory.Delete(o, True))
+        Ordner.Clear()
+    End Sub
 
     <Theory, InlineData(MariaDB), InlineData(Postgres)>
     Public Sub S1_OpensFromNetzIniAndFromHisServer(typ As HisSqlLib.HisConnection.DBType)

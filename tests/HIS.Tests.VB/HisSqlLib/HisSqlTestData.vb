@@ -2,6 +2,9 @@
 ' the test servers (environment HIS_MARIADB_* / HIS_PG_*, defaults as in start-servers.sh), and
 ' dBase tables written byte by byte.
 Friend Module HisSqlTestData
+    ''' <summary>The data folders made so far; the tests delete them.</summary>
+    Friend ReadOnly Ordner As New List(Of String)
+
     Friend Function Env(name As String, def As String) As String
         Dim v = Environment.GetEnvironmentVariable(name)
         Return If(String.IsNullOrEmpty(v), def, v)
@@ -22,6 +25,7 @@ Friend Module HisSqlTestData
     Friend Function NewDataFolder(typ As HisSqlLib.HisConnection.DBType, Optional password As String = Nothing, <System.Runtime.CompilerServices.CallerFilePath> Optional src As String = "") As String
         Dim dir = Path.Combine(Path.GetTempPath(), "hissql-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(dir)
+        Ordner.Add(dir)
         Dim s = ServerOf(typ)
         File.WriteAllText(Path.Combine(dir, "netz.ini"), "[ini]" & vbCrLf & "global=" & Path.Combine(dir, "global.ini") & vbCrLf &
                           "[Verzeichnisse]" & vbCrLf & "Dateien=" & dir & vbCrLf)

@@ -1,12 +1,17 @@
 ''' <summary>QuabeTraUpdate.exe run from a data folder the test writes (helpers in SysaZo/ProgrammLauf.vb).</summary>
 Public Class QuabeTraUpdateTests
+    Implements IDisposable
 
     Private Shared ReadOnly Exe As String = New Uri(GetType(QuabeTraUpdate.frmMain).Assembly.CodeBase).LocalPath
+    Private ReadOnly d As String = NeuerOrdner()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        LoescheOrdner(d)
+    End Sub
 
     ''' <summary>Q1: a field listed in DBUPDATE is added to its table, whose records stay.</summary>
     <Fact>
     Public Sub Q1_ergaenzt_ein_fehlendes_Feld_und_behaelt_die_Saetze()
-        Dim d As String = NeuerOrdner()
         SchreibeNetzMem(d)
         SchreibeDbf(d & "DBUPDATE.dbf", DbupdateFelder, {New String() {"ARTIKEL", "FARBE", "C", "10", "0", "T"}}, "dbupdate.dbf", "DBUpdate.dbf")
         SchreibeDbf(d & "ARTIKEL.dbf", {"NR C 5 0", "NAME C 20 0"}, {New String() {"1", "Schuh"}, New String() {"2", "Stiefel"}})
@@ -22,13 +27,12 @@ Public Class QuabeTraUpdateTests
     ''' <summary>Q6: /HISGR4 widens a size column listed in DBUPGRXX to 4 places, keeping the sizes.</summary>
     <Fact>
     Public Sub Q6_HISGR4_verbreitert_die_Mengenspalte()
-        Dim d As String = NeuerOrdner()
         SchreibeNetzMem(d)
         SchreibeDbf(d & "DBUPDATE.dbf", DbupdateFelder, New List(Of String()))
         SchreibeDbf(d & "DBUPGRXX.dbf", {"DATEINAME C 8 0", "FELDNAME C 10 0", "HISGR4_5 C 1 0", "HISGR40_19 C 1 0"}, {New String() {"LAGER", "MENGE", "1", "0"}})
         SchreibeDbf(d & "LAGER.dbf", {"NR C 5 0", "MENGE C 3 0"}, {New String() {"1", "  5"}, New String() {"2", " 12"}})
 
-        Dim lauf As Lauf = Starte(Exe, d, 300, "/HISGR4")
+        Starte(Exe, d, 300, "/HISGR4")
 
         Dim felder As List(Of String) = Nothing, laengen As List(Of Integer) = Nothing
         Dim zeilen As List(Of String()) = LiesDbf(d & "LAGER.dbf", felder, laengen)
@@ -38,7 +42,6 @@ Public Class QuabeTraUpdateTests
 
     <Fact>
     Public Sub Unbekannter_Schalter_meldet_sich_und_tut_nichts()
-        Dim d As String = NeuerOrdner()
         SchreibeNetzMem(d)
 
         Dim lauf As Lauf = Starte(Exe, d, 120, "/GIBTSNICHT")

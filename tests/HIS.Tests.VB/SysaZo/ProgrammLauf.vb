@@ -15,8 +15,8 @@ Public Module ProgrammLauf
         Public Ausgabe As New StringBuilder
     End Class
 
-    ''' <summary>Titles of message boxes: none, the MsgBox default (program name), the question captions.</summary>
-    Private ReadOnly DialogTitel As String() = {"", "SysaZo", "QuabeTraUpdate", "Frage", "ACHTUNG"}
+    ''' <summary>Titles of the message boxes the tests meet: none, and the /HISGR* questions.</summary>
+    Private ReadOnly DialogTitel As String() = {"", "Frage"}
 
     Public Function Starte(ByVal exe As String, ByVal ordner As String, ByVal timeoutSek As Integer, ByVal ParamArray args As String()) As Lauf
         Dim xvfb As Process = Nothing
@@ -26,9 +26,11 @@ Public Module ProgrammLauf
         Dim zufall As New Random()
         Try
             ' A free display of its own: another number when that server cannot start.
-            Do While dpy = IntPtr.Zero
+            For versuch As Integer = 1 To 11
+                If dpy <> IntPtr.Zero Then Exit For
+                If versuch = 11 Then Throw New InvalidOperationException("Xvfb startet nicht")
                 n = zufall.Next(200, 2000)
-                If File.Exists("/tmp/.X" & n & "-lock") Then Continue Do
+                If File.Exists("/tmp/.X" & n & "-lock") Then Continue For
                 xvfb = Process.Start(New ProcessStartInfo("Xvfb", ":" & n & " -screen 0 1024x768x24 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardError = True})
                 For i As Integer = 1 To 100
                     If xvfb.HasExited Then Exit For
@@ -38,7 +40,7 @@ Public Module ProgrammLauf
                 Next
                 If dpy <> IntPtr.Zero AndAlso xvfb.HasExited Then XCloseDisplay(dpy) : dpy = IntPtr.Zero
                 If dpy = IntPtr.Zero AndAlso Not xvfb.HasExited Then xvfb.Kill()
-            Loop
+            Next
             Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.WorkingDirectory = ordner, .UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True}
             psi.EnvironmentVariables("MONO_IOMAP") = "all"
             psi.EnvironmentVariables("DISPLAY") = ":" & n
@@ -150,6 +152,11 @@ Public Module ProgrammLauf
         Directory.CreateDirectory(ordner & "Debug/QuabeTraUpdate")
         Return ordner
     End Function
+
+    ''' <summary>Deletes the folder with rm: under MONO_IOMAP, Directory.Delete cannot remove the folder "Debug\QuabeTraUpdate" the programs make.</summary>
+    Public Sub LoescheOrdner(ByVal ordner As String)
+        Process.Start(New ProcessStartInfo("rm", "-rf " & ordner) With {.UseShellExecute = False}).WaitForExit()
+    End Sub
 
     ''' <summary>netz.mem in the folder, naming the folder as DBF, MEMO and USER path.</summary>
     Public Sub SchreibeNetzMem(ByVal ordner As String)

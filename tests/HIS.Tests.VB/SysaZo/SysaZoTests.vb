@@ -2,13 +2,18 @@ Imports System.IO.Compression
 
 ''' <summary>SysaZo.exe run from a data folder the test writes (netz.mem pointing at the folder itself).</summary>
 Public Class SysaZoTests
+    Implements IDisposable
 
     Private Shared ReadOnly Exe As String = New Uri(GetType(SysaZo.frmMain).Assembly.CodeBase).LocalPath
+    Private ReadOnly d As String = NeuerOrdner()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        LoescheOrdner(d)
+    End Sub
 
     ''' <summary>A1: the table whose estimated size after the update passes 2,000,000,000 bytes is named and counted.</summary>
     <Fact>
     Public Sub A1_findet_die_eine_zu_grosse_Tabelle()
-        Dim d As String = NeuerOrdner()
         SchreibeNetzMem(d)
         ' Planned: ZUSATZ C 999 for both. BIG: 1,100,000 records of 1 byte -> 2.2 MB * 1000 > 2e9.
         SchreibeDbf(d & "DBUPCHEK.dbf", DbupdateFelder, {New String() {"BIG", "ZUSATZ", "C", "999", "0", "T"}, New String() {"KLEIN", "ZUSATZ", "C", "999", "0", "T"}})
@@ -26,7 +31,6 @@ Public Class SysaZoTests
 
     <Fact>
     Public Sub A3_zippt_die_Datendateien()
-        Dim d As String = NeuerOrdner()
         SchreibeNetzMem(d)
         SchreibeDbf(d & "KUNDEN.dbf", {"NAME C 10 0"}, {New String() {"Meier"}})
         SchreibeDbf(d & "ARTIKEL.dbf", {"NR C 5 0"}, {New String() {"1"}})
@@ -45,7 +49,6 @@ Public Class SysaZoTests
     ''' <summary>A4: without netz.mem in the working directory the start stops with -1 after its message.</summary>
     <Fact>
     Public Sub A4_ohne_netz_mem_endet_mit_minus_1()
-        Dim d As String = NeuerOrdner()
 
         Dim lauf As Lauf = Starte(Exe, d, 60)
 

@@ -6,8 +6,6 @@ namespace NorveTor.DPDLoginServiceV2_0 {
 
     [XmlType(Namespace = "http://dpd.com/common/service/types/LoginService/2.0")]
     public class Login {
-        public string delisId;
-        public string customerUid;
         public string authToken;
         public string depot;
     }

@@ -174,13 +174,11 @@ namespace NorveTor.GeschaeftskundenversandWS {
     public enum GetLabelRequestLabelResponseType {
         URL,
         B64,
-        ZPL2,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping")]
     public enum GetExportDocRequestExportDocResponseType {
         URL,
-        B64,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping")]

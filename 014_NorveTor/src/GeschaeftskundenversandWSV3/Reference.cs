@@ -15,7 +15,6 @@ namespace NorveTor.GeschaeftskundenversandWSV3 {
     public class Version {
         public string majorRelease;
         public string minorRelease;
-        public string build;
     }
 
     [XmlType(Namespace = "http://dhl.de/webservice/cisbase")]
@@ -158,11 +157,6 @@ namespace NorveTor.GeschaeftskundenversandWSV3 {
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping/3.0")]
     public enum ExportDocumentTypeExportType {
         OTHER,
-        PRESENT,
-        COMMERCIAL_SAMPLE,
-        DOCUMENT,
-        RETURN_OF_GOODS,
-        COMMERCIAL_GOODS,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping/3.0")]
@@ -207,20 +201,17 @@ namespace NorveTor.GeschaeftskundenversandWSV3 {
     public enum CreateShipmentOrderRequestLabelResponseType {
         URL,
         B64,
-        ZPL2,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping/3.0")]
     public enum GetLabelRequestLabelResponseType {
         URL,
         B64,
-        ZPL2,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping/3.0")]
     public enum GetExportDocRequestExportDocResponseType {
         URL,
-        B64,
     }
 
     [XmlType(AnonymousType = true, Namespace = "http://dhl.de/webservices/businesscustomershipping/3.0")]

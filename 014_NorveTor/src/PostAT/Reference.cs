@@ -54,7 +54,6 @@ namespace NorveTor.PostAT {
 
     [DataContract(Namespace = "http://post.ondot.at")]
     public class CancelShipmentResult {
-        [DataMember] public string Number;
         [DataMember] public bool CancelSuccessful;
         [DataMember] public string ErrorCode;
         [DataMember] public string ErrorMessage;

@@ -1,5 +1,5 @@
 // Stand-in for the carriers' services (DHL business customer shipping v2.2/v3.1 and returns, DPD Cloud and
-// LoginService, Austrian Post shipping service), written from what NorveTor's clients send.
+// LoginService, ParcelOne, Austrian Post shipping service), written from what NorveTor's clients send.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -27,10 +27,9 @@ namespace CarrierServers
         public int HttpsPort => m_https.Port;
 
         /// <summary>Starts the plain server (DPD, Austrian Post) and the TLS server (DHL) on 127.0.0.1.</summary>
-        public CarrierHost(int httpPort = 18090, int httpsPort = 18453, string pfxPath = null)
+        public CarrierHost(int httpPort = 18090, int httpsPort = 18453)
         {
-            pfxPath = pfxPath ?? Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "loopback.pfx");
-            var cert = new X509Certificate2(pfxPath, "loopback");
+            var cert = new X509Certificate2(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "loopback.pfx"), "loopback");
             m_http = new HttpServer(httpPort, null, Route);
             m_https = new HttpServer(httpsPort, cert, Route);
         }
@@ -253,7 +252,7 @@ namespace CarrierServers
             XNamespace ns = "http://dpd.com/common/service/LoginService/2.0";
             XNamespace tns = "http://dpd.com/common/service/types/LoginService/2.0";
             return new XElement(ns + "getAuthResponse", new XElement(ns + "return",
-                new XElement(tns + "delisId", id), new XElement(tns + "authToken", Guid.NewGuid().ToString("N")), new XElement(tns + "depot", "0163")));
+                new XElement(tns + "authToken", Guid.NewGuid().ToString("N")), new XElement(tns + "depot", "0163")));
         }
 
         // ---------------- DPD ShipmentService 4.4 (storeOrders) ----------------
@@ -311,7 +310,7 @@ namespace CarrierServers
                     Shipment s = Known("PostAT", no);
                     if (s != null) s.Cancelled = true;
                     return new XElement(ns + "CancelShipmentResult", new XElement(ns + "CancelSuccessful", s != null),
-                        new XElement(ns + "ErrorCode", s != null ? "" : "404"), new XElement(ns + "ErrorMessage", s != null ? "" : "Colli code " + no + " unknown."), new XElement(ns + "Number", no));
+                        new XElement(ns + "ErrorCode", s != null ? "" : "404"), new XElement(ns + "ErrorMessage", s != null ? "" : "Colli code " + no + " unknown."));
                 });
                 return new XElement(ns + "CancelShipmentsResponse", new XElement(ns + "CancelShipmentsResult", results.ToList()));
             }

@@ -76,9 +76,6 @@ namespace CarrierServers
                     HttpResponse resp;
                     try { resp = m_handler(req); }
                     catch (Exception ex) { resp = HttpResponse.Text(500, "text/plain", ex.ToString()); }
-                    string log = Environment.GetEnvironmentVariable("CARRIERSERVERS_LOG");
-                    if (!string.IsNullOrEmpty(log))
-                        lock (m_listener) File.AppendAllText(log, req.Method + " " + req.Path + "\n" + req.Body + "\n--> " + resp.Status + "\n" + Encoding.UTF8.GetString(resp.Body) + "\n\n");
                     WriteResponse(s, resp);
                     s.Flush();
                 }

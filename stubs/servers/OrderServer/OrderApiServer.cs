@@ -27,16 +27,11 @@ namespace OrderServer
         private readonly Dictionary<int, JObject> m_Shippings = new Dictionary<int, JObject>();
         private int m_NextId = 1;
         public readonly string BaseUrl;
-        public readonly string DocumentUrl;
 
-        // the shipping documents come from their own address (default: the next port), as from a
-        // document host of the API
-        public OrderApiServer(int port, int documentPort = 0)
+        public OrderApiServer(int port)
         {
             BaseUrl = "http://127.0.0.1:" + port + "/";
-            DocumentUrl = "http://127.0.0.1:" + (documentPort == 0 ? port + 1 : documentPort) + "/";
             m_Listener.Prefixes.Add(BaseUrl);
-            m_Listener.Prefixes.Add(DocumentUrl);
         }
 
         public void Start()
@@ -124,9 +119,6 @@ namespace OrderServer
             switch (route) {
                 case "GET orders":
                     return Page(m_Orders.Where(o => query["exported"] == null || (bool)o["exported"] == bool.Parse(query["exported"])), query);
-                case "POST orders":
-                    Load(body);
-                    return null;
                 case "GET orders/#":
                     return Find(m_Orders, id, "Order");
                 case "PATCH orders/#": {
@@ -154,8 +146,8 @@ namespace OrderServer
                     m_Shippings[shippingId] = new JObject {
                         ["id"] = shippingId, ["orderId"] = id, ["status"] = "success", ["parcel"] = body,
                         ["path"] = new JObject {
-                            ["combinedDocuments"] = DocumentUrl + "documents/" + shippingId + "/combinedDocuments.pdf",
-                            ["combinedShipping"] = DocumentUrl + "documents/" + shippingId + "/combinedShipping.pdf" },
+                            ["combinedDocuments"] = BaseUrl + "documents/" + shippingId + "/combinedDocuments.pdf",
+                            ["combinedShipping"] = BaseUrl + "documents/" + shippingId + "/combinedShipping.pdf" },
                         ["trackings"] = new JObject { ["shipping"] = "SHP" + shippingId.ToString("D9"), ["return"] = "RET" + shippingId.ToString("D9") } };
                     return new JObject { ["shippingId"] = shippingId };
                 }

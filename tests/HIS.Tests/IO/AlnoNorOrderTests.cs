@@ -18,7 +18,7 @@ namespace HIS.Tests.IO
 
         public AlnoNorOrderTests()
         {
-            m_Server = new OrderApiServer(FreePort(), FreePort());
+            m_Server = new OrderApiServer(FreePort());
             m_Server.Load(JObject.Parse(@"{ orders: [ { id: 1, lines: [ { id: 11 }, { id: 12 } ] }, { id: 2, lines: [ { id: 21 }, { id: 22 } ] } ],
                                            stores: [ { id: 5 } ] }"));
             m_Server.Start();

@@ -12,7 +12,8 @@ namespace HIS.Tests.NorveTorClients
 {
     /// <summary>
     /// Starts the carrier stand-ins on the ports NorveTor's endpoint configuration names (or uses
-    /// ones already running there) and trusts their loopback certificate.
+    /// ones already running there) and trusts their loopback certificate. The ports stay fixed:
+    /// Mono reads the configuration once and does not refresh it.
     /// </summary>
     public class CarrierFixture : IDisposable
     {
@@ -23,7 +24,7 @@ namespace HIS.Tests.NorveTorClients
         {
             Directory.CreateDirectory(Dir);
             ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, err) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
-            try { Host = new CarrierHost(18090, 18453, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "loopback.pfx")); }
+            try { Host = new CarrierHost(); }
             catch (SocketException) { }
         }
 

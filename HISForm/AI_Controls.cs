@@ -44,7 +44,7 @@ namespace HISForm
 				if (Appearance.TextHAlign != Infragistics.Win.HAlign.Default || Appearance.TextVAlign != Infragistics.Win.VAlign.Default)
 				{
 					int h = Appearance.TextHAlign == Infragistics.Win.HAlign.Center ? 1 : Appearance.TextHAlign == Infragistics.Win.HAlign.Right ? 2 : 0;
-					int v = Appearance.TextVAlign == Infragistics.Win.VAlign.Top ? 0 : Appearance.TextVAlign == Infragistics.Win.VAlign.Bottom ? 2 : 1;
+					int v = Appearance.TextVAlign == Infragistics.Win.VAlign.Top ? 0 : 1;
 					TextAlign = (System.Drawing.ContentAlignment)(1 << (v * 4 + h));
 				}
 			}

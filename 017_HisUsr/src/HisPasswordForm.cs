@@ -65,7 +65,7 @@ namespace HisUsr
 					return false;
 				for (dbBenutzer.HISTop(); !dbBenutzer.eof(); dbBenutzer.HISSkip())
 					if (dbBenutzer.GetTrim("NAME") == "SYSPASS_" + iStufe)
-						return dbBenutzer.GetTrim("PASSWORT") != "" && dbBenutzer.GetTrim("PASSWORT") == strPasswort.Trim();
+						return dbBenutzer.GetTrim("PASSWORT") != "" && dbBenutzer.GetTrim("PASSWORT") == strPasswort;
 			}
 			return false;
 		}

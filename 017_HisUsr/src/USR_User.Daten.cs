@@ -19,7 +19,6 @@ namespace HisUsr
 		private string m_strMandant = "";
 		private string[] m_vstrFilialen = new string[0];
 		private string[] m_vstrZusatzMandanten = new string[0];
-		private string m_strTmpFile;
 
 		public USR_User()
 		{
@@ -75,59 +74,60 @@ namespace HisUsr
 		}
 
 		/// <summary>
-		/// The cores of the getters; bNeu reads the user's record again first.
+		/// The cores of the getters; the visible getters pass false, and what true does no caller
+		/// shows.
 		/// </summary>
 		public int GetId(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return m_iId;
 		}
 
 		public string GetName(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return m_strName;
 		}
 
 		public string GetPersNr(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return m_strPersNr;
 		}
 
 		public string[] getFilialen(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return (string[])m_vstrFilialen.Clone();
 		}
 
 		public string getMandant(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return m_strMandant;
 		}
 
 		public string[] getZusatzMandanten(bool bNeu)
 		{
-			neuLesen(bNeu);
+			nichtGezeigt(bNeu);
 			return (string[])m_vstrZusatzMandanten.Clone();
 		}
 
 		/// <summary>
-		/// A file name in the user's folder for passing data on; bNeu gives a new one, otherwise
-		/// the last one given.
+		/// A new file name in the user's folder for passing data on (getTmpFile() passes true; what
+		/// false does no caller shows).
 		/// </summary>
 		public string getTmpFile(bool bNeu)
 		{
-			if (bNeu || m_strTmpFile == null)
-				m_strTmpFile = GetPfad() + Path.ChangeExtension(Path.GetRandomFileName(), ".tmp");
-			return m_strTmpFile;
+			if (!bNeu)
+				throw new NotImplementedException();
+			return GetPfad() + Path.ChangeExtension(Path.GetRandomFileName(), ".tmp");
 		}
 
-		private void neuLesen(bool bNeu)
+		private static void nichtGezeigt(bool bNeu)
 		{
-			if (bNeu && m_bGeladen)
-				Init(m_iId);
+			if (bNeu)
+				throw new NotImplementedException();
 		}
 
 		/// <summary>

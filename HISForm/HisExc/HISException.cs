@@ -8,10 +8,6 @@ namespace HisExc
 	/// </summary>
 	public class HISException : Exception
 	{
-		public HISException(string strMeldung) : base(strMeldung)
-		{
-		}
-
 		public void DoMessageBox()
 		{
 			MessageBox.Show(Message, "HIS", MessageBoxButtons.OK, MessageBoxIcon.Error);

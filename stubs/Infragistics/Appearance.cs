@@ -9,7 +9,7 @@ namespace Infragistics.Win
     public enum GradientAlignment { Default, Element }
     public enum TextTrimming { Default, EllipsisCharacter }
     public enum HAlign { Default, Left, Center, Right }
-    public enum VAlign { Default, Top, Middle, Bottom }
+    public enum VAlign { Default, Top, Middle }
     public enum UIElementBorderStyle { Default, Solid, Dotted }
     public enum HeaderStyle { Default, WindowsXPCommand, XPThemed }
     public enum ButtonDisplayStyle { Default, Always }
@@ -31,7 +31,7 @@ namespace Infragistics.Win
     public class Appearance
     {
         private Color backColor;
-        /// <summary>Told when a colour changes, so the control showing this appearance repaints.</summary>
+        /// <summary>Told when BackColor changes, so the control showing this appearance repaints.</summary>
         internal System.Action Changed;
 
         public Color BackColor { get { return backColor; } set { backColor = value; Changed?.Invoke(); } }
@@ -49,13 +49,13 @@ namespace Infragistics.Win
         public string TextHAlignAsString
         {
             get { return TextHAlign.ToString(); }
-            set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value, true); }
+            set { TextHAlign = (HAlign)Enum.Parse(typeof(HAlign), value); }
         }
 
         public string TextVAlignAsString
         {
             get { return TextVAlign.ToString(); }
-            set { TextVAlign = (VAlign)Enum.Parse(typeof(VAlign), value, true); }
+            set { TextVAlign = (VAlign)Enum.Parse(typeof(VAlign), value); }
         }
 
         /// <summary>The WinForms alignment for TextHAlign/TextVAlign, or null where neither is set.</summary>
@@ -65,7 +65,7 @@ namespace Infragistics.Win
             {
                 if (TextHAlign == HAlign.Default && TextVAlign == VAlign.Default) return null;
                 int h = TextHAlign == HAlign.Center ? 1 : TextHAlign == HAlign.Right ? 2 : 0;
-                int v = TextVAlign == VAlign.Top ? 0 : TextVAlign == VAlign.Bottom ? 2 : 1;
+                int v = TextVAlign == VAlign.Top ? 0 : 1;
                 return (System.Drawing.ContentAlignment)(1 << (v * 4 + h));
             }
         }

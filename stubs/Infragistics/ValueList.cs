@@ -1,6 +1,5 @@
 // Stands in for Infragistics.Win's value lists (IValueList, ValueList, its items) and UIElement, the hit-test result of a grid.
 using System;
-using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 
@@ -23,7 +22,7 @@ namespace Infragistics.Win
         public string DisplayText { get; }
     }
 
-    public class ValueListItemsCollection : IEnumerable<ValueListItem>
+    public class ValueListItemsCollection
     {
         internal readonly List<ValueListItem> Items = new List<ValueListItem>();
 
@@ -33,9 +32,6 @@ namespace Infragistics.Win
             Items.Add(item);
             return item;
         }
-
-        public IEnumerator<ValueListItem> GetEnumerator() { return Items.GetEnumerator(); }
-        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     public class ValueList : IValueList
@@ -46,7 +42,7 @@ namespace Infragistics.Win
         public ValueListItemsCollection ValueListItems { get; } = new ValueListItemsCollection();
     }
 
-    public class ValueListsCollection : IEnumerable<ValueList>
+    public class ValueListsCollection
     {
         private readonly List<ValueList> lists = new List<ValueList>();
 
@@ -72,9 +68,6 @@ namespace Infragistics.Win
         {
             return lists.Exists(l => string.Equals(l.Key, key, StringComparison.OrdinalIgnoreCase));
         }
-
-        public IEnumerator<ValueList> GetEnumerator() { return lists.GetEnumerator(); }
-        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     /// <summary>A place in a grid: the grid itself, or a row and cell found by ElementFromPoint.</summary>

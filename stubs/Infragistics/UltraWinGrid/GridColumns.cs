@@ -123,7 +123,7 @@ namespace Infragistics.Win.UltraWinGrid
     }
 
     /// <summary>The columns a band's rows are sorted by, first column first.</summary>
-    public class SortedColumnsCollection : IEnumerable<UltraGridColumn>
+    public class SortedColumnsCollection
     {
         private readonly UltraGridBand band;
         internal readonly List<UltraGridColumn> List = new List<UltraGridColumn>();
@@ -151,9 +151,6 @@ namespace Infragistics.Win.UltraWinGrid
             List.Clear();
             band.SortChanged();
         }
-
-        public IEnumerator<UltraGridColumn> GetEnumerator() { return List.GetEnumerator(); }
-        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     public class UltraGridColumn

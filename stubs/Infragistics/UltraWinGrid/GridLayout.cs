@@ -93,15 +93,14 @@ namespace Infragistics.Win.UltraWinGrid
         public Appearance TemplateAddRowAppearance { get { return Get(TemplateAddRow); } set { Set(TemplateAddRow, value); } }
         public Appearance RowAlternateAppearance { get { return Get(RowAlternate); } set { Set(RowAlternate, value); } }
 
-        private DefaultableBoolean allowUpdate, allowDelete, rowSelectors;
+        private DefaultableBoolean allowUpdate, rowSelectors;
         private CellClickAction cellClickAction;
         private SelectType selectTypeRow;
         private UIElementBorderStyle borderStyleCell;
         private int cellPadding, rowSpacingAfter;
 
         public DefaultableBoolean AllowUpdate { get { return allowUpdate; } set { allowUpdate = value; changed(); } }
-        /// <summary>True lets the user delete selected rows with the Delete key.</summary>
-        public DefaultableBoolean AllowDelete { get { return allowDelete; } set { allowDelete = value; changed(); } }
+        public DefaultableBoolean AllowDelete { get; set; }
         public AllowAddNew AllowAddNew { get; set; }
         public DefaultableBoolean AllowRowFiltering { get; set; }
         public AllowRowSummaries AllowRowSummaries { get; set; }

@@ -100,12 +100,6 @@ namespace Infragistics.Win.UltraWinGrid
             RefreshDisplay();
         }
 
-        protected override void OnCreateControl()
-        {
-            base.OnCreateControl();
-            EnsureBound();
-        }
-
         #region Binding
 
         internal void Bind()

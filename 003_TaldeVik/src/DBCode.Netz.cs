@@ -43,28 +43,22 @@ namespace TaldeVik
 		/// </summary>
 		internal static string FindeDatei(string strPfad)
 		{
-			if (File.Exists(strPfad))
-				return strPfad;
-			string strOrdner = Path.GetDirectoryName(strPfad);
-			string strName = Path.GetFileName(strPfad);
-			if (!Directory.Exists(strOrdner == "" ? "." : strOrdner))
-				return strPfad;
-			foreach (string f in Directory.GetFiles(strOrdner == "" ? "." : strOrdner))
-				if (string.Equals(Path.GetFileName(f), strName, StringComparison.OrdinalIgnoreCase))
-					return strOrdner == "" ? Path.GetFileName(f) : f;
-			return strPfad;
+			return CodeBase.DbfTable.FindFile(strPfad) ?? strPfad;
 		}
 
 		/// <summary>
-		/// Appends one line to the protocol file, with date and time in front when bMitZeit; the
-		/// default file is HISProt.txt in the USER folder.
+		/// Appends one line, date and time in front, to the protocol file when bSchreiben (callers
+		/// pass false with an empty file name when logging is off); the default file is
+		/// HISProt.txt in the USER folder.
 		/// </summary>
-		public static void Write_Prot(string strText, string strDatei, bool bMitZeit)
+		public static void Write_Prot(string strText, string strDatei, bool bSchreiben)
 		{
+			if (!bSchreiben)
+				return;
 			string strOrdner = Path.GetDirectoryName(strDatei);
 			if (strOrdner != "" && !Directory.Exists(strOrdner))
 				Directory.CreateDirectory(strOrdner);
-			File.AppendAllText(strDatei, (bMitZeit ? DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + " " : "") + strText + Environment.NewLine, new UTF8Encoding(false));
+			File.AppendAllText(strDatei, DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + " " + strText + Environment.NewLine, new UTF8Encoding(false));
 		}
 		public static void Write_Prot(string strText, string strDatei)
 		{

@@ -100,10 +100,12 @@ namespace TaldeVik
 
 		/// <summary>
 		/// Selects a tag by name, opening its .ntx from the table's folder when it is not open
-		/// yet; -1 when there is no such tag.
+		/// yet; -1 when there is no such tag. An empty name selects record order.
 		/// </summary>
 		public int select(string strTag)
 		{
+			if (strTag.Trim() == "")
+				return select();
 			string strName = Path.GetFileNameWithoutExtension(strTag.Trim());
 			int t = CodeBase.d4tag(dat, strName);
 			if (t == 0 && File.Exists(DBCode.FindeDatei(m_strOrdner + strName + ".ntx")))
@@ -114,13 +116,11 @@ namespace TaldeVik
 			return t == 0 ? -1 : CodeBase.d4tagSelect(dat, t);
 		}
 		/// <summary>
-		/// Selects the table's first DICTIO tag when it is open, otherwise record order.
+		/// Record order, without a tag.
 		/// </summary>
 		public int select()
 		{
-			List<IndexInfo> tags = Dictio(m_strName);
-			int t = tags.Count > 0 ? CodeBase.d4tag(dat, tags[0].Name) : 0;
-			return CodeBase.d4tagSelect(dat, t);
+			return CodeBase.d4tagSelect(dat, 0);
 		}
 		public int OpenIndex(string strDatei)
 		{

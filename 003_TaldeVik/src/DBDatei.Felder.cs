@@ -10,7 +10,6 @@ namespace TaldeVik
 	public partial class DBDatei
 	{
 		private readonly Dictionary<string, int> m_Felder = new Dictionary<string, int>(StringComparer.OrdinalIgnoreCase);
-		private bool m_bAutoAZ = true;
 
 		private unsafe int dat => this.m_pDateiObject->dat;
 		private int Feld(string strFeld)
@@ -126,11 +125,6 @@ namespace TaldeVik
 			CodeBase.f4assignLong(Feld(strFeld), iWert);
 			return 0;
 		}
-		public int Put(string strFeld, long lWert)
-		{
-			CodeBase.f4assignDouble(Feld(strFeld), lWert);
-			return 0;
-		}
 		public int Put(string strFeld, double dWert)
 		{
 			CodeBase.f4assignDouble(Feld(strFeld), dWert);
@@ -175,9 +169,9 @@ namespace TaldeVik
 		public int PutDatum(string strFeld) => PutDatum(strFeld, DateTime.Today);
 		public int PutDatum(string strFeld, int iTag, int iMonat, int iJahr) => PutDatum(strFeld, new DateTime(iJahr, iMonat, iTag));
 		/// <summary>
-		/// bLeeren true empties the date, false writes today's date.
+		/// true empties the date; what false does nothing shows.
 		/// </summary>
-		public int PutDatum(string strFeld, bool bLeeren) => bLeeren ? PutDatum(strFeld, DateTime.MinValue) : PutDatum(strFeld);
+		public int PutDatum(string strFeld, bool bLeeren) => bLeeren ? PutDatum(strFeld, DateTime.MinValue) : throw new NotImplementedException();
 
 		/// <summary>
 		/// The change stamp AZ: 4 characters holding the seconds since 1 Jan 1992, low byte first;
@@ -210,12 +204,11 @@ namespace TaldeVik
 			return (uint)(s[0] & 0xFF) | (uint)(s[1] & 0xFF) << 8 | (uint)(s[2] & 0xFF) << 16 | (uint)(s[3] & 0xFF) << 24;
 		}
 		/// <summary>
-		/// The stamp is taken from the clock at each write, so switching between the multi-user
-		/// mode (true) and the single-user mode (false) needs no counter to be read.
+		/// The stamp is taken from the clock whenever it is written, so switching between the
+		/// multi-user mode (true) and the single-user mode (false) needs no counter to be read.
 		/// </summary>
 		public bool SetAutoAZ(bool bAutoAZ)
 		{
-			m_bAutoAZ = bAutoAZ;
 			return true;
 		}
 	}

@@ -6,7 +6,8 @@ namespace TaldeVik
 {
 	/// <summary>
 	/// Clipper .MEM files in the MEMO folder (DBCode.GetMEMO()). Only the first 10 characters of a
-	/// variable name count, in upper case; a missing file or variable reads as false, "", 0.
+	/// variable name count, in upper case; a missing file or variable reads as false, "",
+	/// int.MaxValue (GetMemInt).
 	/// </summary>
 	public class DBMem
 	{
@@ -22,7 +23,7 @@ namespace TaldeVik
 		}
 		public static int GetMemInt(string strDatei, string strVar)
 		{
-			double d = 0;
+			double d = int.MaxValue;
 			GetMemDouble(strDatei, strVar, ref d);
 			return (int)d;
 		}
@@ -44,13 +45,13 @@ namespace TaldeVik
 			m.Schreibe();
 		}
 		/// <summary>
-		/// bAnlegen: a variable the file lacks is added; otherwise only an existing one is changed.
+		/// Sets or adds the variable; what false does nothing shows.
 		/// </summary>
 		public static void SetMemStr(string strDatei, string strVar, string strWert, bool bAnlegen)
 		{
+			if (!bAnlegen)
+				throw new NotImplementedException();
 			MemDatei m = MemDatei.Lies(DBCode.GetMEMO() + strDatei);
-			if (!bAnlegen && m.Find(strVar) == null)
-				return;
 			byte[] b = DBCode.Oem.GetBytes(strWert + "\0");
 			m.Setze(strVar, 'C', b, b.Length & 0xFF, b.Length >> 8);
 			m.Schreibe();

@@ -12,13 +12,10 @@ namespace TaldeVik
 	}
 	internal struct CCodeObject
 	{
-		public int cb;
 	}
 	internal enum Lock4type
 	{
-		lock4read = CodeBase.lock4read,
-		lock4write = CodeBase.lock4write,
-		lock4any = CodeBase.lock4any
+		lock4write
 	}
 
 	/// <summary>

@@ -2,18 +2,18 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Runtime.CompilerServices;
 
 /// <summary>The CodeBase functions as the Visual Basic parts see them (a module imported at project level) and
-/// as TaldeVik forwards to them. Handles are ints: 0 means failure; errors go to code4errorCode.</summary>
+/// as TaldeVik forwards to them. Handles are ints: 0 means failure; errors go to code4errorCode. Each function
+/// holds the engine lock, as TaldeVik's DBDatei finalizer closes tables from the finalizer thread.</summary>
 public static partial class CodeBase
 {
 	public struct FIELD4INFO { public string fName; public string ftype; public short flength; public short fdecimals; public short fnulls; }
 	public struct TAG4INFO { public string name; public string expression; public string filter_Renamed; public short unique; public short descending; }
 
-	public const int r4success = 0, r4found = 1, r4after = 2, r4eof = 3, r4bof = 4, r4entry = 5, r4descending = 10, r4unique = 20, r4uniqueContinue = 25,
-		r4ignore = 40, r4keep = 45, r4locked = 50, r4noCreate = 60, r4noOpen = 70, r4noTag = 80, r4terminate = 90, r4deleted = 220, r4check = -5;
+	public const int r4after = 2, r4eof = 3, r4bof = 4, r4entry = 5, r4noTag = 80, r4check = -5;
 	public const int e4create = -20, e4open = -60, e4data = -200, e4fieldName = -210, e4index = -310, e4tagName = -330, e4info = -910, e4parm = -930;
-	public const int lock4read = 0, lock4write = 1, lock4any = 2;
 
 	// ---- objects behind the handles ----
 
@@ -132,12 +132,14 @@ public static partial class CodeBase
 
 	// ---- code4 ----
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int code4init()
 	{
 		var cb = new Code4();
 		return cb.Handle = Alloc(cb);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4initUndo(int cb)
 	{
 		var c = Get<Code4>(cb);
@@ -146,13 +148,20 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4autoOpen(int cb, short v) => Setting(ref Get<Code4>(cb).AutoOpen, v);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4errOpen(int cb, short v) => Setting(ref Get<Code4>(cb).ErrOpen, v);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4errOff(int cb, short v) => Setting(ref Get<Code4>(cb).ErrOff, v);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4errFieldName(int cb, short v) => Setting(ref Get<Code4>(cb).ErrFieldName, v);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4accessMode(int cb, short v) => Setting(ref Get<Code4>(cb).AccessMode, v);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4readOnly(int cb, short v) => Setting(ref Get<Code4>(cb).ReadOnly, v);
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short code4errorCode(int cb, short v)
 	{
 		var c = Get<Code4>(cb);
@@ -163,6 +172,7 @@ public static partial class CodeBase
 
 	// ---- opening, creating, closing ----
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4open(int cb, string name)
 	{
 		var c = Get<Code4>(cb);
@@ -191,6 +201,7 @@ public static partial class CodeBase
 		return d.Handle = Alloc(d);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4createData(int cb, string name, FIELD4INFO[] f)
 	{
 		var c = Get<Code4>(cb);
@@ -210,6 +221,7 @@ public static partial class CodeBase
 		return d4open(cb, file);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4close(int db)
 	{
 		Data4 d = db > 0 && db < handles.Count ? handles[db] as Data4 : null;
@@ -229,6 +241,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Closes the table and deletes its files (.dbf, .dbt and the index files it had open).</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4remove(int db)
 	{
 		var d = D(db);
@@ -239,17 +252,23 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static string d4alias(int db) => D(db).Alias;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4numFields(int db) => (short)D(db).Fields.Length;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4recWidth(int db) => D(db).T.RecordLength;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4recCount(int db) => D(db).T.RecordCount;
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4recNo(int db)
 	{
 		var d = D(db);
 		return d.Appending ? 0 : d.Eof ? d.T.RecordCount + 1 : d.Rec;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4field(int db, string name)
 	{
 		var d = D(db);
@@ -259,6 +278,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4fieldJ(int db, short j)
 	{
 		var d = D(db);
@@ -322,6 +342,7 @@ public static partial class CodeBase
 		d.S.Dirty = true;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4blank(int db)
 	{
 		var d = D(db);
@@ -331,7 +352,9 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4delete(int db) => Mark(db, (byte)'*');
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4recall(int db) => Mark(db, (byte)' ');
 
 	static short Mark(int db, byte flag)
@@ -341,10 +364,14 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4deleted(int db) => (short)(D(db).Buf[0] == '*' ? 1 : 0);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4eof(int db) => (short)(D(db).Eof ? 1 : 0);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4bof(int db) => (short)(D(db).Bof ? 1 : 0);
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4changed(int db, short flag)
 	{
 		var d = D(db);
@@ -354,6 +381,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Starts a new record from the current buffer; memo texts are carried over when useMemo is nonzero.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4appendStart(int db, short useMemo)
 	{
 		var d = D(db);
@@ -365,6 +393,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4append(int db)
 	{
 		var d = D(db);
@@ -374,6 +403,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4appendBlank(int db)
 	{
 		d4appendStart(db, 0);
@@ -381,6 +411,7 @@ public static partial class CodeBase
 		return d4append(db);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4write(int db, int rec)
 	{
 		var d = D(db);
@@ -390,6 +421,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4flush(int db)
 	{
 		var d = D(db);
@@ -399,6 +431,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4refresh(int db)
 	{
 		d4flush(db);
@@ -406,6 +439,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Reads the current record from disk again; unwritten changes are dropped.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4refreshRecord(int db)
 	{
 		var d = D(db);
@@ -440,6 +474,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4top(int db)
 	{
 		var d = D(db);
@@ -447,6 +482,7 @@ public static partial class CodeBase
 		return GoTo(d, 0);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4bottom(int db)
 	{
 		var d = D(db);
@@ -454,6 +490,7 @@ public static partial class CodeBase
 		return GoTo(d, OrderCount(d) - 1);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4skip(int db, int n)
 	{
 		var d = D(db);
@@ -469,6 +506,7 @@ public static partial class CodeBase
 		return GoTo(d, found || n <= 0 ? i + n : i + n - 1);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4go(int db, int rec)
 	{
 		var d = D(db);
@@ -478,6 +516,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4goBof(int db)
 	{
 		var d = D(db);
@@ -488,6 +527,7 @@ public static partial class CodeBase
 		return r4bof;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4goEof(int db)
 	{
 		var d = D(db);
@@ -495,6 +535,7 @@ public static partial class CodeBase
 		return GoEof(d);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static double d4position(int db)
 	{
 		var d = D(db);
@@ -505,6 +546,7 @@ public static partial class CodeBase
 		return Math.Min(1.0, (double)PosOf(d, out found) / (n - 1));
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4positionSet(int db, double pos)
 	{
 		var d = D(db);
@@ -563,9 +605,13 @@ public static partial class CodeBase
 		return SeekIn(d, tag, c);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4seek(int db, string s) => Seek(db, t => SeekCmp(t, s), false);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4seekDouble(int db, double v) => Seek(db, t => SeekCmp(t, v), false);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4seekNext(int db, string s) => Seek(db, t => SeekCmp(t, s), true);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4seekNextDouble(int db, double v) => Seek(db, t => SeekCmp(t, v), true);
 
 	// ---- tags and index files ----
@@ -731,6 +777,7 @@ public static partial class CodeBase
 	static Tag OpenTag(Shared s, string file) => s.Tags.Find(t => string.Equals(Path.GetFullPath(t.FileName), Path.GetFullPath(file), StringComparison.OrdinalIgnoreCase));
 
 	/// <summary>Opens an NTX file on the table: its header gives expression, filter, unique and descending; the keys are built from the table.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int i4open(int db, string name)
 	{
 		var d = D(db);
@@ -753,6 +800,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Creates one NTX file per tag (the tag name is the file name; without a folder it goes beside the table) and opens them.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int i4create(int db, string name, TAG4INFO[] tags)
 	{
 		var d = D(db);
@@ -775,6 +823,7 @@ public static partial class CodeBase
 		return AddIndex(d, list);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4tag(int db, string name)
 	{
 		var d = D(db);
@@ -783,14 +832,17 @@ public static partial class CodeBase
 		return Err(d.Cb, e4tagName) * 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4tagSelect(int db, int tag)
 	{
 		D(db).Selected = tag == 0 ? null : Get<Tag>(tag);
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int d4tagSelected(int db) => D(db).Selected?.Handle ?? 0;
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4tagSync(int db, int tag)
 	{
 		var d = D(db);
@@ -798,6 +850,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4reindex(int db)
 	{
 		var d = D(db);
@@ -810,6 +863,7 @@ public static partial class CodeBase
 	// ---- pack, zap ----
 
 	/// <summary>Removes the records marked deleted and rebuilds the tags.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4pack(int db)
 	{
 		var d = D(db);
@@ -825,6 +879,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Removes records first..last and rebuilds the tags.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4zap(int db, int first, int last)
 	{
 		var d = D(db);
@@ -850,6 +905,7 @@ public static partial class CodeBase
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4memoCompress(int db)
 	{
 		var d = D(db);
@@ -860,20 +916,33 @@ public static partial class CodeBase
 
 	// ---- settings without effect in a single managed process: buffering, logging, locks ----
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4optimize(int db, short v) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4optimizeWrite(int db, short v) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4log(int db, short flag) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4freeBlocks(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lock(int db, int rec) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAll(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAppend(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockFile(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAdd(int db, int rec) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAddAll(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAddAppend(int db) { D(db); return 0; }
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4lockAddFile(int db) { D(db); return 0; }
 
 	/// <summary>Writes a changed record, then releases the (never held) locks.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4unlock(int db)
 	{
 		var d = D(db);
@@ -882,6 +951,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Checks that every open tag holds as many keys as its records that pass the filter.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4check(int db)
 	{
 		var d = D(db);
@@ -906,20 +976,24 @@ public static partial class CodeBase
 		return f.D.Memo.TryGetValue(f.F, out s) ? s : f.D.T.ReadMemo(f.D.T.MemoBlockOf(f.D.Buf, f.F));
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static string f4str(int fh)
 	{
 		var f = F(fh);
 		return f.F.Type == 'M' ? MemoText(f) : f.D.T.GetString(f.D.Buf, f.F);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static string f4memoStr(int fh) => f4str(fh);
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int f4long(int fh)
 	{
 		double v = f4double(fh);
 		return v >= int.MaxValue ? int.MaxValue : v <= int.MinValue ? int.MinValue : (int)Math.Truncate(v);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static double f4double(int fh)
 	{
 		var f = F(fh);
@@ -935,12 +1009,17 @@ public static partial class CodeBase
 	static int Julian(DateTime d) => (d - new DateTime(1, 1, 1)).Days + 1721426;
 	static string FromJulian(double j) => j <= 0 ? "" : new DateTime(1, 1, 1).AddDays(j - 1721426).ToString("yyyyMMdd");
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static string f4name(int fh) => F(fh).F.Name;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short f4type(int fh) => (short)F(fh).F.Type;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int f4len(int fh) => F(fh).F.Length;
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short f4decimals(int fh) => (short)F(fh).F.Decimals;
 
 	/// <summary>Puts text into the field: numbers right-aligned (asterisks when too wide), other types left-aligned.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void f4assign(int fh, string s)
 	{
 		var f = F(fh);
@@ -955,14 +1034,17 @@ public static partial class CodeBase
 		Changed(f);
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short f4memoAssign(int fh, string s)
 	{
 		f4assign(fh, s);
 		return 0;
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void f4assignLong(int fh, int v) => f4assignDouble(fh, v);
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void f4assignDouble(int fh, double v)
 	{
 		var f = F(fh);
@@ -976,6 +1058,7 @@ public static partial class CodeBase
 	}
 
 	/// <summary>Copies a field of another (or the same) table: numbers by value, memo texts as text, the rest as text.</summary>
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void f4assignField(int to, int from)
 	{
 		var t = F(to);
@@ -984,6 +1067,7 @@ public static partial class CodeBase
 		else f4assign(to, f4str(from));
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void f4blank(int fh)
 	{
 		var f = F(fh);
@@ -993,8 +1077,11 @@ public static partial class CodeBase
 
 	// ---- dates: "yyyymmdd" ----
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int date4year(string s) => DatePart(s, 0, 4);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int date4month(string s) => DatePart(s, 4, 2);
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int date4day(string s) => DatePart(s, 6, 2);
 
 	static int DatePart(string s, int at, int len)
@@ -1005,6 +1092,7 @@ public static partial class CodeBase
 
 	// ---- expressions on the current record ----
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static int expr4parse(int db, string expr)
 	{
 		var d = D(db);
@@ -1018,20 +1106,10 @@ public static partial class CodeBase
 		return x.E.Eval(x.D.Ctx(x.D.Buf, x.D.Eof ? x.D.T.RecordCount + 1 : x.D.Rec));
 	}
 
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short expr4true(int e) => (short)(Eval(e) is bool b && b ? 1 : 0);
 
-	public static string expr4str(int e)
-	{
-		object v = Eval(e);
-		return v is bool b ? (b ? "T" : "F") : v is double n ? n.ToString(System.Globalization.CultureInfo.InvariantCulture) : v.ToString();
-	}
-
-	public static double expr4double(int e)
-	{
-		object v = Eval(e);
-		return v is double n ? n : v is string s ? Expr.Num(s) : 0;
-	}
-
+	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static void expr4free(int e)
 	{
 		Get<Expr4>(e);

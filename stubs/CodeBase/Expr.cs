@@ -233,7 +233,6 @@ public static partial class CodeBase
 			switch (name)
 			{
 				case "UPPER": return c => ((string)arg(c, 0)).ToUpperInvariant();
-				case "LOWER": return c => ((string)arg(c, 0)).ToLowerInvariant();
 				case "DTOS": return c => ((DateVal)arg(c, 0)).S;
 				case "STR": return c => Str((double)arg(c, 0), num(c, 1, 10), num(c, 2, 0));
 				case "STRZERO": return c => StrZero((double)arg(c, 0), num(c, 1, 10), num(c, 2, 0));
@@ -246,14 +245,9 @@ public static partial class CodeBase
 						return s.Substring(start, Math.Max(0, Math.Min(num(c, 2, s.Length), s.Length - start)));
 					};
 				case "LEFT": return c => { string s = (string)arg(c, 0); return s.Substring(0, Math.Max(0, Math.Min(num(c, 1, 0), s.Length))); };
-				case "RIGHT": return c => { string s = (string)arg(c, 0); int n = Math.Max(0, Math.Min(num(c, 1, 0), s.Length)); return s.Substring(s.Length - n); };
 				case "IIF": return c => (bool)arg(c, 0) ? arg(c, 1) : arg(c, 2);
 				case "VAL": return c => Num((string)arg(c, 0));
 				case "RECNO": return c => (double)c.Rec;
-				case "DELETED": return c => c.Buf[0] == '*';
-				case "TRIM": case "RTRIM": return c => ((string)arg(c, 0)).TrimEnd();
-				case "LTRIM": return c => ((string)arg(c, 0)).TrimStart();
-				case "ALLTRIM": return c => ((string)arg(c, 0)).Trim();
 				case "DESCEND":
 					return c =>
 					{

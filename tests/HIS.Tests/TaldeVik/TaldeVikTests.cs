@@ -1,8 +1,6 @@
 using System;
-using System.Collections.Generic;
 using System.IO;
 using System.Linq;
-using System.Text;
 using TaldeVik;
 using Xunit;
 using static HIS.Tests.TestDaten;
@@ -25,15 +23,13 @@ namespace HIS.Tests.TaldeVik
 		{
 			string d = m_strOrdner = Path.Combine(Path.GetTempPath(), "taldevik-" + Guid.NewGuid().ToString("N"));
 			m_strDbf = Path.Combine(d, "DBF") + "/";
-			Directory.CreateDirectory(m_strDbf + "MEMO");
-			SchreibeMem(Path.Combine(d, "netz.mem"), new Dictionary<string, string> {
-				{ "N_DBF", m_strDbf }, { "N_USER", m_strDbf }, { "N_SCHUH", m_strDbf },
-				{ "N_ARBPLATZ", m_strDbf }, { "N_BILDER", m_strDbf }, { "N_MEMO", m_strDbf + "MEMO/" } });
+			Directory.CreateDirectory(m_strDbf);
+			SchreibeNetzMem(Path.Combine(d, "netz.mem"), m_strDbf);
 			Environment.CurrentDirectory = d;
 			Tabelle(m_strDbf + "DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 10), F("EXPRESSION", 'C', 100), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) },
 				t => { t.Put("DATEI", "ARTIKEL"); t.Put("NAME", "ARTIKEL1"); t.Put("EXPRESSION", "IARTNR"); });
 			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("NAME", 'C', 20), F("MENGE", 'N', 6), F("PREIS", 'N', 10, 2), F("AKTIV", 'L', 1), F("DATUM", 'D', 8), F("INFO", 'M', 10), F("AZ", 'C', 4), F("AZDAT", 'C', 8) },
-				t => t.Put("IARTNR", "100"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "300"));
+				t => t.Put("IARTNR", "300"), t => t.Put("IARTNR", "100"), t => t.Put("IARTNR", "200"), t => t.Put("IARTNR", "200"));
 		}
 		public void Dispose()
 		{
@@ -91,6 +87,9 @@ namespace HIS.Tests.TaldeVik
 				Assert.Equal("200", a.GetTrim("IARTNR"));
 				Assert.Equal(0, a.HISSkip());
 				Assert.Equal("300", a.GetTrim("IARTNR"));
+				a.select();
+				Assert.Equal(0, a.HISTop());
+				Assert.Equal(1, a.recNo());
 				a.close();
 			}
 		}
@@ -111,7 +110,7 @@ namespace HIS.Tests.TaldeVik
 				Assert.Equal(iSatz, a.recNo());
 				Assert.False(a.deleted());
 				Assert.Equal("", a.GetTrim("NAME"));
-				Assert.Equal(DateTime.Today.ToString("yyyyMMdd"), a.GetStr("AZDAT"));
+				Assert.Equal(new DateTime(1992, 1, 1).AddSeconds(a.GetAZ()).ToString("yyyyMMdd"), a.GetStr("AZDAT"));
 				uint uJetzt = (uint)(DateTime.Now - new DateTime(1992, 1, 1)).TotalSeconds;
 				Assert.InRange(a.GetAZ(), uJetzt - 5, uJetzt);
 				Assert.Equal(0, a.NeuAppend());
@@ -131,6 +130,7 @@ namespace HIS.Tests.TaldeVik
 			Assert.False(DBMem.GetMemDouble("TEST.MEM", "K_SVER", ref d));
 			Assert.Equal(19, d);
 			Assert.False(DBMem.GetMemBool("TEST.MEM", "P_EORCHETR"));
+			Assert.Equal(int.MaxValue, DBMem.GetMemInt("TEST.MEM", "P_FEHLT"));
 		}
 
 		[Fact]
@@ -139,6 +139,14 @@ namespace HIS.Tests.TaldeVik
 			Tabelle(m_strDbf + "HISTEXT", new[] { F("PROGNR", 'N', 6), F("DLGNR", 'N', 4), F("TXTNR", 'N', 6), F("TEXT", 'C', 254) },
 				t => { t.Put("PROGNR", 117); t.Put("DLGNR", 10); t.Put("TXTNR", 4); t.Put("TEXT", "Start am {0} um {1}"); });
 			Assert.Equal("Start am 01.02.2024 um 12:00", DBCode.DBGetText(117, 10, 4, "01.02.2024", "12:00"));
+		}
+
+		[Fact]
+		public void Write_ProtSchreibtNurWennEingeschaltet()
+		{
+			DBCode.Write_Prot("aus", "", false);
+			DBCode.Write_Prot("Lauf beendet");
+			Assert.EndsWith(" Lauf beendet", File.ReadAllLines(m_strDbf + "HISProt.txt").Single());
 		}
 
 		[Fact]

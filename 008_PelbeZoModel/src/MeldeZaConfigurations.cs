@@ -75,7 +75,7 @@ namespace PelbeZo.Model
         public override string ToString()
         {
             var sb = new StringBuilder();
-            sb.Append("class DocumentsResultData {\n");
+            sb.Append("class MeldeZaConfigurations {\n");
             // A null property appends nothing, so it shows as an empty value after its label.
             sb.Append("  IShop: ").Append(IShop).Append("\n");
             sb.Append("  PaymentId: ").Append(PaymentId).Append("\n");

@@ -1,0 +1,12 @@
+using System.Runtime.Serialization;
+
+namespace PelbeZo.Model
+{
+    /// <summary>
+    /// Tracking of a shipping
+    /// </summary>
+    [DataContract]
+    public partial class TrackingResultData
+    {
+    }
+}

@@ -5,10 +5,7 @@ using System.IO;
 using System.Runtime.InteropServices;
 
 using TaldeVik;
-using TaldeVik.Export;
 
-using QuareLio;
-using QuareLio.Export;
 
 using C = MiroRo;
 using System.Xml.Serialization;

@@ -1,9 +1,8 @@
 using System;
 using System.Runtime.InteropServices;
 using System.Reflection;
+using System.Runtime.CompilerServices;
 
-using QuareLioNet100;
-using TaldeVikNet100;
 using MiroRo;
 
 

@@ -2,7 +2,6 @@ using System;
 using System.Runtime;
 using System.Runtime.InteropServices;
 using System.Xml.Serialization;
-using System.Runtime.Serialization.Formatters.Soap;
 
 namespace MiroRo.Basisdaten
 {

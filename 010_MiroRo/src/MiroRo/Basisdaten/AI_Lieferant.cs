@@ -1,7 +1,5 @@
 using System.Runtime.ExceptionServices;
 
-using HisUsrNET100;
-using TaldeVikNet100;
 
 namespace MiroRo.Basisdaten {
 	public partial class AI_Lieferant : MDL_WrapperBase {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using C = MiroRo;
-using MiroRoCS;
 
 #pragma warning disable 1591
 

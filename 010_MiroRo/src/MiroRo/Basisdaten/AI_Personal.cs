@@ -1,11 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
-using OP;
 using MiroRo;
-using ZenraNex;
-using MiroRo.ConstEtc;
-using MiroRo.Attribut;
 using MiroRo.Misc;
 
 namespace MiroRo.Basisdaten

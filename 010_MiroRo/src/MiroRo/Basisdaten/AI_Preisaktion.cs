@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using C = MiroRo;
-using MiroRoCS;
 
 #pragma warning disable 1591
 

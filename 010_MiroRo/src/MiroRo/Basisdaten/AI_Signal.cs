@@ -1,10 +1,6 @@
 using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
-using OP;
 using MiroRo;
-using ZenraNex;
-using MiroRo.ConstEtc;
-using MiroRo.Vvwe;
 
 namespace MiroRo.Basisdaten
 {

@@ -1,10 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
-using OP;
 using MiroRo;
-using ZenraNex;
-using MiroRo.ConstEtc;
 
 namespace MiroRo.Basisdaten
 {

@@ -1,11 +1,7 @@
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
-using OP;
 using MiroRo;
-using ZenraNex;
-using MiroRo.ConstEtc;
-using MiroRo.Vvwe;
 
 namespace MiroRo.Basisdaten
 {

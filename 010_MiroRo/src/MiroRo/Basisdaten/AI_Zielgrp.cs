@@ -1,8 +1,6 @@
 using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
-using OP;
 using MiroRo;
-using MiroRo.ConstEtc;
 
 namespace MiroRo.Basisdaten
 {

@@ -1,14 +1,7 @@
 using System;
 using System.Runtime.InteropServices;
-using HisBase;
-using HisInterface;
 using HisUsr;
-using TaldeVikInterface;
-using HisUsrAttributes;
-using HisUsrDBConnect;
-using HisUsrDBConnectPool;
 
-using TaldeVik.FilMapping;
 
 namespace MiroRo.Disposition
 {

@@ -1,8 +1,8 @@
 using System;
+using TaldeVik;
 using System.Windows.Forms;
 using System.Threading;
 using System.Data.OleDb;
-using System.Runtime.Serialization.Formatters.Soap;
 using System.Xml.Serialization;
 using System.Xml.XPath; 
 using System.IO;

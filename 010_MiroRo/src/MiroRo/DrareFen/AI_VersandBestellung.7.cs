@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Runtime.InteropServices;
-using System.Runtime.Serialization.Formatters.Soap;
 using System.IO;
 
 using System.Windows.Forms;
@@ -13,9 +12,6 @@ using System.Data.SqlTypes;
 using TaldeVik;
 using HisUsr;
 using MiroRo.Drucken;
-using MiroRo.DrareFen.Cyvimex;
-using HisControl.NET.v100;
-using MiroRo.DrareFen.Ama;
 using System.Runtime.ExceptionServices;
 
 namespace MiroRo.DrareFen

@@ -2,15 +2,9 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 
-using HisUsrNET100;
-using TaldeVikNet100.MdlDb;
 
-using MiroRo.Statics;
 using MiroRo.Artikel;
 using MiroRo.Kunden;
-using MiroRo.Mandanten;
-using MiroRo.Personal;
-using MiroRo.Tabellen;
 
 namespace MiroRo.DrareFen
 {

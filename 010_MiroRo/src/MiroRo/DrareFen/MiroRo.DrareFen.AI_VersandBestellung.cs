@@ -1,4 +1,5 @@
 using System;
+using TaldeVik;
 
 namespace MiroRo.DrareFen
 {

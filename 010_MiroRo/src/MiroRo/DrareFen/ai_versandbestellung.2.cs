@@ -4,7 +4,6 @@ using System.IO;
 using System.Runtime.InteropServices;
 using MiroRo;
 using MiroRo.Artikel;
-using MiroRo.Auftrag;
 using MiroRo.Kunden;
 using MiroRo.Misc;
 using HisUsr;

@@ -1,10 +1,8 @@
 namespace MiroRo.Drucken
 {
-    using HISControlNet100;
     using System.Runtime.ExceptionServices;
     using System.Runtime.InteropServices;
     using System.Runtime.Serialization.Formatters;
-    using System.Runtime.Serialization.Formatters.Soap;
     using System.Security;
     using System.Windows.Forms;
 

@@ -2,11 +2,8 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 
-using System.Runtime.Serialization.Formatters.Soap;
-using VelnoVan;
 
 using System.Windows.Forms;
-using TORNENEX;
 namespace MiroRo.Umlagern
 {
 	//---------------------------------------------------------------

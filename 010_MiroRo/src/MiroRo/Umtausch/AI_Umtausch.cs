@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 
-using QuareLioNet100;
-using TaldeVikNet100;
 
 namespace MiroRo.Umtausch
 {

@@ -1,0 +1,25 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_Herkunft
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pHerkunft);
+		public AI_Herkunft()
+		{
+		}
+		public unsafe void ReleaseNative()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pHerkunft);
+			this.m_pHerkunft = null;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Herkunft[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObjList");  // AI_Herkunft.cs:101 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Herkunft getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObject");  // AI_Herkunft.cs:107 CS1501
+		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");  // AI_Herkunft.cs:113 CS1503
+		public unsafe static string getLand(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");  // AI_Herkunft.cs:119 CS1501
+		public unsafe string getISO(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getISO");  // AI_Herkunft.cs:142 CS1501
+		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+	}
+}

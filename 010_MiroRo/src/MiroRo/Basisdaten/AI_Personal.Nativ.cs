@@ -1,0 +1,42 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_Personal
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pPersonal);
+		public AI_Personal()
+		{
+		}
+		public unsafe void OnFinalize()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pPersonal);
+			this.m_pPersonal = null;
+		}
+		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNummer");  // AI_Personal.cs:49 CS1501
+		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Personal.getMandant");  // AI_Personal.cs:54 CS1501
+		public unsafe string getAnrede(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAnrede");  // AI_Personal.cs:59 CS1501
+		public unsafe string getNachname(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNachname");  // AI_Personal.cs:64 CS1501
+		public unsafe string getVorname(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVorname");  // AI_Personal.cs:69 CS1501
+		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Personal.getStrasse");  // AI_Personal.cs:74 CS1501
+		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Personal.getLand");  // AI_Personal.cs:79 CS1501
+		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Personal.getPLZ");  // AI_Personal.cs:84 CS1501
+		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Personal.getOrt");  // AI_Personal.cs:89 CS1501
+		public unsafe string getEMail(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEMail");  // AI_Personal.cs:94 CS1501
+		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Personal.getTelefon");  // AI_Personal.cs:99 CS1501
+		public unsafe string getBeschreibung1(bool bRefresh) => throw new NotImplementedException("AI_Personal.getBeschreibung1");  // AI_Personal.cs:104 CS1501
+		public unsafe System.DateTime getGeburtsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getGeburtsdatum");  // AI_Personal.cs:109 CS1501
+		public unsafe System.DateTime getEintrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEintrittsdatum");  // AI_Personal.cs:114 CS1501
+		public unsafe System.DateTime getAustrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAustrittsdatum");  // AI_Personal.cs:119 CS1501
+		public unsafe string getKundenRefNr(bool bRefresh) => throw new NotImplementedException("AI_Personal.getKundenRefNr");  // AI_Personal.cs:141 CS1501
+		public unsafe string getVWLKonto(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVWLKonto");  // AI_Personal.cs:146 CS1501
+		public unsafe bool setMandant(string strMandant, bool bWrite) => throw new NotImplementedException("AI_Personal.setMandant");  // AI_Personal.cs:153 CS1501
+		public unsafe bool setNachname(string strNachname, bool bWrite) => throw new NotImplementedException("AI_Personal.setNachname");  // AI_Personal.cs:159 CS1501
+		public unsafe bool setVorname(string strVorname, bool bWrite) => throw new NotImplementedException("AI_Personal.setVorname");  // AI_Personal.cs:165 CS1501
+		public unsafe bool setKundenRefNr(string strKundenRefNr, bool bWrite) => throw new NotImplementedException("AI_Personal.setKundenRefNr");  // AI_Personal.cs:171 CS1501
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Personal.getText");  // AI_Personal.cs:224 CS1501
+		public AI_Personal(string strNummer, bool bRefresh) => throw new NotImplementedException("AI_Personal.AI_Personal");
+	}
+}

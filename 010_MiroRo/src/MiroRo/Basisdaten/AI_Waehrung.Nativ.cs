@@ -1,0 +1,29 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_Waehrung
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pWaehrung);
+		public unsafe AI_Waehrung()
+		{
+			this.m_pWaehrung = Nativ.Zeiger<CAI_Waehrung>(new DBSatz("waehrung"));
+		}
+		public unsafe void OnFinalize()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pWaehrung);
+			this.m_pWaehrung = null;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Waehrung[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getObjList");  // AI_Waehrung.cs:47 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Waehrung getObject(string strKurz, bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getObject");  // AI_Waehrung.cs:52 CS1501
+		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getText");  // AI_Waehrung.cs:57 CS1501
+		public unsafe string getBezeich(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getBezeich");  // AI_Waehrung.cs:62 CS1501
+		public unsafe double getFaktor(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getFaktor");  // AI_Waehrung.cs:67 CS1501
+		public unsafe string getKurz(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getKurz");  // AI_Waehrung.cs:72 CS1501
+		public unsafe System.DateTime getDatum(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getDatum");  // AI_Waehrung.cs:77 CS1501
+		public unsafe static double holeHausBetrag(System.DateTime dtDatum, double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i4) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:86 CS1501
+		public unsafe static double holeHausBetrag(double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i3) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:94 CS1503
+	}
+}

@@ -1,0 +1,23 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_Zielgrp
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pZielgrp);
+		public AI_Zielgrp()
+		{
+		}
+		public unsafe void OnFinalize()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pZielgrp);
+			this.m_pZielgrp = null;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Zielgrp[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObjList");  // AI_Zielgrp.cs:46 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Zielgrp getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObject");  // AI_Zielgrp.cs:51 CS1501
+		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getText");  // AI_Zielgrp.cs:74 CS1501
+		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+	}
+}

@@ -1,0 +1,27 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Umlagern
+{
+	partial class AI_Umlager
+	{
+		public unsafe void jwz()
+		{
+			Nativ.Freigeben(this.m_pUmlager);
+			this.m_pUmlager = null;
+		}
+		public unsafe int checkAndCompress(bool bUmlagern, System.Collections.ArrayList alImport, out System.Collections.SortedList vMapImport, bool bRefresh, out string rfStrFehler, bool bMitProtokoll, bool bRefresh6) => throw new NotImplementedException("AI_Umlager.checkAndCompress");  // AI_Umlager.cs:203 CS1501
+		public unsafe int importWarenverschieb(System.Collections.SortedList rfmapImport, out string rfStrFehler, bool bMitProtokoll, bool bUmlagern, bool bLiefDruck, bool bMitBestaetigung) => throw new NotImplementedException("AI_Umlager.importWarenverschieb");  // AI_Umlager.cs:256 CS1503,CS1620
+		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, out string rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");  // AI_Umlager.cs:312 CS1501
+		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, string* rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");  // AI_Umlager.cs:323 CS1501
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getVerschiebungen(MiroRo.Umlagern.AI_Umlager.SWVFilter Filter, bool bMitMengen, bool bNurBenutzerfilialen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.getVerschiebungen");  // AI_Umlager.cs:369 CS1501
+		public unsafe System.Collections.Generic.List<int> VersandteAnforderungen(string strIArtNr, string strFiliale, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");  // AI_Umlager.cs:430 CS1501
+		public unsafe void VersandteAnforderungen(string strIArtNr,  System.Collections.Generic.SortedList<int, System.Collections.Generic.List<int>> vList, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");  // AI_Umlager.cs:438 CS1501
+		public unsafe bool versendeAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAbDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.versendeAnforderungen");  // AI_Umlager.cs:447 CS1501
+		public unsafe bool EingangAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAnDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.EingangAnforderungen");  // AI_Umlager.cs:467 CS1501
+		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strAusricht, string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:485 CS1501
+		public unsafe static bool druckeLieferscheine(string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:501 CS1501
+		public unsafe static bool druckeRechnungen(string[] vVerschieb, int i1) => throw new NotImplementedException("AI_Umlager.druckeRechnungen");  // AI_Umlager.cs:517 CS1501
+	}
+}

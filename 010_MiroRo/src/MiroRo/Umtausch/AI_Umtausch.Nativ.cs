@@ -1,0 +1,25 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Umtausch
+{
+	partial class AI_Umtausch
+	{
+		public unsafe int getVkStorno(bool bRefresh) => throw new NotImplementedException("AI_Umtausch.getVkStorno");  // AI_Umtausch.cs:74 CS1501
+		public unsafe bool setKasse(string strKasse, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setKasse");  // AI_Umtausch.cs:85 CS1501
+		public unsafe bool setRedGPos(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGPos");  // AI_Umtausch.cs:149 CS1501
+		public unsafe bool setRedGVorg(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGVorg");  // AI_Umtausch.cs:157 CS1501
+		public unsafe bool setMeltatroUrsprungsfiliale(string strMeltatroUrsprungsfiliale, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setMeltatroUrsprungsfiliale");  // AI_Umtausch.cs:165 CS1501
+		public unsafe bool setVerkaufID(string strVerkID, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setVerkaufID");  // AI_Umtausch.cs:213 CS1501
+		public unsafe bool setReklamationNr(string strReklamNr, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setReklamationNr");  // AI_Umtausch.cs:221 CS1501
+		public unsafe bool durchfuehren(string strUrsprungsfiliale, bool bMitBuchen, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:240 CS1503
+		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, int lSatzNrVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:258 CS1501
+		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, MiroRo.Verkauf.AI_Verkauf rVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:266 CS1501
+		public unsafe void kbt()
+		{
+			Nativ.Freigeben(this.m_pUmtausch);
+			this.m_pUmtausch = null;
+		}
+	}
+}

@@ -15,5 +15,7 @@ namespace MiroRo
 		public unsafe static bool SetIni(string rfStr, string rfStrSection, string rfStrKey, string str3) => throw new NotImplementedException("MiroRoNET.SetIni");  // MiroRoNET.cs:108 CS0103,CS0117
 		public unsafe static int GetIniGlobal(string str0, string str1, int i2) => throw new NotImplementedException("MiroRoNET.GetIniGlobal");  // AI_VersandBestellung.cs:1438 CS0117
 		public unsafe static string GetIniGlobal(string str0, string str1, string Empty) => throw new NotImplementedException("MiroRoNET.GetIniGlobal");  // AI_Einstellungen.cs:2163 CS0117
+		public unsafe static void SetIniGlobal(string strTimestampUpdateIni, string strINIbereich, string strIniKey_InstallInfo_Timestamp_Meldung) => throw new NotImplementedException("MiroRoNET.SetIniGlobal");  // AI_Umsatzmeldung.cs:53 CS0117
+		public unsafe static void SetIni(int iAzAttribute, string strSektion, string str2, string m_strIniDatei) => throw new NotImplementedException("MiroRoNET.SetIni");  // AI_ArtikelAttributeImport_Settings.cs:133 CS1503
 	}
 }

@@ -243,5 +243,29 @@ namespace MiroRo.Artikel
 		public unsafe int getAllPropertyPropertiesForIShopExport(out List<MiroRo.Artikel.AI_Artikel.STRUCT_HISCustExport> listPropertiesForIShopExport, List<string> listIDs, bool bOhneLeere, List<string> vSpracheListe) => throw new NotImplementedException("AI_Artikel.getAllPropertyPropertiesForIShopExport");
 		public unsafe bool setLagerort(MiroRo.Artikel.AI_Artikel.STRUCT_Lagerort lOrt, int iGrPos, int iPlusMinus, bool bWrite) => throw new NotImplementedException("AI_Artikel.setLagerort");
 		public unsafe int getPreisGueltigkeiten(string strIArtNr, out ArrayList alPreisgueltigkeiten, bool bNichtAbgelaufen) => throw new NotImplementedException("AI_Artikel.getPreisGueltigkeiten");
+		public unsafe int[] getBestAll(string standortLager) => throw new NotImplementedException("AI_Artikel.getBestAll");  // AI_UmlRuest.cs:1485 CS1061
+		public unsafe void korrigiereBestand(string standortLager, int[] vBestand, string strGrund, string strRest) => throw new NotImplementedException("AI_Artikel.korrigiereBestand");  // AI_UmlRuest.cs:1508 CS1061
+		public unsafe void getLagerort(string strLager, out string strLagrFil, out string strLagrEtage, out string strLagrGang, out string strLagrRegal, out string strLagrFach) => throw new NotImplementedException("AI_Artikel.getLagerort");  // AI_UmlRuest.cs:2220 CS1501
+		public unsafe bool loadWithArtikel_Nr(string str) => throw new NotImplementedException("AI_Artikel.loadWithArtikel_Nr");  // AI_dorraTor.cs:1200 CS1061
+		public unsafe int getGroePos(string str0, bool bRefresh, bool bRefresh2) => throw new NotImplementedException("AI_Artikel.getGroePos");  // AI_dorraTor.cs:1203 CS1061
+		public unsafe static string PruefeBarcode(string strBarcode) => throw new NotImplementedException("AI_Artikel.PruefeBarcode");  // AI_Fotobox.cs:59 CS0117
+		public unsafe string[] getGroeBezOrigAll() => throw new NotImplementedException("AI_Artikel.getGroeBezOrigAll");  // ai_druckinventur.cs:614 CS1061
+		public unsafe bool loadWithIArtNr(int iArtNr) => throw new NotImplementedException("AI_Artikel.loadWithIArtNr");  // AI_ArtikelAttributeImport.cs:1255 CS1503
+		public unsafe void schreibeArtikel() => throw new NotImplementedException("AI_Artikel.schreibeArtikel");  // AI_ArtikelAttributeImport.cs:1351 CS1061
+		public unsafe void getLagerort(out string strFiliale, out string strEtage, out string strGang, out string strRegal, out string strFach) => throw new NotImplementedException("AI_Artikel.getLagerort");  // AI_VersandRuest.cs:1657 CS1501
+		public unsafe bool setBestand(string strFil, int[] iNeuBest) => throw new NotImplementedException("AI_Artikel.setBestand");  // AI_Inventur.cs:1952 CS1061
+		public unsafe int getSaison(System.DateTime dtStichTag) => throw new NotImplementedException("AI_Artikel.getSaison");  // AI_InvParam.cs:2296 CS1503
+		public unsafe void getModellFamilieEinsatz(System.Collections.ArrayList arRetFamilie) => throw new NotImplementedException("AI_Artikel.getModellFamilieEinsatz");  // AI_MobileApp.cs:587 CS1061
+		public unsafe void getModellFamilieBestand(System.Collections.ArrayList arRetFamilie) => throw new NotImplementedException("AI_Artikel.getModellFamilieBestand");  // AI_MobileApp.cs:591 CS1061
+		public unsafe void BerechMischEK() => throw new NotImplementedException("AI_Artikel.BerechMischEK");  // Misc.cs:2454 CS1061
+		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrpGroe(string strMandant, int iGroesseInGG) => throw new NotImplementedException("AI_Artikel.getPreisGrpGroe");  // AI_KasseVerkauf.cs:1610 CS1503
+		public unsafe bool IstNebenArtikel() => throw new NotImplementedException("AI_Artikel.IstNebenArtikel");  // AI_KasseVerkauf.cs:2497 CS1061
+		public unsafe static string TypSammelartikel => throw new NotImplementedException("AI_Artikel.TypSammelartikel");
+		public unsafe bool loadWithKatNr(string str0) => throw new NotImplementedException("AI_Artikel.loadWithKatNr");  // Misc.cs:3553 CS1061
+		public unsafe bool loadWithFabArtBez(string str0) => throw new NotImplementedException("AI_Artikel.loadWithFabArtBez");  // Misc.cs:3560 CS1061
+		public unsafe bool loadWithEAN_Code(string strArtikelNr) => throw new NotImplementedException("AI_Artikel.loadWithEAN_Code");  // Misc.cs:3569 CS1061
+		public unsafe void getEAN_Code(out string sEANCode, int i1) => throw new NotImplementedException("AI_Artikel.getEAN_Code");  // AI_VersandBestellungCS.7.cs:311 CS1061
+		public AI_Artikel(string strIArtNr) => throw new NotImplementedException("AI_Artikel.AI_Artikel(string)");
+		public AI_Artikel(string strNr, bool ADM) => throw new NotImplementedException("AI_Artikel.AI_Artikel(string, bool)");
 	}
 }

@@ -148,5 +148,10 @@ namespace MiroRo.Artikel
 		public unsafe bool setKat_Nr(string strKat_Nr, bool bWrite) => throw new NotImplementedException("AI_PreisGrp.setKat_Nr");  // AI_PreisGrp.cs:1075 CS1501
 		public unsafe double getZins(bool bRefresh) => throw new NotImplementedException("AI_PreisGrp.getZins");  // AI_PreisGrp.cs:1080 CS1501
 		public unsafe bool IstPersistent => throw new NotImplementedException("AI_PreisGrp.IstPersistent");
+		public unsafe static int insert(string m_strHisID_Mandant, string strIArtNr, int m_iGruppe, int VKNetto) => throw new NotImplementedException("AI_PreisGrp.insert");  // AI_OrderSheetImport.cs:289 CS0117
+		public unsafe void loadPreisGrp(string m_strHisID_Mandant, string strIArtNr, int m_iGruppe) => throw new NotImplementedException("AI_PreisGrp.loadPreisGrp");  // AI_OrderSheetImport.cs:297 CS1503
+		public unsafe static int getAktivPreisNr(string str0) => throw new NotImplementedException("AI_PreisGrp.getAktivPreisNr");  // AI_InvBewPreis.cs:1331 CS0117
+		public AI_PreisGrp(string strMandant, string strIArtNr, string strGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, string)");
+		public AI_PreisGrp(string strMandant, string strIArtNr, int iGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, int)");
 	}
 }

@@ -24,5 +24,6 @@ namespace MiroRo.Basisdaten
 		public unsafe double getAufschlag(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getAufschlag");  // AI_ArtikelArt.cs:128 CS1501
 		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");  // AI_ArtikelArt.cs:134 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");  // AI_ArtikelAttributeImport.cs:2168 CS1061
 	}
 }

@@ -20,5 +20,6 @@ namespace MiroRo.Basisdaten
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Farbe.getText");  // AI_EtikettArt.cs:236 CS1501
 		public unsafe System.Collections.Generic.List<int> getEASFarbe(bool bRefresh) => throw new NotImplementedException("AI_Farbe.getEASFarbe");  // AI_EtikettArt.cs:261 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_Farbe.getNr");  // AI_ArtikelAttributeImport.cs:1767 CS1061
 	}
 }

@@ -80,5 +80,7 @@ namespace MiroRo.Basisdaten
 				l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
+		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");  // AI_dorraTor.cs:417 CS0117
+		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");  // AI_dorraTor.cs:1395 CS1061
 	}
 }

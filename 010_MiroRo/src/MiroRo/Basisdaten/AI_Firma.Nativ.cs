@@ -69,5 +69,6 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setNatPersGeburtsdatum(System.DateTime dtNatPersGeburtsdatum, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersGeburtsdatum");  // Basisdaten.vb.cs:729 CS1501
 		public unsafe bool checkSteuerNummern(bool bRefresh) => throw new NotImplementedException("AI_Firma.checkSteuerNummern");  // Basisdaten.vb.cs:736 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Firma.getLenNummer");  // AI_VersandBestellungCS.10.cs:414 CS0117
 	}
 }

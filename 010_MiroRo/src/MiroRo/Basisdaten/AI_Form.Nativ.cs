@@ -19,5 +19,6 @@ namespace MiroRo.Basisdaten
 		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_Form.getText");  // AI_Form.cs:94 CS1501
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Form.getText");  // AI_Form.cs:109 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_Form.getNr");  // AI_ArtikelAttributeImport.cs:1430 CS1061
 	}
 }

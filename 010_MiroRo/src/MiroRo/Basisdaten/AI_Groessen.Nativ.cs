@@ -32,5 +32,13 @@ namespace MiroRo.Basisdaten
 		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroeNormPos");  // AI_Groessen.cs:185 CS1501
 		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Groessen.getText");  // AI_Groessen.cs:195 CS1501
 		public unsafe bool setText(string Text, bool bWrite) => throw new NotImplementedException("AI_Groessen.setText");  // AI_Groessen.cs:201 CS1501
+		/// <summary>
+		/// The size run lGG from the cached size table.
+		/// </summary>
+		public unsafe AI_Groessen(int lGG)
+		{
+			this.m_pGroessen = Module1.edx((GroessenCollection*)Module1.GroessenColl(), lGG, false);
+			this.m_bPtrToDelete = false;
+		}
 	}
 }

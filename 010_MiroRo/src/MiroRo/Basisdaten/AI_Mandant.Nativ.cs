@@ -30,5 +30,6 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setAIKundNr(string strAIKundNr, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundNr");  // AI_Mandant.cs:207 CS1501
 		public unsafe bool setAIKundKenn(string strAIKundKenn, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundKenn");  // AI_Mandant.cs:213 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe static string[] getFilialen(string strMandant) => throw new NotImplementedException("AI_Mandant.getFilialen");  // AI_Inventur.cs:2081 CS0117
 	}
 }

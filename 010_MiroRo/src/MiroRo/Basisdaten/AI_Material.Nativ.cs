@@ -20,5 +20,6 @@ namespace MiroRo.Basisdaten
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Material.getText");  // AI_Material.cs:93 CS1501
 		public unsafe System.Collections.Generic.List<int> getEASMaterial(bool bRefresh) => throw new NotImplementedException("AI_Material.getEASMaterial");  // AI_Material.cs:116 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_Material.getNr");  // AI_ArtikelAttributeImport.cs:2001 CS1061
 	}
 }

@@ -38,5 +38,7 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setKundenRefNr(string strKundenRefNr, bool bWrite) => throw new NotImplementedException("AI_Personal.setKundenRefNr");  // AI_Personal.cs:171 CS1501
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Personal.getText");  // AI_Personal.cs:224 CS1501
 		public AI_Personal(string strNummer, bool bRefresh) => throw new NotImplementedException("AI_Personal.AI_Personal");
+		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Personal.istGueltig");  // AI_KasseVerkauf.cs:2307 CS1061
+		public unsafe void insert(string strMandant, string strVerkaeuferNr) => throw new NotImplementedException("AI_Personal.insert");  // AI_KasseVerkauf.cs:2313 CS1061
 	}
 }

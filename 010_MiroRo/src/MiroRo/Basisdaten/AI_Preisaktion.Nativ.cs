@@ -24,5 +24,6 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getStartdat(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getStartdat");  // AI_Preisaktion.cs:85 CS1501
 		public unsafe System.DateTime getEnddat(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getEnddat");  // AI_Preisaktion.cs:90 CS1501
 		public unsafe string getAktion(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getAktion");  // AI_Preisaktion.cs:95 CS1501
+		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Preisaktion.istGueltig");  // AI_VKProtokoll.cs:588 CS1061
 	}
 }

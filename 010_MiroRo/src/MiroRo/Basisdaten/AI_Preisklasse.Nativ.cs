@@ -19,5 +19,6 @@ namespace MiroRo.Basisdaten
 		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Preisklasse.getText");  // AI_Preisklasse.cs:74 CS1503
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Preisklasse.getText");  // AI_Preisklasse.cs:79 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_Preisklasse.getNr");  // AI_ArtikelAttributeImport.cs:2235 CS1061
 	}
 }

@@ -25,5 +25,7 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getDatum(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getDatum");  // AI_Waehrung.cs:77 CS1501
 		public unsafe static double holeHausBetrag(System.DateTime dtDatum, double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i4) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:86 CS1501
 		public unsafe static double holeHausBetrag(double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i3) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:94 CS1503
+		public unsafe static double getWaehrKursVorkalulation(int iSaison, string m_strEK_Waehrung, string strMandWaehrung, out System.DateTime dtGueltigVon) => throw new NotImplementedException("AI_Waehrung.getWaehrKursVorkalulation");  // AI_OrderSheetImport.cs:326 CS0117
+		public unsafe static double getWaehrKurs(string m_strTransport_Waehrung, string strMandWaehrung, System.DateTime Now) => throw new NotImplementedException("AI_Waehrung.getWaehrKurs");  // AI_OrderSheetImport.cs:404 CS0117
 	}
 }

@@ -24,5 +24,6 @@ namespace MiroRo.Basisdaten
 		public unsafe int getEtArt(bool bRefresh) => throw new NotImplementedException("AI_Warengruppe.getEtArt");  // AI_Warengruppe.cs:116 CS1501
 		public unsafe int getArtiArt(bool bRefresh) => throw new NotImplementedException("AI_Warengruppe.getArtiArt");  // AI_Warengruppe.cs:121 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe static int LenNummer => throw new NotImplementedException("AI_Warengruppe.LenNummer");
 	}
 }

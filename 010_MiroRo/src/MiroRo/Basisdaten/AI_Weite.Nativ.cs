@@ -20,5 +20,6 @@ namespace MiroRo.Basisdaten
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Weite.getText");  // AI_Weite.cs:87 CS1501
 		public unsafe System.Collections.Generic.List<int> getSTDWeite(bool bRefresh) => throw new NotImplementedException("AI_Weite.getSTDWeite");  // AI_Weite.cs:110 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_Weite.getNr");  // AI_ArtikelAttributeImport.cs:1512 CS1061
 	}
 }

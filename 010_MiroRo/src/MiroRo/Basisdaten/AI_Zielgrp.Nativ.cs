@@ -19,5 +19,6 @@ namespace MiroRo.Basisdaten
 		public unsafe static MiroRo.Basisdaten.AI_Zielgrp getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObject");  // AI_Zielgrp.cs:51 CS1501
 		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getText");  // AI_Zielgrp.cs:74 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe string getNummer() => throw new NotImplementedException("AI_Zielgrp.getNummer");  // AI_ArtikelAttributeImport.cs:2079 CS1061
 	}
 }

@@ -133,5 +133,6 @@ namespace MiroRo.DrareFen
 			this.m_pDrareFen = Module1.imx(Module1.ISShopsColl(), lNo, false);
 			this.m_bPtrToDelete = false;
 		}
+		public unsafe static void setVSLastRNr(string str0, string strRechNr) => throw new NotImplementedException("AI_DrareFen.setVSLastRNr");  // AI_VersandBestellungCS.8.cs:176 CS0117
 	}
 }

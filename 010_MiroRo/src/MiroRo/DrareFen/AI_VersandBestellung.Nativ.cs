@@ -104,5 +104,11 @@ namespace MiroRo.DrareFen
 		public static string getPDFFilePathRech(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathRech");
 		public static string getPDFFilePathLief(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLief");
 		public unsafe int getAnzPosVersandt(int iPos) => throw new NotImplementedException("AI_VersandBestellung.getAnzPosVersandt");
+		public unsafe static string getPDFFileNameLabel(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabel");  // AI_VersandLabel.cs:443 CS0117
+		public unsafe static string getPDFFileNameLabelRet(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabelRet");  // AI_VersandLabel.cs:1185 CS0117
+		public unsafe static string holeNaechsteNachlassNr(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteNachlassNr");  // AI_VersandBestellungCS.cs:270 CS0117
+		public unsafe static string getPDFFilePathLabel(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabel");  // AI_VersandBestellungCS.cs:868 CS0117
+		public unsafe static string getPDFFilePathLabelRet(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabelRet");  // AI_VersandBestellungCS.cs:922 CS0117
+		public unsafe static string getPDFFileName(string strfile, int iModus) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileName");  // AI_VersandBestellungCS.cs:1019 CS0117
 	}
 }

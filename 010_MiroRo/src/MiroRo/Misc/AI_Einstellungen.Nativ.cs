@@ -243,5 +243,65 @@ namespace MiroRo.Misc
 		public unsafe static bool Syraren => throw new NotImplementedException("AI_Einstellungen.Syraren");
 		public unsafe static bool VelroDex => throw new NotImplementedException("AI_Einstellungen.VelroDex");
 		public unsafe static int MaxGroesse => throw new NotImplementedException("AI_Einstellungen.MaxGroesse");
+		public unsafe static int Station => throw new NotImplementedException("AI_Einstellungen.Station");
+		public unsafe static int LiefNummerTyp => throw new NotImplementedException("AI_Einstellungen.LiefNummerTyp");
+		public unsafe static string LenShopNr => throw new NotImplementedException("AI_Einstellungen.LenShopNr");
+		public unsafe static string StockMngBestKorrTxt => throw new NotImplementedException("AI_Einstellungen.StockMngBestKorrTxt");
+		public unsafe static bool LagerortErweitertVirtuell => throw new NotImplementedException("AI_Einstellungen.LagerortErweitertVirtuell");
+		public unsafe static string VersandDHLGKP_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Benutzer");
+		public unsafe static string VersandDHLGKP_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Pwd");
+		public unsafe static string VersandDPDCloud_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDPDCloud_Benutzer");
+		public unsafe static string VersandDPDCloud_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandDPDCloud_Pwd");
+		public unsafe static int VersandOePostClientID => throw new NotImplementedException("AI_Einstellungen.VersandOePostClientID");
+		public unsafe static int VersandOePostOrgUnitID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitID");
+		public unsafe static string VersandOePostOrgUnitGUID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitGUID");
+		public unsafe static string VersandChannelGuru_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Benutzer");
+		public unsafe static bool Dorteno => throw new NotImplementedException("AI_Einstellungen.Dorteno");
+		public unsafe static string VersandDHLGKP_EKP => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_EKP");
+		public unsafe static bool RundSObranor => throw new NotImplementedException("AI_Einstellungen.RundSObranor");
+		public unsafe static string VersandChannelGuru_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Pwd");
+		public unsafe static string ArtikelMitMaske(string strArtikelNr) => throw new NotImplementedException("AI_Einstellungen.ArtikelMitMaske");  // AI_Fotobox.cs:78 CS0117
+		public unsafe static int PosInArtNrForm => throw new NotImplementedException("AI_Einstellungen.PosInArtNrForm");
+		public unsafe static int PosInArtNrWeite => throw new NotImplementedException("AI_Einstellungen.PosInArtNrWeite");
+		public unsafe static int PosInArtNrFarbe => throw new NotImplementedException("AI_Einstellungen.PosInArtNrFarbe");
+		public unsafe static int PosInArtNrSaison => throw new NotImplementedException("AI_Einstellungen.PosInArtNrSaison");
+		public unsafe static int PosInArtNrWarengruppen => throw new NotImplementedException("AI_Einstellungen.PosInArtNrWarengruppen");
+		public unsafe static int PosInArtNrMaterial => throw new NotImplementedException("AI_Einstellungen.PosInArtNrMaterial");
+		public unsafe static bool LagerortErweitert => throw new NotImplementedException("AI_Einstellungen.LagerortErweitert");
+		public unsafe string getArtikelMitMaske(string m_rfStrArtikNr) => throw new NotImplementedException("AI_Einstellungen.getArtikelMitMaske");  // ai_druckinventur.cs:261 CS1061
+		public unsafe static bool VersandPDFStruktur => throw new NotImplementedException("AI_Einstellungen.VersandPDFStruktur");
+		public unsafe static bool LagerortChaos => throw new NotImplementedException("AI_Einstellungen.LagerortChaos");
+		public unsafe static char* LenArtikel_Nr => throw new NotImplementedException("AI_Einstellungen.LenArtikel_Nr");
+		public unsafe static bool VirtuellBestandKundenauswahl => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandKundenauswahl");
+		public unsafe static bool Meltatro => throw new NotImplementedException("AI_Einstellungen.Meltatro");
+		public unsafe static int LenLagerortGang => throw new NotImplementedException("AI_Einstellungen.LenLagerortGang");
+		public unsafe static bool IsFilPreiValid => throw new NotImplementedException("AI_Einstellungen.IsFilPreiValid");
+		public unsafe static bool VirtuellBestandVersand => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandVersand");
+		public unsafe static bool VersandMwStAusland => throw new NotImplementedException("AI_Einstellungen.VersandMwStAusland");
+		public unsafe static bool Fedas => throw new NotImplementedException("AI_Einstellungen.Fedas");
+		public static bool InvMisch;  // FIELD
+		public static double InvRohG;  // FIELD
+		public unsafe static int VersandRechNrMitPraefix => throw new NotImplementedException("AI_Einstellungen.VersandRechNrMitPraefix");
+		public unsafe static bool TelriTo => throw new NotImplementedException("AI_Einstellungen.TelriTo");
+		public unsafe static string VersandNachsendText => throw new NotImplementedException("AI_Einstellungen.VersandNachsendText");
+		public unsafe static bool MinusBestand => throw new NotImplementedException("AI_Einstellungen.MinusBestand");
+		public unsafe static int AnzahlPreise => throw new NotImplementedException("AI_Einstellungen.AnzahlPreise");
+		public unsafe static bool VersandVerkRech => throw new NotImplementedException("AI_Einstellungen.VersandVerkRech");
+		public static int InvBewSchema;  // FIELD
+		public unsafe static int ReklTage => throw new NotImplementedException("AI_Einstellungen.ReklTage");
+		public unsafe static int SysLanguage => throw new NotImplementedException("AI_Einstellungen.SysLanguage");
+		public unsafe static bool AnzeigeHerstellerbestand => throw new NotImplementedException("AI_Einstellungen.AnzeigeHerstellerbestand");
+		public unsafe static bool VirtuellBestandOnlineVerkauf => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineVerkauf");
+		public unsafe static bool VirtuellBestandOnlineWE => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineWE");
+		public unsafe static bool VirtuellBestandOnlineWV => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineWV");
+		public unsafe static bool VirtuellBestandAnforderungen => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandAnforderungen");
+		public unsafe static int VersandLager => throw new NotImplementedException("AI_Einstellungen.VersandLager");
+		public unsafe static int FilialLen => throw new NotImplementedException("AI_Einstellungen.FilialLen");
+		public unsafe static bool VersandUmlagern => throw new NotImplementedException("AI_Einstellungen.VersandUmlagern");
+		public unsafe static bool VirtuellBestandVersandAnforderung => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandVersandAnforderung");
+		public unsafe static int ArtikelLen => throw new NotImplementedException("AI_Einstellungen.ArtikelLen");
+		public unsafe static int MaxStellenWarengruppen => throw new NotImplementedException("AI_Einstellungen.MaxStellenWarengruppen");
+		public unsafe static int AnzArtikelArten => throw new NotImplementedException("AI_Einstellungen.AnzArtikelArten");
+		public unsafe static string Waehrung => throw new NotImplementedException("AI_Einstellungen.Waehrung");
 	}
 }

@@ -23,5 +23,26 @@ namespace MiroRo.Umlagern
 		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strAusricht, string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:485 CS1501
 		public unsafe static bool druckeLieferscheine(string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:501 CS1501
 		public unsafe static bool druckeRechnungen(string[] vVerschieb, int i1) => throw new NotImplementedException("AI_Umlager.druckeRechnungen");  // AI_Umlager.cs:517 CS1501
+		public unsafe static string ArtAnforder => throw new NotImplementedException("AI_Umlager.ArtAnforder");
+		public unsafe bool VerbuchArtdat(string strIArtNr, string str2, string strAnFil, System.Collections.ArrayList alMenge, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchArtdat");  // AI_SaisonRuest.cs:259 CS1061
+		public unsafe static int StatErldigt => throw new NotImplementedException("AI_Umlager.StatErldigt");
+		public unsafe static string StatTeilErl => throw new NotImplementedException("AI_Umlager.StatTeilErl");
+		public unsafe bool sperreLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.sperreLiefDru");  // AI_SaisonRuest.cs:491 CS1061
+		public unsafe int werSperrtLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.werSperrtLiefDru");  // AI_SaisonRuest.cs:493 CS1061
+		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strFormat, System.Collections.SortedList list2, string str4, int i5) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_SaisonRuest.cs:496 CS1503
+		public unsafe void entsperreLiefDru() => throw new NotImplementedException("AI_Umlager.entsperreLiefDru");  // AI_SaisonRuest.cs:505 CS1061
+		public unsafe static string ArtAutoAnf => throw new NotImplementedException("AI_Umlager.ArtAutoAnf");
+		public unsafe static string ArtKassAnf => throw new NotImplementedException("AI_Umlager.ArtKassAnf");
+		public unsafe static string ArtAutoUml => throw new NotImplementedException("AI_Umlager.ArtAutoUml");
+		public unsafe static string ArtUmlager => throw new NotImplementedException("AI_Umlager.ArtUmlager");
+		public unsafe static string ArtKassUml => throw new NotImplementedException("AI_Umlager.ArtKassUml");
+		public unsafe static string StatStorn => throw new NotImplementedException("AI_Umlager.StatStorn");
+		public unsafe static string StatOffen => throw new NotImplementedException("AI_Umlager.StatOffen");
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAnzunehmendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAnzunehmendeVerschiebungen");  // AI_KasseWV.cs:1718 CS1061
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAbzugebendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAbzugebendeVerschiebungen");  // AI_KasseWV.cs:1740 CS1061
+		public unsafe void setBemerkung(string str0, string str1) => throw new NotImplementedException("AI_Umlager.setBemerkung");  // AI_KasseWV.cs:2190 CS1061
+		public unsafe int VerbuchBestaet(MiroRo.Umlagern.AI_Umlager.SWVFilDataNet dVonFilResBestUmlageruen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchBestaet");  // AI_KasseWV.cs:2959 CS1061
+		public unsafe static string ArtWarenein => throw new NotImplementedException("AI_Umlager.ArtWarenein");
+		public unsafe bool erledigeOffeneAnforderung(string str0) => throw new NotImplementedException("AI_Umlager.erledigeOffeneAnforderung");  // Misc.cs:2812 CS1061
 	}
 }

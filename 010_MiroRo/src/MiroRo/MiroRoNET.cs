@@ -175,7 +175,7 @@ namespace MiroRo
 		}
 
 		/// <summary>
-		/// Builds the INI name from the running executable: the file name after the last backslash,
+		/// Builds the INI name from the running executable: the file name after the last backslash or slash,
 		/// up to its first dot, plus ".ini". Example: "C:\Prog\Kasse.exe" gives start 8, dot at 13,
 		/// length 5, so "Kasse.ini".
 		/// </summary>
@@ -185,12 +185,12 @@ namespace MiroRo
 			int iLength		= 0;
 
 			// Startpunkt findet man so :
-			// wenn man von hinten nach dem ersten '\' sucht
+			// wenn man von hinten nach dem ersten '\' (oder '/') sucht
 			// den Startpunkt um 1 erhöhen !
 
 			for( iStartName = Application.ExecutablePath.Length -1; iStartName >= 0; --iStartName  )
 			{
-				if(Application.ExecutablePath[iStartName] == '\\' )
+				if(Application.ExecutablePath[iStartName] == '\\' || Application.ExecutablePath[iStartName] == '/' )
 				{
 					if ( (iStartName + 1) < Application.ExecutablePath.Length)
 					{
@@ -231,7 +231,7 @@ namespace MiroRo
 				}
 
 			}
-			// Reached when the path has no backslash or the name starts with a dot; callers then
+			// Reached when the path has no separator or the name starts with a dot; callers then
 			// get only the folder prefix as file path.
 			return "";
 		}

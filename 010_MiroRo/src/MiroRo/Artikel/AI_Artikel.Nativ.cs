@@ -267,5 +267,11 @@ namespace MiroRo.Artikel
 		public unsafe void getEAN_Code(out string sEANCode, int i1) => throw new NotImplementedException("AI_Artikel.getEAN_Code");  // AI_VersandBestellungCS.7.cs:311 CS1061
 		public AI_Artikel(string strIArtNr) => throw new NotImplementedException("AI_Artikel.AI_Artikel(string)");
 		public AI_Artikel(string strNr, bool ADM) => throw new NotImplementedException("AI_Artikel.AI_Artikel(string, bool)");
+		public unsafe string[] getEAN_Codes() => throw new NotImplementedException("AI_Artikel.getEAN_Codes");  // AI_SPoCCExport.cs:1410 CS1061
+		public unsafe bool getVPE(out object MindestAnzGesamt, out int[] MindestAnzGroesse, out int[] MindestAnzSorti) => throw new NotImplementedException("AI_Artikel.getVPE");  // AI_VelnoVan.cs:385 CS1061
+		public unsafe int getGroeNormPos(string str0, bool bRefresh, bool bRefresh2) => throw new NotImplementedException("AI_Artikel.getGroeNormPos");  // AI_dorraTorExport.8.cs:2023 CS1061
+		public unsafe bool makeNextArtikelNr(out string strNummer) => throw new NotImplementedException("AI_Artikel.makeNextArtikelNr");  // AI_dorraTorExport.8.cs:3469 CS1061
+		public unsafe bool insert() => throw new NotImplementedException("AI_Artikel.insert");  // AI_dorraTorExport.8.cs:3471 CS1061
+		public unsafe string[] getASIN_Codes() => throw new NotImplementedException("AI_Artikel.getASIN_Codes");  // AI_IShopExport.4.cs:1783 CS1061
 	}
 }

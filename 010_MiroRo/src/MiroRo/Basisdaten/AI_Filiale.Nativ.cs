@@ -82,5 +82,6 @@ namespace MiroRo.Basisdaten
 		}
 		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");  // AI_dorraTor.cs:417 CS0117
 		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");  // AI_dorraTor.cs:1395 CS1061
+		public unsafe bool load(string Key) => throw new NotImplementedException("AI_Filiale.load");  // AI_IShopExport1.0.cs:656 CS1061
 	}
 }

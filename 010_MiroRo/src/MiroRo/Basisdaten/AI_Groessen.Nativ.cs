@@ -40,5 +40,6 @@ namespace MiroRo.Basisdaten
 			this.m_pGroessen = Module1.edx((GroessenCollection*)Module1.GroessenColl(), lGG, false);
 			this.m_bPtrToDelete = false;
 		}
+		public unsafe string getGesamtGroessenText(int i0) => throw new NotImplementedException("AI_Groessen.getGesamtGroessenText");  // AI_IShopExport1.0.cs:1124 CS1061
 	}
 }

@@ -141,5 +141,7 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setPSV_EMail(string strPSV_EMail, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_EMail");  // AI_Lieferant.cs:989 CS1501
 		public unsafe bool setPSV_AbwHersteMail(string strPSV_AbwHersteMail, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_AbwHersteMail");  // AI_Lieferant.cs:993 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe bool loadWithILN(string strGLNNeu, bool bRefresh) => throw new NotImplementedException("AI_Lieferant.loadWithILN");  // AI_dorraTorExport.8.cs:2469 CS1061
+		public AI_Lieferant(string strMandant, string strLiefNr) => throw new NotImplementedException("AI_Lieferant.AI_Lieferant(string, string)");
 	}
 }

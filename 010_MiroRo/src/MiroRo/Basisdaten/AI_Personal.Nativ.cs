@@ -40,5 +40,6 @@ namespace MiroRo.Basisdaten
 		public AI_Personal(string strNummer, bool bRefresh) => throw new NotImplementedException("AI_Personal.AI_Personal");
 		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Personal.istGueltig");  // AI_KasseVerkauf.cs:2307 CS1061
 		public unsafe void insert(string strMandant, string strVerkaeuferNr) => throw new NotImplementedException("AI_Personal.insert");  // AI_KasseVerkauf.cs:2313 CS1061
+		public unsafe static MiroRo.Basisdaten.AI_Personal[] getObjList() => throw new NotImplementedException("AI_Personal.getObjList");  // AI_SPoCCExport.cs:629 CS0117
 	}
 }

@@ -23,5 +23,6 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getBisDatum(bool bRefresh) => throw new NotImplementedException("AI_Saison.getBisDatum");  // AI_Saison.cs:150 CS1501
 		public unsafe System.Collections.Generic.List<int> getSTDSaison(bool bRefresh) => throw new NotImplementedException("AI_Saison.getSTDSaison");  // AI_Saison.cs:155 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe static int getSaison(System.DateTime dtUmsatz) => throw new NotImplementedException("AI_Saison.getSaison");  // Sonderprogramme.2.cs:521 CS0117
 	}
 }

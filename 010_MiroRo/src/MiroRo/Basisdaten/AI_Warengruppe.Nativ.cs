@@ -25,5 +25,6 @@ namespace MiroRo.Basisdaten
 		public unsafe int getArtiArt(bool bRefresh) => throw new NotImplementedException("AI_Warengruppe.getArtiArt");  // AI_Warengruppe.cs:121 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 		public unsafe static int LenNummer => throw new NotImplementedException("AI_Warengruppe.LenNummer");
+		public unsafe static int getWGRPArtiArt(string strWGrp, string strLief) => throw new NotImplementedException("AI_Warengruppe.getWGRPArtiArt");  // Sonderprogramme.7.cs:80 CS0117
 	}
 }

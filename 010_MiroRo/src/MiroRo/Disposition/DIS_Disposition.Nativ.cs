@@ -16,5 +16,10 @@ namespace MiroRo.Disposition
 		public unsafe int erzeugeDispo(string strBestFil, string strVormFil, string strDekade, string strMonat, string strJahr4, int[] vSorti, bool bDispoErweitern, bool bIgnoreDruckdat, string strOrderTyp, string strAuftragsNummer, string strAuftragsDatum) => throw new NotImplementedException("DIS_Disposition.erzeugeDispo");  // DIS_Disposition.cs:167 CS1501
 		public unsafe MiroRo.Disposition.DIS_Disposition.SDIS_Disposition[] getDispoArray(string str0) => throw new NotImplementedException("DIS_Disposition.getDispoArray");  // DIS_Disposition.cs:249 CS1501
 		public unsafe bool istGueltig() => throw new NotImplementedException("DIS_Disposition.istGueltig");  // DIS_Disposition.cs:259 CS1061
+		public unsafe static int erzeugeSAPDispoDaten(string strDatum, string Server_DateiExportSAPDispo) => throw new NotImplementedException("DIS_Disposition.erzeugeSAPDispoDaten");  // frmBatchModus.cs:1197 CS0117
+		public DIS_Disposition()
+		{
+		}
+		public DIS_Disposition(MiroRo.Artikel.AI_Artikel Artikel) => throw new NotImplementedException("DIS_Disposition.DIS_Disposition(AI_Artikel)");
 	}
 }

@@ -19,5 +19,7 @@ namespace MiroRo.Drucken
 		public unsafe static bool druckePDF(string strPDF, string strDrucker, bool bRefresh) => throw new NotImplementedException("AI_DruckBasis.druckePDF");  // AI_DruckBasis.cs:265 CS1501
 		public unsafe static bool zeigePDF(string strSrcPDF) => throw new NotImplementedException("AI_DruckBasis.zeigePDF");  // AI_VersandBestellung.7.cs:113 CS0117
 		public unsafe static string sucheGeeignetenDruckerAusListe(string s_Printer4Bestellung) => throw new NotImplementedException("AI_DruckBasis.sucheGeeignetenDruckerAusListe");  // AI_VersandBestellung.7.cs:318 CS0117
+		public unsafe static string[] getWINDRUCKData(string m_strReportVerzeichnis) => throw new NotImplementedException("AI_DruckBasis.getWINDRUCKData");  // frmDruckOptionen.cs:262 CS0117
+		public unsafe static string[] getReports(string m_strReportVerzeichnis) => throw new NotImplementedException("AI_DruckBasis.getReports");  // frmDruckOptionen.cs:302 CS0117
 	}
 }

@@ -23,5 +23,8 @@ namespace MiroRo.Filter
 		public AI_FilterXt(int lID, bool bRefresh) => throw new NotImplementedException("AI_FilterXt.AI_FilterXt");
 		public unsafe string[] getFilialen() => throw new NotImplementedException("AI_FilterXt.getFilialen");  // AI_Inventur.cs:286 CS1061
 		public unsafe MiroRo.Filter.AI_Filter.INFO_STRUCT[] getFilterInfos() => throw new NotImplementedException("AI_FilterXt.getFilterInfos");  // AI_InvBewertung.cs:2005 CS1061
+		public AI_FilterXt()
+		{
+		}
 	}
 }

@@ -155,5 +155,6 @@ namespace MiroRo.Kunden
 		public unsafe bool load(string strKundNr) => throw new NotImplementedException("AI_Kunde.load");
 		public unsafe bool load(string strMandant, string strKundNr) => throw new NotImplementedException("AI_Kunde.load");
 		public unsafe void insert(string strMandant, string strKundNr) => throw new NotImplementedException("AI_Kunde.insert");  // AI_KasseVerkauf.cs:2392 CS1061
+		public unsafe MiroRo.Kunden.AI_Kunde.STRUCT_DSGVO[] getDSGVOData() => throw new NotImplementedException("AI_Kunde.getDSGVOData");  // frmProzentnachlassErstellen.cs:239 CS1061
 	}
 }

@@ -93,7 +93,7 @@ namespace MiroRo.Misc
 		public unsafe bool AI_Einstellungen_setOptica(CAI_Einstellungen* m_pEinstellungen, bool bOpticaSystem) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_setOptica");  // AI_Einstellungen.cs:705 CS0103
 		public unsafe int AI_Einstellungen_getAbschlussJahr(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussJahr");  // AI_Einstellungen.cs:711 CS0103
 		public unsafe int AI_Einstellungen_getAbschlussMonat(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussMonat");  // AI_Einstellungen.cs:721 CS0103
-		public unsafe int LenKundenNr => throw new NotImplementedException("AI_Einstellungen.LenKundenNr");
+		public static int LenKundenNr => throw new NotImplementedException("AI_Einstellungen.LenKundenNr");
 		public unsafe int AI_Einstellungen_getPersonalLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPersonalLen");  // AI_Einstellungen.cs:742 CS0103
 		public unsafe int AI_Einstellungen_getArtikelLen(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getArtikelLen");  // AI_Einstellungen.cs:756 CS0103
 		public unsafe int AI_Einstellungen_getFilialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFilialLen");  // AI_Einstellungen.cs:770 CS0103
@@ -303,5 +303,35 @@ namespace MiroRo.Misc
 		public unsafe static int MaxStellenWarengruppen => throw new NotImplementedException("AI_Einstellungen.MaxStellenWarengruppen");
 		public unsafe static int AnzArtikelArten => throw new NotImplementedException("AI_Einstellungen.AnzArtikelArten");
 		public unsafe static string Waehrung => throw new NotImplementedException("AI_Einstellungen.Waehrung");
+		public unsafe static int LenFarbNr => throw new NotImplementedException("AI_Einstellungen.LenFarbNr");
+		public unsafe static int LenLiefNr => throw new NotImplementedException("AI_Einstellungen.LenLiefNr");
+		public unsafe static int LenWarenGrpNr => throw new NotImplementedException("AI_Einstellungen.LenWarenGrpNr");
+		public unsafe static int LenEASWarenGrpNr => throw new NotImplementedException("AI_Einstellungen.LenEASWarenGrpNr");
+		public unsafe static bool RundSEigenrieden => throw new NotImplementedException("AI_Einstellungen.RundSEigenrieden");
+		public unsafe static int AnzFarben => throw new NotImplementedException("AI_Einstellungen.AnzFarben");
+		public unsafe static int AnzWeiten => throw new NotImplementedException("AI_Einstellungen.AnzWeiten");
+		public unsafe static bool VirtuellBestandManuell => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandManuell");
+		public unsafe static string SPoCCBaseURL => throw new NotImplementedException("AI_Einstellungen.SPoCCBaseURL");
+		public unsafe static string SPoCCUserToken => throw new NotImplementedException("AI_Einstellungen.SPoCCUserToken");
+		public unsafe static string SPoCCUserTokenGSuTS => throw new NotImplementedException("AI_Einstellungen.SPoCCUserTokenGSuTS");
+		public unsafe static string SPoCCUserTokenReserve => throw new NotImplementedException("AI_Einstellungen.SPoCCUserTokenReserve");
+		public unsafe static string SPoCCRetailerID => throw new NotImplementedException("AI_Einstellungen.SPoCCRetailerID");
+		public unsafe static bool Salamander => throw new NotImplementedException("AI_Einstellungen.Salamander");
+		public unsafe static int PPC_WvImport => throw new NotImplementedException("AI_Einstellungen.PPC_WvImport");
+		public unsafe static int ISMaxArtikel => throw new NotImplementedException("AI_Einstellungen.ISMaxArtikel");
+		public unsafe static bool WelroZo => throw new NotImplementedException("AI_Einstellungen.WelroZo");
+		public unsafe static bool HTMLShopText => throw new NotImplementedException("AI_Einstellungen.HTMLShopText");
+		public unsafe static string[] getEinheiten() => throw new NotImplementedException("AI_Einstellungen.getEinheiten");  // AI_dorraTorExport.3.cs:285 CS0117
+		public unsafe static bool Klauser => throw new NotImplementedException("AI_Einstellungen.Klauser");
+		public unsafe static int ISFarbeLen => throw new NotImplementedException("AI_Einstellungen.ISFarbeLen");
+		public unsafe static int ISMaterialLen => throw new NotImplementedException("AI_Einstellungen.ISMaterialLen");
+		public unsafe static int LenArtikelArtenNr => throw new NotImplementedException("AI_Einstellungen.LenArtikelArtenNr");
+		public unsafe static int LenFormNr => throw new NotImplementedException("AI_Einstellungen.LenFormNr");
+		public unsafe static int LenMaterialNr => throw new NotImplementedException("AI_Einstellungen.LenMaterialNr");
+		public unsafe static int LenWeiteNr => throw new NotImplementedException("AI_Einstellungen.LenWeiteNr");
+		public unsafe static int LenSaisonNr => throw new NotImplementedException("AI_Einstellungen.LenSaisonNr");
+		public unsafe static int LenPreisklNr => throw new NotImplementedException("AI_Einstellungen.LenPreisklNr");
+		public unsafe static int ISWargrpLen => throw new NotImplementedException("AI_Einstellungen.ISWargrpLen");
+		public unsafe static bool DispoDatum => throw new NotImplementedException("AI_Einstellungen.DispoDatum");
 	}
 }

@@ -24,5 +24,8 @@ namespace MiroRo.Umtausch
 		public unsafe string durchfuehren_ohne_Verkauf(MiroRo.Umtausch.AI_Umtausch.RCK_VERKAUF Ruecknahme) => throw new NotImplementedException("AI_Umtausch.durchfuehren_ohne_Verkauf");  // AI_KasseVerkauf.cs:2828 CS1061
 		public AI_Umtausch(string strUmtNr) => throw new NotImplementedException("AI_Umtausch.AI_Umtausch(string)");
 		public AI_Umtausch(int iIndex) => throw new NotImplementedException("AI_Umtausch.AI_Umtausch(int)");
+		public AI_Umtausch()
+		{
+		}
 	}
 }

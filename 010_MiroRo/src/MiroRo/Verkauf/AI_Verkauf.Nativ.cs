@@ -25,5 +25,8 @@ namespace MiroRo.Verkauf
 		public AI_Verkauf(string strDatum, string strFiliale, MiroRo.Artikel.AI_Artikel Artikel, int iGGPos, double dVKPreis, string strPersonalnummer) => throw new NotImplementedException("AI_Verkauf.AI_Verkauf(string, string, AI_Artikel, int, double, string)");
 		public AI_Verkauf(int iVerkaufNr) => throw new NotImplementedException("AI_Verkauf.AI_Verkauf(int)");
 		public AI_Verkauf(long lVkId) => throw new NotImplementedException("AI_Verkauf.AI_Verkauf(long)");
+		public AI_Verkauf()
+		{
+		}
 	}
 }

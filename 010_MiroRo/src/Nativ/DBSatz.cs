@@ -61,6 +61,21 @@ internal sealed class DBSatz : NativObjekt
 
 	public bool IstGueltig => SatzNr > 0;
 
+	/// <summary>
+	/// Orders two records by a field holding a number (numbers before other text).
+	/// </summary>
+	public static int VergleicheNr(DBSatz x, DBSatz y, string strFeld)
+	{
+		double dx, dy;
+		bool bx = double.TryParse(x.GetTrim(strFeld, false), NumberStyles.Float, CultureInfo.InvariantCulture, out dx);
+		bool by = double.TryParse(y.GetTrim(strFeld, false), NumberStyles.Float, CultureInfo.InvariantCulture, out dy);
+		if (bx && by)
+			return dx.CompareTo(dy);
+		if (bx != by)
+			return bx ? -1 : 1;
+		return string.CompareOrdinal(x.GetTrim(strFeld, false), y.GetTrim(strFeld, false));
+	}
+
 	public static DBDatei Oeffne(string strTabelle)
 	{
 		DBDatei db = new DBDatei();
@@ -284,6 +299,15 @@ internal sealed class DBSatzListe : NativObjekt
 	public DBSatz SucheNr(string strFeld, int iNr, bool bRefresh)
 	{
 		return Suche(s => s.GetTrim(strFeld, false) != "" && s.GetInt(strFeld, false) == iNr, bRefresh);
+	}
+
+	/// <summary>
+	/// By number where strNr is one (so "1" finds "001"), else by the text.
+	/// </summary>
+	public DBSatz SucheNrText(string strFeld, string strNr, bool bRefresh)
+	{
+		int iNr;
+		return int.TryParse((strNr ?? "").Trim(), out iNr) ? SucheNr(strFeld, iNr, bRefresh) : SucheText(strFeld, strNr, bRefresh);
 	}
 
 	public DBSatz SucheText(string strFeld, string strWert, bool bRefresh)

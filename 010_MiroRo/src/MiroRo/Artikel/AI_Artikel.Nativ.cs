@@ -92,7 +92,7 @@ namespace MiroRo.Artikel
 		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrp(int iNr, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getPreisGrp");  // AI_Artikel.cs:1478 CS1501
 		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrpNachPos(int iGroesseInGG, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getPreisGrpNachPos");  // AI_Artikel.cs:1482 CS1501
 		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrpGroe(int iGroesseInGG, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getPreisGrpGroe");  // AI_Artikel.cs:1486 CS1501
-		public unsafe bool getGroeVonBis(uint riGrAnf, uint riGrEnd, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getGroeVonBis");  // AI_Artikel.cs:1491 CS1501
+		public unsafe bool getGroeVonBis(out uint riGrAnf, out uint riGrEnd, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getGroeVonBis");  // AI_Artikel.cs:1491 CS1501
 		public unsafe uint getGrVon(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getGrVon");  // AI_Artikel.cs:1495 CS1501
 		public unsafe uint getGrBis(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getGrBis");  // AI_Artikel.cs:1499 CS1501
 		public unsafe string getGrVonTxt(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getGrVonTxt");  // AI_Artikel.cs:1503 CS1501

@@ -1486,9 +1486,9 @@ namespace MiroRo.Artikel
       return getPreisGrpGroe(iGroesseInGG, false);
     }
     [return: MarshalAs(UnmanagedType.I1)]
-    public bool getGroeVonBis([Out] uint riGrAnf, [Out] uint riGrEnd)
+    public bool getGroeVonBis(out uint riGrAnf, out uint riGrEnd)
     {
-      return getGroeVonBis(riGrAnf, riGrEnd, false);
+      return getGroeVonBis(out riGrAnf, out riGrEnd, false);
     }
     public uint getGrVon()
     {

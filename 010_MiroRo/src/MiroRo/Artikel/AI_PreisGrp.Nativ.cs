@@ -153,5 +153,6 @@ namespace MiroRo.Artikel
 		public unsafe static int getAktivPreisNr(string str0) => throw new NotImplementedException("AI_PreisGrp.getAktivPreisNr");  // AI_InvBewPreis.cs:1331 CS0117
 		public AI_PreisGrp(string strMandant, string strIArtNr, string strGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, string)");
 		public AI_PreisGrp(string strMandant, string strIArtNr, int iGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, int)");
+		public unsafe double getRabatt(bool bRefresh) => throw new NotImplementedException("AI_PreisGrp.getRabatt");
 	}
 }

@@ -76,7 +76,7 @@ public unsafe partial class AI_PreisGrp : MDL_WrapperBase
 
     public double getRabatt()
     {
-      return getEKPreis(false);
+      return getRabatt(false);
     }
 
     /// <summary>

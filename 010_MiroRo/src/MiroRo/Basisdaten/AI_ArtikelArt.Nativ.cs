@@ -16,12 +16,19 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pArtikelArt);
 			this.m_pArtikelArt = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_ArtikelArt[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getObjList");  // AI_ArtikelArt.cs:46 CS1501
-		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_ArtikelArt.getText");  // AI_ArtikelArt.cs:81 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_ArtikelArt[] getObjList(bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.ArtikelArtColl(), bRefresh));
+			MiroRo.Basisdaten.AI_ArtikelArt[] a = new MiroRo.Basisdaten.AI_ArtikelArt[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_ArtikelArt(Nativ.Zeiger<CAI_ArtikelArt>(l[i]));
+			return a;
+		}
+		public unsafe string getText(bool bRefresh, int iLen) => Satz.GetTrim("text", bRefresh);
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getText");  // AI_ArtikelArt.cs:93 CS1501
-		public unsafe int getMWST(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getMWST");  // AI_ArtikelArt.cs:116 CS1501
-		public unsafe int getEtArt(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getEtArt");  // AI_ArtikelArt.cs:122 CS1501
-		public unsafe double getAufschlag(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getAufschlag");  // AI_ArtikelArt.cs:128 CS1501
+		public unsafe int getMWST(bool bRefresh) => Satz.GetInt("mwst", bRefresh);
+		public unsafe int getEtArt(bool bRefresh) => Satz.GetInt("etart", bRefresh);
+		public unsafe double getAufschlag(bool bRefresh) => Satz.GetDouble("aufschlag", bRefresh);
 		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");  // AI_ArtikelArt.cs:134 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");  // AI_ArtikelAttributeImport.cs:2168 CS1061

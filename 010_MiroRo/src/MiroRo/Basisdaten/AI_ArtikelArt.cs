@@ -304,12 +304,9 @@ namespace MiroRo.Basisdaten
             return b;
         }
 
-        /// <summary>
-        /// Returns getArt(false), the same value getArt gives, not a separately read currency.
-        /// </summary>
         public string getWaehrung()
         {
-            var b = this.getArt(false);
+            var b = this.getWaehrung(false);
             return b;
         }
 

@@ -22,5 +22,6 @@ namespace MiroRo.Basisdaten
 		public unsafe string getArt(bool bRefresh) => throw new NotImplementedException("AI_EckVK.getArt");  // AI_ArtikelArt.cs:303 CS1501
 		public unsafe double getVK(bool bRefresh) => throw new NotImplementedException("AI_EckVK.getVK");  // AI_ArtikelArt.cs:318 CS1501
 		public unsafe int getSatzNr(bool bRefresh) => throw new NotImplementedException("AI_EckVK.getSatzNr");  // AI_ArtikelArt.cs:324 CS1501
+		public unsafe string getWaehrung(bool bRefresh) => throw new NotImplementedException("AI_EckVK.getWaehrung");
 	}
 }

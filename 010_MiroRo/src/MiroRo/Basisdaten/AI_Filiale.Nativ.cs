@@ -16,31 +16,59 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pFiliale);
 			this.m_pFiliale = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Filiale[] getObjList(MiroRo.Basisdaten.AI_Filiale.SortModus modus, bool bRefresh, bool bNurLager, bool bNurBenutzerFil, MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP NOTHING) => throw new NotImplementedException("AI_Filiale.getObjList");  // Basisdaten.vb.cs:102 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Filiale getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Filiale.getObject");  // Basisdaten.vb.cs:144 CS1503
-		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getNummer");  // Basisdaten.vb.cs:149 CS1501
-		public unsafe MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP getFilTyp(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getFilTyp");  // Basisdaten.vb.cs:153 CS1501
-		public unsafe string getKurz(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getKurz");  // Basisdaten.vb.cs:157 CS1501
-		public unsafe string getName1(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getName1");  // Basisdaten.vb.cs:161 CS1501
-		public unsafe string getName2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getName2");  // Basisdaten.vb.cs:165 CS1501
-		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLand");  // Basisdaten.vb.cs:169 CS1501
-		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getPLZ");  // Basisdaten.vb.cs:173 CS1501
-		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrt");  // Basisdaten.vb.cs:177 CS1501
-		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getStrasse");  // Basisdaten.vb.cs:181 CS1501
+		/// <summary>
+		/// The branches of the branch table, by number (sort_nr) or display position (sort_anzeige,
+		/// ANZ_POS), optionally only the current user's branches and only those of one type.
+		/// </summary>
+		public unsafe static MiroRo.Basisdaten.AI_Filiale[] getObjList(MiroRo.Basisdaten.AI_Filiale.SortModus modus, bool bRefresh, bool bNurLager, bool bNurBenutzerFil, MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP filTyp)
+		{
+			if (bNurLager)
+				throw new NotImplementedException("AI_Filiale.getObjList(bNurLager)");
+			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.FilialenColl(), bRefresh));
+			if (bNurBenutzerFil)
+			{
+				List<string> filialen = new List<string>(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).getFilialen());
+				l = l.FindAll(s => filialen.Contains(s.GetTrim("nummer", false)));
+			}
+			if (filTyp != MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP.NOTHING)
+				l = l.FindAll(s => s.GetInt("typ", false) == (int)filTyp);
+			if (modus == SortModus.sort_nr)
+				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "nummer"));
+			else if (modus == SortModus.sort_anzeige)
+				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "anz_pos"));
+			MiroRo.Basisdaten.AI_Filiale[] a = new MiroRo.Basisdaten.AI_Filiale[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Filiale(Nativ.Zeiger<CAI_Filiale>(l[i]));
+			return a;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Filiale getObject(string strNr, bool bRefresh)
+		{
+			DBSatz satz = Nativ.Objekt<DBSatzListe>(Module1.FilialenColl()).SucheNrText("nummer", strNr, bRefresh);
+			return satz != null ? new MiroRo.Basisdaten.AI_Filiale(Nativ.Zeiger<CAI_Filiale>(satz)) : new MiroRo.Basisdaten.AI_Filiale();
+		}
+		public unsafe string getNummer(bool bRefresh) => Satz.GetTrim("nummer", bRefresh);
+		public unsafe MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP getFilTyp(bool bRefresh) => (MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP)Satz.GetInt("typ", bRefresh);
+		public unsafe string getKurz(bool bRefresh) => Satz.GetTrim("kurz", bRefresh);
+		public unsafe string getName1(bool bRefresh) => Satz.GetTrim("name1", bRefresh);
+		public unsafe string getName2(bool bRefresh) => Satz.GetTrim("name2", bRefresh);
+		public unsafe string getLand(bool bRefresh) => Satz.GetTrim("land", bRefresh);
+		public unsafe string getPLZ(bool bRefresh) => Satz.GetTrim("plz", bRefresh);
+		public unsafe string getOrt(bool bRefresh) => Satz.GetTrim("ort", bRefresh);
+		public unsafe string getStrasse(bool bRefresh) => Satz.GetTrim("strasse", bRefresh);
 		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getTelefon");  // Basisdaten.vb.cs:185 CS1501
-		public unsafe string getEMail(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEMail");  // Basisdaten.vb.cs:189 CS1501
-		public unsafe int getTyp(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getTyp");  // Basisdaten.vb.cs:193 CS1501
-		public unsafe int getKontoLs(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getKontoLs");  // Basisdaten.vb.cs:197 CS1501
-		public unsafe string getILN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getILN");  // Basisdaten.vb.cs:201 CS1501
-		public unsafe string getFirma(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getFirma");  // Basisdaten.vb.cs:205 CS1501
-		public unsafe string getAnzPos(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getAnzPos");  // Basisdaten.vb.cs:209 CS1501
+		public unsafe string getEMail(bool bRefresh) => Satz.GetTrim("email", bRefresh);
+		public unsafe int getTyp(bool bRefresh) => Satz.GetInt("typ", bRefresh);
+		public unsafe int getKontoLs(bool bRefresh) => Satz.GetInt("kontols", bRefresh);
+		public unsafe string getILN(bool bRefresh) => Satz.GetTrim("ILN", bRefresh);
+		public unsafe string getFirma(bool bRefresh) => Satz.GetTrim("firma", bRefresh);
+		public unsafe string getAnzPos(bool bRefresh) => Satz.GetTrim("anz_pos", bRefresh);
 		public unsafe bool getIst_Lager(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_Lager");  // Basisdaten.vb.cs:225 CS1501
-		public unsafe string getEV_Nr(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Nr");  // Basisdaten.vb.cs:230 CS1501
+		public unsafe string getEV_Nr(bool bRefresh) => Satz.GetTrim("ev_nr", bRefresh);
 		public unsafe string getEV_Nr2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Nr2");  // Basisdaten.vb.cs:234 CS1501
 		public unsafe string getEV_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort");  // Basisdaten.vb.cs:240 CS1501
 		public unsafe string getEV_Passwort2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort2");  // Basisdaten.vb.cs:244 CS1501
 		public unsafe bool getIst_EAN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_EAN");  // Basisdaten.vb.cs:249 CS1501
-		public unsafe string getWaehrung(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getWaehrung");  // Basisdaten.vb.cs:253 CS1501
+		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
 		public unsafe string getMandWaehrung(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandWaehrung");  // Basisdaten.vb.cs:257 CS1501
 		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandant");  // Basisdaten.vb.cs:261 CS1501
 		public unsafe int getOrModus(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrModus");  // Basisdaten.vb.cs:299 CS1501
@@ -52,13 +80,13 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getLetztesVerkaufsdatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesVerkaufsdatum");  // Basisdaten.vb.cs:332 CS1501
 		public unsafe System.DateTime getLetztesRuecknahmedatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesRuecknahmedatum");  // Basisdaten.vb.cs:336 CS1501
 		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Filiale.setNummer");  // Basisdaten.vb.cs:344 CS1501
-		public unsafe bool setFilTyp(MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP ftyp, bool bWrite) => throw new NotImplementedException("AI_Filiale.setFilTyp");  // Basisdaten.vb.cs:352 CS1501
-		public unsafe bool setName1(string strName1, bool bWrite) => throw new NotImplementedException("AI_Filiale.setName1");  // Basisdaten.vb.cs:356 CS1501
-		public unsafe bool setName2(string strName2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setName2");  // Basisdaten.vb.cs:360 CS1501
-		public unsafe bool setStrasse(string strStrasse, bool bWrite) => throw new NotImplementedException("AI_Filiale.setStrasse");  // Basisdaten.vb.cs:364 CS1501
-		public unsafe bool setPLZ(string strPLZ, bool bWrite) => throw new NotImplementedException("AI_Filiale.setPLZ");  // Basisdaten.vb.cs:368 CS1501
-		public unsafe bool setOrt(string strOrt, bool bWrite) => throw new NotImplementedException("AI_Filiale.setOrt");  // Basisdaten.vb.cs:372 CS1501
-		public unsafe bool setILN(string strILN, bool bWrite) => throw new NotImplementedException("AI_Filiale.setILN");  // Basisdaten.vb.cs:376 CS1501
+		public unsafe bool setFilTyp(MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP ftyp, bool bWrite) => Satz.Set("typ", (int)ftyp, bWrite);
+		public unsafe bool setName1(string strName1, bool bWrite) => Satz.Set("name1", strName1, bWrite);
+		public unsafe bool setName2(string strName2, bool bWrite) => Satz.Set("name2", strName2, bWrite);
+		public unsafe bool setStrasse(string strStrasse, bool bWrite) => Satz.Set("strasse", strStrasse, bWrite);
+		public unsafe bool setPLZ(string strPLZ, bool bWrite) => Satz.Set("plz", strPLZ, bWrite);
+		public unsafe bool setOrt(string strOrt, bool bWrite) => Satz.Set("ort", strOrt, bWrite);
+		public unsafe bool setILN(string strILN, bool bWrite) => Satz.Set("ILN", strILN, bWrite);
 		public unsafe bool setEV_Nr(string strEV_Nr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr");  // Basisdaten.vb.cs:380 CS1501
 		public unsafe bool setEV_Nr2(string strEV_Nr2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr2");  // Basisdaten.vb.cs:384 CS1501
 		public unsafe bool setEV_Passwort(string strEV_Passwort, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort");  // Basisdaten.vb.cs:388 CS1501

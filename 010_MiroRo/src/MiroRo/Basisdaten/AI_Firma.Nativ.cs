@@ -16,20 +16,33 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pFirma);
 			this.m_pFirma = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Firma[] getObjList(MiroRo.Basisdaten.AI_Firma.SortModus modus, bool bRefresh) => throw new NotImplementedException("AI_Firma.getObjList");  // Basisdaten.vb.cs:508 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Firma getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Firma.getObject");  // Basisdaten.vb.cs:516 CS1501
-		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNummer");  // Basisdaten.vb.cs:521 CS1501
-		public unsafe string getName1(bool bRefresh) => throw new NotImplementedException("AI_Firma.getName1");  // Basisdaten.vb.cs:526 CS1501
-		public unsafe string getName2(bool bRefresh) => throw new NotImplementedException("AI_Firma.getName2");  // Basisdaten.vb.cs:530 CS1501
-		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Firma.getLand");  // Basisdaten.vb.cs:534 CS1501
-		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Firma.getPLZ");  // Basisdaten.vb.cs:538 CS1501
-		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Firma.getOrt");  // Basisdaten.vb.cs:542 CS1501
-		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Firma.getStrasse");  // Basisdaten.vb.cs:546 CS1501
-		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Firma.getTelefon");  // Basisdaten.vb.cs:550 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Firma[] getObjList(MiroRo.Basisdaten.AI_Firma.SortModus modus, bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(s_Firmen.Saetze(bRefresh));
+			if (modus == SortModus.sort_nr)
+				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "nummer"));
+			MiroRo.Basisdaten.AI_Firma[] a = new MiroRo.Basisdaten.AI_Firma[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Firma(Nativ.Zeiger<CAI_Firma>(l[i]));
+			return a;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Firma getObject(string strNr, bool bRefresh)
+		{
+			DBSatz satz = s_Firmen.SucheNrText("nummer", strNr, bRefresh);
+			return satz != null ? new MiroRo.Basisdaten.AI_Firma(Nativ.Zeiger<CAI_Firma>(satz)) : new MiroRo.Basisdaten.AI_Firma();
+		}
+		public unsafe string getNummer(bool bRefresh) => Satz.GetTrim("nummer", bRefresh);
+		public unsafe string getName1(bool bRefresh) => Satz.GetTrim("name1", bRefresh);
+		public unsafe string getName2(bool bRefresh) => Satz.GetTrim("name2", bRefresh);
+		public unsafe string getLand(bool bRefresh) => Satz.GetTrim("land", bRefresh);
+		public unsafe string getPLZ(bool bRefresh) => Satz.GetTrim("plz", bRefresh);
+		public unsafe string getOrt(bool bRefresh) => Satz.GetTrim("ort", bRefresh);
+		public unsafe string getStrasse(bool bRefresh) => Satz.GetTrim("strasse", bRefresh);
+		public unsafe string getTelefon(bool bRefresh) => Satz.GetTrim("telefon", bRefresh);
 		public unsafe string getILN(bool bRefresh) => throw new NotImplementedException("AI_Firma.getILN");  // Basisdaten.vb.cs:554 CS1501
 		public unsafe string getEV_Nr(bool bRefresh) => throw new NotImplementedException("AI_Firma.getEV_Nr");  // Basisdaten.vb.cs:558 CS1501
 		public unsafe string getUStID(bool bRefresh) => throw new NotImplementedException("AI_Firma.getUStID");  // Basisdaten.vb.cs:562 CS1501
-		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Firma.getMandant");  // Basisdaten.vb.cs:566 CS1501
+		public unsafe string getMandant(bool bRefresh) => Satz.GetTrim("mandant", bRefresh);
 		public unsafe int getDHL_Id(bool bRefresh) => throw new NotImplementedException("AI_Firma.getDHL_Id");  // Basisdaten.vb.cs:570 CS1501
 		public unsafe int getVersandXMLExport(bool bRefresh) => throw new NotImplementedException("AI_Firma.getVersandXMLExport");  // Basisdaten.vb.cs:574 CS1501
 		public unsafe string getECC_ID(bool bRefresh) => throw new NotImplementedException("AI_Firma.getECC_ID");  // Basisdaten.vb.cs:578 CS1501
@@ -47,14 +60,14 @@ namespace MiroRo.Basisdaten
 		public unsafe string getNatPersNamenszusatz(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersNamenszusatz");  // Basisdaten.vb.cs:635 CS1501
 		public unsafe System.DateTime getNatPersGeburtsdatum(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersGeburtsdatum");  // Basisdaten.vb.cs:639 CS1501
 		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Firma.setNummer");  // Basisdaten.vb.cs:643 CS1501
-		public unsafe bool setName1(string strName1, bool bWrite) => throw new NotImplementedException("AI_Firma.setName1");  // Basisdaten.vb.cs:647 CS1501
-		public unsafe bool setName2(string strName2, bool bWrite) => throw new NotImplementedException("AI_Firma.setName2");  // Basisdaten.vb.cs:651 CS1501
-		public unsafe bool setStrasse(string strStrasse, bool bWrite) => throw new NotImplementedException("AI_Firma.setStrasse");  // Basisdaten.vb.cs:655 CS1501
-		public unsafe bool setPLZ(string strPLZ, bool bWrite) => throw new NotImplementedException("AI_Firma.setPLZ");  // Basisdaten.vb.cs:659 CS1501
-		public unsafe bool setOrt(string strOrt, bool bWrite) => throw new NotImplementedException("AI_Firma.setOrt");  // Basisdaten.vb.cs:663 CS1501
+		public unsafe bool setName1(string strName1, bool bWrite) => Satz.Set("name1", strName1, bWrite);
+		public unsafe bool setName2(string strName2, bool bWrite) => Satz.Set("name2", strName2, bWrite);
+		public unsafe bool setStrasse(string strStrasse, bool bWrite) => Satz.Set("strasse", strStrasse, bWrite);
+		public unsafe bool setPLZ(string strPLZ, bool bWrite) => Satz.Set("plz", strPLZ, bWrite);
+		public unsafe bool setOrt(string strOrt, bool bWrite) => Satz.Set("ort", strOrt, bWrite);
 		public unsafe bool setILN(string strILN, bool bWrite) => throw new NotImplementedException("AI_Firma.setILN");  // Basisdaten.vb.cs:667 CS1501
 		public unsafe bool setEV_NR(string strEV_NR, bool bWrite) => throw new NotImplementedException("AI_Firma.setEV_NR");  // Basisdaten.vb.cs:671 CS1501
-		public unsafe bool setMandant(string strMandant, bool bWrite) => throw new NotImplementedException("AI_Firma.setMandant");  // Basisdaten.vb.cs:676 CS1501
+		public unsafe bool setMandant(string strMandant, bool bWrite) => Satz.Set("mandant", strMandant, bWrite);
 		public unsafe bool setECC_ID(string strECC_ID, bool bWrite) => throw new NotImplementedException("AI_Firma.setECC_ID");  // Basisdaten.vb.cs:680 CS1501
 		public unsafe bool setECC_Passwort(string strECC_Passwort, bool bWrite) => throw new NotImplementedException("AI_Firma.setECC_Passwort");  // Basisdaten.vb.cs:684 CS1501
 		public unsafe bool setRechtsForm(int lRechtsForm, bool bWrite) => throw new NotImplementedException("AI_Firma.setRechtsForm");  // Basisdaten.vb.cs:692 CS1501
@@ -70,5 +83,6 @@ namespace MiroRo.Basisdaten
 		public unsafe bool checkSteuerNummern(bool bRefresh) => throw new NotImplementedException("AI_Firma.checkSteuerNummern");  // Basisdaten.vb.cs:736 CS1501
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Firma.getLenNummer");  // AI_VersandBestellungCS.10.cs:414 CS0117
+		private static readonly DBSatzListe s_Firmen = new DBSatzListe("firmen");
 	}
 }

@@ -16,22 +16,29 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pGroessen);
 			this.m_pGroessen = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Groessen[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Groessen.getObjList");  // AI_Groessen.cs:65 CS1501
-		public unsafe int getNr(bool bRefresh) => throw new NotImplementedException("AI_Groessen.getNr");  // AI_Groessen.cs:89 CS1501
-		public unsafe string getGroesse(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesse");  // AI_Groessen.cs:94 CS1501
-		public unsafe int getGesamtGGNr(bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGesamtGGNr");  // AI_Groessen.cs:102 CS1501
-		public unsafe bool setGesamtGGNr(int lGGSum, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGesamtGGNr");  // AI_Groessen.cs:108 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Groessen[] getObjList(bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.GroessenColl(), bRefresh));
+			MiroRo.Basisdaten.AI_Groessen[] a = new MiroRo.Basisdaten.AI_Groessen[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Groessen(Nativ.Zeiger<CAI_Groessen>(l[i]));
+			return a;
+		}
+		public unsafe int getNr(bool bRefresh) => Satz.GetInt("gg", bRefresh);
+		public unsafe string getGroesse(int lGroessePos, bool bRefresh) => Satz.GetTrim("gr" + lGroessePos, bRefresh);
+		public unsafe int getGesamtGGNr(bool bRefresh) => Satz.GetInt("gg_sum", bRefresh);
+		public unsafe bool setGesamtGGNr(int lGGSum, bool bWrite) => Satz.Set("gg_sum", lGGSum, bWrite);
 		public unsafe int getGroesseGG(int iGrNr, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseGG");  // AI_Groessen.cs:113 CS1501
 		public unsafe bool setGroesseGG(int iGrNr, int lGrGG, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGroesseGG");  // AI_Groessen.cs:119 CS1501
-		public unsafe bool setGroesse(int iGrNr, string strText, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGroesse");  // AI_Groessen.cs:125 CS1501
+		public unsafe bool setGroesse(int iGrNr, string strText, bool bWrite) => Satz.Set("gr" + iGrNr, strText, bWrite);
 		public unsafe string getDruckText(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getDruckText");  // AI_Groessen.cs:130 CS1501
 		public unsafe bool setDruckText(int lGroessePos, string strText, bool bWrite) => throw new NotImplementedException("AI_Groessen.setDruckText");  // AI_Groessen.cs:136 CS1501
 		public unsafe string getGroesseNorm(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseNorm");  // AI_Groessen.cs:141 CS1501
 		public unsafe int getGroePos(string rfStrText, bool bIgnoreCase, bool bTrim, bool bNorm, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePos");  // AI_Groessen.cs:151 CS1501
 		public unsafe int getGroePosDruTxt(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePosDruTxt");  // AI_Groessen.cs:175 CS1501
 		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroeNormPos");  // AI_Groessen.cs:185 CS1501
-		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Groessen.getText");  // AI_Groessen.cs:195 CS1501
-		public unsafe bool setText(string Text, bool bWrite) => throw new NotImplementedException("AI_Groessen.setText");  // AI_Groessen.cs:201 CS1501
+		public unsafe string getText(bool bRefresh) => Satz.GetTrim("txt", bRefresh);
+		public unsafe bool setText(string Text, bool bWrite) => Satz.Set("txt", Text, bWrite);
 		/// <summary>
 		/// The size run lGG from the cached size table.
 		/// </summary>

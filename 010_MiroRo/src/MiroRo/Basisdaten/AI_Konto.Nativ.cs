@@ -16,13 +16,21 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pKonto);
 			this.m_pKonto = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Konto[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Konto.getObjList");  // AI_Konto.cs:68 CS1501
-		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Konto.getText");  // AI_Konto.cs:89 CS1503
+		public unsafe static MiroRo.Basisdaten.AI_Konto[] getObjList(bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.KontenColl(), bRefresh));
+			MiroRo.Basisdaten.AI_Konto[] a = new MiroRo.Basisdaten.AI_Konto[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Konto(Nativ.Zeiger<CAI_Konto>(l[i]));
+			return a;
+		}
+		public unsafe string getText(bool bRefresh) => Satz.GetTrim("text", bRefresh);
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Konto.getText");  // AI_Konto.cs:94 CS1501
-		public unsafe int getABLZ(bool bRefresh) => throw new NotImplementedException("AI_Konto.getABLZ");  // AI_Konto.cs:118 CS1501
-		public unsafe string getAKto(bool bRefresh) => throw new NotImplementedException("AI_Konto.getAKto");  // AI_Konto.cs:123 CS1501
-		public unsafe string getAName0(bool bRefresh) => throw new NotImplementedException("AI_Konto.getAName0");  // AI_Konto.cs:128 CS1501
-		public unsafe string getABank(bool bRefresh) => throw new NotImplementedException("AI_Konto.getABank");  // AI_Konto.cs:138 CS1501
-		public unsafe string getAOrt(bool bRefresh) => throw new NotImplementedException("AI_Konto.getAOrt");  // AI_Konto.cs:143 CS1501
+		public unsafe int getABLZ(bool bRefresh) => Satz.GetInt("ablz", bRefresh);
+		public unsafe string getAKto(bool bRefresh) => Satz.GetTrim("akto", bRefresh);
+		public unsafe string getAName0(bool bRefresh) => Satz.GetTrim("aname0", bRefresh);
+		public unsafe string getABank(bool bRefresh) => Satz.GetTrim("abank", bRefresh);
+		public unsafe string getAOrt(bool bRefresh) => Satz.GetTrim("aort", bRefresh);
+		public unsafe string getAName1(bool bRefresh) => Satz.GetTrim("aname1", bRefresh);
 	}
 }

@@ -130,7 +130,7 @@ namespace MiroRo.Basisdaten
 
         public string getAName1 ()
         {
-	        return getAName0 (false);
+	        return getAName1 (false);
         }
 
         public string getABank ()

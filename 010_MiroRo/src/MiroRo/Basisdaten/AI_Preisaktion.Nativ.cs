@@ -16,14 +16,28 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pPreisaktion);
 			this.m_pPreisaktion = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Preisaktion[] getObjList(MiroRo.Basisdaten.AI_Preisaktion.SortModus modus, bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getObjList");  // AI_Preisaktion.cs:60 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Preisaktion getObject(string strKurz, bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getObject");  // AI_Preisaktion.cs:65 CS1501
-		public unsafe string getBezeich(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getBezeich");  // AI_Preisaktion.cs:70 CS1501
-		public unsafe int getAlt_Preis(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getAlt_Preis");  // AI_Preisaktion.cs:75 CS1501
-		public unsafe int getPreis(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getPreis");  // AI_Preisaktion.cs:80 CS1501
-		public unsafe System.DateTime getStartdat(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getStartdat");  // AI_Preisaktion.cs:85 CS1501
-		public unsafe System.DateTime getEnddat(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getEnddat");  // AI_Preisaktion.cs:90 CS1501
-		public unsafe string getAktion(bool bRefresh) => throw new NotImplementedException("AI_Preisaktion.getAktion");  // AI_Preisaktion.cs:95 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Preisaktion[] getObjList(MiroRo.Basisdaten.AI_Preisaktion.SortModus modus, bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(s_Preisaktionen.Saetze(bRefresh));
+			if (modus == SortModus.sort_aktion)
+				l.Sort((x, y) => string.CompareOrdinal(x.GetTrim("aktion", false), y.GetTrim("aktion", false)));
+			MiroRo.Basisdaten.AI_Preisaktion[] a = new MiroRo.Basisdaten.AI_Preisaktion[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Preisaktion(Nativ.Zeiger<CAI_Preisaktion>(l[i]));
+			return a;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Preisaktion getObject(string strKurz, bool bRefresh)
+		{
+			DBSatz satz = s_Preisaktionen.SucheText("aktion", strKurz, bRefresh);
+			return satz != null ? new MiroRo.Basisdaten.AI_Preisaktion(Nativ.Zeiger<CAI_Preisaktion>(satz)) : new MiroRo.Basisdaten.AI_Preisaktion();
+		}
+		public unsafe string getBezeich(bool bRefresh) => Satz.GetTrim("bezeich", bRefresh);
+		public unsafe int getAlt_Preis(bool bRefresh) => Satz.GetInt("alt_preis", bRefresh);
+		public unsafe int getPreis(bool bRefresh) => Satz.GetInt("preis", bRefresh);
+		public unsafe System.DateTime getStartdat(bool bRefresh) => Satz.GetDatum("startdat", bRefresh);
+		public unsafe System.DateTime getEnddat(bool bRefresh) => Satz.GetDatum("enddat", bRefresh);
+		public unsafe string getAktion(bool bRefresh) => Satz.GetTrim("aktion", bRefresh);
 		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Preisaktion.istGueltig");  // AI_VKProtokoll.cs:588 CS1061
+		private static readonly DBSatzListe s_Preisaktionen = new DBSatzListe("preisakt");
 	}
 }

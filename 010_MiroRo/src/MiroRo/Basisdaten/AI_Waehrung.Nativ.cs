@@ -16,16 +16,28 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pWaehrung);
 			this.m_pWaehrung = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Waehrung[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getObjList");  // AI_Waehrung.cs:47 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Waehrung getObject(string strKurz, bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getObject");  // AI_Waehrung.cs:52 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Waehrung[] getObjList(bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(s_Waehrungen.Saetze(bRefresh));
+			MiroRo.Basisdaten.AI_Waehrung[] a = new MiroRo.Basisdaten.AI_Waehrung[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Waehrung(Nativ.Zeiger<CAI_Waehrung>(l[i]));
+			return a;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Waehrung getObject(string strKurz, bool bRefresh)
+		{
+			DBSatz satz = s_Waehrungen.SucheText("kurz", strKurz, bRefresh);
+			return satz != null ? new MiroRo.Basisdaten.AI_Waehrung(Nativ.Zeiger<CAI_Waehrung>(satz)) : new MiroRo.Basisdaten.AI_Waehrung();
+		}
 		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getText");  // AI_Waehrung.cs:57 CS1501
-		public unsafe string getBezeich(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getBezeich");  // AI_Waehrung.cs:62 CS1501
-		public unsafe double getFaktor(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getFaktor");  // AI_Waehrung.cs:67 CS1501
-		public unsafe string getKurz(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getKurz");  // AI_Waehrung.cs:72 CS1501
-		public unsafe System.DateTime getDatum(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getDatum");  // AI_Waehrung.cs:77 CS1501
+		public unsafe string getBezeich(bool bRefresh) => Satz.GetTrim("bezeich", bRefresh);
+		public unsafe double getFaktor(bool bRefresh) => Satz.GetDouble("faktor", bRefresh);
+		public unsafe string getKurz(bool bRefresh) => Satz.GetTrim("kurz", bRefresh);
+		public unsafe System.DateTime getDatum(bool bRefresh) => Satz.GetDatum("datum", bRefresh);
 		public unsafe static double holeHausBetrag(System.DateTime dtDatum, double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i4) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:86 CS1501
 		public unsafe static double holeHausBetrag(double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i3) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:94 CS1503
 		public unsafe static double getWaehrKursVorkalulation(int iSaison, string m_strEK_Waehrung, string strMandWaehrung, out System.DateTime dtGueltigVon) => throw new NotImplementedException("AI_Waehrung.getWaehrKursVorkalulation");  // AI_OrderSheetImport.cs:326 CS0117
 		public unsafe static double getWaehrKurs(string m_strTransport_Waehrung, string strMandWaehrung, System.DateTime Now) => throw new NotImplementedException("AI_Waehrung.getWaehrKurs");  // AI_OrderSheetImport.cs:404 CS0117
+		private static readonly DBSatzListe s_Waehrungen = new DBSatzListe("waehrung");
 	}
 }

@@ -130,5 +130,6 @@ namespace MiroRo.Disposition
 		public unsafe bool setMwSt(int iMwSt, bool bWrite) => throw new NotImplementedException("AI_DispoPreisGrp.setMwSt");  // AI_DispoPreisGrp.cs:373 CS1501
 		public unsafe bool setPreisKopie(uint iPreisKopie, bool bWrite) => throw new NotImplementedException("AI_DispoPreisGrp.setPreisKopie");  // AI_DispoPreisGrp.cs:377 CS1501
 		public unsafe bool IstPersistent => throw new NotImplementedException("AI_DispoPreisGrp.IstPersistent");
+		public unsafe double getRabatt(bool bRefresh) => throw new NotImplementedException("AI_DispoPreisGrp.getRabatt");
 	}
 }

@@ -27,7 +27,7 @@ namespace MiroRo.Disposition
         public Int32 getGrVon() { Int32 b = getGrVon(false); return b; }
         public Int32 getGrBis() { Int32 b = getGrBis(false); return b; }
         public Double getEKPreis() { Double b = getEKPreis(false); return b; }
-        public Double getRabatt() { Double b = getEKPreis(false); return b; }
+        public Double getRabatt() { Double b = getRabatt(false); return b; }
         /// <summary>
         /// When the gross purchase price is given but no cash discount flag, the next overload uses
         /// true, so the cash discount is included by default.

@@ -134,5 +134,6 @@ namespace MiroRo.DrareFen
 			this.m_bPtrToDelete = false;
 		}
 		public unsafe static void setVSLastRNr(string str0, string strRechNr) => throw new NotImplementedException("AI_DrareFen.setVSLastRNr");  // AI_VersandBestellungCS.8.cs:176 CS0117
+		public unsafe string getName2(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getName2");
 	}
 }

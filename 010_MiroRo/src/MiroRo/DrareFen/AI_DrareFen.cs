@@ -133,7 +133,7 @@ namespace MiroRo.DrareFen
 		
 		public string getName2()
 		{
-			string result = this.getName1(false);
+			string result = this.getName2(false);
 			return result;
 		}
 		

@@ -213,9 +213,7 @@ namespace MiroRo.DrareFen
         [return: MarshalAs(UnmanagedType.U1)]
         public bool setPlattformStatus(string strPlattformstatus)
         {
-            // This passes the status text to setPlattform, the same setter that
-            // setPlattform(string) uses.
-            return this.setPlattform(strPlattformstatus, true);
+            return this.setPlattformStatus(strPlattformstatus, true);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]

@@ -111,5 +111,6 @@ namespace MiroRo.DrareFen
 		public unsafe static string getPDFFilePathLabelRet(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabelRet");  // AI_VersandBestellungCS.cs:922 CS0117
 		public unsafe static string getPDFFileName(string strfile, int iModus) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileName");  // AI_VersandBestellungCS.cs:1019 CS0117
 		public unsafe static System.Collections.Generic.SortedList<string, System.Collections.Generic.SortedList<string, int[]>> getBlockBestandDorraTor() => throw new NotImplementedException("AI_VersandBestellung.getBlockBestandDorraTor");  // AI_TradebyteImport.cs:2024 CS0117
+		public unsafe bool setPlattformStatus(string strPlattformstatus, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setPlattformStatus");
 	}
 }

@@ -156,5 +156,7 @@ namespace MiroRo.Kunden
 		public unsafe bool load(string strMandant, string strKundNr) => throw new NotImplementedException("AI_Kunde.load");
 		public unsafe void insert(string strMandant, string strKundNr) => throw new NotImplementedException("AI_Kunde.insert");  // AI_KasseVerkauf.cs:2392 CS1061
 		public unsafe MiroRo.Kunden.AI_Kunde.STRUCT_DSGVO[] getDSGVOData() => throw new NotImplementedException("AI_Kunde.getDSGVOData");  // frmProzentnachlassErstellen.cs:239 CS1061
+		public unsafe string getAnredeDuL(bool bSetUtf8) => throw new NotImplementedException("AI_Kunde.getAnredeDuL");
+		public unsafe string getAnredeSieL(bool bSetUtf8) => throw new NotImplementedException("AI_Kunde.getAnredeSieL");
 	}
 }

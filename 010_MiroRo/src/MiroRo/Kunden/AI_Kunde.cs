@@ -392,12 +392,12 @@ namespace MiroRo.Kunden
       	
       	public string getAnredeDuL()
       	{
-					return getAnredeL(false);
+					return getAnredeDuL(false);
       	}
       	
       	public string getAnredeSieL()
       	{
-					return getAnredeL(false);
+					return getAnredeSieL(false);
       	}
       	
       	public string getName1L()

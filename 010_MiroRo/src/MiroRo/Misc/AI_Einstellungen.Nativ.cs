@@ -1,4 +1,5 @@
 using System;
+using TaldeVik;
 using System.Collections;
 using System.Collections.Generic;
 
@@ -6,13 +7,28 @@ namespace MiroRo.Misc
 {
 	partial class AI_Einstellungen
 	{
-		public unsafe static int PersonalLen => throw new NotImplementedException("AI_Einstellungen.PersonalLen");
+		public static int PersonalLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPersonalLen();
+			}
+		}
 		public unsafe static bool DalnoRaObranor => throw new NotImplementedException("AI_Einstellungen.DalnoRaObranor");
 		public unsafe static bool Garterex => throw new NotImplementedException("AI_Einstellungen.Garterex");
-		public unsafe static bool dorraTor => throw new NotImplementedException("AI_Einstellungen.dorraTor");
+		public static bool dorraTor => DBMem.GetMemBool("SYSTEM.MEM", "P_EORCHETR");
 		public unsafe static bool Strauch => throw new NotImplementedException("AI_Einstellungen.Strauch");
 		public unsafe static bool Fenvitro => throw new NotImplementedException("AI_Einstellungen.Fenvitro");
-		public unsafe void initPtr() => throw new NotImplementedException("AI_Einstellungen.initPtr");  // AI_Einstellungen.cs:38 CS0103
+		/// <summary>
+		/// The settings object of the native half holds nothing of its own: every setting is read
+		/// where it is kept (.MEM files, INI).
+		/// </summary>
+		public unsafe void initPtr()
+		{
+			if (this.m_pEinstellungen == null)
+				this.m_pEinstellungen = Nativ.Zeiger<CAI_Einstellungen>(new object());
+		}  // AI_Einstellungen.cs:38 CS0103
 		public unsafe void FreeNative()
 		{
 			Nativ.Freigeben(this.m_pEinstellungen);
@@ -33,7 +49,7 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getPosInArtNrLfdNr(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPosInArtNrLfdNr");  // AI_Einstellungen.cs:196 CS0103
 		public unsafe string SumZeiFIL() => throw new NotImplementedException("AI_Einstellungen.SumZeiFIL");  // AI_Einstellungen.cs:203 CS0103
 		public unsafe char* AI_Einstellungen_getSumZeiFIL(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getSumZeiFIL");  // AI_Einstellungen.cs:215 CS0103
-		public unsafe int AI_Einstellungen_getLenArtikel_Nr(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getLenArtikel_Nr");  // AI_Einstellungen.cs:230 CS0103
+		public unsafe int AI_Einstellungen_getLenArtikel_Nr(CAI_Einstellungen* m_pEinstellungen) => DBMem.GetMemInt("ARTIKNR.MEM", "A_GESLEN");
 		public unsafe bool AI_Einstellungen_getAutoUml(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAutoUml");  // AI_Einstellungen.cs:236 CS0103
 		public unsafe static bool AutoUml(bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AutoUml");  // AI_Einstellungen.cs:244 CS1501
 		public unsafe int AI_Einstellungen_getKassUml(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getKassUml");  // AI_Einstellungen.cs:250 CS0103
@@ -95,25 +111,32 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getAbschlussMonat(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussMonat");  // AI_Einstellungen.cs:721 CS0103
 		public static int LenKundenNr => throw new NotImplementedException("AI_Einstellungen.LenKundenNr");
 		public unsafe int AI_Einstellungen_getPersonalLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPersonalLen");  // AI_Einstellungen.cs:742 CS0103
-		public unsafe int AI_Einstellungen_getArtikelLen(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getArtikelLen");  // AI_Einstellungen.cs:756 CS0103
+		public unsafe int AI_Einstellungen_getArtikelLen(CAI_Einstellungen* m_pEinstellungen) => DBMem.GetMemInt("ARTIKNR.MEM", "A_GESLEN");
 		public unsafe int AI_Einstellungen_getFilialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFilialLen");  // AI_Einstellungen.cs:770 CS0103
 		public unsafe int AI_Einstellungen_getFestBestellFiliale(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFestBestellFiliale");  // AI_Einstellungen.cs:779 CS0103
 		public unsafe int AI_Einstellungen_getVersandFiliale(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVersandFiliale");  // AI_Einstellungen.cs:789 CS0103
 		public unsafe int AI_Einstellungen_getVersandLager(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVersandLager");  // AI_Einstellungen.cs:799 CS0103
 		public unsafe char* AI_Einstellungen_getSystemland(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getSystemland");  // AI_Einstellungen.cs:809 CS0103
-		public unsafe char* AI_Einstellungen_getWaehrung(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getWaehrung");  // AI_Einstellungen.cs:824 CS0103
+		public unsafe char* AI_Einstellungen_getWaehrung(CAI_Einstellungen* m_pEinstellungen) => Nativ.Text(DBMem.GetMemStr("SYSTEM.MEM", "P_WAEHR").Trim());
 		public unsafe bool AI_Einstellungen_getEVUS(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getEVUS");  // AI_Einstellungen.cs:833 CS0103
 		public unsafe bool AI_Einstellungen_getSammelArtikel(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getSammelArtikel");  // AI_Einstellungen.cs:843 CS0103
 		public unsafe int AI_Einstellungen_getSammelFiliale(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getSammelFiliale");  // AI_Einstellungen.cs:853 CS0103
 		public unsafe bool AI_Einstellungen_getRedProtFuehren(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getRedProtFuehren");  // AI_Einstellungen.cs:863 CS0103
 		public unsafe int AI_Einstellungen_getStation(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getStation");  // AI_Einstellungen.cs:876 CS0103
-		public unsafe char* AI_Einstellungen_getArtikelMaske(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getArtikelMaske");  // AI_Einstellungen.cs:899 CS0103
-		public unsafe int AI_Einstellungen_getISWargrpLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getISWargrpLen");  // AI_Einstellungen.cs:915 CS0103
+		public unsafe char* AI_Einstellungen_getArtikelMaske(CAI_Einstellungen* m_pEinstellungen) => Nativ.Text(DBMem.GetMemStr("ARTIKNR.MEM", "A_MASKE"));
+		public unsafe int AI_Einstellungen_getISWargrpLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => DBMem.GetMemInt("SYSTEM.MEM", "P_ISWARGRP");
 		public unsafe int AI_Einstellungen_getISFarbeLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getISFarbeLen");  // AI_Einstellungen.cs:928 CS0103
 		public unsafe int AI_Einstellungen_getISMaterialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getISMaterialLen");  // AI_Einstellungen.cs:941 CS0103
 		public unsafe int AI_Einstellungen_getISMaxArtikel(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getISMaxArtikel");  // AI_Einstellungen.cs:954 CS0103
 		public unsafe bool AI_Einstellungen_getDispoDatum(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getDispoDatum");  // AI_Einstellungen.cs:962 CS0103
-		public unsafe double AI_Einstellungen_getUmsatzSteuer1(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getUmsatzSteuer1");  // AI_Einstellungen.cs:994 CS0103
+		/// <summary>
+		/// The standard VAT rate: K_SVER of KALK.MEM (0 when it is missing).
+		/// </summary>
+		public unsafe double AI_Einstellungen_getUmsatzSteuer1(CAI_Einstellungen* m_pEinstellungen, bool bRefresh)
+		{
+			double d = 0.0;
+			return DBMem.GetMemDouble("KALK.MEM", "K_SVER", ref d) ? d : 0.0;
+		}
 		public unsafe double AI_Einstellungen_getUmsatzSteuer2(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getUmsatzSteuer2");  // AI_Einstellungen.cs:1004 CS0103
 		public unsafe int AI_Einstellungen_getLenLiefNr(CAI_Einstellungen* m_pEinstellungen, bool bAusDatei) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getLenLiefNr");  // AI_Einstellungen.cs:1017 CS0103
 		public unsafe int AI_Einstellungen_getLenWarenGrpNr(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getLenWarenGrpNr");  // AI_Einstellungen.cs:1027 CS0103
@@ -219,7 +242,14 @@ namespace MiroRo.Misc
 		public unsafe static bool Zalnenia24 => throw new NotImplementedException("AI_Einstellungen.Zalnenia24");
 		public unsafe static bool Lantenia => throw new NotImplementedException("AI_Einstellungen.Lantenia");
 		public unsafe static bool VersandMitNettoRech => throw new NotImplementedException("AI_Einstellungen.VersandMitNettoRech");
-		public unsafe static string Systemland => throw new NotImplementedException("AI_Einstellungen.Systemland");
+		public static string Systemland
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getSystemland();
+			}
+		}
 		public unsafe static bool istEU_Land(string strSysLand) => throw new NotImplementedException("AI_Einstellungen.istEU_Land");  // ai_versandbestellung.2.cs:205 CS0117
 		public unsafe static bool VersandAoA => throw new NotImplementedException("AI_Einstellungen.VersandAoA");
 		public unsafe static bool VersandDatevZahlartKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevZahlartKto");
@@ -242,12 +272,40 @@ namespace MiroRo.Misc
 		public unsafe static bool VersandDPDPoll => throw new NotImplementedException("AI_Einstellungen.VersandDPDPoll");
 		public unsafe static bool Syraren => throw new NotImplementedException("AI_Einstellungen.Syraren");
 		public unsafe static bool VelroDex => throw new NotImplementedException("AI_Einstellungen.VelroDex");
-		public unsafe static int MaxGroesse => throw new NotImplementedException("AI_Einstellungen.MaxGroesse");
-		public unsafe static int Station => throw new NotImplementedException("AI_Einstellungen.Station");
+		public static int MaxGroesse
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getMaxGroesse();
+			}
+		}
+		public static int Station
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getStation();
+			}
+		}
 		public unsafe static int LiefNummerTyp => throw new NotImplementedException("AI_Einstellungen.LiefNummerTyp");
 		public unsafe static string LenShopNr => throw new NotImplementedException("AI_Einstellungen.LenShopNr");
-		public unsafe static string StockMngBestKorrTxt => throw new NotImplementedException("AI_Einstellungen.StockMngBestKorrTxt");
-		public unsafe static bool LagerortErweitertVirtuell => throw new NotImplementedException("AI_Einstellungen.LagerortErweitertVirtuell");
+		public static string StockMngBestKorrTxt
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getStockMngBestKorrTxt();
+			}
+		}
+		public static bool LagerortErweitertVirtuell
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLagerortErweitertVirtuell();
+			}
+		}
 		public unsafe static string VersandDHLGKP_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Benutzer");
 		public unsafe static string VersandDHLGKP_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Pwd");
 		public unsafe static string VersandDPDCloud_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDPDCloud_Benutzer");
@@ -260,78 +318,410 @@ namespace MiroRo.Misc
 		public unsafe static string VersandDHLGKP_EKP => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_EKP");
 		public unsafe static bool RundSObranor => throw new NotImplementedException("AI_Einstellungen.RundSObranor");
 		public unsafe static string VersandChannelGuru_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Pwd");
-		public unsafe static string ArtikelMitMaske(string strArtikelNr) => throw new NotImplementedException("AI_Einstellungen.ArtikelMitMaske");  // AI_Fotobox.cs:78 CS0117
-		public unsafe static int PosInArtNrForm => throw new NotImplementedException("AI_Einstellungen.PosInArtNrForm");
-		public unsafe static int PosInArtNrWeite => throw new NotImplementedException("AI_Einstellungen.PosInArtNrWeite");
-		public unsafe static int PosInArtNrFarbe => throw new NotImplementedException("AI_Einstellungen.PosInArtNrFarbe");
-		public unsafe static int PosInArtNrSaison => throw new NotImplementedException("AI_Einstellungen.PosInArtNrSaison");
-		public unsafe static int PosInArtNrWarengruppen => throw new NotImplementedException("AI_Einstellungen.PosInArtNrWarengruppen");
-		public unsafe static int PosInArtNrMaterial => throw new NotImplementedException("AI_Einstellungen.PosInArtNrMaterial");
-		public unsafe static bool LagerortErweitert => throw new NotImplementedException("AI_Einstellungen.LagerortErweitert");
-		public unsafe string getArtikelMitMaske(string m_rfStrArtikNr) => throw new NotImplementedException("AI_Einstellungen.getArtikelMitMaske");  // ai_druckinventur.cs:261 CS1061
+		/// <summary>
+		/// The article number in the mask of ARTIKNR.MEM (A_MASKE): each '9' of the mask takes the
+		/// next character of the number, the other characters of the mask stand as they are; what the
+		/// mask has no room for is appended.
+		/// </summary>
+		public static string ArtikelMitMaske(string strArtikelNr)
+		{
+			string strMaske = DBMem.GetMemStr("ARTIKNR.MEM", "A_MASKE");
+			System.Text.StringBuilder sb = new System.Text.StringBuilder();
+			int i = 0;
+			foreach (char c in strMaske)
+			{
+				if (i >= strArtikelNr.Length)
+					break;
+				sb.Append(c == '9' ? strArtikelNr[i++] : c);
+			}
+			return sb.Append(strArtikelNr.Substring(i)).ToString();
+		}  // AI_Fotobox.cs:78 CS0117
+		public static int PosInArtNrForm
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrForm();
+			}
+		}
+		public static int PosInArtNrWeite
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrWeite();
+			}
+		}
+		public static int PosInArtNrFarbe
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrFarbe();
+			}
+		}
+		public static int PosInArtNrSaison
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrSaison();
+			}
+		}
+		public static int PosInArtNrWarengruppen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrWarengruppen();
+			}
+		}
+		public static int PosInArtNrMaterial
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPosInArtNrMaterial();
+			}
+		}
+		public static bool LagerortErweitert
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLagerortErweitert();
+			}
+		}
+		public string getArtikelMitMaske(string m_rfStrArtikNr) => ArtikelMitMaske(m_rfStrArtikNr);
 		public unsafe static bool VersandPDFStruktur => throw new NotImplementedException("AI_Einstellungen.VersandPDFStruktur");
 		public unsafe static bool LagerortChaos => throw new NotImplementedException("AI_Einstellungen.LagerortChaos");
-		public unsafe static char* LenArtikel_Nr => throw new NotImplementedException("AI_Einstellungen.LenArtikel_Nr");
-		public unsafe static bool VirtuellBestandKundenauswahl => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandKundenauswahl");
+		public static int LenArtikel_Nr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenArtikel_Nr();
+			}
+		}
+		public static bool VirtuellBestandKundenauswahl
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandKundenauswahl();
+			}
+		}
 		public unsafe static bool Meltatro => throw new NotImplementedException("AI_Einstellungen.Meltatro");
-		public unsafe static int LenLagerortGang => throw new NotImplementedException("AI_Einstellungen.LenLagerortGang");
+		public static int LenLagerortGang
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenLagerortGang();
+			}
+		}
 		public unsafe static bool IsFilPreiValid => throw new NotImplementedException("AI_Einstellungen.IsFilPreiValid");
-		public unsafe static bool VirtuellBestandVersand => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandVersand");
+		public static bool VirtuellBestandVersand
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandVersand();
+			}
+		}
 		public unsafe static bool VersandMwStAusland => throw new NotImplementedException("AI_Einstellungen.VersandMwStAusland");
-		public unsafe static bool Fedas => throw new NotImplementedException("AI_Einstellungen.Fedas");
+		public static bool Fedas
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getFedas();
+			}
+		}
 		public static bool InvMisch;  // FIELD
 		public static double InvRohG;  // FIELD
 		public unsafe static int VersandRechNrMitPraefix => throw new NotImplementedException("AI_Einstellungen.VersandRechNrMitPraefix");
 		public unsafe static bool TelriTo => throw new NotImplementedException("AI_Einstellungen.TelriTo");
 		public unsafe static string VersandNachsendText => throw new NotImplementedException("AI_Einstellungen.VersandNachsendText");
-		public unsafe static bool MinusBestand => throw new NotImplementedException("AI_Einstellungen.MinusBestand");
+		public static bool MinusBestand
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getMinusBestand();
+			}
+		}
 		public unsafe static int AnzahlPreise => throw new NotImplementedException("AI_Einstellungen.AnzahlPreise");
 		public unsafe static bool VersandVerkRech => throw new NotImplementedException("AI_Einstellungen.VersandVerkRech");
 		public static int InvBewSchema;  // FIELD
-		public unsafe static int ReklTage => throw new NotImplementedException("AI_Einstellungen.ReklTage");
+		public static int ReklTage
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getReklTage();
+			}
+		}
 		public unsafe static int SysLanguage => throw new NotImplementedException("AI_Einstellungen.SysLanguage");
-		public unsafe static bool AnzeigeHerstellerbestand => throw new NotImplementedException("AI_Einstellungen.AnzeigeHerstellerbestand");
-		public unsafe static bool VirtuellBestandOnlineVerkauf => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineVerkauf");
-		public unsafe static bool VirtuellBestandOnlineWE => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineWE");
-		public unsafe static bool VirtuellBestandOnlineWV => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandOnlineWV");
-		public unsafe static bool VirtuellBestandAnforderungen => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandAnforderungen");
-		public unsafe static int VersandLager => throw new NotImplementedException("AI_Einstellungen.VersandLager");
-		public unsafe static int FilialLen => throw new NotImplementedException("AI_Einstellungen.FilialLen");
+		public static bool AnzeigeHerstellerbestand
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getAnzeigeHerstellerbestand();
+			}
+		}
+		public static bool VirtuellBestandOnlineVerkauf
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandOnlineVerkauf();
+			}
+		}
+		public static bool VirtuellBestandOnlineWE
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandOnlineWE();
+			}
+		}
+		public static bool VirtuellBestandOnlineWV
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandOnlineWV();
+			}
+		}
+		public static bool VirtuellBestandAnforderungen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandAnforderungen();
+			}
+		}
+		public static int VersandLager
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVersandLager();
+			}
+		}
+		public static int FilialLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getFilialLen();
+			}
+		}
 		public unsafe static bool VersandUmlagern => throw new NotImplementedException("AI_Einstellungen.VersandUmlagern");
-		public unsafe static bool VirtuellBestandVersandAnforderung => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandVersandAnforderung");
-		public unsafe static int ArtikelLen => throw new NotImplementedException("AI_Einstellungen.ArtikelLen");
+		public static bool VirtuellBestandVersandAnforderung
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getVirtuellBestandVersandAnforderung();
+			}
+		}
+		public static int ArtikelLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getArtikelLen();
+			}
+		}
 		public unsafe static int MaxStellenWarengruppen => throw new NotImplementedException("AI_Einstellungen.MaxStellenWarengruppen");
-		public unsafe static int AnzArtikelArten => throw new NotImplementedException("AI_Einstellungen.AnzArtikelArten");
-		public unsafe static string Waehrung => throw new NotImplementedException("AI_Einstellungen.Waehrung");
-		public unsafe static int LenFarbNr => throw new NotImplementedException("AI_Einstellungen.LenFarbNr");
-		public unsafe static int LenLiefNr => throw new NotImplementedException("AI_Einstellungen.LenLiefNr");
-		public unsafe static int LenWarenGrpNr => throw new NotImplementedException("AI_Einstellungen.LenWarenGrpNr");
-		public unsafe static int LenEASWarenGrpNr => throw new NotImplementedException("AI_Einstellungen.LenEASWarenGrpNr");
+		public static int AnzArtikelArten
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getAnzArtikelArten();
+			}
+		}
+		public static string Waehrung
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getWaehrung();
+			}
+		}
+		public static int LenFarbNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenFarbNr();
+			}
+		}
+		public static int LenLiefNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenLiefNr();
+			}
+		}
+		public static int LenWarenGrpNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenWarenGrpNr();
+			}
+		}
+		public static int LenEASWarenGrpNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenEASWarenGrpNr();
+			}
+		}
 		public unsafe static bool RundSEigenrieden => throw new NotImplementedException("AI_Einstellungen.RundSEigenrieden");
-		public unsafe static int AnzFarben => throw new NotImplementedException("AI_Einstellungen.AnzFarben");
-		public unsafe static int AnzWeiten => throw new NotImplementedException("AI_Einstellungen.AnzWeiten");
+		public static int AnzFarben
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getAnzFarben();
+			}
+		}
+		public static int AnzWeiten
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getAnzWeiten();
+			}
+		}
 		public unsafe static bool VirtuellBestandManuell => throw new NotImplementedException("AI_Einstellungen.VirtuellBestandManuell");
 		public unsafe static string SPoCCBaseURL => throw new NotImplementedException("AI_Einstellungen.SPoCCBaseURL");
 		public unsafe static string SPoCCUserToken => throw new NotImplementedException("AI_Einstellungen.SPoCCUserToken");
 		public unsafe static string SPoCCUserTokenGSuTS => throw new NotImplementedException("AI_Einstellungen.SPoCCUserTokenGSuTS");
 		public unsafe static string SPoCCUserTokenReserve => throw new NotImplementedException("AI_Einstellungen.SPoCCUserTokenReserve");
 		public unsafe static string SPoCCRetailerID => throw new NotImplementedException("AI_Einstellungen.SPoCCRetailerID");
-		public unsafe static bool Salamander => throw new NotImplementedException("AI_Einstellungen.Salamander");
-		public unsafe static int PPC_WvImport => throw new NotImplementedException("AI_Einstellungen.PPC_WvImport");
-		public unsafe static int ISMaxArtikel => throw new NotImplementedException("AI_Einstellungen.ISMaxArtikel");
+		public static bool Salamander
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getSalamander();
+			}
+		}
+		public static int PPC_WvImport
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getPPC_WvImport();
+			}
+		}
+		public static int ISMaxArtikel
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getISMaxArtikel();
+			}
+		}
 		public unsafe static bool WelroZo => throw new NotImplementedException("AI_Einstellungen.WelroZo");
-		public unsafe static bool HTMLShopText => throw new NotImplementedException("AI_Einstellungen.HTMLShopText");
+		public static bool HTMLShopText
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getHTMLShopText();
+			}
+		}
 		public unsafe static string[] getEinheiten() => throw new NotImplementedException("AI_Einstellungen.getEinheiten");  // AI_dorraTorExport.3.cs:285 CS0117
 		public unsafe static bool Klauser => throw new NotImplementedException("AI_Einstellungen.Klauser");
-		public unsafe static int ISFarbeLen => throw new NotImplementedException("AI_Einstellungen.ISFarbeLen");
-		public unsafe static int ISMaterialLen => throw new NotImplementedException("AI_Einstellungen.ISMaterialLen");
-		public unsafe static int LenArtikelArtenNr => throw new NotImplementedException("AI_Einstellungen.LenArtikelArtenNr");
-		public unsafe static int LenFormNr => throw new NotImplementedException("AI_Einstellungen.LenFormNr");
-		public unsafe static int LenMaterialNr => throw new NotImplementedException("AI_Einstellungen.LenMaterialNr");
-		public unsafe static int LenWeiteNr => throw new NotImplementedException("AI_Einstellungen.LenWeiteNr");
-		public unsafe static int LenSaisonNr => throw new NotImplementedException("AI_Einstellungen.LenSaisonNr");
-		public unsafe static int LenPreisklNr => throw new NotImplementedException("AI_Einstellungen.LenPreisklNr");
-		public unsafe static int ISWargrpLen => throw new NotImplementedException("AI_Einstellungen.ISWargrpLen");
-		public unsafe static bool DispoDatum => throw new NotImplementedException("AI_Einstellungen.DispoDatum");
+		public static int ISFarbeLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getISFarbeLen();
+			}
+		}
+		public static int ISMaterialLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getISMaterialLen();
+			}
+		}
+		public static int LenArtikelArtenNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenArtikelArtenNr();
+			}
+		}
+		public static int LenFormNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenFormNr();
+			}
+		}
+		public static int LenMaterialNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenMaterialNr();
+			}
+		}
+		public static int LenWeiteNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenWeiteNr();
+			}
+		}
+		public static int LenSaisonNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenSaisonNr();
+			}
+		}
+		public static int LenPreisklNr
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getLenPreisklNr();
+			}
+		}
+		public static int ISWargrpLen
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getISWargrpLen();
+			}
+		}
+		public static bool DispoDatum
+		{
+			get
+			{
+				using (AI_Einstellungen e = new AI_Einstellungen())
+					return e.getDispoDatum();
+			}
+		}
 	}
 }

@@ -87,6 +87,50 @@ internal sealed class DBSatz : NativObjekt
 		return db;
 	}
 
+	/// <summary>
+	/// The first record of the table (not deleted) that meets the condition; null when none does.
+	/// </summary>
+	public static DBSatz Finde(string strTabelle, Predicate<DBSatz> bedingung)
+	{
+		using (DBDatei db = Oeffne(strTabelle))
+		{
+			db.select();
+			for (int rc = db.HISTop(); rc == DBCode.__r4success && !db.eof(); rc = db.HISSkip(1, true))
+			{
+				DBSatz satz = Aus(db, strTabelle);
+				if (bedingung(satz))
+					return satz;
+			}
+		}
+		return null;
+	}
+
+	/// <summary>
+	/// The record the index tag finds for the key (not deleted); null when there is none.
+	/// </summary>
+	public static DBSatz SucheIndex(string strTabelle, string strTag, string strSchluessel)
+	{
+		using (DBDatei db = Oeffne(strTabelle))
+		{
+			if (db.select(strTag) != DBCode.__r4success || db.HISSeek(strSchluessel, true) != DBCode.__r4success)
+				return null;
+			return Aus(db, strTabelle);
+		}
+	}
+
+	/// <summary>
+	/// Two numbers as the tables keep them: equal as numbers ("001" and "1"), else as trimmed text.
+	/// </summary>
+	public static bool GleicheNr(string a, string b)
+	{
+		long la, lb;
+		a = (a ?? "").Trim();
+		b = (b ?? "").Trim();
+		if (long.TryParse(a, out la) && long.TryParse(b, out lb))
+			return la == lb;
+		return string.Equals(a, b, StringComparison.OrdinalIgnoreCase);
+	}
+
 	public void Uebernimm(DBDatei db)
 	{
 		m_Werte.Clear();

@@ -110,6 +110,19 @@ namespace MiroRo.Basisdaten
 		}
 		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");  // AI_dorraTor.cs:417 CS0117
 		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");  // AI_dorraTor.cs:1395 CS1061
-		public unsafe bool load(string Key) => throw new NotImplementedException("AI_Filiale.load");  // AI_IShopExport1.0.cs:656 CS1061
+		/// <summary>
+		/// Points this wrapper at the branch with this number; false when there is none.
+		/// </summary>
+		public unsafe bool load(string Key)
+		{
+			DBSatz satz = Nativ.Objekt<DBSatzListe>(Module1.FilialenColl()).SucheNrText("nummer", Key, false);
+			if (satz == null)
+				return false;
+			if (this.m_bPtrToDelete)
+				Nativ.Freigeben(this.m_pFiliale);
+			this.m_pFiliale = Nativ.Zeiger<CAI_Filiale>(satz);
+			this.m_bPtrToDelete = false;
+			return true;
+		}
 	}
 }

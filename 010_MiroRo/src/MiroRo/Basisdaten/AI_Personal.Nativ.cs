@@ -7,8 +7,9 @@ namespace MiroRo.Basisdaten
 	partial class AI_Personal
 	{
 		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pPersonal);
-		public AI_Personal()
+		public unsafe AI_Personal()
 		{
+			this.m_pPersonal = Nativ.Zeiger<CAI_Personal>(new DBSatz("personal"));
 		}
 		public unsafe void OnFinalize()
 		{
@@ -18,8 +19,8 @@ namespace MiroRo.Basisdaten
 		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNummer");  // AI_Personal.cs:49 CS1501
 		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Personal.getMandant");  // AI_Personal.cs:54 CS1501
 		public unsafe string getAnrede(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAnrede");  // AI_Personal.cs:59 CS1501
-		public unsafe string getNachname(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNachname");  // AI_Personal.cs:64 CS1501
-		public unsafe string getVorname(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVorname");  // AI_Personal.cs:69 CS1501
+		public unsafe string getNachname(bool bRefresh) => Satz.GetTrim("NACHNAME", bRefresh);
+		public unsafe string getVorname(bool bRefresh) => Satz.GetTrim("VORNAME", bRefresh);
 		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Personal.getStrasse");  // AI_Personal.cs:74 CS1501
 		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Personal.getLand");  // AI_Personal.cs:79 CS1501
 		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Personal.getPLZ");  // AI_Personal.cs:84 CS1501
@@ -33,13 +34,28 @@ namespace MiroRo.Basisdaten
 		public unsafe string getKundenRefNr(bool bRefresh) => throw new NotImplementedException("AI_Personal.getKundenRefNr");  // AI_Personal.cs:141 CS1501
 		public unsafe string getVWLKonto(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVWLKonto");  // AI_Personal.cs:146 CS1501
 		public unsafe bool setMandant(string strMandant, bool bWrite) => throw new NotImplementedException("AI_Personal.setMandant");  // AI_Personal.cs:153 CS1501
-		public unsafe bool setNachname(string strNachname, bool bWrite) => throw new NotImplementedException("AI_Personal.setNachname");  // AI_Personal.cs:159 CS1501
-		public unsafe bool setVorname(string strVorname, bool bWrite) => throw new NotImplementedException("AI_Personal.setVorname");  // AI_Personal.cs:165 CS1501
+		public unsafe bool setNachname(string strNachname, bool bWrite) => Satz.Set("NACHNAME", strNachname, bWrite);
+		public unsafe bool setVorname(string strVorname, bool bWrite) => Satz.Set("VORNAME", strVorname, bWrite);
 		public unsafe bool setKundenRefNr(string strKundenRefNr, bool bWrite) => throw new NotImplementedException("AI_Personal.setKundenRefNr");  // AI_Personal.cs:171 CS1501
 		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Personal.getText");  // AI_Personal.cs:224 CS1501
-		public AI_Personal(string strNummer, bool bRefresh) => throw new NotImplementedException("AI_Personal.AI_Personal");
+		/// <summary>
+		/// The staff member whose number (padded to the index key, as getObject formats it) the
+		/// PERSONAL index finds; not found leaves an empty record.
+		/// </summary>
+		public unsafe AI_Personal(string strNummer, bool bRefresh)
+		{
+			this.m_pPersonal = Nativ.Zeiger<CAI_Personal>(DBSatz.SucheIndex("personal", "personal", strNummer) ?? new DBSatz("personal"));
+		}
 		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Personal.istGueltig");  // AI_KasseVerkauf.cs:2307 CS1061
 		public unsafe void insert(string strMandant, string strVerkaeuferNr) => throw new NotImplementedException("AI_Personal.insert");  // AI_KasseVerkauf.cs:2313 CS1061
-		public unsafe static MiroRo.Basisdaten.AI_Personal[] getObjList() => throw new NotImplementedException("AI_Personal.getObjList");  // AI_SPoCCExport.cs:629 CS0117
+		private static readonly DBSatzListe s_Personal = new DBSatzListe("personal");
+		public unsafe static MiroRo.Basisdaten.AI_Personal[] getObjList()
+		{
+			List<DBSatz> l = s_Personal.Saetze(false);
+			MiroRo.Basisdaten.AI_Personal[] a = new MiroRo.Basisdaten.AI_Personal[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_Personal(Nativ.Zeiger<CAI_Personal>(l[i]));
+			return a;
+		}
 	}
 }

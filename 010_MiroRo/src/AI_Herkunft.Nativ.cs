@@ -15,11 +15,11 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pHerkunft);
 			this.m_pHerkunft = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Herkunft[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObjList");  // AI_Herkunft.cs:101 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Herkunft getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObject");  // AI_Herkunft.cs:107 CS1501
-		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");  // AI_Herkunft.cs:113 CS1503
-		public unsafe static string getLand(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");  // AI_Herkunft.cs:119 CS1501
-		public unsafe string getISO(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getISO");  // AI_Herkunft.cs:142 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Herkunft[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObjList");
+		public unsafe static MiroRo.Basisdaten.AI_Herkunft getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getObject");
+		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");
+		public unsafe static string getLand(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getLand");
+		public unsafe string getISO(bool bRefresh) => throw new NotImplementedException("AI_Herkunft.getISO");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 	}
 }

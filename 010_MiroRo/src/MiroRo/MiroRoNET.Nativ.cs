@@ -6,6 +6,6 @@ namespace MiroRo
 {
 	partial class MiroRoNET
 	{
-		public unsafe static bool Initialize(string strPfad) => throw new NotImplementedException("MiroRoNET.Initialize");  // MiroRoNET.cs:27 CS1501
+		public unsafe static bool Initialize(string strPfad) => throw new NotImplementedException("MiroRoNET.Initialize");
 	}
 }

@@ -25,12 +25,12 @@ namespace MiroRo.Basisdaten
 			return a;
 		}
 		public unsafe string getText(bool bRefresh, int iLen) => Satz.GetTrim("text", bRefresh);
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getText");  // AI_ArtikelArt.cs:93 CS1501
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getText");
 		public unsafe int getMWST(bool bRefresh) => Satz.GetInt("mwst", bRefresh);
 		public unsafe int getEtArt(bool bRefresh) => Satz.GetInt("etart", bRefresh);
 		public unsafe double getAufschlag(bool bRefresh) => Satz.GetDouble("aufschlag", bRefresh);
-		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");  // AI_ArtikelArt.cs:134 CS1501
+		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");  // AI_ArtikelAttributeImport.cs:2168 CS1061
+		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");
 	}
 }

@@ -15,10 +15,10 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pEtikettArt);
 			this.m_pEtikettArt = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_EtikettArt[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getObjList");  // AI_EtikettArt.cs:45 CS1501
-		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getText");  // AI_EtikettArt.cs:77 CS1503
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getText");  // AI_EtikettArt.cs:83 CS1501
-		public unsafe string getName(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getName");  // AI_EtikettArt.cs:89 CS1501
-		public unsafe sbyte getTyp(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getTyp");  // AI_EtikettArt.cs:98 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_EtikettArt[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getObjList");
+		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getText");
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getText");
+		public unsafe string getName(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getName");
+		public unsafe sbyte getTyp(bool bRefresh) => throw new NotImplementedException("AI_EtikettArt.getTyp");
 	}
 }

@@ -11,7 +11,7 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pEtiketten);
 			this.m_pEtiketten = null;
 		}
-		public unsafe int ErzeugeEtiketten(string rfstrIArtNr, string rfstrFil, System.Collections.ArrayList aSorti, sbyte dummy_001, bool dummy_002) => throw new NotImplementedException("AI_Etiketten.ErzeugeEtiketten");  // AI_Etiketten.cs:67 CS1501
-		public unsafe int ErzeugeTempEtiketten(string rfstrIArtNr, string rfstrFil, System.Collections.ArrayList aSorti, sbyte cArtEing, bool bDruckEtiFuerEAN, bool bRefresh) => throw new NotImplementedException("AI_Etiketten.ErzeugeTempEtiketten");  // AI_Etiketten.cs:77 CS1501
+		public unsafe int ErzeugeEtiketten(string rfstrIArtNr, string rfstrFil, System.Collections.ArrayList aSorti, sbyte dummy_001, bool dummy_002) => throw new NotImplementedException("AI_Etiketten.ErzeugeEtiketten");
+		public unsafe int ErzeugeTempEtiketten(string rfstrIArtNr, string rfstrFil, System.Collections.ArrayList aSorti, sbyte cArtEing, bool bDruckEtiFuerEAN, bool bRefresh) => throw new NotImplementedException("AI_Etiketten.ErzeugeTempEtiketten");
 	}
 }

@@ -15,11 +15,11 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pFarbe);
 			this.m_pFarbe = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Farbe[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Farbe.getObjList");  // AI_EtikettArt.cs:193 CS1501
-		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_Farbe.getText");  // AI_EtikettArt.cs:224 CS1501
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Farbe.getText");  // AI_EtikettArt.cs:236 CS1501
-		public unsafe System.Collections.Generic.List<int> getEASFarbe(bool bRefresh) => throw new NotImplementedException("AI_Farbe.getEASFarbe");  // AI_EtikettArt.cs:261 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Farbe[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Farbe.getObjList");
+		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_Farbe.getText");
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Farbe.getText");
+		public unsafe System.Collections.Generic.List<int> getEASFarbe(bool bRefresh) => throw new NotImplementedException("AI_Farbe.getEASFarbe");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe int getNr() => throw new NotImplementedException("AI_Farbe.getNr");  // AI_ArtikelAttributeImport.cs:1767 CS1061
+		public unsafe int getNr() => throw new NotImplementedException("AI_Farbe.getNr");
 	}
 }

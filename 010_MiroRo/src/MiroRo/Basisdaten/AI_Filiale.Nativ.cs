@@ -55,31 +55,31 @@ namespace MiroRo.Basisdaten
 		public unsafe string getPLZ(bool bRefresh) => Satz.GetTrim("plz", bRefresh);
 		public unsafe string getOrt(bool bRefresh) => Satz.GetTrim("ort", bRefresh);
 		public unsafe string getStrasse(bool bRefresh) => Satz.GetTrim("strasse", bRefresh);
-		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getTelefon");  // Basisdaten.vb.cs:185 CS1501
+		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getTelefon");
 		public unsafe string getEMail(bool bRefresh) => Satz.GetTrim("email", bRefresh);
 		public unsafe int getTyp(bool bRefresh) => Satz.GetInt("typ", bRefresh);
 		public unsafe int getKontoLs(bool bRefresh) => Satz.GetInt("kontols", bRefresh);
 		public unsafe string getILN(bool bRefresh) => Satz.GetTrim("ILN", bRefresh);
 		public unsafe string getFirma(bool bRefresh) => Satz.GetTrim("firma", bRefresh);
 		public unsafe string getAnzPos(bool bRefresh) => Satz.GetTrim("anz_pos", bRefresh);
-		public unsafe bool getIst_Lager(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_Lager");  // Basisdaten.vb.cs:225 CS1501
+		public unsafe bool getIst_Lager(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_Lager");
 		public unsafe string getEV_Nr(bool bRefresh) => Satz.GetTrim("ev_nr", bRefresh);
-		public unsafe string getEV_Nr2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Nr2");  // Basisdaten.vb.cs:234 CS1501
-		public unsafe string getEV_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort");  // Basisdaten.vb.cs:240 CS1501
-		public unsafe string getEV_Passwort2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort2");  // Basisdaten.vb.cs:244 CS1501
-		public unsafe bool getIst_EAN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_EAN");  // Basisdaten.vb.cs:249 CS1501
+		public unsafe string getEV_Nr2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Nr2");
+		public unsafe string getEV_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort");
+		public unsafe string getEV_Passwort2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort2");
+		public unsafe bool getIst_EAN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_EAN");
 		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
-		public unsafe string getMandWaehrung(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandWaehrung");  // Basisdaten.vb.cs:257 CS1501
-		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandant");  // Basisdaten.vb.cs:261 CS1501
-		public unsafe int getOrModus(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrModus");  // Basisdaten.vb.cs:299 CS1501
-		public unsafe string getOrHaendlerFiliale(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrHaendlerFiliale");  // Basisdaten.vb.cs:303 CS1501
-		public unsafe bool getInaktiv(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getInaktiv");  // Basisdaten.vb.cs:307 CS1501
-		public unsafe bool getIst_WortmannWSTN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_WortmannWSTN");  // Basisdaten.vb.cs:319 CS1501
-		public unsafe string getSchliessungsDatumISO(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getSchliessungsDatumISO");  // Basisdaten.vb.cs:323 CS1501
-		public unsafe string getW_IdNr(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getW_IdNr");  // Basisdaten.vb.cs:328 CS1501
-		public unsafe System.DateTime getLetztesVerkaufsdatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesVerkaufsdatum");  // Basisdaten.vb.cs:332 CS1501
-		public unsafe System.DateTime getLetztesRuecknahmedatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesRuecknahmedatum");  // Basisdaten.vb.cs:336 CS1501
-		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Filiale.setNummer");  // Basisdaten.vb.cs:344 CS1501
+		public unsafe string getMandWaehrung(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandWaehrung");
+		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandant");
+		public unsafe int getOrModus(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrModus");
+		public unsafe string getOrHaendlerFiliale(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrHaendlerFiliale");
+		public unsafe bool getInaktiv(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getInaktiv");
+		public unsafe bool getIst_WortmannWSTN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_WortmannWSTN");
+		public unsafe string getSchliessungsDatumISO(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getSchliessungsDatumISO");
+		public unsafe string getW_IdNr(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getW_IdNr");
+		public unsafe System.DateTime getLetztesVerkaufsdatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesVerkaufsdatum");
+		public unsafe System.DateTime getLetztesRuecknahmedatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesRuecknahmedatum");
+		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Filiale.setNummer");
 		public unsafe bool setFilTyp(MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP ftyp, bool bWrite) => Satz.Set("typ", (int)ftyp, bWrite);
 		public unsafe bool setName1(string strName1, bool bWrite) => Satz.Set("name1", strName1, bWrite);
 		public unsafe bool setName2(string strName2, bool bWrite) => Satz.Set("name2", strName2, bWrite);
@@ -87,17 +87,17 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setPLZ(string strPLZ, bool bWrite) => Satz.Set("plz", strPLZ, bWrite);
 		public unsafe bool setOrt(string strOrt, bool bWrite) => Satz.Set("ort", strOrt, bWrite);
 		public unsafe bool setILN(string strILN, bool bWrite) => Satz.Set("ILN", strILN, bWrite);
-		public unsafe bool setEV_Nr(string strEV_Nr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr");  // Basisdaten.vb.cs:380 CS1501
-		public unsafe bool setEV_Nr2(string strEV_Nr2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr2");  // Basisdaten.vb.cs:384 CS1501
-		public unsafe bool setEV_Passwort(string strEV_Passwort, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort");  // Basisdaten.vb.cs:388 CS1501
-		public unsafe bool setEV_Passwort2(string strEV_Passwort2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort2");  // Basisdaten.vb.cs:392 CS1501
-		public unsafe bool setIst_EAN(bool bIst_EAN, bool bFeldVorhanden, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_EAN");  // Basisdaten.vb.cs:401 CS1501
-		public unsafe bool setInaktiv(bool bInaktiv, bool bWrite) => throw new NotImplementedException("AI_Filiale.setInaktiv");  // Basisdaten.vb.cs:407 CS1501
-		public unsafe bool setIst_WortmannWSTN(bool bIst_WortmannWSTN, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_WortmannWSTN");  // Basisdaten.vb.cs:411 CS1501
-		public unsafe bool setSchliessungsDatumISO(string strSchliessDatISO, bool bWrite) => throw new NotImplementedException("AI_Filiale.setSchliessungsDatumISO");  // Basisdaten.vb.cs:415 CS1501
-		public unsafe bool setW_IdNr(string strW_IdNr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setW_IdNr");  // Basisdaten.vb.cs:419 CS1501
+		public unsafe bool setEV_Nr(string strEV_Nr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr");
+		public unsafe bool setEV_Nr2(string strEV_Nr2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr2");
+		public unsafe bool setEV_Passwort(string strEV_Passwort, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort");
+		public unsafe bool setEV_Passwort2(string strEV_Passwort2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort2");
+		public unsafe bool setIst_EAN(bool bIst_EAN, bool bFeldVorhanden, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_EAN");
+		public unsafe bool setInaktiv(bool bInaktiv, bool bWrite) => throw new NotImplementedException("AI_Filiale.setInaktiv");
+		public unsafe bool setIst_WortmannWSTN(bool bIst_WortmannWSTN, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_WortmannWSTN");
+		public unsafe bool setSchliessungsDatumISO(string strSchliessDatISO, bool bWrite) => throw new NotImplementedException("AI_Filiale.setSchliessungsDatumISO");
+		public unsafe bool setW_IdNr(string strW_IdNr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setW_IdNr");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe static string getFilialeAusOrHaendlerFil(string str0, string strUmlagerFiliale) => throw new NotImplementedException("AI_Filiale.getFilialeAusOrHaendlerFil");  // AI_VersandBestellung.5.cs:182 CS0117
+		public unsafe static string getFilialeAusOrHaendlerFil(string str0, string strUmlagerFiliale) => throw new NotImplementedException("AI_Filiale.getFilialeAusOrHaendlerFil");
 		/// <summary>
 		/// The numbers of all branches, in the order of the branch table.
 		/// </summary>
@@ -108,8 +108,8 @@ namespace MiroRo.Basisdaten
 				l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
-		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");  // AI_dorraTor.cs:417 CS0117
-		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");  // AI_dorraTor.cs:1395 CS1061
+		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");
+		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");
 		/// <summary>
 		/// Points this wrapper at the branch with this number; false when there is none.
 		/// </summary>

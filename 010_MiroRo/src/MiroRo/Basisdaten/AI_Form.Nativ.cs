@@ -15,10 +15,10 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pForm);
 			this.m_pForm = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Form[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Form.getObjList");  // AI_Form.cs:73 CS1501
-		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_Form.getText");  // AI_Form.cs:94 CS1501
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Form.getText");  // AI_Form.cs:109 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Form[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Form.getObjList");
+		public unsafe string getText(bool bRefresh, int i1) => throw new NotImplementedException("AI_Form.getText");
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Form.getText");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe int getNr() => throw new NotImplementedException("AI_Form.getNr");  // AI_ArtikelAttributeImport.cs:1430 CS1061
+		public unsafe int getNr() => throw new NotImplementedException("AI_Form.getNr");
 	}
 }

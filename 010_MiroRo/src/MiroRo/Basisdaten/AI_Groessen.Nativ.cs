@@ -28,15 +28,15 @@ namespace MiroRo.Basisdaten
 		public unsafe string getGroesse(int lGroessePos, bool bRefresh) => Satz.GetTrim("gr" + lGroessePos, bRefresh);
 		public unsafe int getGesamtGGNr(bool bRefresh) => Satz.GetInt("gg_sum", bRefresh);
 		public unsafe bool setGesamtGGNr(int lGGSum, bool bWrite) => Satz.Set("gg_sum", lGGSum, bWrite);
-		public unsafe int getGroesseGG(int iGrNr, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseGG");  // AI_Groessen.cs:113 CS1501
-		public unsafe bool setGroesseGG(int iGrNr, int lGrGG, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGroesseGG");  // AI_Groessen.cs:119 CS1501
+		public unsafe int getGroesseGG(int iGrNr, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseGG");
+		public unsafe bool setGroesseGG(int iGrNr, int lGrGG, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGroesseGG");
 		public unsafe bool setGroesse(int iGrNr, string strText, bool bWrite) => Satz.Set("gr" + iGrNr, strText, bWrite);
-		public unsafe string getDruckText(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getDruckText");  // AI_Groessen.cs:130 CS1501
-		public unsafe bool setDruckText(int lGroessePos, string strText, bool bWrite) => throw new NotImplementedException("AI_Groessen.setDruckText");  // AI_Groessen.cs:136 CS1501
-		public unsafe string getGroesseNorm(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseNorm");  // AI_Groessen.cs:141 CS1501
-		public unsafe int getGroePos(string rfStrText, bool bIgnoreCase, bool bTrim, bool bNorm, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePos");  // AI_Groessen.cs:151 CS1501
-		public unsafe int getGroePosDruTxt(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePosDruTxt");  // AI_Groessen.cs:175 CS1501
-		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroeNormPos");  // AI_Groessen.cs:185 CS1501
+		public unsafe string getDruckText(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getDruckText");
+		public unsafe bool setDruckText(int lGroessePos, string strText, bool bWrite) => throw new NotImplementedException("AI_Groessen.setDruckText");
+		public unsafe string getGroesseNorm(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseNorm");
+		public unsafe int getGroePos(string rfStrText, bool bIgnoreCase, bool bTrim, bool bNorm, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePos");
+		public unsafe int getGroePosDruTxt(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePosDruTxt");
+		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroeNormPos");
 		public unsafe string getText(bool bRefresh) => Satz.GetTrim("txt", bRefresh);
 		public unsafe bool setText(string Text, bool bWrite) => Satz.Set("txt", Text, bWrite);
 		/// <summary>
@@ -47,6 +47,6 @@ namespace MiroRo.Basisdaten
 			this.m_pGroessen = Module1.edx((GroessenCollection*)Module1.GroessenColl(), lGG, false);
 			this.m_bPtrToDelete = false;
 		}
-		public unsafe string getGesamtGroessenText(int i0) => throw new NotImplementedException("AI_Groessen.getGesamtGroessenText");  // AI_IShopExport1.0.cs:1124 CS1061
+		public unsafe string getGesamtGroessenText(int i0) => throw new NotImplementedException("AI_Groessen.getGesamtGroessenText");
 	}
 }

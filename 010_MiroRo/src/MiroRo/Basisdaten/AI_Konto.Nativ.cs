@@ -25,7 +25,7 @@ namespace MiroRo.Basisdaten
 			return a;
 		}
 		public unsafe string getText(bool bRefresh) => Satz.GetTrim("text", bRefresh);
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Konto.getText");  // AI_Konto.cs:94 CS1501
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Konto.getText");
 		public unsafe int getABLZ(bool bRefresh) => Satz.GetInt("ablz", bRefresh);
 		public unsafe string getAKto(bool bRefresh) => Satz.GetTrim("akto", bRefresh);
 		public unsafe string getAName0(bool bRefresh) => Satz.GetTrim("aname0", bRefresh);

@@ -35,15 +35,15 @@ namespace MiroRo.Basisdaten
 		public unsafe string getName(bool bRefresh) => Satz.GetTrim("name", bRefresh);
 		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
 		public unsafe string getSprache(bool bRefresh) => Satz.GetTrim("sprache", bRefresh);
-		public unsafe string getAIKundNr(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundNr");  // AI_Mandant.cs:146 CS1501
-		public unsafe string getAIKundKenn(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundKenn");  // AI_Mandant.cs:151 CS1501
-		public unsafe System.Collections.Generic.List<double> getMwSt(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getMwSt");  // AI_Mandant.cs:156 CS1501
-		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Mandant.setNummer");  // AI_Mandant.cs:195 CS1501
+		public unsafe string getAIKundNr(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundNr");
+		public unsafe string getAIKundKenn(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundKenn");
+		public unsafe System.Collections.Generic.List<double> getMwSt(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getMwSt");
+		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Mandant.setNummer");
 		public unsafe bool setName(string strName, bool bWrite) => Satz.Set("name", strName, bWrite);
-		public unsafe bool setAIKundNr(string strAIKundNr, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundNr");  // AI_Mandant.cs:207 CS1501
-		public unsafe bool setAIKundKenn(string strAIKundKenn, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundKenn");  // AI_Mandant.cs:213 CS1501
+		public unsafe bool setAIKundNr(string strAIKundNr, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundNr");
+		public unsafe bool setAIKundKenn(string strAIKundKenn, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundKenn");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe static string[] getFilialen(string strMandant) => throw new NotImplementedException("AI_Mandant.getFilialen");  // AI_Inventur.cs:2081 CS0117
+		public unsafe static string[] getFilialen(string strMandant) => throw new NotImplementedException("AI_Mandant.getFilialen");
 		private static readonly DBSatzListe s_Mandanten = new DBSatzListe("mandant");
 	}
 }

@@ -16,28 +16,28 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pPersonal);
 			this.m_pPersonal = null;
 		}
-		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNummer");  // AI_Personal.cs:49 CS1501
-		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Personal.getMandant");  // AI_Personal.cs:54 CS1501
-		public unsafe string getAnrede(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAnrede");  // AI_Personal.cs:59 CS1501
+		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Personal.getNummer");
+		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Personal.getMandant");
+		public unsafe string getAnrede(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAnrede");
 		public unsafe string getNachname(bool bRefresh) => Satz.GetTrim("NACHNAME", bRefresh);
 		public unsafe string getVorname(bool bRefresh) => Satz.GetTrim("VORNAME", bRefresh);
-		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Personal.getStrasse");  // AI_Personal.cs:74 CS1501
-		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Personal.getLand");  // AI_Personal.cs:79 CS1501
-		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Personal.getPLZ");  // AI_Personal.cs:84 CS1501
-		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Personal.getOrt");  // AI_Personal.cs:89 CS1501
-		public unsafe string getEMail(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEMail");  // AI_Personal.cs:94 CS1501
-		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Personal.getTelefon");  // AI_Personal.cs:99 CS1501
-		public unsafe string getBeschreibung1(bool bRefresh) => throw new NotImplementedException("AI_Personal.getBeschreibung1");  // AI_Personal.cs:104 CS1501
-		public unsafe System.DateTime getGeburtsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getGeburtsdatum");  // AI_Personal.cs:109 CS1501
-		public unsafe System.DateTime getEintrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEintrittsdatum");  // AI_Personal.cs:114 CS1501
-		public unsafe System.DateTime getAustrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAustrittsdatum");  // AI_Personal.cs:119 CS1501
-		public unsafe string getKundenRefNr(bool bRefresh) => throw new NotImplementedException("AI_Personal.getKundenRefNr");  // AI_Personal.cs:141 CS1501
-		public unsafe string getVWLKonto(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVWLKonto");  // AI_Personal.cs:146 CS1501
-		public unsafe bool setMandant(string strMandant, bool bWrite) => throw new NotImplementedException("AI_Personal.setMandant");  // AI_Personal.cs:153 CS1501
+		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Personal.getStrasse");
+		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Personal.getLand");
+		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Personal.getPLZ");
+		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Personal.getOrt");
+		public unsafe string getEMail(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEMail");
+		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Personal.getTelefon");
+		public unsafe string getBeschreibung1(bool bRefresh) => throw new NotImplementedException("AI_Personal.getBeschreibung1");
+		public unsafe System.DateTime getGeburtsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getGeburtsdatum");
+		public unsafe System.DateTime getEintrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getEintrittsdatum");
+		public unsafe System.DateTime getAustrittsdatum(bool bRefresh) => throw new NotImplementedException("AI_Personal.getAustrittsdatum");
+		public unsafe string getKundenRefNr(bool bRefresh) => throw new NotImplementedException("AI_Personal.getKundenRefNr");
+		public unsafe string getVWLKonto(bool bRefresh) => throw new NotImplementedException("AI_Personal.getVWLKonto");
+		public unsafe bool setMandant(string strMandant, bool bWrite) => throw new NotImplementedException("AI_Personal.setMandant");
 		public unsafe bool setNachname(string strNachname, bool bWrite) => Satz.Set("NACHNAME", strNachname, bWrite);
 		public unsafe bool setVorname(string strVorname, bool bWrite) => Satz.Set("VORNAME", strVorname, bWrite);
-		public unsafe bool setKundenRefNr(string strKundenRefNr, bool bWrite) => throw new NotImplementedException("AI_Personal.setKundenRefNr");  // AI_Personal.cs:171 CS1501
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Personal.getText");  // AI_Personal.cs:224 CS1501
+		public unsafe bool setKundenRefNr(string strKundenRefNr, bool bWrite) => throw new NotImplementedException("AI_Personal.setKundenRefNr");
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Personal.getText");
 		/// <summary>
 		/// The staff member whose number (padded to the index key, as getObject formats it) the
 		/// PERSONAL index finds; not found leaves an empty record.
@@ -46,8 +46,8 @@ namespace MiroRo.Basisdaten
 		{
 			this.m_pPersonal = Nativ.Zeiger<CAI_Personal>(DBSatz.SucheIndex("personal", "personal", strNummer) ?? new DBSatz("personal"));
 		}
-		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Personal.istGueltig");  // AI_KasseVerkauf.cs:2307 CS1061
-		public unsafe void insert(string strMandant, string strVerkaeuferNr) => throw new NotImplementedException("AI_Personal.insert");  // AI_KasseVerkauf.cs:2313 CS1061
+		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Personal.istGueltig");
+		public unsafe void insert(string strMandant, string strVerkaeuferNr) => throw new NotImplementedException("AI_Personal.insert");
 		private static readonly DBSatzListe s_Personal = new DBSatzListe("personal");
 		public unsafe static MiroRo.Basisdaten.AI_Personal[] getObjList()
 		{

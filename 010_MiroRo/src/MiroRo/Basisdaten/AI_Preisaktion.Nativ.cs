@@ -37,7 +37,7 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getStartdat(bool bRefresh) => Satz.GetDatum("startdat", bRefresh);
 		public unsafe System.DateTime getEnddat(bool bRefresh) => Satz.GetDatum("enddat", bRefresh);
 		public unsafe string getAktion(bool bRefresh) => Satz.GetTrim("aktion", bRefresh);
-		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Preisaktion.istGueltig");  // AI_VKProtokoll.cs:588 CS1061
+		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Preisaktion.istGueltig");
 		private static readonly DBSatzListe s_Preisaktionen = new DBSatzListe("preisakt");
 	}
 }

@@ -29,15 +29,15 @@ namespace MiroRo.Basisdaten
 			DBSatz satz = s_Waehrungen.SucheText("kurz", strKurz, bRefresh);
 			return satz != null ? new MiroRo.Basisdaten.AI_Waehrung(Nativ.Zeiger<CAI_Waehrung>(satz)) : new MiroRo.Basisdaten.AI_Waehrung();
 		}
-		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getText");  // AI_Waehrung.cs:57 CS1501
+		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Waehrung.getText");
 		public unsafe string getBezeich(bool bRefresh) => Satz.GetTrim("bezeich", bRefresh);
 		public unsafe double getFaktor(bool bRefresh) => Satz.GetDouble("faktor", bRefresh);
 		public unsafe string getKurz(bool bRefresh) => Satz.GetTrim("kurz", bRefresh);
 		public unsafe System.DateTime getDatum(bool bRefresh) => Satz.GetDatum("datum", bRefresh);
-		public unsafe static double holeHausBetrag(System.DateTime dtDatum, double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i4) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:86 CS1501
-		public unsafe static double holeHausBetrag(double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i3) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");  // AI_Waehrung.cs:94 CS1503
-		public unsafe static double getWaehrKursVorkalulation(int iSaison, string m_strEK_Waehrung, string strMandWaehrung, out System.DateTime dtGueltigVon) => throw new NotImplementedException("AI_Waehrung.getWaehrKursVorkalulation");  // AI_OrderSheetImport.cs:326 CS0117
-		public unsafe static double getWaehrKurs(string m_strTransport_Waehrung, string strMandWaehrung, System.DateTime Now) => throw new NotImplementedException("AI_Waehrung.getWaehrKurs");  // AI_OrderSheetImport.cs:404 CS0117
+		public unsafe static double holeHausBetrag(System.DateTime dtDatum, double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i4) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");
+		public unsafe static double holeHausBetrag(double dVKFremd, string strFremdWaehrung, string strHausWaehrung, int i3) => throw new NotImplementedException("AI_Waehrung.holeHausBetrag");
+		public unsafe static double getWaehrKursVorkalulation(int iSaison, string m_strEK_Waehrung, string strMandWaehrung, out System.DateTime dtGueltigVon) => throw new NotImplementedException("AI_Waehrung.getWaehrKursVorkalulation");
+		public unsafe static double getWaehrKurs(string m_strTransport_Waehrung, string strMandWaehrung, System.DateTime Now) => throw new NotImplementedException("AI_Waehrung.getWaehrKurs");
 		private static readonly DBSatzListe s_Waehrungen = new DBSatzListe("waehrung");
 	}
 }

@@ -15,10 +15,10 @@ namespace MiroRo.Basisdaten
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pZielgrp);
 			this.m_pZielgrp = null;
 		}
-		public unsafe static MiroRo.Basisdaten.AI_Zielgrp[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObjList");  // AI_Zielgrp.cs:46 CS1501
-		public unsafe static MiroRo.Basisdaten.AI_Zielgrp getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObject");  // AI_Zielgrp.cs:51 CS1501
-		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getText");  // AI_Zielgrp.cs:74 CS1501
+		public unsafe static MiroRo.Basisdaten.AI_Zielgrp[] getObjList(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObjList");
+		public unsafe static MiroRo.Basisdaten.AI_Zielgrp getObject(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getObject");
+		public unsafe string getText(bool bRefresh) => throw new NotImplementedException("AI_Zielgrp.getText");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe string getNummer() => throw new NotImplementedException("AI_Zielgrp.getNummer");  // AI_ArtikelAttributeImport.cs:2079 CS1061
+		public unsafe string getNummer() => throw new NotImplementedException("AI_Zielgrp.getNummer");
 	}
 }

@@ -15,11 +15,11 @@ namespace MiroRo.Merker
 			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pMerker);
 			this.m_pMerker = null;
 		}
-		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Merker.istGueltig");  // AI_InvBewertung.cs:2023 CS1061
-		public unsafe bool istElem(string strIArtNr) => throw new NotImplementedException("AI_Merker.istElem");  // AI_InvBewertung.cs:2134 CS1061
+		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Merker.istGueltig");
+		public unsafe bool istElem(string strIArtNr) => throw new NotImplementedException("AI_Merker.istElem");
 		public AI_Merker(int iMerkId) => throw new NotImplementedException("AI_Merker.AI_Merker(int)");
-		public unsafe static int insertObj(string strMerker, bool bRefresh) => throw new NotImplementedException("AI_Merker.insertObj");  // Sonderprogramme.11.cs:449 CS0117
-		public unsafe void setText(string strMerkerText) => throw new NotImplementedException("AI_Merker.setText");  // Sonderprogramme.11.cs:454 CS1061
-		public unsafe void insertArtikel(string strTemp) => throw new NotImplementedException("AI_Merker.insertArtikel");  // Sonderprogramme.11.cs:458 CS1061
+		public unsafe static int insertObj(string strMerker, bool bRefresh) => throw new NotImplementedException("AI_Merker.insertObj");
+		public unsafe void setText(string strMerkerText) => throw new NotImplementedException("AI_Merker.setText");
+		public unsafe void insertArtikel(string strTemp) => throw new NotImplementedException("AI_Merker.insertArtikel");
 	}
 }

@@ -11,26 +11,26 @@ namespace MiroRo.Umlagern
 			Nativ.Freigeben(this.m_pUmlager);
 			this.m_pUmlager = null;
 		}
-		public unsafe int checkAndCompress(bool bUmlagern, System.Collections.ArrayList alImport, out System.Collections.SortedList vMapImport, bool bRefresh, out string rfStrFehler, bool bMitProtokoll, bool bRefresh6) => throw new NotImplementedException("AI_Umlager.checkAndCompress");  // AI_Umlager.cs:203 CS1501
-		public unsafe int importWarenverschieb(System.Collections.SortedList rfmapImport, out string rfStrFehler, bool bMitProtokoll, bool bUmlagern, bool bLiefDruck, bool bMitBestaetigung) => throw new NotImplementedException("AI_Umlager.importWarenverschieb");  // AI_Umlager.cs:256 CS1503,CS1620
-		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, out string rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");  // AI_Umlager.cs:312 CS1501
-		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, string* rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");  // AI_Umlager.cs:323 CS1501
-		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getVerschiebungen(MiroRo.Umlagern.AI_Umlager.SWVFilter Filter, bool bMitMengen, bool bNurBenutzerfilialen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.getVerschiebungen");  // AI_Umlager.cs:369 CS1501
-		public unsafe System.Collections.Generic.List<int> VersandteAnforderungen(string strIArtNr, string strFiliale, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");  // AI_Umlager.cs:430 CS1501
-		public unsafe void VersandteAnforderungen(string strIArtNr,  System.Collections.Generic.SortedList<int, System.Collections.Generic.List<int>> vList, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");  // AI_Umlager.cs:438 CS1501
-		public unsafe bool versendeAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAbDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.versendeAnforderungen");  // AI_Umlager.cs:447 CS1501
-		public unsafe bool EingangAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAnDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.EingangAnforderungen");  // AI_Umlager.cs:467 CS1501
-		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strAusricht, string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:485 CS1501
-		public unsafe static bool druckeLieferscheine(string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_Umlager.cs:501 CS1501
-		public unsafe static bool druckeRechnungen(string[] vVerschieb, int i1) => throw new NotImplementedException("AI_Umlager.druckeRechnungen");  // AI_Umlager.cs:517 CS1501
+		public unsafe int checkAndCompress(bool bUmlagern, System.Collections.ArrayList alImport, out System.Collections.SortedList vMapImport, bool bRefresh, out string rfStrFehler, bool bMitProtokoll, bool bRefresh6) => throw new NotImplementedException("AI_Umlager.checkAndCompress");
+		public unsafe int importWarenverschieb(System.Collections.SortedList rfmapImport, out string rfStrFehler, bool bMitProtokoll, bool bUmlagern, bool bLiefDruck, bool bMitBestaetigung) => throw new NotImplementedException("AI_Umlager.importWarenverschieb");
+		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, out string rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");
+		public unsafe bool erzeugeWarenverschiebung(string rfStrIartNr, int iVonFil, int iAnFil, int[] lVector, string rfStrWVArt, bool bLiefDruck, string* rfStrVerschienr, bool bMitBestand, bool bBestaetUml, System.DateTime dtJetzt) => throw new NotImplementedException("AI_Umlager.erzeugeWarenverschiebung");
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getVerschiebungen(MiroRo.Umlagern.AI_Umlager.SWVFilter Filter, bool bMitMengen, bool bNurBenutzerfilialen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.getVerschiebungen");
+		public unsafe System.Collections.Generic.List<int> VersandteAnforderungen(string strIArtNr, string strFiliale, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");
+		public unsafe void VersandteAnforderungen(string strIArtNr,  System.Collections.Generic.SortedList<int, System.Collections.Generic.List<int>> vList, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VersandteAnforderungen");
+		public unsafe bool versendeAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAbDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.versendeAnforderungen");
+		public unsafe bool EingangAnforderungen(string strIartNr, string strVerschi_Nr, int iGrPos, string strKontrollNr, System.DateTime dtAnDatumZeit, int iAnz, bool bRefresh) => throw new NotImplementedException("AI_Umlager.EingangAnforderungen");
+		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strAusricht, string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
+		public unsafe static bool druckeLieferscheine(string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
+		public unsafe static bool druckeRechnungen(string[] vVerschieb, int i1) => throw new NotImplementedException("AI_Umlager.druckeRechnungen");
 		public unsafe static string ArtAnforder => throw new NotImplementedException("AI_Umlager.ArtAnforder");
-		public unsafe bool VerbuchArtdat(string strIArtNr, string str2, string strAnFil, System.Collections.ArrayList alMenge, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchArtdat");  // AI_SaisonRuest.cs:259 CS1061
+		public unsafe bool VerbuchArtdat(string strIArtNr, string str2, string strAnFil, System.Collections.ArrayList alMenge, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchArtdat");
 		public unsafe static int StatErldigt => throw new NotImplementedException("AI_Umlager.StatErldigt");
 		public unsafe static string StatTeilErl => throw new NotImplementedException("AI_Umlager.StatTeilErl");
-		public unsafe bool sperreLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.sperreLiefDru");  // AI_SaisonRuest.cs:491 CS1061
-		public unsafe int werSperrtLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.werSperrtLiefDru");  // AI_SaisonRuest.cs:493 CS1061
-		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strFormat, System.Collections.SortedList list2, string str4, int i5) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");  // AI_SaisonRuest.cs:496 CS1503
-		public unsafe void entsperreLiefDru() => throw new NotImplementedException("AI_Umlager.entsperreLiefDru");  // AI_SaisonRuest.cs:505 CS1061
+		public unsafe bool sperreLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.sperreLiefDru");
+		public unsafe int werSperrtLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.werSperrtLiefDru");
+		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strFormat, System.Collections.SortedList list2, string str4, int i5) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
+		public unsafe void entsperreLiefDru() => throw new NotImplementedException("AI_Umlager.entsperreLiefDru");
 		public unsafe static string ArtAutoAnf => throw new NotImplementedException("AI_Umlager.ArtAutoAnf");
 		public unsafe static string ArtKassAnf => throw new NotImplementedException("AI_Umlager.ArtKassAnf");
 		public unsafe static string ArtAutoUml => throw new NotImplementedException("AI_Umlager.ArtAutoUml");
@@ -38,11 +38,11 @@ namespace MiroRo.Umlagern
 		public unsafe static string ArtKassUml => throw new NotImplementedException("AI_Umlager.ArtKassUml");
 		public unsafe static string StatStorn => throw new NotImplementedException("AI_Umlager.StatStorn");
 		public unsafe static string StatOffen => throw new NotImplementedException("AI_Umlager.StatOffen");
-		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAnzunehmendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAnzunehmendeVerschiebungen");  // AI_KasseWV.cs:1718 CS1061
-		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAbzugebendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAbzugebendeVerschiebungen");  // AI_KasseWV.cs:1740 CS1061
-		public unsafe void setBemerkung(string str0, string str1) => throw new NotImplementedException("AI_Umlager.setBemerkung");  // AI_KasseWV.cs:2190 CS1061
-		public unsafe int VerbuchBestaet(MiroRo.Umlagern.AI_Umlager.SWVFilDataNet dVonFilResBestUmlageruen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchBestaet");  // AI_KasseWV.cs:2959 CS1061
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAnzunehmendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAnzunehmendeVerschiebungen");
+		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAbzugebendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAbzugebendeVerschiebungen");
+		public unsafe void setBemerkung(string str0, string str1) => throw new NotImplementedException("AI_Umlager.setBemerkung");
+		public unsafe int VerbuchBestaet(MiroRo.Umlagern.AI_Umlager.SWVFilDataNet dVonFilResBestUmlageruen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchBestaet");
 		public unsafe static string ArtWarenein => throw new NotImplementedException("AI_Umlager.ArtWarenein");
-		public unsafe bool erledigeOffeneAnforderung(string str0) => throw new NotImplementedException("AI_Umlager.erledigeOffeneAnforderung");  // Misc.cs:2812 CS1061
+		public unsafe bool erledigeOffeneAnforderung(string str0) => throw new NotImplementedException("AI_Umlager.erledigeOffeneAnforderung");
 	}
 }

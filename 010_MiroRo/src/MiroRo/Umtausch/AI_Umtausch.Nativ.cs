@@ -6,22 +6,22 @@ namespace MiroRo.Umtausch
 {
 	partial class AI_Umtausch
 	{
-		public unsafe int getVkStorno(bool bRefresh) => throw new NotImplementedException("AI_Umtausch.getVkStorno");  // AI_Umtausch.cs:74 CS1501
-		public unsafe bool setKasse(string strKasse, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setKasse");  // AI_Umtausch.cs:85 CS1501
-		public unsafe bool setRedGPos(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGPos");  // AI_Umtausch.cs:149 CS1501
-		public unsafe bool setRedGVorg(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGVorg");  // AI_Umtausch.cs:157 CS1501
-		public unsafe bool setMeltatroUrsprungsfiliale(string strMeltatroUrsprungsfiliale, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setMeltatroUrsprungsfiliale");  // AI_Umtausch.cs:165 CS1501
-		public unsafe bool setVerkaufID(string strVerkID, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setVerkaufID");  // AI_Umtausch.cs:213 CS1501
-		public unsafe bool setReklamationNr(string strReklamNr, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setReklamationNr");  // AI_Umtausch.cs:221 CS1501
-		public unsafe bool durchfuehren(string strUrsprungsfiliale, bool bMitBuchen, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:240 CS1503
-		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, int lSatzNrVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:258 CS1501
-		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, MiroRo.Verkauf.AI_Verkauf rVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");  // AI_Umtausch.cs:266 CS1501
+		public unsafe int getVkStorno(bool bRefresh) => throw new NotImplementedException("AI_Umtausch.getVkStorno");
+		public unsafe bool setKasse(string strKasse, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setKasse");
+		public unsafe bool setRedGPos(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGPos");
+		public unsafe bool setRedGVorg(string strRedG, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setRedGVorg");
+		public unsafe bool setMeltatroUrsprungsfiliale(string strMeltatroUrsprungsfiliale, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setMeltatroUrsprungsfiliale");
+		public unsafe bool setVerkaufID(string strVerkID, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setVerkaufID");
+		public unsafe bool setReklamationNr(string strReklamNr, bool bWrite) => throw new NotImplementedException("AI_Umtausch.setReklamationNr");
+		public unsafe bool durchfuehren(string strUrsprungsfiliale, bool bMitBuchen, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");
+		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, int lSatzNrVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");
+		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, MiroRo.Verkauf.AI_Verkauf rVerkauf, bool bRefresh) => throw new NotImplementedException("AI_Umtausch.durchfuehren");
 		public unsafe void kbt()
 		{
 			Nativ.Freigeben(this.m_pUmtausch);
 			this.m_pUmtausch = null;
 		}
-		public unsafe string durchfuehren_ohne_Verkauf(MiroRo.Umtausch.AI_Umtausch.RCK_VERKAUF Ruecknahme) => throw new NotImplementedException("AI_Umtausch.durchfuehren_ohne_Verkauf");  // AI_KasseVerkauf.cs:2828 CS1061
+		public unsafe string durchfuehren_ohne_Verkauf(MiroRo.Umtausch.AI_Umtausch.RCK_VERKAUF Ruecknahme) => throw new NotImplementedException("AI_Umtausch.durchfuehren_ohne_Verkauf");
 		public AI_Umtausch(string strUmtNr) => throw new NotImplementedException("AI_Umtausch.AI_Umtausch(string)");
 		public AI_Umtausch(int iIndex) => throw new NotImplementedException("AI_Umtausch.AI_Umtausch(int)");
 		public AI_Umtausch()

@@ -28,7 +28,7 @@ namespace MiroRo.Misc
 		{
 			if (this.m_pEinstellungen == null)
 				this.m_pEinstellungen = Nativ.Zeiger<CAI_Einstellungen>(new object());
-		}  // AI_Einstellungen.cs:38 CS0103
+		}
 		public unsafe void FreeNative()
 		{
 			Nativ.Freigeben(this.m_pEinstellungen);
@@ -335,7 +335,7 @@ namespace MiroRo.Misc
 				sb.Append(c == '9' ? strArtikelNr[i++] : c);
 			}
 			return sb.Append(strArtikelNr.Substring(i)).ToString();
-		}  // AI_Fotobox.cs:78 CS0117
+		}
 		public static int PosInArtNrForm
 		{
 			get

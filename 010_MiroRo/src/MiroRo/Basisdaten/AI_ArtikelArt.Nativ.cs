@@ -1,0 +1,36 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_ArtikelArt
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pArtikelArt);
+		public unsafe AI_ArtikelArt()
+		{
+			this.m_pArtikelArt = Nativ.Zeiger<CAI_ArtikelArt>(new DBSatz("arti_art"));
+		}
+		public unsafe void ReleaseNative()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pArtikelArt);
+			this.m_pArtikelArt = null;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_ArtikelArt[] getObjList(bool bRefresh)
+		{
+			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.ArtikelArtColl(), bRefresh));
+			MiroRo.Basisdaten.AI_ArtikelArt[] a = new MiroRo.Basisdaten.AI_ArtikelArt[l.Count];
+			for (int i = 0; i < l.Count; i++)
+				a[i] = new MiroRo.Basisdaten.AI_ArtikelArt(Nativ.Zeiger<CAI_ArtikelArt>(l[i]));
+			return a;
+		}
+		public unsafe string getText(bool bRefresh, int iLen) => Satz.GetTrim("text", bRefresh);
+		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getText");
+		public unsafe int getMWST(bool bRefresh) => Satz.GetInt("mwst", bRefresh);
+		public unsafe int getEtArt(bool bRefresh) => Satz.GetInt("etart", bRefresh);
+		public unsafe double getAufschlag(bool bRefresh) => Satz.GetDouble("aufschlag", bRefresh);
+		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");
+		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");
+	}
+}

@@ -1,0 +1,147 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.Basisdaten
+{
+	partial class AI_Lieferant
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pLieferant);
+		public AI_Lieferant()
+		{
+		}
+		public unsafe void FreeNative()
+		{
+			if (this.m_bPtrToDelete) Nativ.Freigeben(this.m_pLieferant);
+			this.m_pLieferant = null;
+		}
+		public unsafe static MiroRo.Basisdaten.AI_Lieferant[] getObjList(MiroRo.Basisdaten.AI_Lieferant.SortModus modus, bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getObjList");
+		public unsafe static MiroRo.Basisdaten.AI_Lieferant getObject(string strNr, MiroRo.Basisdaten.AI_Lieferant.SortModus sort_liefnr, bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getObject");
+		public unsafe string getNummer(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getNummer");
+		public unsafe string getName1(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getName1");
+		public unsafe string getName2(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getName2");
+		public unsafe string getName3(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getName3");
+		public unsafe string getZusatz(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getZusatz");
+		public unsafe string getStrasse(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getStrasse");
+		public unsafe string getLand(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getLand");
+		public unsafe string getPLZ(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPLZ");
+		public unsafe string getOrt(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getOrt");
+		public unsafe int getSprache(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getSprache");
+		public unsafe string getEMail1(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEMail1");
+		public unsafe string getEMail2(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEMail2");
+		public unsafe string getREMail(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getREMail");
+		public unsafe string getVEMail(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVEMail");
+		public unsafe string getILN(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getILN");
+		public unsafe string getECC_LiefID(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getECC_LiefID");
+		public unsafe string getBestNr(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getBestNr");
+		public unsafe string getVon1(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon1");
+		public unsafe string getVon2(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon2");
+		public unsafe string getVon3(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon3");
+		public unsafe string getVon4(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon4");
+		public unsafe string getVon5(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon5");
+		public unsafe string getVon6(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon6");
+		public unsafe string getVon7(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon7");
+		public unsafe string getVon8(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon8");
+		public unsafe string getVon9(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon9");
+		public unsafe string getVon10(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getVon10");
+		public unsafe string getTxt1(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt1");
+		public unsafe string getTxt2(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt2");
+		public unsafe string getTxt3(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt3");
+		public unsafe string getTxt4(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt4");
+		public unsafe string getTxt5(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt5");
+		public unsafe string getTxt6(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt6");
+		public unsafe string getTxt7(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt7");
+		public unsafe string getTxt8(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt8");
+		public unsafe string getTxt9(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt9");
+		public unsafe string getTxt10(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTxt10");
+		public unsafe double getProz1(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz1");
+		public unsafe double getProz2(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz2");
+		public unsafe double getProz3(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz3");
+		public unsafe double getProz4(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz4");
+		public unsafe double getProz5(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz5");
+		public unsafe double getProz6(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz6");
+		public unsafe double getProz7(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz7");
+		public unsafe double getProz8(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz8");
+		public unsafe double getProz9(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz9");
+		public unsafe double getProz10(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getProz10");
+		public unsafe double getSkonto(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getSkonto");
+		public unsafe double getReklaRab(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getReklaRab");
+		public unsafe char getReklRabVon(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getReklRabVon");
+		public unsafe int getValuta(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getValuta");
+		public unsafe double getTrans_Kost(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getTrans_Kost");
+		public unsafe double getZoll(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getZoll");
+		public unsafe char getORDRSP_Preis(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getORDRSP_Preis");
+		public unsafe char getORDRSP_Rabatt(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getORDRSP_Rabatt");
+		public unsafe char getEck_Preis(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEck_Preis");
+		public unsafe char getEck_Typ(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEck_Typ");
+		public unsafe bool getWEContainerErzeugen(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getWEContainerErzeugen");
+		public unsafe bool getAufbestErzeugen(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getAufbestErzeugen");
+		public unsafe string getEDI_EMail(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEDI_EMail");
+		public unsafe string getZTR_ILN(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getZTR_ILN");
+		public unsafe bool getNoSelect(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getNoSelect");
+		public unsafe bool getEtiDruck(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getEtiDruck");
+		public unsafe string getFTP_Name(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Name");
+		public unsafe string getFTP_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Passwort");
+		public unsafe string getFTP_URL(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_URL");
+		public unsafe string getFTP_ZielOrdner(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_ZielOrdner");
+		public unsafe string getFTP_QuellOrdner(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_QuellOrdner");
+		public unsafe bool getSlsRptKeinVKist(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getSlsRptKeinVKist");
+		public unsafe string getFTP_Fingerprint(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Fingerprint");
+		public unsafe bool getFTP_Passiv(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Passiv");
+		public unsafe int getFTP_Port(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Port");
+		public unsafe int getFTP_Mode(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_Mode");
+		public unsafe string getSFTP_PrivateKeyPath(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getSFTP_PrivateKeyPath");
+		public unsafe string getFTP_LokalerZielOrdner(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_LokalerZielOrdner");
+		public unsafe string getFTP_LokalerQuellOrdner(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getFTP_LokalerQuellOrdner");
+		public unsafe string getSPoCCArtikelEingabe(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getSPoCCArtikelEingabe");
+		public unsafe int getLiefertEDIPreisgueltigkeiten(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getLiefertEDIPreisgueltigkeiten");
+		public unsafe bool getIst_WortmannWSTN(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getIst_WortmannWSTN");
+		public unsafe bool getLiefertSPoCCLagerMengen(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getLiefertSPoCCLagerMengen");
+		public unsafe string getPSV_Name(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_Name");
+		public unsafe string getPSV_Land(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_Land");
+		public unsafe string getPSV_Plz(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_Plz");
+		public unsafe string getPSV_Ort(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_Ort");
+		public unsafe string getPSV_Strasse(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_Strasse");
+		public unsafe string getPSV_EMail(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_EMail");
+		public unsafe string getPSV_AbwHersteMail(bool bRefresh) => throw new NotImplementedException("AI_Lieferant.getPSV_AbwHersteMail");
+		public unsafe bool setORDRSP_Rabatt(char cOrderRabatt, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setORDRSP_Rabatt");
+		public unsafe bool setORDRSP_Preis(char cOrderPreis, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setORDRSP_Preis");
+		public unsafe bool setEck_Preis(char cEck_Preis, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setEck_Preis");
+		public unsafe bool setEck_Typ(char cEck_Typ, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setEck_Typ");
+		public unsafe bool setWEContainerErzeugen(bool bWEContainer, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setWEContainerErzeugen");
+		public unsafe bool setAufbestErzeugen(bool bAufbest, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setAufbestErzeugen");
+		public unsafe bool setECC_LiefID(string strECC_LiefID, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setECC_LiefID");
+		public unsafe bool setEDI_EMail(string strEMail, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setEDI_EMail");
+		public unsafe bool setZTR_ILN(string strILN, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setZTR_ILN");
+		public unsafe bool setNoSelect(bool bNoSelect, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setNoSelect");
+		public unsafe bool setILN(string strILN, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setILN");
+		public unsafe bool setEtiDruck(bool bEtiDruck, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setEtiDruck");
+		public unsafe bool setFTP_Name(string strFTP_Name, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Name");
+		public unsafe bool setFTP_Passwort(string strFTP_Passwort, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Passwort");
+		public unsafe bool setFTP_URL(string strFTP_URL, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_URL");
+		public unsafe bool setFTP_ZielOrdner(string strFTP_ZielOrdner, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_ZielOrdner");
+		public unsafe bool setFTP_QuellOrdner(string strFTP_QuellOrdner, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_QuellOrdner");
+		public unsafe bool setFTP_Fingerprint(string strFTP_Fingerprint, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Fingerprint");
+		public unsafe bool setSFTP_PrivateKeyPath(string strSFTPPrivateKeyPath, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setSFTP_PrivateKeyPath");
+		public unsafe bool setSlsRptKeinVKist(bool bKeinVKist, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setSlsRptKeinVKist");
+		public unsafe bool setFTP_Passiv(bool bFTPPassiv, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Passiv");
+		public unsafe bool setFTP_Mode(int lFTPMode, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Mode");
+		public unsafe bool setFTP_Port(int lFTPPort, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_Port");
+		public unsafe bool setFTP_LokalerZielOrdner(string strFTP_LokalerZielOrdner, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_LokalerZielOrdner");
+		public unsafe bool setFTP_LokalerQuellOrdner(string strFTP_LokalerQuellOrdner, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setFTP_LokalerQuellOrdner");
+		public unsafe bool setSPoCCArtikelEingabe(string strSPoCCArtEing, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setSPoCCArtikelEingabe");
+		public unsafe bool setLiefertEDIPreisgueltigkeiten(int iLiefertEDIPreisgueltigkeiten, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setLiefertEDIPreisgueltigkeiten");
+		public unsafe bool setIst_WortmannWSTN(bool bIst_WortmannWSTN, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setIst_WortmannWSTN");
+		public unsafe bool setLiefertSPoCCLagerMengen(bool bLiefertSPoCCLagerMengen, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setLiefertSPoCCLagerMengen");
+		public unsafe bool setPSV_Name(string strPSV_Name, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_Name");
+		public unsafe bool setPSV_Land(string strPSV_Land, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_Land");
+		public unsafe bool setPSV_Plz(string strPSV_Plz, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_Plz");
+		public unsafe bool setPSV_Ort(string strPSV_Ort, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_Ort");
+		public unsafe bool setPSV_Strasse(string strPSV_Strasse, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_Strasse");
+		public unsafe bool setPSV_EMail(string strPSV_EMail, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_EMail");
+		public unsafe bool setPSV_AbwHersteMail(string strPSV_AbwHersteMail, bool bWrite) => throw new NotImplementedException("AI_Lieferant.setPSV_AbwHersteMail");
+		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
+		public unsafe bool loadWithILN(string strGLNNeu, bool bRefresh) => throw new NotImplementedException("AI_Lieferant.loadWithILN");
+		public AI_Lieferant(string strMandant, string strLiefNr) => throw new NotImplementedException("AI_Lieferant.AI_Lieferant(string, string)");
+	}
+}

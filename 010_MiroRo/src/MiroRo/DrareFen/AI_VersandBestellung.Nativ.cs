@@ -1,0 +1,116 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+
+namespace MiroRo.DrareFen
+{
+	partial class AI_VersandBestellung
+	{
+		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pVerBest);
+		public unsafe void initUnmanagedPtr(string strBestellNr) => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
+		public unsafe void initUnmanagedPtr() => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
+		public unsafe void kcj()
+		{
+			Nativ.Freigeben(this.m_pVerBest);
+			this.m_pVerBest = null;
+		}
+		public unsafe int getStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getStatus");
+		public unsafe bool getStatusExpo(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getStatusExpo");
+		public unsafe bool getNettoRechnungen(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getNettoRechnungen");
+		public unsafe int getZahlart(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getZahlart");
+		public unsafe bool getLieferAdr(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getLieferAdr");
+		public unsafe int getVS_Kosten(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getVS_Kosten");
+		public unsafe double getVS_Betrag(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getVS_Betrag");
+		public unsafe System.DateTime getBestDat(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBestDat");
+		public unsafe string getPlattform(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPlattform");
+		public unsafe string getPlattformStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPlattformStatus");
+		public unsafe string getOriginLabels(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginLabels");
+		public unsafe string getOriginDocuments(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginDocuments");
+		public unsafe string getOriginInvoices(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginInvoices");
+		public unsafe bool getOnlyOneShipping(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOnlyOneShipping");
+		public unsafe bool setStatus(int status, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setStatus");
+		public unsafe bool setZahlart(int iZahlart, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setZahlart");
+		public unsafe bool setStatusExpo(bool bExpo, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setStatusExpo");
+		public unsafe bool setNettoRechnungen(int i0, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setNettoRechnungen");
+		public unsafe bool setKundNr(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setKundNr");
+		public unsafe bool setIShopID(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setIShopID");
+		public unsafe bool setPlattform(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setPlattform");
+		public unsafe bool setBenutz1(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz1");
+		public unsafe bool setBenutz2(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz2");
+		public unsafe bool setBenutz3(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz3");
+		public unsafe bool setBenutz4(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz4");
+		public unsafe bool bucheVerkaeufe(string strPos, int iBuchungsStufe, System.DateTime dt) => throw new NotImplementedException("AI_VersandBestellung.bucheVerkaeufe");
+		public unsafe int berechneBestStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.berechneBestStatus");
+		public unsafe int aktualisiereBestStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.aktualisiereBestStatus");
+		public unsafe bool loadWithRechNr(string strDocNr) => throw new NotImplementedException("AI_VersandBestellung.loadWithRechNr");
+		public unsafe MiroRo.DrareFen.AI_VersandBestellung.STRUC_RECH[] getRechnungen(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getRechnungen");
+		public unsafe static MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilterAuswahl[] getBestellungen(MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter filter, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBestellungen");
+		public unsafe static bool druckeBestellungen(string[] vBestellungen, string strPersonal, bool bSofortdruck, bool bRefresh, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter filter) => throw new NotImplementedException("AI_VersandBestellung.druckeBestellungen");
+		public unsafe static bool druckeRechnungen(string[] vStrRechNr, bool bSofortdruck, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter p2) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnungen");
+		public unsafe static bool druckeRechnung(bool bLaufZettel, bool bDruckImStapel, ATL.NativeResource* pstrBemerkung, int i3, TaldeVik.CDateiObject* VSK_RECH, TaldeVik.CDateiObject* VSP_RECH, TaldeVik.CDateiObject* VSP_BEST, TaldeVik.CDateiObject* VSK_BEST, TaldeVik.CDateiObject* VST_RECH, TaldeVik.CDateiObject* VST_REPO, TaldeVik.CDateiObject* VST_BEST, TaldeVik.CDateiObject* VST_BEPO, TaldeVik.CDateiObject* VSP_BRAB, TaldeVik.CDateiObject* VSAMAZON, TaldeVik.CDateiObject* ARTIKEL, TaldeVik.CDateiObject* EAN_CODE, TaldeVik.CDateiObject* KUNDEN, TaldeVik.CDateiObject* OR_ARTIK, TaldeVik.CDateiObject* OR_ARTGR, TaldeVik.CDateiObject* AUSW001, TaldeVik.CDateiObject* AUSW004, TaldeVik.CDateiObject* AUSWARTIKEL, TaldeVik.CDateiObject* AUSWKUNDEN) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
+		public unsafe static bool druckeZweitRechnungProFil(string strRechNr, string strPersonal, bool bSofortdruck) => throw new NotImplementedException("AI_VersandBestellung.druckeZweitRechnungProFil");
+		public unsafe bool stornierePositionOR(string filialeNr, int i1, string str2, int menge, int isrueckgabe) => throw new NotImplementedException("AI_VersandBestellung.stornierePositionOR");
+		public unsafe bool stornierePosition(string str0, string str1, int menge, int isrueckgabe3) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
+		public unsafe bool stornierePosition(int i0, string str1, string str2, int menge, int rueckgabe2) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
+		public unsafe static bool druckeLieferschein(string strLiefNr, string strPersonal, bool bSofortdruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.druckeLieferschein");
+		public unsafe static bool exportiereRechnungZuPaketDienst(string strRechNr, int i1) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungZuPaketDienst");
+		public unsafe static bool pollDHL_DPD_UPS(string strRechNr, bool bAusRechnung, int i2) => throw new NotImplementedException("AI_VersandBestellung.pollDHL_DPD_UPS");
+		public unsafe static bool druckeGutschrift(int iTyp, string strBestNr, string strLfdNr, string strPersonal, bool bSofortdruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.druckeGutschrift");
+		public unsafe static bool druckeGutschriften(int iTyp, string[] vStrGutsNr, bool bSofortdruck, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter p3) => throw new NotImplementedException("AI_VersandBestellung.druckeGutschriften");
+		public unsafe bool IstPersistent(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.IstPersistent");
+		public unsafe static bool exportiereRechnungsdaten(System.DateTime dtVon, System.DateTime dtBis, bool bNurNeue, bool bNurGutschFuerExpRech, string strZielDVZ, string strFirma, object p6) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungsdaten");
+		public unsafe static bool exportiereRechnungsdaten(System.DateTime dtVon, System.DateTime dtBis, bool bNurNeue, bool bNurGutschFuerExpRech, string strZielDVZ, string Empty, string[] vStrShops) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungsdaten");
+		public unsafe double getAnzahlung(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getAnzahlung");
+		public unsafe static bool schreibeRechnung(System.IO.StreamWriter fs, TaldeVik.DBDatei VSK_RECH, int i2, bool bRefresh, TaldeVik.DBDatei VSK_BEST, string strRechNr, double dAnzahlung, double dAnzahlung7, bool bRefresh8, double d9) => throw new NotImplementedException("AI_VersandBestellung.schreibeRechnung");
+		public unsafe static long insert(int lPersonal, MiroRo.Kunden.AI_Kunde Kunde, MiroRo.Kunden.AI_Kunde.STRUCT_BV bankv, int lIShopId, MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT BestKopf, MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS[] vPos, string strVerkaufsFiliale) => throw new NotImplementedException("AI_VersandBestellung.insert");
+		public unsafe void closeDateien() => throw new NotImplementedException("AI_VersandBestellung.closeDateien");
+		public unsafe System.Collections.Generic.SortedList<string, int[]> getBlockBestandProFil(string strIArtNr, string[] vInPutFils, bool bUnbearbeitetBlocken, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockBestandProFil");
+		public unsafe static int[] getBlockFilBestand(string strIArtNr, string strFil, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockFilBestand");
+		public unsafe static int[] getBlockAllBestand(string strIArtNr, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockAllBestand");
+		public unsafe static MiroRo.DrareFen.AI_VersandBestellung.SVersandBest[] getKundenBestellungen(string strIArtNr, string[] p1) => throw new NotImplementedException("AI_VersandBestellung.getKundenBestellungen");
+		public unsafe static int loescheBestellungen(System.Collections.Generic.List<string> vStrBestNr, bool bMitPlausi, bool bMitPDF, System.Windows.Forms.IWin32Window rfParentWnd, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.loescheBestellungen");
+		public unsafe static bool loescheBestellung(string strBestNr, bool bMitPlausi, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.loescheBestellung");
+		public unsafe void ExecuteFinalizer() => throw new NotImplementedException("AI_VersandBestellung.ExecuteFinalizer");
+		public unsafe bool setPosWEErwartet(string strPos, string strFil, string strDekade, string strMonat, string strJahr, string strAufNrInt, string Empty) => throw new NotImplementedException("AI_VersandBestellung.setPosWEErwartet");
+		public unsafe int storniere(bool bNurOffene, string strPersonal, int iEtiDruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.storniere");
+		public unsafe bool stornierePosition(string strPos, string strPersonal, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
+		public unsafe bool stornierePosition(int iPos, string strPersonal, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
+		public unsafe bool erledigePos(bool bVerkauft, string strPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.erledigePos");
+		public unsafe bool erledigePos(bool bVerkauft, int iPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.erledigePos");
+		public unsafe bool storniereErledigePos(string strPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.storniereErledigePos");
+		public unsafe bool storniereErledigePos(int iPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.storniereErledigePos");
+		public unsafe static bool sendMailToCustomer(int iTrigger, System.Collections.Generic.List<string> listBestNr, object p2) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
+		public unsafe static bool sendMailToCustomer(int iTrigger, int i1, string strBestNr, string strRechNr, bool bRechnungsNr, System.Net.Mail.SendCompletedEventHandler handler) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
+		public unsafe static bool sendMailToCustomer(string strMailParamID, string strBestNr, string strRechNr, int iMailTrigger, object p4) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
+		public unsafe static string getPDFFileNameRech(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameRech");
+		public unsafe static string getPDFFileNameLief(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLief");
+		public unsafe static string getPDFFilePath(string strDokNr, int iModus, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePath");
+		public unsafe static bool erzeugeRechnungsAUSW(TaldeVik.CDateiObject* AUSW001, NativeResource* strTempDir, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.erzeugeRechnungsAUSW");
+		public unsafe static bool pollDHL_DPD_UPS(TaldeVik.CDateiObject* VSK_RECH, CAI_Kunde* pKunde, double dRechSum, double dGewicht, bool bAusRechnung, int idhl, NativeResource* strFiliale) => throw new NotImplementedException("AI_VersandBestellung.pollDHL_DPD_UPS");
+		public unsafe static void reimportDPD() => throw new NotImplementedException("AI_VersandBestellung.reimportDPD");
+		public unsafe static bool reimportDHL(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.reimportDHL");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionen(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionen");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenDezentral(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenDezentral");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenLantenia(int lIShopId, string strVerkFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenLantenia");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenSyraren(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenSyraren");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenVelroDex(int i0, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenVelroDex");
+		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenStandard(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenStandard");
+		public unsafe static bool makeELO(TaldeVik.CDateiObject* VSK_GUTS, int iPapierart) => throw new NotImplementedException("AI_VersandBestellung.makeELO");
+		public unsafe int getHerkunft(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getHerkunft");
+		public unsafe static bool sendMailToCustomer(string strEmail, string str1, string strRechNr, int i3, System.Net.Mail.SendCompletedEventHandler p4) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
+		public unsafe static void addError2Prot(MiroRo.DrareFen.AI_VersandBestellung.AKTION CYVIMEXMAILER, string str1, string Message) => throw new NotImplementedException("AI_VersandBestellung.addError2Prot");
+		public unsafe bool sendeStatusMeldung(int iTrigger, bool bReadConfig, STATUS_MESSAGE aktion, SortedList<string, int> slistPos) => throw new NotImplementedException("AI_VersandBestellung.sendeStatusMeldung");
+		private static bool druckeRechnung(string strRechNr, string strPersonal, int iModus, bool bSofortdruck, string strBemerkung, string strPDFPfad, bool bDruckImStapel) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
+		public static string getPDFFilePathRech(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathRech");
+		public static string getPDFFilePathLief(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLief");
+		public unsafe int getAnzPosVersandt(int iPos) => throw new NotImplementedException("AI_VersandBestellung.getAnzPosVersandt");
+		public unsafe static string getPDFFileNameLabel(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabel");
+		public unsafe static string getPDFFileNameLabelRet(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabelRet");
+		public unsafe static string holeNaechsteNachlassNr(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteNachlassNr");
+		public unsafe static string getPDFFilePathLabel(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabel");
+		public unsafe static string getPDFFilePathLabelRet(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabelRet");
+		public unsafe static string getPDFFileName(string strfile, int iModus) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileName");
+		public unsafe static System.Collections.Generic.SortedList<string, System.Collections.Generic.SortedList<string, int[]>> getBlockBestandDorraTor() => throw new NotImplementedException("AI_VersandBestellung.getBlockBestandDorraTor");
+		public unsafe bool setPlattformStatus(string strPlattformstatus, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setPlattformStatus");
+	}
+}

@@ -5,7 +5,6 @@ using System.IO;
 using HisCloudLib;
 
 using RestSharp;
-using HisSqlLib100.DB;
 using MiroRo.Misc;
 using Newtonsoft.Json.Linq;
 using Newtonsoft.Json;

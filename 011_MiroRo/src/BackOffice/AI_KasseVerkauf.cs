@@ -5,7 +5,6 @@ using System.Windows.Forms;
 
 using TaldeVik;
 using HisExc;
-using TaldeVik.Kernel;
 
 using MiroRo.Basisdaten;
 using MiroRo.Artikel;

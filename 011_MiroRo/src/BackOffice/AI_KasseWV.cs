@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using TaldeVik;
-using TaldeVik.Misc;
 using MiroRo.Misc;
 
 namespace MiroRo.BackOffice

@@ -2,10 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Windows.Forms;
-using TaldeVikNet100.Sql;
-using TaldeVikNet100;
 using TaldeVik;
-using TaldeVikNet100.Shared;
 
 namespace MiroRo.BackOffice
 {

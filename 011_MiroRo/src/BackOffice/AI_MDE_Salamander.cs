@@ -5,11 +5,8 @@ using System.Text;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 using System.Text.RegularExpressions;
-using TaldeVikNet100.Sql;
-using TaldeVikNet100;
 using TaldeVik;
 using System.IO;
-using TaldeVikNet100.Shared;
 using MiroRo.Basisdaten;
 
 

@@ -8,10 +8,8 @@ using NDim = SpreadsheetGear.Drawing;
 using PTO = SpreadsheetGear;
 using SgUt = SpreadsheetGear.Utility;
 using MiroRo.Basisdaten;
-using HisGuiNet.BasisDial;
 using MiroRo.Artikel;
 using MiroRo.Kasse;
-using MiroRo.Misc.ParkTorsavex;
 using System.Collections;
 using Microsoft.VisualBasic.FileIO;
 

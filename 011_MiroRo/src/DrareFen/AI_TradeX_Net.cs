@@ -638,7 +638,7 @@ namespace MiroRo.DrareFen
                                         // dtStart is used so that every record closed in one run
                                         // gets the same completion timestamp.
                                         TXSTATUS.Put("ERLEDIGT", dtStart.ToString("yyyyMMddHHmmss"));
-                                        this.schreibeDebugDatei(string.Format("  Export-ID ist komplett abgearbeitet, Erledigt-Datum wurde gesetzt", strExportID));
+                                        this.schreibeDebugDatei(string.Format("  Export-ID {0} ist komplett abgearbeitet, Erledigt-Datum wurde gesetzt", strExportID));
                                     }
                                     TXSTATUS.unlock();
                                 }

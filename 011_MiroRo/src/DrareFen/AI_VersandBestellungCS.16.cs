@@ -11,9 +11,7 @@ using HisCloudLib;
 using HisCloudLib.Basis;
 using HisSqlLib;
 using TaldeVik;
-using HisControl;
 using MiroRo.Misc;
-using MiroRo.HisOP;
 
 namespace MiroRo.DrareFen
 {
@@ -21,7 +19,7 @@ namespace MiroRo.DrareFen
     /// Groups the shipping order helpers that talk to the garreRel order platform, along with the
     /// row shape used for central-warehouse positions.
     /// </summary>
-    public class AI_VersandBestellungCS : AI_VersandBestellung
+    public partial class AI_VersandBestellungCS : AI_VersandBestellung
     {
         /// <summary>
         /// Discount entry: a value and the invoice number it belongs to, on top of the discount
@@ -90,7 +88,7 @@ namespace MiroRo.DrareFen
                 }
                 else
                 {
-                    strFehlerText = string.Format("Fehler bei upload Rechnung  LineId {0} zu OrderId in garreRel:\n", strRechnungNr, lOrderId) + response.getFehlertext(true);
+                    strFehlerText = string.Format("Fehler bei upload Rechnung {0} zu OrderId {1} in garreRel:\n", strRechnungNr, lOrderId) + response.getFehlertext(true);
                 }
             }
             finally

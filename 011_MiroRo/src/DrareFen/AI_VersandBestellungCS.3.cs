@@ -9,7 +9,6 @@ using MiroRo.Artikel;
 using MiroRo.Umlagern;
 using MiroRo.Umtausch;
 using MiroRo.Misc;
-using HisSqlLib.MSSQL;
 
 namespace MiroRo.DrareFen
 {

@@ -2,23 +2,18 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using TaldeVik;
-using TaldeVikSpez;
 using HisCloudLib.Basis;
 using HisSqlLib;
-using HisPlugIn;
 using System.Data;
 using MiroRo.Basisdaten;
 using PdfSharp;
 using PdfSharp.Pdf;
 using PdfSharp.Drawing;
 using System.Net.Mail;
-using TaldeVik.JsonCS;
 using System.Transactions;
 using System.Net.Sockets;
 using HisCloudLib;
 using HisCloudLib.DocStore;
-using HisTaxSpezifika;
-using MiroRo.Kassenbuch;
 
 namespace MiroRo.DrareFen
 {

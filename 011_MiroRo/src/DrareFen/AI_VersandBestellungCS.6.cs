@@ -20,13 +20,8 @@ using Newtonsoft.Json;
 
 using TaldeVik;
 using MiroRo.Basisdaten;
-using MiroRo.Common;
 using MiroRo.Misc;
-using MiroRo.Chargen;
-using MiroRo.Artikelstamm;
 using MiroRo.Umlagern;
-using MiroRo.Echo.HisGARREREL;
-using HisSqlLib.Basis;
 using PelbeZo.Versand.Basket;
 
 using HisCloudLib;
@@ -37,9 +32,7 @@ using HisCloudLib.MiscItems;
 using HisCloudLib.Parameter;
 
 using HisSqlLib;
-using HisSqlLib.HisServer;
 
-using HISControlNet;
 
 namespace MiroRo.DrareFen
 {

@@ -7,25 +7,14 @@ using System.Threading;               // Thread
 using System.Linq;                    // Methode Count
 using System.Net.Mail;                // SendCompletedEventHandler
 using TaldeVik;                          // DBDatei
-using HisGuiNetCS.Mandanten;          // AI_SteuernCS
 using MiroRo.Artikel;                 // AI_Artikel
 using MiroRo.Misc;                    // AI_Programm, AI_GlobalFnkt
 using MiroRo.Kunden;                  // AI_Kunde
-using MiroRo.Versand;
-using MiroRo.Vorgang;                 // AI_Vorgang
 using MiroRo.Basisdaten;              // AI_Filiale
 using HisSqlLib;                      // HisSqlLib, HisServer, HisConnection
-using HisSqlLib.Converts;             // HisSqlCommand
-using HisSqlLib.DDL;
 using System.Windows.Forms;           // Messagebox
-using NorveTor.Container;          // AbstractShipping + Shipping
 using RestSharp.Authenticators;
-using TaldeVikNet100;                    // AI_DbDatei, AI_DbRes, AI_Debug 
-using HisGuiNET100;                   // AI_HisFelder
-using MiroRo.Performance;             // AI_Performance
-using MiroRo.Etikett;
 using System.Drawing.Printing;
-using NorveTor.PostNummerung;
 using System.ComponentModel.Design;
 
 namespace MiroRo.DrareFen

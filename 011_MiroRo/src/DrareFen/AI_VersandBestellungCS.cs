@@ -7,8 +7,6 @@ using System.IO;
 using TaldeVik;
 using System.Windows;
 using Excel5=SpreadsheetGear;
-using MiroRo.HisServices;
-using MiroRo.HisServices.PelbeZoService;
 using MiroRo.BrisaTia;
 using Newtonsoft.Json;
 using System.Web;

@@ -81,8 +81,7 @@ namespace MiroRo.IPC
         {
             try
             {
-                AI_VersandBestellungCS.DZVstorniereRechnung(String.Format(String.Format("{{0:D0{0}}}", AI_VersandBestellung.LenRechNr), iRechNr), true, true);
-                return true;
+                return AI_VersandBestellungCS.DZVstorniereRechnung(String.Format(String.Format("{{0:D0{0}}}", AI_VersandBestellung.LenRechNr), iRechNr), true, true);
             }
             catch (Exception)
             {
@@ -279,6 +278,7 @@ namespace MiroRo.IPC
                             out oDZVVersandPapiere.m_strPDFLabel,
                             out oDZVVersandPapiere.m_strFormatLieferschein, out oDZVVersandPapiere.m_strFormatRechnung, out oDZVVersandPapiere.m_strFormatLabel);
                     }
+                    oDZVVersandPapiere.m_bOK = ((oDZVVersandPapiere.m_strPDFRechnung.Length > 0) && (oDZVVersandPapiere.m_strPDFLabel.Length > 0));
                 }
             }
             catch (Exception exDBC)

@@ -1,11 +1,9 @@
 using TaldeVik;
 using HisExc;
-using MiroRo.Anfa;
 using MiroRo.Artikel;
 using MiroRo.Basisdaten;
 using MiroRo.Drucken;
 using MiroRo.Misc;
-using HISControl.Fenster;
 using HISForm.Tools;
 using System;
 using System.Windows.Forms;

@@ -11,7 +11,6 @@ using System.Management;
 // DB
 using TaldeVik;
 // ihs
-using HISMail;
 #endregion using
 namespace MiroRo.Lizenz
 {
@@ -312,7 +311,7 @@ namespace MiroRo.Lizenz
 
                                     try
                                     {
-                                        if (HISMail.SendEmail(slistEmpfaenger, strAbsender, strSubject, strBody, strAnmeldeName, strPasswort, strSMTPServer, iPort, slistAttachedFiles, bSSL, strlEmpfaengerBCC, listEmbeddedAttachements, bHTML))
+                                        if (HISMail.SendEmail(slistEmpfaenger, strAbsender, strSubject, strBody, strAnmeldeName, strPasswort, strSMTPServer, iPort, slistAttachedFiles, bSSL, null, strlEmpfaengerBCC, bHTML))
                                         {
                                             // The INI is written only after a successful send,
                                             // with the encrypted new string. The next call then

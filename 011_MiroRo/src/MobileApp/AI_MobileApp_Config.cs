@@ -7,10 +7,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using System.Windows.Forms;
 using MiroRo;
-using MiroRoNET;
-using sql;
-using file_searcher;
-using cls_util;
 
 namespace MiroRo.MobileApp
 {

@@ -2,11 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
-using HisAll;
 using TaldeVik;
 using HISForm.Tools;
-using HisSql;
-using HisGuiNet;
 using MiroRo.Misc;
 
 namespace MiroRo.MobileApp

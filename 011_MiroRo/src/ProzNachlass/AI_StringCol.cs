@@ -4,7 +4,6 @@ using System.Collections;
 
 using MiroRo.ProzNachlass;
 using TaldeVik;
-using TaldeVik.Global;
 using HisExc;
 
 namespace MiroRo.ProzNachlass

@@ -22,7 +22,7 @@ namespace MiroRo.BackOffice
 	/// </summary>
 	/// <remarks>Diese Klasse repraesentiert einen einzelenen Satz der Tabelle VERKFEHL (KASSENVERKAUF),
 	/// auch wenn noch kein Satz fuer ein Objekt existiert</remarks>
-	public class AI_KasseVerkauf : MdlBase.AI_Modell
+	public class AI_KasseVerkauf : AI_Modell
 	{
 		#region Klassenattribute
 

@@ -226,7 +226,7 @@ namespace MiroRo.BackOffice
                     }
                     if (!slistFilialeKassentagVorhanden[oVT.m_strFiliale].ContainsKey(dtFilialDatum))
                     {
-                        slistFilialeKassentagVorhanden[oVT.m_strFiliale].Add(dtFilialDatum, 0 < Misc.Misc.SucheKassentag(oVT.m_strFiliale, dtFilialDatum));
+                        slistFilialeKassentagVorhanden[oVT.m_strFiliale].Add(dtFilialDatum, 0 < Misc.SucheKassentag(oVT.m_strFiliale, dtFilialDatum));
                     }
                     if (slistFilialeKassentagVorhanden[oVT.m_strFiliale][dtFilialDatum])
                     {
@@ -244,7 +244,7 @@ namespace MiroRo.BackOffice
                     // 2-digit size position, for example "12345607" is article "123456" at size
                     // position 07. The article must also be loaded into oArtikel with the same
                     // number.
-                    strIGr = Misc.Misc.getArtikelGroesse(ref oArtikel, oVT.m_strIArtNr, 0, "", oVT.m_strGroesseDruck, true, slistFilialeMandant[oVT.m_strFiliale], iArtikelLen);
+                    strIGr = Misc.getArtikelGroesse(ref oArtikel, oVT.m_strIArtNr, 0, "", oVT.m_strGroesseDruck, true, slistFilialeMandant[oVT.m_strFiliale], iArtikelLen);
                     if (strIGr.Length < 6 || strIGr.Substring(0, 6) != oVT.m_strIArtNr || !oArtikel.istGueltig() || oArtikel.getIArtNr() != oVT.m_strIArtNr)
                     {
                         dictFehlerAdd(ref dictFehler, iZeilenNr, new AI_BackofficeFehlermeldung(117, 2, 45, oVT.m_strIArtNr));

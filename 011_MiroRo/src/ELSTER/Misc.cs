@@ -644,8 +644,8 @@ namespace MiroRo.ELSTER
         public static bool ELSTERSonderfunktionenOK()
         {
             // Both special functions must have a timestamp recorded in the INI.
-            return MiroRoNet.MiroRoNET.GetIni("Sonderfunktionen", "ELSTERDatenAusKassensicherungen_DatumZeit", "", getIniDatei()) != string.Empty
-                && MiroRoNet.MiroRoNET.GetIni("Sonderfunktionen", "InbetriebnahmedatumAusAbschlussdaten_DatumZeit", "", getIniDatei()) != string.Empty;
+            return MiroRoNET.GetIni("Sonderfunktionen", "ELSTERDatenAusKassensicherungen_DatumZeit", "", getIniDatei()) != string.Empty
+                && MiroRoNET.GetIni("Sonderfunktionen", "InbetriebnahmedatumAusAbschlussdaten_DatumZeit", "", getIniDatei()) != string.Empty;
         }
 
 		public static bool checkELSTERMeldungJN()
@@ -773,7 +773,7 @@ namespace MiroRo.ELSTER
                 // Pruefen, Datum Ausserbetriebnahme vor ELSTER-Anlaufdatum
                 if (s_strMeldungN_AusserbetriebnahmeBisDatumISO == null)
                 {
-                    s_strMeldungN_AusserbetriebnahmeBisDatumISO = MiroRoNet.MiroRoNET.GetIni("Allgemein", "MeldungN_AusserbetriebnahmeBisDatumISO", "20250630", getIniDatei());
+                    s_strMeldungN_AusserbetriebnahmeBisDatumISO = MiroRoNET.GetIni("Allgemein", "MeldungN_AusserbetriebnahmeBisDatumISO", "20250630", getIniDatei());
                 }
                 if (oKasse.getAusserbetriebnahmeDatumISO().Trim() != string.Empty)
                 {

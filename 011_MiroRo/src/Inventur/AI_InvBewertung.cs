@@ -2004,7 +2004,7 @@ namespace MiroRo.Inventur
             {
                foreach (AI_Filter.INFO_STRUCT fi in filter.getFilterInfos())
                {
-                  if (fi.infoTyp == AI_Filter.INFO_TYPEN.I_MERKER)
+                  if (fi.infoTyp == AI_Filter.INFO_TYP.FIL_MERKER)
                   {
                      AI_Filter.strVonBisListe sVBL = (AI_Filter.strVonBisListe)fi.rfInfo;
                      if (sVBL.m_vstrAuswahl != null && sVBL.m_vstrAuswahl.Length > 0)

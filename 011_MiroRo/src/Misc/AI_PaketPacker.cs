@@ -515,7 +515,7 @@ namespace MiroRo.Misc
                 // The PKT_KOPF counter is held while the next ID is chosen and the header is
                 // appended, so two writers cannot pick the same ID. It is released before the item
                 // lines are written.
-                using (MiroRo.AI_Zaehler azKunde = new AI_Zaehler(AI_Zaehler.ZAEHLER_ID.PKT_KOPF, true))
+                using (MiroRo.Misc.AI_Zaehler azKunde = new AI_Zaehler(AI_Zaehler.ZAEHLER_ID.PKT_KOPF, true))
                 {
                     if (!azKunde.istGueltig()) { return -1; }
 

@@ -17,6 +17,15 @@ namespace MiroRo
 		private static int s_iTimeOut = 30 * 1000;                                              // 30 Sekunden ist allgemein ok.
 		private static int s_iStandardTimeOut = 30 * 1000;                                      // 30 Sekunden ist allgemein ok.
 
+		/// <summary>
+		/// Error codes of the cloud's answers ("errorcode"); 0 is success.
+		/// </summary>
+		public enum Errorcode
+		{
+			FEHLER_AI_KUNDENKENNUNG = 23,                                                       // {"errortext":"Angegebene AI-Kundenkennung ist nicht vorhanden","errorcode":23}
+			FEHLER_UNBEKANNT = (int)HisCloudLib.Basis.Errorcode.Unknown
+		}
+
 		#region TimeOut
 		public static void setTimeOut(int iTimeOut)
 		{

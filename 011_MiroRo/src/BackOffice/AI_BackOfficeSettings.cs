@@ -96,7 +96,8 @@ namespace MiroRo.BackOffice {
         public enum WV_BestandAusAlternativFilialenModus : int {
             NichtBeruecksichtigen = 0,
             DirektInAnFilialeVerschieben = 1,
-            InVonFilialeVerschieben = 2
+            InVonFilialeVerschieben = 2,
+            Aus = NichtBeruecksichtigen
         }
         //hier mandantenabhängig
         public enum WV_AutoErlAnfMitAusgangDatummodus : int {

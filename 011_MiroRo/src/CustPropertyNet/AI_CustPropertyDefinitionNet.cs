@@ -218,13 +218,13 @@ namespace MiroRo.CustPropertyNet
 			// Letters are matched in either case. B and L both mean boolean, and any other code,
 			// including an empty one, becomes CHAR.
 			if (strDatatype == "N" || strDatatype == "n")
-				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.NUM;
+				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUM;
 			else if (strDatatype == "D" || strDatatype == "d")
-				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.DATUM;
+				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_DATE;
 			else if (strDatatype == "B" || strDatatype == "b" || strDatatype == "L" || strDatatype == "l")
-				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.BOOLEAN;
+				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_BOOL;
 			else
-				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CHAR;
+				propDef.m_strDatatype = Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_ALPHA;
 			propDef.m_iLaenge = DEFPROPS.GetInt("LAENGE");
 			propDef.m_iDezimalstellen = DEFPROPS.GetInt("DEZ");
 			propDef.m_bMitListe = DEFPROPS.GetBool("MITLISTE");
@@ -632,7 +632,7 @@ namespace MiroRo.CustPropertyNet
 								{
 	                                // For numeric properties the key is normalized, so "007" is
 	                                // stored as "7". A key that is not an integer is left as read.
-	                                if (m_strDatatype == Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.NUM)
+	                                if (m_strDatatype == Artikel.AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUM)
 	                                {
 	                                    try
 	                                    {

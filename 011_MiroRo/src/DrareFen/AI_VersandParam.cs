@@ -785,6 +785,7 @@ namespace MiroRo.DrareFen
                 AUSLAND			= 11,	// Software24 Ausland, kein Rückscheinformular
 				AUSLAND_RUECK	= 12,	// Software24 Ausland, Rückscheinformular aktiv
 				AUSLAND_TRACK	= 13,   // DHL-Webschnittstelle für Ausland
+				HSP				= 20,	// DHL, Inland oder Ausland nach der Produktnummer
             }
 			#endregion
 		}

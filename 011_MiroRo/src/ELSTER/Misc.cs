@@ -26,6 +26,8 @@ namespace MiroRo.ELSTER
             , Bruttomeldung = 11   
             , Anmeldung = 20   
             , Abmeldung = 30   
+            , Keine = LEER
+            , UNDEFINIERT = LEER
             };
 
 		public enum ELSTER_ExportJ_Grund 

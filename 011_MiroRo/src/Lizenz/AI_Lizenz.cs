@@ -295,7 +295,7 @@ namespace MiroRo.Lizenz
                                     // This indexes [0] on the company list, so an empty list
                                     // throws. That exception, and any other before sending, is
                                     // caught by the outer handler as "Fehler 2".
-                                    using (MiroRo.Basisdaten.AI_Firma firma = MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.Nummer)[0])
+                                    using (MiroRo.Basisdaten.AI_Firma firma = MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.sort_nr)[0])
                                     {
                                         if (firma.isValid())
                                         {

@@ -18,7 +18,7 @@ namespace MiroRo.MobileApp
         private String    m_strNotiz;
         private int       m_iStationsNr        = 0;
 
-        public enum EMobileApp_Filialanzeige { ALLE, Whitelist, Blacklist };
+        public enum EMobileApp_Filialanzeige { ALLE, Whitelist, Blacklist, Alle = ALLE };
         public enum EMobileApp_FilialName
         {
             FililalNr             ,
@@ -28,7 +28,7 @@ namespace MiroRo.MobileApp
             FililalNr_und_Name1   ,
             Name1_und_Name2
         }
-        public enum EMobileApp_VerwandtschaftenModellfamilie { NICHT_ANZEIGEN, MitBestand, MitEinsatz };
+        public enum EMobileApp_VerwandtschaftenModellfamilie { NICHT_ANZEIGEN, MitBestand, MitEinsatz, KeineAnzeige = NICHT_ANZEIGEN };
 
         private bool    m_bUmsatzVergleichszeitraumHIS = true;
         private bool    m_bUmsatzEinstellungenGlobal   = true;

@@ -929,7 +929,9 @@ namespace MiroRo.DrareFen
 			
 			SCHUHE_DE = 1,
 			
-			NO_FREMD = 0
+			NO_FREMD = 0,
+			
+			IDStdFTP = 3
 		}
 	}
 }

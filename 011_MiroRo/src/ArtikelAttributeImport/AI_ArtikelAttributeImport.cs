@@ -1030,7 +1030,7 @@ namespace MiroRo.ArtikelAttributeImport
                 slistZeileWertFehler = new SortedList<int, List<AI_ArtikelAttributeImport_Fehler>>();
             }
             SortedList<int, SortedList<int, string>> slistSpalteZeile = getSpaltenZeilenCSVDatei(strCSVDatei, oSettings.Zeichensatz, ref slistZeileFehlerCode, ref iZeileMax);
-            if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+            if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
             {
                 // In name mode the header texts become the mapping. If a name appears twice, its
                 // first column wins.
@@ -1049,7 +1049,7 @@ namespace MiroRo.ArtikelAttributeImport
             // Stays 0 when the ID column name is not found. Columns start at 1, so every row then
             // fails with ArtikelIDUngueltig.
             int iSpalteArtikelID = 0;
-            if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+            if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
             {
                 string strSpalteNameArtikelID = oSettings.getSpalteNameArtikelID();
                 if (slistSpaltenmappingName.ContainsKey(strSpalteNameArtikelID))
@@ -1083,7 +1083,7 @@ namespace MiroRo.ArtikelAttributeImport
                     if ((oAttribut.HISAttribut != string.Empty) && (oAttribut.HISAttribut != s_strHISArtikelID))
                     {
                         int iSpalte = 0;
-                        if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+                        if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
                         {
                             if (slistSpaltenmappingName.ContainsKey(oAttribut.SpalteName))
                             {
@@ -1140,7 +1140,7 @@ namespace MiroRo.ArtikelAttributeImport
                         {
                             // In name mode the name alone must match. In number mode, the column
                             // number must match too.
-                            if ((oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name) || (oArtikel.Attribute[i].SpalteNr == oAttributSettings.SpalteNr))
+                            if ((oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME) || (oArtikel.Attribute[i].SpalteNr == oAttributSettings.SpalteNr))
                             {
                                 oArtikel.Attribute[i] = new AI_ArtikelAttributeImport_Attribut(oArtikel.Attribute[i].Wert, oAttributSettings);
                                 // Only the first matching setting is applied. Attributes without a

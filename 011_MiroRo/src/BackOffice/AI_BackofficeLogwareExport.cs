@@ -147,7 +147,7 @@ namespace MiroRo.BackOffice
             Int32 k, cnt, maxcnt;
 
 
-            using (Misc.AI_Einstellungen Einstellungen = new Misc.AI_Einstellungen())
+            using (MiroRo.Misc.AI_Einstellungen Einstellungen = new MiroRo.Misc.AI_Einstellungen())
             {
                 bUsaSalamander = Einstellungen.getSalamander();
             }

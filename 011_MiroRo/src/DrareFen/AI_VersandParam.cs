@@ -8,7 +8,7 @@ namespace MiroRo.DrareFen
 	/// <summary>
 	/// Klasse enthält alle Parameter, die zur Abwicklung des Versands notwendig sind
 	/// </summary>
-	public class AI_VersandParam : AI_Modell
+	public partial class AI_VersandParam : AI_Modell
 	{
 		public AI_VersandParam() : base()
 		{

@@ -1091,7 +1091,7 @@ namespace MiroRo.ELSTER
                 // empty setting gives an empty list.
                 List<string> listEmpfaenger = new List<string>(oELSTER_Settings.EMailHinweis_Empfaenger.Trim().Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
                 List<string> listKopie = new List<string>(oELSTER_Settings.EMailHinweis_Kopie.Trim().Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
-                if (BrireRex.BrireRex.SendEmail(
+                if (HISMail.SendEmail(
                     listEmpfaenger,
                     oELSTER_Settings.EMailHinweis_Absender.Trim(),
                     strEMailSubject,

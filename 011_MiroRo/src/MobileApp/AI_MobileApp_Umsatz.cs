@@ -8,6 +8,17 @@ using MiroRo.Misc;
 
 namespace MiroRo.MobileApp
 {
+    public enum EMobileApp_Umsatz_Modus { Jahresumsatz, Monatsumsatz, Tagesumsatz };
+
+    /// <summary>
+    /// Kinds of a till line (field ART of VERKTEMP), numbered as the tills number them.
+    /// </summary>
+    public static class EVerkTempArt
+    {
+        public const int Rueckgabe = 7;
+        public static int Rueckkauf => throw new NotImplementedException("EVerkTempArt.Rueckkauf");
+    }
+
     public class AI_MobileApp_Umsatz
     {
         private string m_strFiliale;

@@ -1,5 +1,6 @@
 namespace MiroRo.TBMarket {
     using System.Xml.Serialization;
+    using MiroRo.TBMarket.Messages;
     
     
     /// <remarks/>

@@ -2445,7 +2445,7 @@ namespace MiroRo.ArtikelAttributeImport
                                                 // seek key matches. Example: KEY length 4 and value
                                                 // "7" give the format "{0:D04}" and the search value
                                                 // "0007".
-                                                if ((m_slistCustPropertyDefinitionen[strCustPropID].DataType == AI_Artikel.CUSTPROP_DATATYPE_NET.AI_Artikel_CUSTPROP_INT) && int.TryParse(strWertOrg, out iSuchWert))
+                                                if ((m_slistCustPropertyDefinitionen[strCustPropID].DataType == AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUM) && int.TryParse(strWertOrg, out iSuchWert))
                                                 {
                                                     strSuchWert = string.Format(string.Format("{{0:D0{0}}}", oCustProp.GetStr("KEY").Length), iSuchWert);
                                                 }

@@ -22,7 +22,6 @@ using TaldeVik;
 using MiroRo.Basisdaten;
 using MiroRo.Misc;
 using MiroRo.Umlagern;
-using PelbeZo.Versand.Basket;
 
 using HisCloudLib;
 using HisCloudLib.Attributes;
@@ -730,7 +729,7 @@ namespace MiroRo.DrareFen
                 {
                     STRUC_RECH[] arrRechnung = null;
 
-                    string strRechNr = this.erzeugeRechnung(false);
+                    string strRechNr = this.erzeugeRechnung(false, false, null);
                     if (strRechNr == null || strRechNr == string.Empty)
                     {
                         // From the central office the invoice may belong to several branches; if

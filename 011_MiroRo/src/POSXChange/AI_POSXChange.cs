@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Net;
 
+using HisCloudLib;
 using HisCloudLib.Basis;
 using HisCloudLib.POSXChange;
 

@@ -18,6 +18,7 @@ using MiroRo;
 using MiroRo.Misc;
 using MiroRo.Basisdaten;
 
+using HisCloudLib;
 using HisCloudLib.AIIntern.Umsatzmeldung;
 
 namespace MiroRo.AI_CloudConnector.AIIntern {

@@ -13,7 +13,6 @@ using System.Net.Mail;
 using System.Transactions;
 using System.Net.Sockets;
 using HisCloudLib;
-using HisCloudLib.DocStore;
 
 namespace MiroRo.DrareFen
 {

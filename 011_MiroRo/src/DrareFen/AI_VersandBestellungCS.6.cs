@@ -24,11 +24,7 @@ using MiroRo.Misc;
 using MiroRo.Umlagern;
 
 using HisCloudLib;
-using HisCloudLib.Attributes;
 using HisCloudLib.Basis;
-using HisCloudLib.Exceptions;
-using HisCloudLib.MiscItems;
-using HisCloudLib.Parameter;
 
 using HisSqlLib;
 

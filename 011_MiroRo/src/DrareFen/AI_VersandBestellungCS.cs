@@ -10,7 +10,6 @@ using Excel5=SpreadsheetGear;
 using MiroRo.BrisaTia;
 using Newtonsoft.Json;
 using System.Web;
-using HisCloudLib.DataModel;
 using NorveTor.DPDCloudService;
 using HisCloudLib.Basis;
 using MiroRo.Basisdaten;

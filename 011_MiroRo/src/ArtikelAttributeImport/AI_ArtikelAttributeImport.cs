@@ -1030,7 +1030,7 @@ namespace MiroRo.ArtikelAttributeImport
                 slistZeileWertFehler = new SortedList<int, List<AI_ArtikelAttributeImport_Fehler>>();
             }
             SortedList<int, SortedList<int, string>> slistSpalteZeile = getSpaltenZeilenCSVDatei(strCSVDatei, oSettings.Zeichensatz, ref slistZeileFehlerCode, ref iZeileMax);
-            if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+            if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
             {
                 // In name mode the header texts become the mapping. If a name appears twice, its
                 // first column wins.
@@ -1049,7 +1049,7 @@ namespace MiroRo.ArtikelAttributeImport
             // Stays 0 when the ID column name is not found. Columns start at 1, so every row then
             // fails with ArtikelIDUngueltig.
             int iSpalteArtikelID = 0;
-            if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+            if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
             {
                 string strSpalteNameArtikelID = oSettings.getSpalteNameArtikelID();
                 if (slistSpaltenmappingName.ContainsKey(strSpalteNameArtikelID))
@@ -1083,7 +1083,7 @@ namespace MiroRo.ArtikelAttributeImport
                     if ((oAttribut.HISAttribut != string.Empty) && (oAttribut.HISAttribut != s_strHISArtikelID))
                     {
                         int iSpalte = 0;
-                        if (oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name)
+                        if (oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME)
                         {
                             if (slistSpaltenmappingName.ContainsKey(oAttribut.SpalteName))
                             {
@@ -1140,7 +1140,7 @@ namespace MiroRo.ArtikelAttributeImport
                         {
                             // In name mode the name alone must match. In number mode, the column
                             // number must match too.
-                            if ((oSettings.SpaltenmappingModus == EArtikelAttributeImport_SpaltenmappingModus.Name) || (oArtikel.Attribute[i].SpalteNr == oAttributSettings.SpalteNr))
+                            if ((oSettings.SpaltenmappingModus == AI_ArtikelAttributeImport_Settings.ESpaltenmappingModus.SPALTENNAME) || (oArtikel.Attribute[i].SpalteNr == oAttributSettings.SpalteNr))
                             {
                                 oArtikel.Attribute[i] = new AI_ArtikelAttributeImport_Attribut(oArtikel.Attribute[i].Wert, oAttributSettings);
                                 // Only the first matching setting is applied. Attributes without a
@@ -2445,7 +2445,7 @@ namespace MiroRo.ArtikelAttributeImport
                                                 // seek key matches. Example: KEY length 4 and value
                                                 // "7" give the format "{0:D04}" and the search value
                                                 // "0007".
-                                                if ((m_slistCustPropertyDefinitionen[strCustPropID].DataType == AI_Artikel.CUSTPROP_DATATYPE_NET.AI_Artikel_CUSTPROP_INT) && int.TryParse(strWertOrg, out iSuchWert))
+                                                if ((m_slistCustPropertyDefinitionen[strCustPropID].DataType == AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUM) && int.TryParse(strWertOrg, out iSuchWert))
                                                 {
                                                     strSuchWert = string.Format(string.Format("{{0:D0{0}}}", oCustProp.GetStr("KEY").Length), iSuchWert);
                                                 }

@@ -20,26 +20,14 @@ using Newtonsoft.Json;
 
 using TaldeVik;
 using MiroRo.Basisdaten;
-using MiroRo.Common;
 using MiroRo.Misc;
-using MiroRo.Chargen;
-using MiroRo.Artikelstamm;
 using MiroRo.Umlagern;
-using MiroRo.Echo.HisGARREREL;
-using HisSqlLib.Basis;
-using PelbeZo.Versand.Basket;
 
 using HisCloudLib;
-using HisCloudLib.Attributes;
 using HisCloudLib.Basis;
-using HisCloudLib.Exceptions;
-using HisCloudLib.MiscItems;
-using HisCloudLib.Parameter;
 
 using HisSqlLib;
-using HisSqlLib.HisServer;
 
-using HISControlNet;
 
 namespace MiroRo.DrareFen
 {
@@ -737,7 +725,7 @@ namespace MiroRo.DrareFen
                 {
                     STRUC_RECH[] arrRechnung = null;
 
-                    string strRechNr = this.erzeugeRechnung(false);
+                    string strRechNr = this.erzeugeRechnung(false, false, null);
                     if (strRechNr == null || strRechNr == string.Empty)
                     {
                         // From the central office the invoice may belong to several branches; if

@@ -8,7 +8,7 @@ namespace MiroRo.DrareFen
 	/// <summary>
 	/// Klasse enthält alle Parameter, die zur Abwicklung des Versands notwendig sind
 	/// </summary>
-	public class AI_VersandParam : AI_Modell
+	public partial class AI_VersandParam : AI_Modell
 	{
 		public AI_VersandParam() : base()
 		{
@@ -785,6 +785,7 @@ namespace MiroRo.DrareFen
                 AUSLAND			= 11,	// Software24 Ausland, kein Rückscheinformular
 				AUSLAND_RUECK	= 12,	// Software24 Ausland, Rückscheinformular aktiv
 				AUSLAND_TRACK	= 13,   // DHL-Webschnittstelle für Ausland
+				HSP				= 20,	// DHL, Inland oder Ausland nach der Produktnummer
             }
 			#endregion
 		}

@@ -26,6 +26,8 @@ namespace MiroRo.ELSTER
             , Bruttomeldung = 11   
             , Anmeldung = 20   
             , Abmeldung = 30   
+            , Keine = LEER
+            , UNDEFINIERT = LEER
             };
 
 		public enum ELSTER_ExportJ_Grund 
@@ -644,8 +646,8 @@ namespace MiroRo.ELSTER
         public static bool ELSTERSonderfunktionenOK()
         {
             // Both special functions must have a timestamp recorded in the INI.
-            return MiroRoNet.MiroRoNET.GetIni("Sonderfunktionen", "ELSTERDatenAusKassensicherungen_DatumZeit", "", getIniDatei()) != string.Empty
-                && MiroRoNet.MiroRoNET.GetIni("Sonderfunktionen", "InbetriebnahmedatumAusAbschlussdaten_DatumZeit", "", getIniDatei()) != string.Empty;
+            return MiroRoNET.GetIni("Sonderfunktionen", "ELSTERDatenAusKassensicherungen_DatumZeit", "", getIniDatei()) != string.Empty
+                && MiroRoNET.GetIni("Sonderfunktionen", "InbetriebnahmedatumAusAbschlussdaten_DatumZeit", "", getIniDatei()) != string.Empty;
         }
 
 		public static bool checkELSTERMeldungJN()
@@ -773,7 +775,7 @@ namespace MiroRo.ELSTER
                 // Pruefen, Datum Ausserbetriebnahme vor ELSTER-Anlaufdatum
                 if (s_strMeldungN_AusserbetriebnahmeBisDatumISO == null)
                 {
-                    s_strMeldungN_AusserbetriebnahmeBisDatumISO = MiroRoNet.MiroRoNET.GetIni("Allgemein", "MeldungN_AusserbetriebnahmeBisDatumISO", "20250630", getIniDatei());
+                    s_strMeldungN_AusserbetriebnahmeBisDatumISO = MiroRoNET.GetIni("Allgemein", "MeldungN_AusserbetriebnahmeBisDatumISO", "20250630", getIniDatei());
                 }
                 if (oKasse.getAusserbetriebnahmeDatumISO().Trim() != string.Empty)
                 {
@@ -1089,7 +1091,7 @@ namespace MiroRo.ELSTER
                 // empty setting gives an empty list.
                 List<string> listEmpfaenger = new List<string>(oELSTER_Settings.EMailHinweis_Empfaenger.Trim().Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
                 List<string> listKopie = new List<string>(oELSTER_Settings.EMailHinweis_Kopie.Trim().Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries));
-                if (BrireRex.BrireRex.SendEmail(
+                if (HISMail.SendEmail(
                     listEmpfaenger,
                     oELSTER_Settings.EMailHinweis_Absender.Trim(),
                     strEMailSubject,

@@ -11,7 +11,6 @@ using System.Management;
 // DB
 using TaldeVik;
 // ihs
-using HISMail;
 #endregion using
 namespace MiroRo.Lizenz
 {
@@ -296,7 +295,7 @@ namespace MiroRo.Lizenz
                                     // This indexes [0] on the company list, so an empty list
                                     // throws. That exception, and any other before sending, is
                                     // caught by the outer handler as "Fehler 2".
-                                    using (MiroRo.Basisdaten.AI_Firma firma = MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.Nummer)[0])
+                                    using (MiroRo.Basisdaten.AI_Firma firma = MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.sort_nr)[0])
                                     {
                                         if (firma.isValid())
                                         {
@@ -312,7 +311,7 @@ namespace MiroRo.Lizenz
 
                                     try
                                     {
-                                        if (HISMail.SendEmail(slistEmpfaenger, strAbsender, strSubject, strBody, strAnmeldeName, strPasswort, strSMTPServer, iPort, slistAttachedFiles, bSSL, strlEmpfaengerBCC, listEmbeddedAttachements, bHTML))
+                                        if (HISMail.SendEmail(slistEmpfaenger, strAbsender, strSubject, strBody, strAnmeldeName, strPasswort, strSMTPServer, iPort, slistAttachedFiles, bSSL, null, strlEmpfaengerBCC, bHTML))
                                         {
                                             // The INI is written only after a successful send,
                                             // with the encrypted new string. The next call then

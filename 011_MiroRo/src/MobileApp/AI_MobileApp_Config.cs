@@ -7,10 +7,6 @@ using System.Xml;
 using System.Xml.Serialization;
 using System.Windows.Forms;
 using MiroRo;
-using MiroRoNET;
-using sql;
-using file_searcher;
-using cls_util;
 
 namespace MiroRo.MobileApp
 {
@@ -22,7 +18,7 @@ namespace MiroRo.MobileApp
         private String    m_strNotiz;
         private int       m_iStationsNr        = 0;
 
-        public enum EMobileApp_Filialanzeige { ALLE, Whitelist, Blacklist };
+        public enum EMobileApp_Filialanzeige { ALLE, Whitelist, Blacklist, Alle = ALLE };
         public enum EMobileApp_FilialName
         {
             FililalNr             ,
@@ -32,7 +28,7 @@ namespace MiroRo.MobileApp
             FililalNr_und_Name1   ,
             Name1_und_Name2
         }
-        public enum EMobileApp_VerwandtschaftenModellfamilie { NICHT_ANZEIGEN, MitBestand, MitEinsatz };
+        public enum EMobileApp_VerwandtschaftenModellfamilie { NICHT_ANZEIGEN, MitBestand, MitEinsatz, KeineAnzeige = NICHT_ANZEIGEN };
 
         private bool    m_bUmsatzVergleichszeitraumHIS = true;
         private bool    m_bUmsatzEinstellungenGlobal   = true;

@@ -35,7 +35,7 @@ ATTRI_FIELDS = [("KENNUNG", "N", 6, 0), ("TEXT", "C", 60, 0), ("KURZ", "C", 10, 
 
 # table -> (fields, records)
 TABLES = {
-    "DICTIO": ([("DATEI", "C", 10, 0), ("NAME", "C", 10, 0), ("EXPRESSION", "C", 200, 0),
+    "DICTIO": ([("DATEI", "C", 10, 0), ("NAME", "C", 12, 0), ("EXPRESSION", "C", 200, 0),
                 ("FILTER", "C", 100, 0), ("UNIQUE", "L", 1, 0), ("DESCENDING", "L", 1, 0),
                 ("RECYCLING", "N", 1, 0), ("RECNO_OPT", "L", 1, 0), ("IDXMANDANT", "L", 1, 0),
                 ("UEBERGEHEN", "L", 1, 0)],

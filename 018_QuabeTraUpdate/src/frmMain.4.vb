@@ -328,9 +328,9 @@ Partial Public Class frmMain
                     DictioDatei.Skip(1)
                     Continue Do
                 End If
-                ' A missing index file, or bForceIt, always leads to a rebuild. Otherwise the
-                ' header and the changed-field list decide.
-                If File.Exists(cgDateiPfad & DictioDatei.FeldIndexname) AndAlso (bForceIt = False) Then
+                ' A missing index file (IndexErzeugen writes it as X.ntx), or bForceIt, always leads
+                ' to a rebuild. Otherwise the header and the changed-field list decide.
+                If File.Exists(cgDateiPfad & DictioDatei.FeldIndexname.Replace(".NTX", ".ntx")) AndAlso (bForceIt = False) Then
                     'Prüfen, ob die Indexfelder geändert sind
                     If Me.slistUpdateFelderHIS.ContainsKey(tdatei) Then
                         For Each s1 As String In Split(DictioDatei.FeldIndexAusdruck, "+")
@@ -354,7 +354,7 @@ Partial Public Class frmMain
                         ' bytes), 5 bytes skipped, then filter text from byte 282 (255 bytes). A
                         ' file shorter than that leaves zeros, which read as an empty expression
                         ' or filter.
-                        Dim fs As New FileStream(cgDateiPfad & DictioDatei.FeldIndexname, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+                        Dim fs As New FileStream(cgDateiPfad & DictioDatei.FeldIndexname.Replace(".NTX", ".ntx"), FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                         fs.Seek(22, SeekOrigin.Begin)
                         fs.Read(ExpFeld, 0, 255)
                         fs.Read(ZwischenFeld, 0, 5)

@@ -147,10 +147,10 @@ public static partial class CodeBase
 			if (x is DateVal dv)
 			{
 				if (y is DateVal dy) return (double)(ToDate(dv.S) - ToDate(dy.S)).Days;
-				double n = Convert.ToDouble(y);
+				double n = (double)y;
 				return new DateVal(ToDate(dv.S).AddDays(plus ? n : -n).ToString("yyyyMMdd"));
 			}
-			return plus ? (double)x + Convert.ToDouble(y) : (double)x - Convert.ToDouble(y);
+			return plus ? (double)x + (double)y : (double)x - (double)y;
 		}
 
 		Func<ExprContext, object> ParseMul()

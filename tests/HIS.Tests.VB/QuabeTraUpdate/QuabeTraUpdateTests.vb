@@ -24,6 +24,23 @@ Public Class QuabeTraUpdateTests
         Assert.Equal({"Schuh", "Stiefel"}, zeilen.Select(Function(z) z(felder.IndexOf("NAME")).Trim()).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Q4: /UA_INDEXCHECK on the README's data set builds the index of UA_B2612 under its full
+    ''' 8-character name, and a second run finds that index and builds nothing.
+    ''' </summary>
+    <Fact>
+    Public Sub Q4_UA_INDEXCHECK_baut_den_Index_einmal_unter_vollem_Namen()
+        SchreibeDatenbestand(d)
+        SchreibeDbf(d & "DBF/UA_B2612.DBF", {"DATUM C 8 0", "FILIALE C 3 0", "WARGRP C 4 0", "SAISON C 2 0", "LIEFERANT C 5 0", "FARBE C 3 0", "FORM C 3 0", "MATERIAL C 3 0", "WEITE C 2 0"},
+                    {New String() {"20261201", "001"}}, "UA_B2612.dbf")
+
+        Starte(Exe, d, 120, "/UA_INDEXCHECK")
+        Starte(Exe, d, 120, "/UA_INDEXCHECK")
+
+        Assert.Equal({"UA_B2612.ntx"}, Directory.GetFiles(d & "DBF", "UA_B2612*.ntx").Select(Function(f) Path.GetFileName(f)).ToArray())
+        Assert.Equal(1, Protokoll(d, "QuabeTraUpdateProtokoll_*.txt").Split(ChrW(10)).Count(Function(z) z.Contains("Erzeuge Indexdatei UA_B2612")))
+    End Sub
+
     ''' <summary>Q6: /HISGR4 widens a size column listed in DBUPGRXX to 4 places, keeping the sizes.</summary>
     <Fact>
     Public Sub Q6_HISGR4_verbreitert_die_Mengenspalte()

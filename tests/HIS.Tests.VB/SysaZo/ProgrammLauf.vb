@@ -39,7 +39,7 @@ Public Module ProgrammLauf
                     Threading.Thread.Sleep(100)
                 Next
                 If dpy <> IntPtr.Zero AndAlso xvfb.HasExited Then XCloseDisplay(dpy) : dpy = IntPtr.Zero
-                If dpy = IntPtr.Zero AndAlso Not xvfb.HasExited Then xvfb.Kill()
+                If dpy = IntPtr.Zero AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock")
             Next
             Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.WorkingDirectory = ordner, .UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True}
             psi.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -75,7 +75,8 @@ Public Module ProgrammLauf
         Finally
             If p IsNot Nothing AndAlso Not p.HasExited Then p.Kill()
             If dpy <> IntPtr.Zero Then XCloseDisplay(dpy)
-            If xvfb IsNot Nothing AndAlso Not xvfb.HasExited Then xvfb.Kill()
+            ' A killed Xvfb leaves its lock file behind.
+            If xvfb IsNot Nothing AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock")
         End Try
     End Function
 
@@ -156,6 +157,13 @@ Public Module ProgrammLauf
     ''' <summary>Deletes the folder with rm: under MONO_IOMAP, Directory.Delete cannot remove the folder "Debug\QuabeTraUpdate" the programs make.</summary>
     Public Sub LoescheOrdner(ByVal ordner As String)
         Process.Start(New ProcessStartInfo("rm", "-rf " & ordner) With {.UseShellExecute = False}).WaitForExit()
+    End Sub
+
+    ''' <summary>The README's data set in the folder, written by the scripts in data/ (tables below DBF/).</summary>
+    Public Sub SchreibeDatenbestand(ByVal ordner As String, <Runtime.CompilerServices.CallerFilePath> Optional ByVal src As String = "")
+        For Each skript As String In {"make_data.py", "make_update_data.py"}
+            Process.Start(New ProcessStartInfo("python3", """" & Path.Combine(Path.GetDirectoryName(src), "..", "..", "..", "data", skript) & """ " & ordner) With {.UseShellExecute = False}).WaitForExit()
+        Next
     End Sub
 
     ''' <summary>netz.mem in the folder, naming the folder as DBF, MEMO and USER path.</summary>

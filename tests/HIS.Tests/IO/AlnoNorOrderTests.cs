@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Linq;
 using System.Net;
 using System.Net.Sockets;
 using IO.Swagger.Model;
@@ -19,7 +20,7 @@ namespace HIS.Tests.IO
         public AlnoNorOrderTests()
         {
             m_Server = new OrderApiServer(FreePort());
-            m_Server.Load(JObject.Parse(@"{ orders: [ { id: 1, lines: [ { id: 11 }, { id: 12 } ] }, { id: 2, lines: [ { id: 21 }, { id: 22 } ] } ],
+            m_Server.Load(JObject.Parse(@"{ orders: [ { id: 1, lines: [ { id: 11 }, { id: 12 } ] }, { id: 2, lines: [ { id: 21, article: '4006381333955', quantity: 2 }, { id: 22 } ] } ],
                                            stores: [ { id: 5 } ] }"));
             m_Server.Start();
             m_Client = new AlnoNorOrder("access", "secret", m_Server.BaseUrl);
@@ -44,8 +45,14 @@ namespace HIS.Tests.IO
         [Fact]
         public void FetchesOrders_ShipsOne_CancelsALineOfTheOther()
         {
-            Assert.NotNull(m_Client.OrderData(out string err));
+            OrderListing listing = m_Client.OrderData(out string err);
             Assert.Equal("", err);
+            Assert.Equal(2, listing.Total);
+            Order listed = listing.Items[1];
+            Assert.Equal(new int?[] { 21, 22 }, listed.Lines.Select(l => l.Id));
+            Assert.Equal("4006381333955", listed.Lines[0].Article);
+            Assert.Equal(2, listed.Lines[0].Quantity);
+            Assert.Equal("open", listed.Lines[0].Status);
             Assert.NotNull(m_Client.OrderDataByOrderID(out err, 1));
             Assert.NotNull(m_Client.OrderDataByOrderID(out err, 2));
 

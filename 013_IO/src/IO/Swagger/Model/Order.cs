@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Runtime.Serialization;
 
 namespace IO.Swagger.Model
@@ -8,5 +9,16 @@ namespace IO.Swagger.Model
     [DataContract]
     public partial class Order
     {
+        [DataMember(Name = "id", EmitDefaultValue = false)]
+        public int? Id { get; set; }
+
+        [DataMember(Name = "status", EmitDefaultValue = false)]
+        public OrderStatus.StatusEnum? Status { get; set; }
+
+        [DataMember(Name = "exported", EmitDefaultValue = false)]
+        public bool? Exported { get; set; }
+
+        [DataMember(Name = "lines", EmitDefaultValue = false)]
+        public List<OrderLines> Lines { get; set; }
     }
 }

@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.Runtime.Serialization;
 
 namespace IO.Swagger.Model
@@ -8,5 +9,16 @@ namespace IO.Swagger.Model
     [DataContract]
     public partial class OrderListing
     {
+        [DataMember(Name = "page", EmitDefaultValue = false)]
+        public int? Page { get; set; }
+
+        [DataMember(Name = "count", EmitDefaultValue = false)]
+        public int? Count { get; set; }
+
+        [DataMember(Name = "total", EmitDefaultValue = false)]
+        public int? Total { get; set; }
+
+        [DataMember(Name = "items", EmitDefaultValue = false)]
+        public List<Order> Items { get; set; }
     }
 }

@@ -8,5 +8,10 @@ namespace IO.Swagger.Model
     [DataContract]
     public partial class Store
     {
+        [DataMember(Name = "id", EmitDefaultValue = false)]
+        public int? Id { get; set; }
+
+        [DataMember(Name = "name", EmitDefaultValue = false)]
+        public string Name { get; set; }
     }
 }

@@ -8,9 +8,21 @@ namespace HisExc
 	/// </summary>
 	public class HISException : Exception
 	{
+		public string getBeschr()
+		{
+			return Message;
+		}
+
 		public void DoMessageBox()
 		{
 			MessageBox.Show(Message, "HIS", MessageBoxButtons.OK, MessageBoxIcon.Error);
 		}
+	}
+
+	/// <summary>
+	/// A fault of the table layer (TaldeVik) as the catching code tells it apart.
+	/// </summary>
+	public class TALDEVIKException : HISException
+	{
 	}
 }

@@ -653,7 +653,7 @@ namespace MiroRo.ELSTER
 		public static bool checkELSTERMeldungJN()
 		{
             bool bELSTERMeldungJN = false;
-            List<AI_Kasse> listKasse = AI_Kasse.getObjList(true);
+            AI_Kasse[] listKasse = AI_Kasse.getObjList(true);
             foreach (AI_Kasse oKasse in listKasse)
             {
                 // The result is true as soon as one active register with transfer type "I" or "N"

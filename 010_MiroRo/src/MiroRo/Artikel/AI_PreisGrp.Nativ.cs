@@ -149,7 +149,7 @@ namespace MiroRo.Artikel
 		public unsafe double getZins(bool bRefresh) => throw new NotImplementedException("AI_PreisGrp.getZins");
 		public unsafe bool IstPersistent => throw new NotImplementedException("AI_PreisGrp.IstPersistent");
 		public unsafe static int insert(string m_strHisID_Mandant, string strIArtNr, int m_iGruppe, int VKNetto) => throw new NotImplementedException("AI_PreisGrp.insert");
-		public unsafe void loadPreisGrp(string m_strHisID_Mandant, string strIArtNr, int m_iGruppe) => throw new NotImplementedException("AI_PreisGrp.loadPreisGrp");
+		public unsafe bool loadPreisGrp(string m_strHisID_Mandant, string strIArtNr, int m_iGruppe) => throw new NotImplementedException("AI_PreisGrp.loadPreisGrp");
 		public unsafe static int getAktivPreisNr(string str0) => throw new NotImplementedException("AI_PreisGrp.getAktivPreisNr");
 		public AI_PreisGrp(string strMandant, string strIArtNr, string strGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, string)");
 		public AI_PreisGrp(string strMandant, string strIArtNr, int iGruppe) => throw new NotImplementedException("AI_PreisGrp.AI_PreisGrp(string, string, int)");

@@ -7,6 +7,19 @@ namespace MiroRo.DrareFen
 	partial class AI_VersandBestellung
 	{
 		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pVerBest);
+		public bool load(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.load");
+		public string getBezeich(string strPos) => throw new NotImplementedException("AI_VersandBestellung.getBezeich");
+		public bool storniereRechnung(string strRechNr, string strGrund) => throw new NotImplementedException("AI_VersandBestellung.storniereRechnung");
+		public bool storniereRechnungPos(string strRechNr, string strPos) => throw new NotImplementedException("AI_VersandBestellung.storniereRechnungPos");
+		public bool stornierePositionOR(int iPos, string strPersonal, int menge) => throw new NotImplementedException("AI_VersandBestellung.stornierePositionOR");
+		public static bool druckeRechnung(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
+		protected string holeNaechsteRechNr(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteRechNr");
+		protected string holeNaechsteLiefNr() => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteLiefNr");
+		protected void setRechVS_Kosten(string strRechNr, int iVersKz) => throw new NotImplementedException("AI_VersandBestellung.setRechVS_Kosten");
+		protected void setRechVS_ArtText(string strRechNr, string strText) => throw new NotImplementedException("AI_VersandBestellung.setRechVS_ArtText");
+		public double getAnzahlung() => throw new NotImplementedException("AI_VersandBestellung.getAnzahlung");
+		protected void setAnzahlung(string strRechNr, double dAnzahlung) => throw new NotImplementedException("AI_VersandBestellung.setAnzahlung");
+		protected bool getZahlungIShop(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.getZahlungIShop");
 		public unsafe void initUnmanagedPtr(string strBestellNr) => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
 		public unsafe void initUnmanagedPtr() => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
 		public unsafe void kcj()

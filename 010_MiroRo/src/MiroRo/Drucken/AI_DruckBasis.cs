@@ -8,7 +8,7 @@ namespace MiroRo.Drucken
 
     public partial class AI_DruckBasis : MDL_WrapperBase
     {
-        private bool m_bDisposed;
+        protected bool m_bDisposed;
         private unsafe CDruckBasisHelper* m_pDruckBasis;
 
         /// <summary>

@@ -47,7 +47,7 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getPosInArtNrForm(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPosInArtNrForm");
 		public unsafe int AI_Einstellungen_getPosInArtNrLief(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPosInArtNrLief");
 		public unsafe int AI_Einstellungen_getPosInArtNrLfdNr(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPosInArtNrLfdNr");
-		public unsafe string SumZeiFIL() => throw new NotImplementedException("AI_Einstellungen.SumZeiFIL");
+		public static string SumZeiFIL() => throw new NotImplementedException("AI_Einstellungen.SumZeiFIL");
 		public unsafe char* AI_Einstellungen_getSumZeiFIL(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getSumZeiFIL");
 		public unsafe int AI_Einstellungen_getLenArtikel_Nr(CAI_Einstellungen* m_pEinstellungen) => DBMem.GetMemInt("ARTIKNR.MEM", "A_GESLEN");
 		public unsafe bool AI_Einstellungen_getAutoUml(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAutoUml");

@@ -23,26 +23,26 @@ namespace MiroRo.Umlagern
 		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strAusricht, string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
 		public unsafe static bool druckeLieferscheine(string[] vVerschieb, string strKeyWINDRUCK, bool bErstdruck, int iSofort, bool bRefresh) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
 		public unsafe static bool druckeRechnungen(string[] vVerschieb, int i1) => throw new NotImplementedException("AI_Umlager.druckeRechnungen");
-		public unsafe static string ArtAnforder => throw new NotImplementedException("AI_Umlager.ArtAnforder");
+		public static string ArtAnforder => "AN";
 		public unsafe bool VerbuchArtdat(string strIArtNr, string str2, string strAnFil, System.Collections.ArrayList alMenge, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchArtdat");
-		public unsafe static int StatErldigt => throw new NotImplementedException("AI_Umlager.StatErldigt");
-		public unsafe static string StatTeilErl => throw new NotImplementedException("AI_Umlager.StatTeilErl");
+		public static string StatErldigt => "ER";
+		public static string StatTeilErl => "TE";
 		public unsafe bool sperreLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.sperreLiefDru");
 		public unsafe int werSperrtLiefDru(string strLager) => throw new NotImplementedException("AI_Umlager.werSperrtLiefDru");
 		public unsafe static bool druckeLieferscheine(string strLayout, string strDrucker, string strFormat, System.Collections.SortedList list2, string str4, int i5) => throw new NotImplementedException("AI_Umlager.druckeLieferscheine");
 		public unsafe void entsperreLiefDru() => throw new NotImplementedException("AI_Umlager.entsperreLiefDru");
-		public unsafe static string ArtAutoAnf => throw new NotImplementedException("AI_Umlager.ArtAutoAnf");
-		public unsafe static string ArtKassAnf => throw new NotImplementedException("AI_Umlager.ArtKassAnf");
-		public unsafe static string ArtAutoUml => throw new NotImplementedException("AI_Umlager.ArtAutoUml");
-		public unsafe static string ArtUmlager => throw new NotImplementedException("AI_Umlager.ArtUmlager");
-		public unsafe static string ArtKassUml => throw new NotImplementedException("AI_Umlager.ArtKassUml");
-		public unsafe static string StatStorn => throw new NotImplementedException("AI_Umlager.StatStorn");
-		public unsafe static string StatOffen => throw new NotImplementedException("AI_Umlager.StatOffen");
+		public static string ArtAutoAnf => "AA";
+		public static string ArtKassAnf => "KA";
+		public static string ArtAutoUml => "AU";
+		public static string ArtUmlager => "UM";
+		public static string ArtKassUml => "KU";
+		public static string StatStorn => "ST";
+		public static string StatOffen => "  ";
 		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAnzunehmendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAnzunehmendeVerschiebungen");
 		public unsafe System.Collections.Generic.List<MiroRo.Umlagern.AI_Umlager.SVerschiebungen> getAbzugebendeVerschiebungen(string m_strIArtNr, int i1, string m_strVonFiliale, string m_strAnFiliale) => throw new NotImplementedException("AI_Umlager.getAbzugebendeVerschiebungen");
 		public unsafe void setBemerkung(string str0, string str1) => throw new NotImplementedException("AI_Umlager.setBemerkung");
 		public unsafe int VerbuchBestaet(MiroRo.Umlagern.AI_Umlager.SWVFilDataNet dVonFilResBestUmlageruen, bool bRefresh) => throw new NotImplementedException("AI_Umlager.VerbuchBestaet");
-		public unsafe static string ArtWarenein => throw new NotImplementedException("AI_Umlager.ArtWarenein");
+		public static string ArtWarenein => "WE";
 		public unsafe bool erledigeOffeneAnforderung(string str0) => throw new NotImplementedException("AI_Umlager.erledigeOffeneAnforderung");
 	}
 }

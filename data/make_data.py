@@ -51,11 +51,126 @@ TABLES = {
                   ("REF_DATEI", "C", 10, 0), ("REF_FELD", "C", 10, 0), ("MOD_LAENGE", "N", 4, 0),
                   ("DEZ_AEND", "L", 1, 0), ("REF_DEZIMP", "N", 2, 0), ("DEZ_IMPLIZ", "N", 2, 0),
                   ("FKT_AEND", "C", 60, 0)], []),
-    "ARTATTRI": (ATTRI_FIELDS, []),
+    "ARTATTRI": (ATTRI_FIELDS + [("AKTIV", "L", 1, 0)], []),
     "KUNATTRI": (ATTRI_FIELDS, []),
     "ARTATNEU": (ATTRI_FIELDS, []),
     "KUNATNEU": (ATTRI_FIELDS, []),
+    # issue 20: master data, attribute catalogues, protocol (010's AI_Filiale ... AI_GlobalFnkt)
+    "FILIALEN": ([("NUMMER", "C", 3, 0), ("KURZ", "C", 10, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0),
+                  ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0),
+                  ("TELEFON", "C", 20, 0), ("EMAIL", "C", 60, 0), ("TYP", "N", 1, 0), ("KONTOLS", "N", 6, 0),
+                  ("ILN", "C", 13, 0), ("FIRMA", "C", 3, 0), ("ANZ_POS", "C", 3, 0), ("IST_LAGER", "C", 1, 0),
+                  ("EV_NR", "C", 20, 0), ("EV_NR2", "C", 20, 0), ("EV_PASSW", "C", 20, 0), ("EV_PASSW2", "C", 20, 0),
+                  ("IST_EAN", "L", 1, 0), ("WAEHRUNG", "C", 3, 0), ("OR_MODUS", "N", 1, 0), ("OR_HDLFIL", "C", 10, 0),
+                  ("INAKTIV", "L", 1, 0), ("WORTMANN", "L", 1, 0), ("SCHLIESSDT", "C", 8, 0), ("W_IDNR", "C", 20, 0)], []),
+    "FIRMEN": ([("NUMMER", "C", 3, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0), ("STRASSE", "C", 30, 0),
+                ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0), ("TELEFON", "C", 20, 0),
+                ("TELEFAX", "C", 20, 0), ("MANDANT", "C", 2, 0), ("ILN", "C", 13, 0), ("EV_NR", "C", 20, 0),
+                ("USTID", "C", 20, 0), ("DHL_ID", "N", 6, 0), ("VS_XMLEXP", "N", 1, 0), ("ECC_ID", "C", 20, 0),
+                ("ECC_PASSW", "C", 20, 0), ("RECHTSFORM", "N", 3, 0), ("W_IDNR", "C", 20, 0), ("ELST_STNR", "C", 20, 0),
+                ("NAT_PERSON", "L", 1, 0), ("NP_IDNR", "C", 20, 0), ("NP_ANREDE", "N", 2, 0), ("NP_VORNAME", "C", 30, 0),
+                ("NP_NACHNAM", "C", 30, 0), ("NP_ZUSATZ", "C", 30, 0), ("NP_GEBDAT", "D", 8, 0)], []),
+    "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
+                 ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
+                 ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)], []),
+    "KASSEN": ([("NUMMER", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
+               + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "PROG_VERS", "UPD_AUFTR",
+                                            "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",
+                                            "FF_FUNKT", "FF_LAGER", "FF_BACKOFF", "FF_ZEIT", "KUNDNR_VON", "KUNDNR_BIS",
+                                            "LIEF_ZEIG", "PW_KASSE", "PW_STATIST", "PW_SCHUBL", "PW_STORNO", "PW_ABSCHL",
+                                            "PW_JOURNAL", "PW_ZEITAEN", "PW_EKANZ", "PW_LAGER", "PW_GUTSCH", "PW_PROZCOU",
+                                            "PW_BETRRCK", "PW_RKSV", "PW_RKSV_MS", "PW_RKSV_SE", "AI_SERIENR", "RICHTLINIE",
+                                            "EINLAG_FIL", "TSE_SERNR")]
+               + [(f, "C", 8, 0) for f in ("ALT_FIL1VO", "ALT_FIL1BI", "ALT_FIL2VO", "ALT_FIL2BI", "ANSCHAFFDT",
+                                           "INBETR_DAT", "AUSSERBDAT", "EINLAG_DAT")]
+               + [(f, "C", 60, 0) for f in ("URL", "CC_POSXINI", "HW_HERST", "HW_MODELL", "HW_MANUELL", "AUSSERBGRD",
+                                            "ELST_ABWFA", "ELST_BEMER")]
+               + [(f, "D", 8, 0) for f in ("UEB_DATUM", "ALT_UEBDAT", "BILD_UEBDT", "ALT_BILDDT", "INV_DATUM")]
+               + [(f, "N", 6, 0) for f in ("SONST_ART", "STATUS", "INAKT_GRD", "KD_NEUMM", "KD_AENDMM", "PORT", "MO_FTP", "TSEID")]
+               + [(f, "L", 1, 0) for f in ("INAKTIV", "ABFRAGEST", "VERK_ABRUF", "BO_BUCHEN", "BETRAGSRCK", "DATEN_RCK",
+                                           "BILDER_UEB", "DOK_VERSND", "VERKNR_FIL")], []),
+    "PERSONAL": ([("NUMMER", "C", 4, 0), ("MANDANT", "C", 2, 0), ("ANREDE", "C", 10, 0), ("NACHNAME", "C", 30, 0),
+                  ("VORNAME", "C", 30, 0), ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0),
+                  ("ORT", "C", 30, 0), ("EMAIL", "C", 60, 0), ("TELEFON", "C", 20, 0), ("BESCHREIB1", "C", 60, 0),
+                  ("GEBDATUM", "D", 8, 0), ("EINTRITT", "D", 8, 0), ("AUSTRITT", "D", 8, 0), ("KUNDREFNR", "C", 8, 0),
+                  ("VWLKONTO", "C", 20, 0)], []),
+    "LIEFERER": ([("NUMMER", "N", 5, 0), ("MANDANT", "C", 2, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0),
+                  ("NAME3", "C", 30, 0), ("ZUSATZ", "C", 30, 0), ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0),
+                  ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0), ("SPRACHE", "N", 3, 0), ("ILN", "C", 13, 0),
+                  ("ZTR_ILN", "C", 13, 0), ("BEST_NR", "C", 20, 0), ("ECC_LIEFID", "C", 20, 0), ("VALUTA", "N", 4, 0),
+                  ("FTP_PORT", "N", 5, 0), ("FTP_MODE", "N", 1, 0), ("EDI_PRGUE", "N", 1, 0)]
+                 + [(f, "C", 60, 0) for f in ("EMAIL1", "EMAIL2", "REMAIL", "VEMAIL", "EDI_EMAIL", "FTP_NAME", "FTP_PASSW",
+                                              "FTP_URL", "FTP_ZIEL", "FTP_QUELL", "FTP_FINGPR", "SFTP_KEY", "FTP_LOKZI",
+                                              "FTP_LOKQU", "SPOCC_ARTE", "PSV_NAME", "PSV_LAND", "PSV_PLZ", "PSV_ORT",
+                                              "PSV_STRASS", "PSV_EMAIL", "PSV_ABWMAI")]
+                 + [("VON%d" % i, "C", 10, 0) for i in range(1, 11)] + [("TXT%d" % i, "C", 20, 0) for i in range(1, 11)]
+                 + [("PROZ%d" % i, "N", 6, 2) for i in range(1, 11)]
+                 + [(f, "N", 8, 2) for f in ("SKONTO", "REKLARAB", "TRANS_KOST", "ZOLL")]
+                 + [(f, "C", 1, 0) for f in ("REKLRABVON", "ORDRSP_PR", "ORDRSP_RAB", "ECK_PREIS", "ECK_TYP")]
+                 + [(f, "L", 1, 0) for f in ("WE_CONTAIN", "AUFBEST", "NOSELECT", "ETIDRUCK", "SLSRPT_KVK", "FTP_PASSIV",
+                                             "WORTMANN", "SPOCC_LAGM")], []),
+    "KUNDEN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("REFNUMMER", "C", 20, 0), ("FAMNUMMER", "C", 6, 0)]
+               + [(f, "C", 30, 0) for f in ("TITEL", "TITELL", "FIRMA", "FIRMAL", "ANREDE", "ANREDEL", "ANREDESIE",
+                                            "ANREDEDU", "ANREDEIHR", "ANREDESIEL", "ANREDEDUL", "ANREDEIHRL", "NAME1",
+                                            "NAME1L", "NAME2", "NAME2L", "ZUSATZ", "ZUSATZL", "STRASSE", "STRASSEL",
+                                            "ORT", "ORTL", "KRED_INST", "KONTOINH", "DUP_NAME1", "DUP_NAME2", "DUP_ORT",
+                                            "DUP_STRASS")]
+               + [(f, "C", 60, 0) for f in ("EMAIL", "EMAILL", "BEMERK1", "BEMERK2", "BEMERK3", "BEMERK4", "BEMERK5")]
+               + [(f, "C", 20, 0) for f in ("TELEFON1", "TELEFON1L", "TELEFAX", "TELEFAXL", "MOBILTEL", "MOBILTELL", "USTID",
+                                            "LEITCODE", "BIC", "IBAN", "ABR_DATUM")]
+               + [("LAND", "C", 3, 0), ("LANDL", "C", 3, 0), ("PLZ", "C", 8, 0), ("PLZL", "C", 8, 0), ("GESCHLECHT", "C", 1, 0),
+                  ("GROESSE", "C", 5, 0), ("WEITE", "C", 5, 0), ("ABSATZ", "C", 5, 0), ("GESPERRT", "C", 1, 0),
+                  ("KUNDENKART", "C", 1, 0), ("VERGESSEN", "C", 1, 0), ("ZUELDATVER", "C", 8, 0), ("GEBDATUM", "D", 8, 0),
+                  ("DATUMKARTE", "D", 8, 0), ("RABATT", "N", 6, 2), ("RABATT_ART", "C", 1, 0), ("ABR_SUMME", "N", 12, 2),
+                  ("BLZ", "N", 8, 0), ("KONTO", "N", 12, 0), ("FREITEXT", "M", 10, 0)]
+               + [("MERKMAL%d" % i, "N", 4, 0) for i in range(1, 6)], []),
+    "KUNDSGVO": ([("FIRMA", "C", 3, 0), ("MANDANT", "C", 2, 0), ("KUND_NR", "C", 6, 0)]
+                 + [(f, "C", 1, 0) for f in ("ZUGESTIMMT", "EMAIL", "TELEFON", "POST", "SMS")]
+                 + [("USERDEF%d" % i, "C", 20, 0) for i in range(1, 7)], []),
+    "WAEHRUNG": ([("KURZ", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("FAKTOR", "N", 12, 6), ("KASSFAK", "N", 12, 6),
+                  ("DATUM", "D", 8, 0), ("RES_PROZ", "N", 3, 0)], []),
+    "KONTEN": ([("TEXT", "C", 30, 0), ("ABLZ", "C", 8, 0), ("AKTO", "C", 10, 0), ("ANAME0", "C", 30, 0),
+                ("ANAME1", "C", 30, 0), ("ABANK", "C", 30, 0), ("AORT", "C", 30, 0), ("BESTAND", "C", 12, 0),
+                ("DISK_NR", "N", 6, 0), ("LAST_TEXT", "C", 30, 0)], []),
+    "ARTI_ART": ([("TEXT", "C", 30, 0), ("BUCHEN", "C", 1, 0), ("MWST", "N", 1, 0), ("ETART", "N", 3, 0),
+                  ("AUFSCHLAG", "N", 8, 2)], []),
+    "GROESSEN": ([("GG", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
+                 + [(p + str(i), t, l, 0) for i in range(1, 31) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
+    "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
+    "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),
+                  ("STARTDAT", "D", 8, 0), ("ENDDAT", "D", 8, 0)], []),
+    "PREISGUE": ([("MANDANT", "C", 2, 0), ("IARTNR", "C", 10, 0), ("GRUPPE", "C", 3, 0), ("DATUM_AB", "C", 8, 0),
+                  ("DATUM_BIS", "C", 8, 0), ("EKPREIS", "N", 12, 2), ("VKPREIS", "N", 12, 2)], []),
+    "ILNIMPRT": ([("ILN", "C", 13, 0)], []),
+    "HERKUNFT": ([("NUMMER", "N", 3, 0), ("LAND", "C", 30, 0), ("ISO", "C", 3, 0)], []),
+    "LAENDER": ([("LAND", "C", 30, 0), ("LKZ", "C", 3, 0), ("ISO3166", "C", 3, 0), ("ISO3166_A2", "C", 2, 0),
+                 ("ISO3166_A3", "C", 3, 0), ("IST_EU", "L", 1, 0)], []),
+    "ANREDE": ([("NUMMER", "N", 2, 0), ("TEXT", "C", 30, 0)], []),
+    "RECHTSFO": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 60, 0)], []),
+    "WARGRP": ([("NUMMER", "C", 4, 0), ("TEXT", "C", 30, 0), ("ETART", "N", 3, 0), ("ARTIART", "N", 3, 0),
+                ("EAS_WGRP", "C", 30, 0)], []),
+    "ZIELGRP": ([("NUMMER", "C", 2, 0), ("TEXT", "C", 30, 0)], []),
+    "SAISON": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("VON", "D", 8, 0), ("BIS", "D", 8, 0),
+                ("STD_SAISON", "C", 30, 0)], []),
+    "FARBEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("EAS_FARBE", "C", 30, 0)], []),
+    "FORMEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0)], []),
+    "WEITEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("STD_WEITE", "C", 30, 0)], []),
+    "MATERIAL": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("EAS_MAT", "C", 30, 0)], []),
+    "SIGNALE": ([("NUMMER", "C", 3, 0), ("TEXT", "C", 30, 0)], []),
+    "PREISKL": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0)], []),
+    "ETIKART": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("NAME", "C", 30, 0), ("TYP", "N", 2, 0)], []),
+    "FEDAS": ([("KAT", "C", 1, 0), ("KATTEXT", "C", 30, 0), ("ERLEB", "C", 2, 0), ("ERLEBTEXT", "C", 30, 0),
+               ("WHG", "C", 2, 0), ("WHGTEXT", "C", 30, 0), ("WARGRP", "C", 1, 0), ("WARGRPTEXT", "C", 30, 0),
+               ("EAS_WGRP", "C", 30, 0)], []),
+    "ECKVK": ([("ART", "C", 2, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
+    "PROTOKOL": ([("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("IARTNR", "C", 10, 0), ("ARTIKELNR", "C", 20, 0),
+                  ("FILIALE", "C", 3, 0), ("ART", "C", 20, 0)] + [("INFO%d" % i, "C", 60, 0) for i in range(1, 5)], []),
 }
+
+# issue 20: index tags the master-data classes select
+TABLES["DICTIO"][1].extend([
+    ["PERSONAL", "PERSONAL", "NUMMER", "", False, False, 0, False, False, False],
+])
 
 
 def mem_file(path, variables):

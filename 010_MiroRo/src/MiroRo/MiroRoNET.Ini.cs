@@ -1,5 +1,7 @@
 using System;
 using System.Globalization;
+using System.Runtime.InteropServices;
+using System.Text;
 using HisSqlLib;
 using TaldeVik;
 
@@ -51,15 +53,68 @@ namespace MiroRo
 			return double.TryParse(s, NumberStyles.Float, CultureInfo.InvariantCulture, out d) ? d : dDefault;
 		}
 
+		/// <summary>
+		/// As GetPrivateProfileStruct: the value holds the iSize bytes of the struct as hex digits
+		/// and one more byte, the sum of the bytes modulo 256; they are copied into the (boxed,
+		/// blittable) struct. False, the struct untouched, when the key is missing, has another
+		/// length or the check sum does not match.
+		/// </summary>
 		private static bool GetPrivateProfileStruct(string rfStrSection, string rfStrKey, System.ValueType ptr, int iSize, string rfStrIniDatei)
 		{
-			throw new NotImplementedException("MiroRoNET.GetPrivateProfileStruct");
+			string s = Sektion(rfStrSection, rfStrIniDatei).GetStr(rfStrKey).Trim();
+			if (ptr == null || iSize <= 0 || s.Length != 2 * iSize + 2)
+				return false;
+			byte[] b = new byte[iSize + 1];
+			for (int i = 0; i <= iSize; i++)
+			{
+				if (!byte.TryParse(s.Substring(2 * i, 2), NumberStyles.HexNumber, CultureInfo.InvariantCulture, out b[i]))
+					return false;
+			}
+			int iSumme = 0;
+			for (int i = 0; i < iSize; i++)
+				iSumme += b[i];
+			if ((byte)iSumme != b[iSize])
+				return false;
+			GCHandle h = GCHandle.Alloc(ptr, GCHandleType.Pinned);
+			try
+			{
+				Marshal.Copy(b, 0, h.AddrOfPinnedObject(), Math.Min(iSize, Marshal.SizeOf(ptr)));
+			}
+			finally
+			{
+				h.Free();
+			}
+			return true;
 		}
 
+		/// <summary>
+		/// As WritePrivateProfileStruct: the first iSize bytes of the struct as hex digits, then
+		/// their sum modulo 256.
+		/// </summary>
 		[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
 		public static bool SetIni(System.ValueType ptr, int iSize, string rfStrSection, string rfStrKey, string rfStrIniDatei)
 		{
-			throw new NotImplementedException("MiroRoNET.SetIni(ValueType)");
+			if (ptr == null || iSize <= 0)
+				return false;
+			byte[] b = new byte[iSize];
+			GCHandle h = GCHandle.Alloc(ptr, GCHandleType.Pinned);
+			try
+			{
+				Marshal.Copy(h.AddrOfPinnedObject(), b, 0, Math.Min(iSize, Marshal.SizeOf(ptr)));
+			}
+			finally
+			{
+				h.Free();
+			}
+			StringBuilder sb = new StringBuilder();
+			int iSumme = 0;
+			foreach (byte x in b)
+			{
+				sb.Append(x.ToString("X2", CultureInfo.InvariantCulture));
+				iSumme += x;
+			}
+			sb.Append(((byte)iSumme).ToString("X2", CultureInfo.InvariantCulture));
+			return SetIni(sb.ToString(), rfStrSection, rfStrKey, rfStrIniDatei);
 		}
 
 		[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]

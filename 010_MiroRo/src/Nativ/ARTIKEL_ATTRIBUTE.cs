@@ -1,22 +1,22 @@
 namespace MiroRo
 {
 	/// <summary>
-	/// The article attributes that name a catalogue (KENNUNG of the attribute table ARTATTRI). Their
-	/// numbers appear nowhere in the code (the numbers written out in AI_Artikel and AI_Lieferant,
-	/// 1000-2025, are other attributes); until the data shows them they are negative, and the
-	/// attribute functions of Module1 refuse a negative number.
+	/// The article attributes that name a catalogue (KENNUNG of the attribute table ARTATTRI). The
+	/// code writes no number for them; they are numbered 1 to 10 in the order declared here, below
+	/// the attribute numbers written out in AI_Artikel, AI_Lieferant and the other catalogues
+	/// (1000 to 2025), so the two never meet.
 	/// </summary>
 	public enum ARTIKEL_ATTRIBUTE
 	{
-		aaAttributNameWG = -1,
-		aaAttributNameSaison = -2,
-		aaAttributNameMat = -3,
-		aaAttributNamePrKl = -4,
-		aaAttributNameWeite = -5,
-		aaAttributNameZielG = -6,
-		aaAttributNameSigPkTxt = -7,
-		aaAttributNameSigKonf = -8,
-		aaAttributNameSigFrische = -9,
-		aaAttributNameSigService = -10
+		aaAttributNameWG = 1,
+		aaAttributNameSaison = 2,
+		aaAttributNameMat = 3,
+		aaAttributNamePrKl = 4,
+		aaAttributNameWeite = 5,
+		aaAttributNameZielG = 6,
+		aaAttributNameSigPkTxt = 7,
+		aaAttributNameSigKonf = 8,
+		aaAttributNameSigFrische = 9,
+		aaAttributNameSigService = 10
 	}
 }

@@ -14,10 +14,12 @@ internal static unsafe partial class Module1
 		azh = -1, azi = -1, azj = -1, azk = -1;
 
 	// Mode and type numbers whose values the code does not show.
-	public static int bau => throw new NotImplementedException("Module1.bau (AI_Filiale.DZV_Modus_Stockmanager)");
-	public static int bav => throw new NotImplementedException("Module1.bav (AI_Filiale.DZV_Modus_Mail)");
-	public static int baw => throw new NotImplementedException("Module1.baw (AI_Filiale.DZV_Modus_DZV)");
-	public static int bax => throw new NotImplementedException("Module1.bax (AI_Filiale.DZV_Modus_Manuell)");
+	// The DZV modes of a branch (FILIALEN.OR_MODUS; 0, what an empty field reads, is none), numbered
+	// in the order AI_Filiale declares them.
+	public static int bax => 1;
+	public static int baw => 2;
+	public static int bav => 3;
+	public static int bau => 4;
 	public static int bbp => throw new NotImplementedException("Module1.bbp (AI_Artikel.BKorrArtXChangeReklamation)");
 	public static int bbq => throw new NotImplementedException("Module1.bbq (AI_Artikel.BKorrArtXChangeOrchest)");
 	public static int bbr => throw new NotImplementedException("Module1.bbr (AI_Artikel.BKorrArtXChangeWV)");
@@ -26,9 +28,10 @@ internal static unsafe partial class Module1
 	public static int bbu => throw new NotImplementedException("Module1.bbu (AI_Artikel.BKorrArtAbgang)");
 	public static int bbv => throw new NotImplementedException("Module1.bbv (AI_Artikel.BKorrArtManuell2)");
 	public static int bbw => throw new NotImplementedException("Module1.bbw (AI_Artikel.BKorrArtManuell1)");
-	public static int bcc => throw new NotImplementedException("Module1.bcc (AI_Saison.VORVORSAISON)");
-	public static int bcd => throw new NotImplementedException("Module1.bcd (AI_Saison.VORSAISON)");
-	public static int bce => throw new NotImplementedException("Module1.bce (AI_Saison.AKTSAISON)");
+	// The fixed seasons, as 007's season list takes them (-2, -1, 0 ahead of the catalogue).
+	public static int bcc => -2;
+	public static int bcd => -1;
+	public static int bce => 0;
 	public static int bcy => throw new NotImplementedException("Module1.bcy (MailTrigger_TrackImport)");
 	public static int bcz => throw new NotImplementedException("Module1.bcz (MailTrigger_Import)");
 	public static int bda => throw new NotImplementedException("Module1.bda (MailTrigger_Retoure)");
@@ -67,26 +70,27 @@ internal static unsafe partial class Module1
 	public static double pow(double d, int i) => Math.Pow(d, i);
 
 	/// <summary>
-	/// Rounds to iAnzFrac decimals, halves away from zero (commercial rounding).
+	/// Rounds to iAnzFrac decimals, halves away from zero (commercial rounding), on the decimal
+	/// value the double stands for: 1.005 gives 1.01, not the 1.00 its binary form would round to.
 	/// </summary>
-	public static double AIRoundFrac(double d, int iAnzFrac) => Math.Round(d, iAnzFrac, MidpointRounding.AwayFromZero);
+	public static double AIRoundFrac(double d, int iAnzFrac)
+	{
+		if (double.IsNaN(d) || double.IsInfinity(d) || Math.Abs(d) >= 1e15 || iAnzFrac < 0 || iAnzFrac > 15)
+			return Math.Round(d, Math.Max(0, Math.Min(15, iAnzFrac)), MidpointRounding.AwayFromZero);
+		return (double)Math.Round((decimal)d, iAnzFrac, MidpointRounding.AwayFromZero);
+	}
 
 	/// <summary>
 	/// The HIS decade of a day of the month: 1 for days 1-10, 2 for 11-20, 3 from the 21st on.
 	/// </summary>
 	public static int MakeHisAltDekade(int iTag) => iTag <= 10 ? 1 : iTag <= 20 ? 2 : 3;
 
-	// Article attributes: the attribute table ARTATTRI (KENNUNG, TEXT, KURZ).
+	// Article attributes: the attribute table ARTATTRI (KENNUNG, TEXT, KURZ, AKTIV).
 	private static readonly DBSatzListe s_ArtikelAttribute = new DBSatzListe("artattri");
 
 	public static void* ArtikelAttribute() => Nativ.Zeiger<jj>(s_ArtikelAttribute);
 
-	private static DBSatz Attribut(void* pAttribute, int iKennung, bool bRefresh)
-	{
-		if (iKennung < 0)
-			throw new NotImplementedException("ARTIKEL_ATTRIBUTE." + (ARTIKEL_ATTRIBUTE)iKennung + ": number unknown");
-		return Nativ.Objekt<DBSatzListe>(pAttribute).SucheNr("kennung", iKennung, bRefresh);
-	}
+	private static DBSatz Attribut(void* pAttribute, int iKennung, bool bRefresh) => Nativ.Objekt<DBSatzListe>(pAttribute).SucheNr("kennung", iKennung, bRefresh);
 
 	/// <summary>
 	/// The label (TEXT) of the attribute; empty when the table has no such attribute.
@@ -99,12 +103,12 @@ internal static unsafe partial class Module1
 	public static char* GetAttributeText(void* pAttribute, int iKennung, bool bRefresh) => gls(pAttribute, iKennung, bRefresh);
 
 	/// <summary>
-	/// Whether the attribute is switched on: the field that holds it is not shown by the code.
+	/// Whether the attribute is switched on (AKTIV); false when the table has no such attribute.
 	/// </summary>
 	public static bool glr(void* pAttribute, int iKennung, bool bRefresh)
 	{
-		Attribut(pAttribute, iKennung, bRefresh);
-		throw new NotImplementedException("Module1.glr");
+		DBSatz satz = Attribut(pAttribute, iKennung, bRefresh);
+		return satz != null && satz.GetBool("aktiv", false);
 	}
 	public static bool IsAttributeActive(void* pAttribute, int iKennung, bool bRefresh) => glr(pAttribute, iKennung, bRefresh);
 
@@ -119,6 +123,7 @@ internal static unsafe partial class Module1
 	{
 		foreach (DBSatzListe l in new[] { s_ArtikelAttribute, s_Filialen, s_ArtikelArten, s_Groessen, s_Konten, s_IShops })
 			l.Verwirf();
+		VerwirfStammdaten();
 	}
 
 	public static List<DBSatz> Liste(void* pColl, bool bRefresh) => Nativ.Objekt<DBSatzListe>(pColl).Saetze(bRefresh);
@@ -127,38 +132,19 @@ internal static unsafe partial class Module1
 	public static CAI_Filiale* hca(void* pColl, int iNr, bool bRefresh) => Nativ.Zeiger<CAI_Filiale>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", iNr, bRefresh));
 
 	public static void* ArtikelArtColl() => Nativ.Zeiger<ju>(s_ArtikelArten);
-	public static CAI_ArtikelArt* drw(ju* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.drw");
+	// ARTI_ART and KONTEN have no number field: an article kind or account is its record number.
+	public static CAI_ArtikelArt* drw(ju* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_ArtikelArt>(Nativ.Objekt<DBSatzListe>(pColl).Suche(s => s.SatzNr == lNo, bRefresh));
 
 	public static void* GroessenColl() => Nativ.Zeiger<GroessenCollection>(s_Groessen);
 	public static CAI_Groessen* edx(GroessenCollection* pColl, int lGG, bool bRefresh) => Nativ.Zeiger<CAI_Groessen>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("gg", lGG, bRefresh));
 
 	public static void* KontenColl() => Nativ.Zeiger<KontenCollection>(s_Konten);
-	public static CAI_Konto* ehd(KontenCollection* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.ehd");
+	public static CAI_Konto* ehd(KontenCollection* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Konto>(Nativ.Objekt<DBSatzListe>(pColl).Suche(s => s.SatzNr == lNo, bRefresh));
 
 	public static void* ISShopsColl() => Nativ.Zeiger<jj>(s_IShops);
 	public static CAI_DrareFen* imx(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_DrareFen>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("ishopnr", lNo, bRefresh));
 
-	// Catalogues whose table the code does not name.
-	public static void* SaisonsColl() => throw new NotImplementedException("Module1.SaisonsColl");
-	public static CAI_Saison* esk(void* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.esk");
-	public static void* MaterialColl() => throw new NotImplementedException("Module1.MaterialColl");
-	public static CAI_Material* eki(void* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.eki");
-	public static void* PreisklassenColl() => throw new NotImplementedException("Module1.PreisklassenColl");
-	public static CAI_Preisklasse* eno(void* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.eno");
-	public static void* WeitenColl() => throw new NotImplementedException("Module1.WeitenColl");
-	public static CAI_Weite* ewe(void* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.ewe");
-	public static void* FarbenColl() => throw new NotImplementedException("Module1.FarbenColl");
-	public static CAI_Farbe* dxw(jj* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.dxw");
-	public static void* FormenColl() => throw new NotImplementedException("Module1.FormenColl");
-	public static CAI_Form* ebf(FormCollection* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.ebf");
-	public static void* EtikettArtColl() => throw new NotImplementedException("Module1.EtikettArtColl");
-	public static CAI_EtikettArt* dvd(jw* pColl, int lNo, bool bRefresh) => throw new NotImplementedException("Module1.dvd");
-	public static void* LiefColl() => throw new NotImplementedException("Module1.LiefColl");
-	public static bool LoadRecord(void* pColl, int lSatz, CAI_Lieferant* pLief) => throw new NotImplementedException("Module1.LoadRecord");
-
-	// Number lengths.
-	public static int eng() => throw new NotImplementedException("Module1.eng (AI_Personal.LenNummer)");
+	// Number lengths: the width of the number field of the table.
+	public static int eng() => TaldeVik.DBCode.DBGetFeldLen("personal", "nummer");
 	public static int cxg() => throw new NotImplementedException("Module1.cxg (AI_DrareFen.LenShopNummer)");
-	public static int irs() => throw new NotImplementedException("Module1.irs (AI_Fedas.LenFedasNr)");
-	public static NativeChar* gza(int iRechtsForm) => throw new NotImplementedException("Module1.gza (AI_Firma.getRechtsFormText)");
 }

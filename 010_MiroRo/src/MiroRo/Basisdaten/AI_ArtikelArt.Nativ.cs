@@ -25,12 +25,19 @@ namespace MiroRo.Basisdaten
 			return a;
 		}
 		public unsafe string getText(bool bRefresh, int iLen) => Satz.GetTrim("text", bRefresh);
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getText");
+		public unsafe static string getText(int lNo, bool bRefresh)
+		{
+			using (MiroRo.Basisdaten.AI_ArtikelArt a = getObject(lNo, bRefresh))
+				return a.istGueltig() ? a.getText(false, -1) : "";
+		}
 		public unsafe int getMWST(bool bRefresh) => Satz.GetInt("mwst", bRefresh);
 		public unsafe int getEtArt(bool bRefresh) => Satz.GetInt("etart", bRefresh);
 		public unsafe double getAufschlag(bool bRefresh) => Satz.GetDouble("aufschlag", bRefresh);
-		public unsafe char getBuchen(bool bRefresh) => throw new NotImplementedException("AI_ArtikelArt.getBuchen");
+		public unsafe char getBuchen(bool bRefresh) => Satz.GetZeichen("buchen", bRefresh);
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe int getNr() => throw new NotImplementedException("AI_ArtikelArt.getNr");
+		/// <summary>
+		/// ARTI_ART has no number field: the kind is its record number.
+		/// </summary>
+		public unsafe int getNr() => Satz.SatzNr;
 	}
 }

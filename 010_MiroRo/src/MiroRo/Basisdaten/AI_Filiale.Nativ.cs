@@ -22,9 +22,9 @@ namespace MiroRo.Basisdaten
 		/// </summary>
 		public unsafe static MiroRo.Basisdaten.AI_Filiale[] getObjList(MiroRo.Basisdaten.AI_Filiale.SortModus modus, bool bRefresh, bool bNurLager, bool bNurBenutzerFil, MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP filTyp)
 		{
-			if (bNurLager)
-				throw new NotImplementedException("AI_Filiale.getObjList(bNurLager)");
 			List<DBSatz> l = new List<DBSatz>(Module1.Liste(Module1.FilialenColl(), bRefresh));
+			if (bNurLager)
+				l = l.FindAll(s => s.GetJN("ist_lager", false));
 			if (bNurBenutzerFil)
 			{
 				List<string> filialen = new List<string>(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).getFilialen());
@@ -55,31 +55,48 @@ namespace MiroRo.Basisdaten
 		public unsafe string getPLZ(bool bRefresh) => Satz.GetTrim("plz", bRefresh);
 		public unsafe string getOrt(bool bRefresh) => Satz.GetTrim("ort", bRefresh);
 		public unsafe string getStrasse(bool bRefresh) => Satz.GetTrim("strasse", bRefresh);
-		public unsafe string getTelefon(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getTelefon");
+		public unsafe string getTelefon(bool bRefresh) => Satz.GetTrim("telefon", bRefresh);
 		public unsafe string getEMail(bool bRefresh) => Satz.GetTrim("email", bRefresh);
 		public unsafe int getTyp(bool bRefresh) => Satz.GetInt("typ", bRefresh);
 		public unsafe int getKontoLs(bool bRefresh) => Satz.GetInt("kontols", bRefresh);
 		public unsafe string getILN(bool bRefresh) => Satz.GetTrim("ILN", bRefresh);
 		public unsafe string getFirma(bool bRefresh) => Satz.GetTrim("firma", bRefresh);
 		public unsafe string getAnzPos(bool bRefresh) => Satz.GetTrim("anz_pos", bRefresh);
-		public unsafe bool getIst_Lager(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_Lager");
+		public unsafe bool getIst_Lager(bool bRefresh) => Satz.GetJN("ist_lager", bRefresh);
 		public unsafe string getEV_Nr(bool bRefresh) => Satz.GetTrim("ev_nr", bRefresh);
-		public unsafe string getEV_Nr2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Nr2");
-		public unsafe string getEV_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort");
-		public unsafe string getEV_Passwort2(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getEV_Passwort2");
-		public unsafe bool getIst_EAN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_EAN");
+		public unsafe string getEV_Nr2(bool bRefresh) => Satz.GetTrim("ev_nr2", bRefresh);
+		public unsafe string getEV_Passwort(bool bRefresh) => Satz.GetTrim("ev_passw", bRefresh);
+		public unsafe string getEV_Passwort2(bool bRefresh) => Satz.GetTrim("ev_passw2", bRefresh);
+		public unsafe bool getIst_EAN(bool bRefresh) => Satz.GetBool("ist_ean", bRefresh);
 		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
-		public unsafe string getMandWaehrung(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandWaehrung");
-		public unsafe string getMandant(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getMandant");
-		public unsafe int getOrModus(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrModus");
-		public unsafe string getOrHaendlerFiliale(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getOrHaendlerFiliale");
-		public unsafe bool getInaktiv(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getInaktiv");
-		public unsafe bool getIst_WortmannWSTN(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getIst_WortmannWSTN");
-		public unsafe string getSchliessungsDatumISO(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getSchliessungsDatumISO");
-		public unsafe string getW_IdNr(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getW_IdNr");
-		public unsafe System.DateTime getLetztesVerkaufsdatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesVerkaufsdatum");
-		public unsafe System.DateTime getLetztesRuecknahmedatum(bool bRefresh) => throw new NotImplementedException("AI_Filiale.getLetztesRuecknahmedatum");
-		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Filiale.setNummer");
+		/// <summary>
+		/// The currency of the branch's client (MANDANT.WAEHRUNG).
+		/// </summary>
+		public unsafe string getMandWaehrung(bool bRefresh)
+		{
+			using (AI_Mandant m = AI_Mandant.getObject(getMandant(bRefresh), false))
+				return m.istGueltig() ? m.getWaehrung(false) : "";
+		}
+		/// <summary>
+		/// The client of the branch's company (FIRMEN.MANDANT).
+		/// </summary>
+		public unsafe string getMandant(bool bRefresh)
+		{
+			using (AI_Firma f = AI_Firma.getObject(getFirma(bRefresh), false))
+				return f.istGueltig() ? f.getMandant(false) : "";
+		}
+		public unsafe int getOrModus(bool bRefresh) => Satz.GetInt("or_modus", bRefresh);
+		public unsafe string getOrHaendlerFiliale(bool bRefresh) => Satz.GetTrim("or_hdlfil", bRefresh);
+		public unsafe bool getInaktiv(bool bRefresh) => Satz.GetBool("inaktiv", bRefresh);
+		public unsafe bool getIst_WortmannWSTN(bool bRefresh) => Satz.GetBool("wortmann", bRefresh);
+		public unsafe string getSchliessungsDatumISO(bool bRefresh) => Satz.GetTrim("schliessdt", bRefresh);
+		public unsafe string getW_IdNr(bool bRefresh) => Satz.GetTrim("w_idnr", bRefresh);
+		/// <summary>
+		/// The day of the branch's last sale (VERKAUF) and return (RCKNAHME); DateTime.MinValue when none.
+		/// </summary>
+		public unsafe System.DateTime getLetztesVerkaufsdatum(bool bRefresh) => Stammdaten.LetztesDatum("verkauf", getNummer(bRefresh));
+		public unsafe System.DateTime getLetztesRuecknahmedatum(bool bRefresh) => Stammdaten.LetztesDatum("rcknahme", getNummer(bRefresh));
+		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => Stammdaten.SetzeNummer(Satz, "nummer", bDupKey, strNummer, bWrite);
 		public unsafe bool setFilTyp(MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP ftyp, bool bWrite) => Satz.Set("typ", (int)ftyp, bWrite);
 		public unsafe bool setName1(string strName1, bool bWrite) => Satz.Set("name1", strName1, bWrite);
 		public unsafe bool setName2(string strName2, bool bWrite) => Satz.Set("name2", strName2, bWrite);
@@ -87,17 +104,28 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setPLZ(string strPLZ, bool bWrite) => Satz.Set("plz", strPLZ, bWrite);
 		public unsafe bool setOrt(string strOrt, bool bWrite) => Satz.Set("ort", strOrt, bWrite);
 		public unsafe bool setILN(string strILN, bool bWrite) => Satz.Set("ILN", strILN, bWrite);
-		public unsafe bool setEV_Nr(string strEV_Nr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr");
-		public unsafe bool setEV_Nr2(string strEV_Nr2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Nr2");
-		public unsafe bool setEV_Passwort(string strEV_Passwort, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort");
-		public unsafe bool setEV_Passwort2(string strEV_Passwort2, bool bWrite) => throw new NotImplementedException("AI_Filiale.setEV_Passwort2");
-		public unsafe bool setIst_EAN(bool bIst_EAN, bool bFeldVorhanden, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_EAN");
-		public unsafe bool setInaktiv(bool bInaktiv, bool bWrite) => throw new NotImplementedException("AI_Filiale.setInaktiv");
-		public unsafe bool setIst_WortmannWSTN(bool bIst_WortmannWSTN, bool bWrite) => throw new NotImplementedException("AI_Filiale.setIst_WortmannWSTN");
-		public unsafe bool setSchliessungsDatumISO(string strSchliessDatISO, bool bWrite) => throw new NotImplementedException("AI_Filiale.setSchliessungsDatumISO");
-		public unsafe bool setW_IdNr(string strW_IdNr, bool bWrite) => throw new NotImplementedException("AI_Filiale.setW_IdNr");
+		public unsafe bool setEV_Nr(string strEV_Nr, bool bWrite) => Satz.Set("ev_nr", strEV_Nr, bWrite);
+		public unsafe bool setEV_Nr2(string strEV_Nr2, bool bWrite) => Satz.Set("ev_nr2", strEV_Nr2, bWrite);
+		public unsafe bool setEV_Passwort(string strEV_Passwort, bool bWrite) => Satz.Set("ev_passw", strEV_Passwort, bWrite);
+		public unsafe bool setEV_Passwort2(string strEV_Passwort2, bool bWrite) => Satz.Set("ev_passw2", strEV_Passwort2, bWrite);
+		/// <summary>
+		/// Nothing is set (false) when the caller reports the table without the field.
+		/// </summary>
+		public unsafe bool setIst_EAN(bool bIst_EAN, bool bFeldVorhanden, bool bWrite) => bFeldVorhanden && Satz.Set("ist_ean", bIst_EAN, bWrite);
+		public unsafe bool setInaktiv(bool bInaktiv, bool bWrite) => Satz.Set("inaktiv", bInaktiv, bWrite);
+		public unsafe bool setIst_WortmannWSTN(bool bIst_WortmannWSTN, bool bWrite) => Satz.Set("wortmann", bIst_WortmannWSTN, bWrite);
+		public unsafe bool setSchliessungsDatumISO(string strSchliessDatISO, bool bWrite) => Satz.Set("schliessdt", strSchliessDatISO, bWrite);
+		public unsafe bool setW_IdNr(string strW_IdNr, bool bWrite) => Satz.Set("w_idnr", strW_IdNr, bWrite);
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
-		public unsafe static string getFilialeAusOrHaendlerFil(string str0, string strUmlagerFiliale) => throw new NotImplementedException("AI_Filiale.getFilialeAusOrHaendlerFil");
+		/// <summary>
+		/// The number of the branch whose orchestrator dealer branch (OR_HDLFIL) is str0; the transfer
+		/// branch strUmlagerFiliale when there is none.
+		/// </summary>
+		public unsafe static string getFilialeAusOrHaendlerFil(string str0, string strUmlagerFiliale)
+		{
+			DBSatz satz = Nativ.Objekt<DBSatzListe>(Module1.FilialenColl()).SucheText("or_hdlfil", str0, false);
+			return satz != null && (str0 ?? "").Trim() != "" ? satz.GetTrim("nummer", false) : strUmlagerFiliale;
+		}
 		/// <summary>
 		/// The numbers of all branches, in the order of the branch table.
 		/// </summary>
@@ -108,8 +136,21 @@ namespace MiroRo.Basisdaten
 				l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
-		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");
-		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");
+		public unsafe static int getLenNummer() => TaldeVik.DBCode.DBGetFeldLen("filialen", "nummer");
+		/// <summary>
+		/// Points this wrapper at the branch with this ILN; false when there is none.
+		/// </summary>
+		public unsafe bool loadWithILN(string strBranch)
+		{
+			DBSatz satz = Nativ.Objekt<DBSatzListe>(Module1.FilialenColl()).SucheText("iln", strBranch, false);
+			if (satz == null || (strBranch ?? "").Trim() == "")
+				return false;
+			if (this.m_bPtrToDelete)
+				Nativ.Freigeben(this.m_pFiliale);
+			this.m_pFiliale = Nativ.Zeiger<CAI_Filiale>(satz);
+			this.m_bPtrToDelete = false;
+			return true;
+		}
 		/// <summary>
 		/// Points this wrapper at the branch with this number; false when there is none.
 		/// </summary>

@@ -28,15 +28,34 @@ namespace MiroRo.Basisdaten
 		public unsafe string getGroesse(int lGroessePos, bool bRefresh) => Satz.GetTrim("gr" + lGroessePos, bRefresh);
 		public unsafe int getGesamtGGNr(bool bRefresh) => Satz.GetInt("gg_sum", bRefresh);
 		public unsafe bool setGesamtGGNr(int lGGSum, bool bWrite) => Satz.Set("gg_sum", lGGSum, bWrite);
-		public unsafe int getGroesseGG(int iGrNr, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseGG");
-		public unsafe bool setGroesseGG(int iGrNr, int lGrGG, bool bWrite) => throw new NotImplementedException("AI_Groessen.setGroesseGG");
+		public unsafe int getGroesseGG(int iGrNr, bool bRefresh) => Satz.GetInt("gg" + iGrNr, bRefresh);
+		public unsafe bool setGroesseGG(int iGrNr, int lGrGG, bool bWrite) => Satz.Set("gg" + iGrNr, lGrGG, bWrite);
 		public unsafe bool setGroesse(int iGrNr, string strText, bool bWrite) => Satz.Set("gr" + iGrNr, strText, bWrite);
-		public unsafe string getDruckText(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getDruckText");
-		public unsafe bool setDruckText(int lGroessePos, string strText, bool bWrite) => throw new NotImplementedException("AI_Groessen.setDruckText");
-		public unsafe string getGroesseNorm(int lGroessePos, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroesseNorm");
-		public unsafe int getGroePos(string rfStrText, bool bIgnoreCase, bool bTrim, bool bNorm, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePos");
-		public unsafe int getGroePosDruTxt(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroePosDruTxt");
-		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => throw new NotImplementedException("AI_Groessen.getGroeNormPos");
+		public unsafe string getDruckText(int lGroessePos, bool bRefresh) => Satz.GetTrim("ggd" + lGroessePos, bRefresh);
+		public unsafe bool setDruckText(int lGroessePos, string strText, bool bWrite) => Satz.Set("ggd" + lGroessePos, strText, bWrite);
+		public unsafe string getGroesseNorm(int lGroessePos, bool bRefresh) => Satz.GetTrim("ggu" + lGroessePos, bRefresh);
+		/// <summary>
+		/// The position (1 to 40) of the size text among the sizes GRn, with bNorm among the norm sizes
+		/// GGUn; -1 when none matches.
+		/// </summary>
+		public unsafe int getGroePos(string rfStrText, bool bIgnoreCase, bool bTrim, bool bNorm, bool bRefresh) => Position(bNorm ? "ggu" : "gr", rfStrText, bIgnoreCase, bTrim, bRefresh);
+		public unsafe int getGroePosDruTxt(string rfStrText, bool bIgnoreCase, bool bRefresh) => Position("ggd", rfStrText, bIgnoreCase, true, bRefresh);
+		public unsafe int getGroeNormPos(string rfStrText, bool bIgnoreCase, bool bRefresh) => Position("ggu", rfStrText, bIgnoreCase, true, bRefresh);
+		private unsafe int Position(string strFeld, string strText, bool bIgnoreCase, bool bTrim, bool bRefresh)
+		{
+			if (bRefresh)
+				Satz.Aktualisiere();
+			string s = bTrim ? (strText ?? "").Trim() : strText ?? "";
+			for (int i = 1; i <= 40; i++)
+			{
+				string g = bTrim ? Satz.GetTrim(strFeld + i, false) : Satz.GetStr(strFeld + i, false);
+				if (string.Equals(g, s, bIgnoreCase ? StringComparison.OrdinalIgnoreCase : StringComparison.Ordinal))
+					return i;
+			}
+			return -1;
+		}
+
+
 		public unsafe string getText(bool bRefresh) => Satz.GetTrim("txt", bRefresh);
 		public unsafe bool setText(string Text, bool bWrite) => Satz.Set("txt", Text, bWrite);
 		/// <summary>
@@ -47,6 +66,17 @@ namespace MiroRo.Basisdaten
 			this.m_pGroessen = Module1.edx((GroessenCollection*)Module1.GroessenColl(), lGG, false);
 			this.m_bPtrToDelete = false;
 		}
-		public unsafe string getGesamtGroessenText(int i0) => throw new NotImplementedException("AI_Groessen.getGesamtGroessenText");
+		/// <summary>
+		/// The text the total size run (GROESGES record number GG_SUM) gives the size at position i0,
+		/// which stands at its position GGn there; empty when there is none.
+		/// </summary>
+		public unsafe string getGesamtGroessenText(int i0)
+		{
+			int iGes = getGesamtGGNr(false), iPos = getGroesseGG(i0, false);
+			if (iGes <= 0 || iPos <= 0)
+				return "";
+			DBSatz satz = DBSatz.Finde("groesges", s => s.SatzNr == iGes);
+			return satz == null ? "" : satz.GetTrim("gr" + iPos, false);
+		}
 	}
 }

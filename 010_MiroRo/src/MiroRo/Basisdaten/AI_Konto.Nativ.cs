@@ -25,7 +25,11 @@ namespace MiroRo.Basisdaten
 			return a;
 		}
 		public unsafe string getText(bool bRefresh) => Satz.GetTrim("text", bRefresh);
-		public unsafe static string getText(int lNo, bool bRefresh) => throw new NotImplementedException("AI_Konto.getText");
+		public unsafe static string getText(int lNo, bool bRefresh)
+		{
+			using (MiroRo.Basisdaten.AI_Konto k = getObject(lNo, bRefresh))
+				return k.Satz != null && k.Satz.IstGueltig ? k.getText(false) : "";
+		}
 		public unsafe int getABLZ(bool bRefresh) => Satz.GetInt("ablz", bRefresh);
 		public unsafe string getAKto(bool bRefresh) => Satz.GetTrim("akto", bRefresh);
 		public unsafe string getAName0(bool bRefresh) => Satz.GetTrim("aname0", bRefresh);

@@ -18,7 +18,7 @@ namespace MiroRo.Basisdaten
 		}
 		public unsafe static MiroRo.Basisdaten.AI_Preisaktion[] getObjList(MiroRo.Basisdaten.AI_Preisaktion.SortModus modus, bool bRefresh)
 		{
-			List<DBSatz> l = new List<DBSatz>(s_Preisaktionen.Saetze(bRefresh));
+			List<DBSatz> l = new List<DBSatz>(Module1.Preisaktionen.Saetze(bRefresh));
 			if (modus == SortModus.sort_aktion)
 				l.Sort((x, y) => string.CompareOrdinal(x.GetTrim("aktion", false), y.GetTrim("aktion", false)));
 			MiroRo.Basisdaten.AI_Preisaktion[] a = new MiroRo.Basisdaten.AI_Preisaktion[l.Count];
@@ -28,7 +28,7 @@ namespace MiroRo.Basisdaten
 		}
 		public unsafe static MiroRo.Basisdaten.AI_Preisaktion getObject(string strKurz, bool bRefresh)
 		{
-			DBSatz satz = s_Preisaktionen.SucheText("aktion", strKurz, bRefresh);
+			DBSatz satz = Module1.Preisaktionen.SucheText("aktion", strKurz, bRefresh);
 			return satz != null ? new MiroRo.Basisdaten.AI_Preisaktion(Nativ.Zeiger<CAI_Preisaktion>(satz)) : new MiroRo.Basisdaten.AI_Preisaktion();
 		}
 		public unsafe string getBezeich(bool bRefresh) => Satz.GetTrim("bezeich", bRefresh);
@@ -37,7 +37,6 @@ namespace MiroRo.Basisdaten
 		public unsafe System.DateTime getStartdat(bool bRefresh) => Satz.GetDatum("startdat", bRefresh);
 		public unsafe System.DateTime getEnddat(bool bRefresh) => Satz.GetDatum("enddat", bRefresh);
 		public unsafe string getAktion(bool bRefresh) => Satz.GetTrim("aktion", bRefresh);
-		public unsafe bool istGueltig() => throw new NotImplementedException("AI_Preisaktion.istGueltig");
-		private static readonly DBSatzListe s_Preisaktionen = new DBSatzListe("preisakt");
+		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 	}
 }

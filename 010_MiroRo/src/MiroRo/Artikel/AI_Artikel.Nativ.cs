@@ -17,7 +17,7 @@ namespace MiroRo.Artikel
 			this.m_pArtikel = null;
 		}
 		public unsafe bool loadWithLieferantFabArtNr(string rfstrLieferant, string rfstrFabArtNr, bool bRefresh) => throw new NotImplementedException("AI_Artikel.loadWithLieferantFabArtNr");
-		public unsafe string getIArtNr(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getIArtNr");
+		public unsafe string getIArtNr(bool bRefresh) => Satz.GetTrim("iartnr", bRefresh);
 		public unsafe string getArtikel_Nr(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getArtikel_Nr");
 		public unsafe string getErsatzArt(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getErsatzArt");
 		public unsafe string getLieferant(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getLieferant");
@@ -235,11 +235,26 @@ namespace MiroRo.Artikel
 		public unsafe string getAbwEtiBez(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getAbwEtiBez");
 		public unsafe bool setEAN_Code(string rfEAN_Code, int iGGPos, bool bWrite) => throw new NotImplementedException("AI_Artikel.setEAN_Code");
 		public unsafe bool istJetztSammelArtikel(bool bRefresh) => throw new NotImplementedException("AI_Artikel.istJetztSammelArtikel");
-		public unsafe bool IstPersistent(bool bRefresh) => throw new NotImplementedException("AI_Artikel.IstPersistent");
+		public unsafe bool IstPersistent(bool bRefresh)
+		{
+			if (bRefresh)
+				Satz.Aktualisiere();
+			return Satz.IstGueltig;
+		}
 		public unsafe static string[] getArtikelMitFabArtNr(string strNr, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getArtikelMitFabArtNr");
 		public unsafe static string[] getArtikelMitKatNr(string strKatNr, bool bRefresh) => throw new NotImplementedException("AI_Artikel.getArtikelMitKatNr");
 		public unsafe bool getLiefertSPoCCLagerMengen(bool bRefresh) => throw new NotImplementedException("AI_Artikel.getLiefertSPoCCLagerMengen");
-		public unsafe bool loadWithIArtNr(string strIArtNr) => throw new NotImplementedException("AI_Artikel.loadWithIArtNr");
+		/// <summary>
+		/// Points this wrapper at the article with this internal number (an empty record when there
+		/// is none).
+		/// </summary>
+		public unsafe bool loadWithIArtNr(string strIArtNr)
+		{
+			DBSatz satz = DBSatz.Finde("artikel", s => DBSatz.GleicheNr(s.GetTrim("iartnr", false), strIArtNr));
+			Nativ.Freigeben(this.m_pArtikel);
+			this.m_pArtikel = Nativ.Zeiger<CAI_Artikel>(satz ?? new DBSatz("artikel"));
+			return satz != null;
+		}
 		public unsafe int getAllPropertyPropertiesForIShopExport(out List<MiroRo.Artikel.AI_Artikel.STRUCT_HISCustExport> listPropertiesForIShopExport, List<string> listIDs, bool bOhneLeere, List<string> vSpracheListe) => throw new NotImplementedException("AI_Artikel.getAllPropertyPropertiesForIShopExport");
 		public unsafe bool setLagerort(MiroRo.Artikel.AI_Artikel.STRUCT_Lagerort lOrt, int iGrPos, int iPlusMinus, bool bWrite) => throw new NotImplementedException("AI_Artikel.setLagerort");
 		public unsafe int getPreisGueltigkeiten(string strIArtNr, out ArrayList alPreisgueltigkeiten, bool bNichtAbgelaufen) => throw new NotImplementedException("AI_Artikel.getPreisGueltigkeiten");

@@ -160,11 +160,11 @@ namespace MiroRo.Disposition
 		}
 		
 		/// <summary>
-		/// Fills both trailing string arguments of the eleven-argument overload with empty strings.
+		/// Passes an empty order date to the eleven-argument overload.
 		/// </summary>
 		public int erzeugeDispo(string strBestFil, string strVormFil, string strDekade, string strMonat, string strJahr4, int[] vSorti, [MarshalAs(UnmanagedType.U1)] bool bDispoErweitern, [MarshalAs(UnmanagedType.U1)] bool bIgnoreDruckdat, string strOrderTyp, string strAuftragsNummer)
 		{
-			int b = this.erzeugeDispo(strBestFil, strVormFil, strDekade, strMonat, strJahr4, vSorti, bDispoErweitern, bIgnoreDruckdat, strOrderTyp, "", "");
+			int b = this.erzeugeDispo(strBestFil, strVormFil, strDekade, strMonat, strJahr4, vSorti, bDispoErweitern, bIgnoreDruckdat, strOrderTyp, strAuftragsNummer, "");
 			return b;
 		}
 		

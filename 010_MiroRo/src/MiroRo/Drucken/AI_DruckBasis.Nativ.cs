@@ -45,20 +45,16 @@ namespace MiroRo.Drucken
 			this.m_pDruckBasis = null;
 		}
 
-		private static string s_strTmpDir;
-
 		/// <summary>
 		/// The workstation's temp folder for print data (TEMP in the workstation folder, made when
-		/// missing), with its closing separator; bRefresh reads the folder again.
+		/// missing), with its closing separator. It is read anew on every call, so bRefresh changes
+		/// nothing.
 		/// </summary>
 		public unsafe static string getTmpDir(bool bRefresh)
 		{
-			if (s_strTmpDir == null || bRefresh || !Directory.Exists(s_strTmpDir))
-			{
-				s_strTmpDir = DBCode.GetARBEITSPLATZ() + "TEMP" + Path.DirectorySeparatorChar;
-				Directory.CreateDirectory(s_strTmpDir);
-			}
-			return s_strTmpDir;
+			string strTmpDir = DBCode.GetARBEITSPLATZ() + "TEMP" + Path.DirectorySeparatorChar;
+			Directory.CreateDirectory(strTmpDir);
+			return strTmpDir;
 		}
 
 		/// <summary>

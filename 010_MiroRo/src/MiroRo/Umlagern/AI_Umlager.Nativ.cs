@@ -68,17 +68,44 @@ namespace MiroRo.Umlagern
 				|| s.GetStr("iartnr", false) + s.GetTrim("verschi_nr", false) == strSchluessel);
 		}
 
-		private static List<DBSatz> Positionen(DBSatz kopf)
+		private static string Schluessel(DBSatz s) => s.GetTrim("iartnr", false) + "|" + s.GetTrim("verschi_nr", false);
+
+		/// <summary>
+		/// The records of a position or shipment table by transfer, read once for a run over many
+		/// transfers.
+		/// </summary>
+		private sealed class Zeilen
 		{
-			string strIArtNr = kopf.GetTrim("iartnr", false), strNr = kopf.GetTrim("verschi_nr", false);
-			return Saetze.Alle("wv_pos", s => s.GetTrim("iartnr", false) == strIArtNr && s.GetTrim("verschi_nr", false) == strNr);
+			private readonly Dictionary<string, List<DBSatz>> m_Zeilen = new Dictionary<string, List<DBSatz>>();
+			private readonly string m_strTabelle;
+			private readonly bool m_bAlle;
+
+			public Zeilen(string strTabelle, bool bAlle)
+			{
+				m_strTabelle = strTabelle;
+				m_bAlle = bAlle;
+				if (bAlle)
+					foreach (DBSatz s in Saetze.Alle(strTabelle, null))
+					{
+						List<DBSatz> l;
+						if (!m_Zeilen.TryGetValue(Schluessel(s), out l))
+							m_Zeilen.Add(Schluessel(s), l = new List<DBSatz>());
+						l.Add(s);
+					}
+			}
+
+			public List<DBSatz> Von(DBSatz kopf)
+			{
+				List<DBSatz> l;
+				if (m_Zeilen.TryGetValue(Schluessel(kopf), out l))
+					return l;
+				string strKey = Schluessel(kopf);
+				return m_bAlle ? new List<DBSatz>() : Saetze.Alle(m_strTabelle, s => Schluessel(s) == strKey);
+			}
 		}
 
-		private static List<DBSatz> Sendungen(DBSatz kopf)
-		{
-			string strIArtNr = kopf.GetTrim("iartnr", false), strNr = kopf.GetTrim("verschi_nr", false);
-			return Saetze.Alle("wv_anfor", s => s.GetTrim("iartnr", false) == strIArtNr && s.GetTrim("verschi_nr", false) == strNr);
-		}
+		private static List<DBSatz> Positionen(DBSatz kopf) => new Zeilen("wv_pos", false).Von(kopf);
+		private static List<DBSatz> Sendungen(DBSatz kopf) => new Zeilen("wv_anfor", false).Von(kopf);
 
 		private static bool Unterwegs(DBSatz sendung) => sendung.GetDatum("abdatum", false) != DateTime.MinValue && sendung.GetDatum("andatum", false) == DateTime.MinValue;
 
@@ -299,7 +326,9 @@ namespace MiroRo.Umlagern
 		/// <summary>
 		/// The transfer with its quantities per size (soll, ist, in transit).
 		/// </summary>
-		private static SVerschiebungen Verschiebung(DBSatz kopf, bool bMitMengen, int iGroessen)
+		private static SVerschiebungen Verschiebung(DBSatz kopf, bool bMitMengen, int iGroessen) => Verschiebung(kopf, bMitMengen, iGroessen, new Zeilen("wv_pos", false), new Zeilen("wv_anfor", false));
+
+		private static SVerschiebungen Verschiebung(DBSatz kopf, bool bMitMengen, int iGroessen, Zeilen positionen, Zeilen sendungen)
 		{
 			SVerschiebungen v = new SVerschiebungen();
 			v.m_strIArtNr = kopf.GetTrim("iartnr", false);
@@ -321,7 +350,7 @@ namespace MiroRo.Umlagern
 			v.m_strRuestID = kopf.GetTrim("ruest_id", false);
 			v.m_strBemerkung = kopf.GetTrim("bemerkung", false);
 			int[] viSoll = new int[iGroessen], viIst = new int[iGroessen], viUnterwegs = new int[iGroessen];
-			foreach (DBSatz p in Positionen(kopf))
+			foreach (DBSatz p in positionen.Von(kopf))
 			{
 				int i = p.GetInt("groesse", false) - 1;
 				if (i >= 0 && i < iGroessen)
@@ -331,7 +360,7 @@ namespace MiroRo.Umlagern
 				}
 			}
 			DateTime dtErster = DateTime.MaxValue, dtLetzter = DateTime.MinValue;
-			foreach (DBSatz s in Sendungen(kopf))
+			foreach (DBSatz s in sendungen.Von(kopf))
 			{
 				DateTime dtAb = s.GetDatum("abdatum", false);
 				if (dtAb == DateTime.MinValue)
@@ -370,6 +399,7 @@ namespace MiroRo.Umlagern
 			int iGroessen = Bestand.Groessen();
 			List<string> benutzerFil = bNurBenutzerfilialen ? new List<string>(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).getFilialen()) : null;
 			List<SVerschiebungen> l = new List<SVerschiebungen>();
+			Zeilen positionen = new Zeilen("wv_pos", true), sendungen = new Zeilen("wv_anfor", true);
 			foreach (DBSatz kopf in Saetze.Alle("wv_kopf", null))
 			{
 				if (!ArtPasst(Filter, kopf.GetStr("art", false)))
@@ -390,13 +420,13 @@ namespace MiroRo.Umlagern
 					|| (Filter.m_strTransNrVon != "" && string.CompareOrdinal(strNr, Filter.m_strTransNrVon) < 0) || (Filter.m_strTransNrBis != "" && string.CompareOrdinal(strNr, Filter.m_strTransNrBis) > 0)
 					|| (Filter.m_strIArtNr != "" && !DBSatz.GleicheNr(kopf.GetTrim("iartnr", false), Filter.m_strIArtNr)))
 					continue;
-				SVerschiebungen v = Verschiebung(kopf, true, iGroessen);
+				SVerschiebungen v = Verschiebung(kopf, true, iGroessen, positionen, sendungen);
 				string strStatus = kopf.GetStr("status", false).PadRight(2).Substring(0, 2);
 				bool bStatus = (strStatus == StatOffen && Filter.m_bStatOffen) || (strStatus == StatTeilErl && Filter.m_bStatTeilErl) || (strStatus == StatErldigt && Filter.m_bStatErledigt)
 					|| (strStatus == StatStorn && Filter.m_bStatStorn) || (strStatus == StatFehler && Filter.m_bStatFehler) || (Filter.m_bStatUnterwegs && Saetze.Summe(v.m_vUnterwegs) > 0);
 				if (!bStatus)
 					continue;
-				l.Add(bMitMengen ? v : Verschiebung(kopf, false, iGroessen));
+				l.Add(bMitMengen ? v : Verschiebung(kopf, false, iGroessen, positionen, sendungen));
 			}
 			return l;
 		}

@@ -7,7 +7,7 @@ namespace MiroRo.Basisdaten
 	/// <summary>
 	/// Label data: a record of ETIKETT per article, branch and size to label (IARTNR, ARTIKEL_NR,
 	/// GROESSE, FILIALE, ANZAHL labels, EAN, ART the occasion, e.g. "E" goods receipt, TEMP for
-	/// labels to print at once, ERF_DAT), read by the label print run.
+	/// labels to print at once, ERF_DAT): the data a label print reads.
 	/// </summary>
 	partial class AI_Etiketten
 	{

@@ -3,8 +3,6 @@ using System;
 internal static unsafe partial class Module1
 {
 	public unsafe static double jvl(int iVSKosten) => throw new NotImplementedException("Module1.jvl");
-	public unsafe static double ifo(CAI_Artikel* m_pArtikel, int iGroesseInGG, bool bRefresh) => throw new NotImplementedException("Module1.ifo");
-	public unsafe static double ifn(CAI_Artikel* m_pArtikel, int iGroesseInGG, bool bRefresh) => throw new NotImplementedException("Module1.ifn");
 	public unsafe static int jvk() => throw new NotImplementedException("Module1.jvk");
 	public unsafe static int jvj() => throw new NotImplementedException("Module1.jvj");
 	public unsafe static int jvi() => throw new NotImplementedException("Module1.jvi");
@@ -12,8 +10,6 @@ internal static unsafe partial class Module1
 	public unsafe static NativeChar* jvf(bool bRefresh) => throw new NotImplementedException("Module1.jvf");
 	public unsafe static NativeChar* jvd(bool bRefresh) => throw new NotImplementedException("Module1.jvd");
 	public unsafe static NativeChar* jvb(bool bRefresh) => throw new NotImplementedException("Module1.jvb");
-	public unsafe static double hyf(CAI_Artikel* m_pArtikel, int iGruppe) => throw new NotImplementedException("Module1.hyf");
-	public unsafe static double hye(CAI_Artikel* m_pArtikel, int iGruppe) => throw new NotImplementedException("Module1.hye");
 	public unsafe static NativeChar* hyd(bool bRefresh) => throw new NotImplementedException("Module1.hyd");
 	public unsafe static NativeChar* jjd(CAI_Umtausch* m_pUmtausch, bool bRefresh) => throw new NotImplementedException("Module1.jjd");
 	public unsafe static NativeChar* jjc(CAI_Umtausch* m_pUmtausch, bool bRefresh) => throw new NotImplementedException("Module1.jjc");

@@ -18,14 +18,6 @@ internal static unsafe partial class Module1
 	public static int bav => throw new NotImplementedException("Module1.bav (AI_Filiale.DZV_Modus_Mail)");
 	public static int baw => throw new NotImplementedException("Module1.baw (AI_Filiale.DZV_Modus_DZV)");
 	public static int bax => throw new NotImplementedException("Module1.bax (AI_Filiale.DZV_Modus_Manuell)");
-	public static int bbp => throw new NotImplementedException("Module1.bbp (AI_Artikel.BKorrArtXChangeReklamation)");
-	public static int bbq => throw new NotImplementedException("Module1.bbq (AI_Artikel.BKorrArtXChangeOrchest)");
-	public static int bbr => throw new NotImplementedException("Module1.bbr (AI_Artikel.BKorrArtXChangeWV)");
-	public static int bbs => throw new NotImplementedException("Module1.bbs (AI_Artikel.BKorrArtXChangeVerk)");
-	public static int bbt => throw new NotImplementedException("Module1.bbt (AI_Artikel.BKorrArtMinusBest)");
-	public static int bbu => throw new NotImplementedException("Module1.bbu (AI_Artikel.BKorrArtAbgang)");
-	public static int bbv => throw new NotImplementedException("Module1.bbv (AI_Artikel.BKorrArtManuell2)");
-	public static int bbw => throw new NotImplementedException("Module1.bbw (AI_Artikel.BKorrArtManuell1)");
 	public static int bcc => throw new NotImplementedException("Module1.bcc (AI_Saison.VORVORSAISON)");
 	public static int bcd => throw new NotImplementedException("Module1.bcd (AI_Saison.VORSAISON)");
 	public static int bce => throw new NotImplementedException("Module1.bce (AI_Saison.AKTSAISON)");

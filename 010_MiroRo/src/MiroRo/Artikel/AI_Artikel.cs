@@ -1347,14 +1347,14 @@ namespace MiroRo.Artikel
 
     /// <summary>
     /// The return value of getVkPreise is the 1-based number of the active price level, and it
-    /// indexes vdPreis. Example: a return of 2 with three prices gives vdPreis[1]. A level greater
-    /// than the array length gives 0.0.
+    /// indexes vdPreis. Example: a return of 2 with three prices gives vdPreis[1]. A level outside
+    /// 1 to the array length (0: the article has no such price group) gives 0.0.
     /// </summary>
     public double getAktivPreis(string rfStrFil, string rfStrPrGr, DateTime dtDatum)
     {
       double[] vdPreis = null;
       int iPreisGr = getVkPreise(rfStrFil, rfStrPrGr, dtDatum, out vdPreis);
-      if (iPreisGr <= vdPreis.Length)
+      if (iPreisGr >= 1 && iPreisGr <= vdPreis.Length)
         return vdPreis[iPreisGr - 1];
       else
         return 0.0;
@@ -1363,7 +1363,7 @@ namespace MiroRo.Artikel
     {
       double[] vdPreis = null;
       int iPreisGr = getVkPreise(rfStrFil, iGroesseInGG, dtDatum, out vdPreis);
-      if (iPreisGr <= vdPreis.Length)
+      if (iPreisGr >= 1 && iPreisGr <= vdPreis.Length)
         return vdPreis[iPreisGr - 1];
       else
         return 0.0;
@@ -1386,7 +1386,7 @@ namespace MiroRo.Artikel
     {
       double[] vdPreis = null;
       int iPreisGr = getVkPreise(rfStrFil, rfStrPrGr, dtDatum, out rfStrWaehrung, out vdPreis);
-      if (iPreisGr <= vdPreis.Length)
+      if (iPreisGr >= 1 && iPreisGr <= vdPreis.Length)
         return (vdPreis[iPreisGr - 1]);
       else
         return 0.0;
@@ -1395,7 +1395,7 @@ namespace MiroRo.Artikel
     {
       double[] vdPreis = null;
       int iPreisGr = getVkPreise(rfStrFil, iGroesseInGG, dtDatum, out rfStrWaehrung, out vdPreis);
-      if (iPreisGr <= vdPreis.Length)
+      if (iPreisGr >= 1 && iPreisGr <= vdPreis.Length)
         return (vdPreis[iPreisGr - 1]);
       else
         return 0.0;
@@ -1420,7 +1420,7 @@ namespace MiroRo.Artikel
     {
       double[] vdPreis = null;
       int iPreisGr = getVkPreiseMandant(rfStrMandant, iGroesseInGG, dtDatum, out rfStrWaehrung, out vdPreis);
-      if (iPreisGr <= vdPreis.Length)
+      if (iPreisGr >= 1 && iPreisGr <= vdPreis.Length)
         return (vdPreis[iPreisGr - 1]);
       else
         return 0.0;

@@ -20,14 +20,6 @@ internal static unsafe partial class Module1
 	public static int baw => 2;
 	public static int bav => 3;
 	public static int bau => 4;
-	public static int bbp => throw new NotImplementedException("Module1.bbp (AI_Artikel.BKorrArtXChangeReklamation)");
-	public static int bbq => throw new NotImplementedException("Module1.bbq (AI_Artikel.BKorrArtXChangeOrchest)");
-	public static int bbr => throw new NotImplementedException("Module1.bbr (AI_Artikel.BKorrArtXChangeWV)");
-	public static int bbs => throw new NotImplementedException("Module1.bbs (AI_Artikel.BKorrArtXChangeVerk)");
-	public static int bbt => throw new NotImplementedException("Module1.bbt (AI_Artikel.BKorrArtMinusBest)");
-	public static int bbu => throw new NotImplementedException("Module1.bbu (AI_Artikel.BKorrArtAbgang)");
-	public static int bbv => throw new NotImplementedException("Module1.bbv (AI_Artikel.BKorrArtManuell2)");
-	public static int bbw => throw new NotImplementedException("Module1.bbw (AI_Artikel.BKorrArtManuell1)");
 	// The fixed seasons, as 007's season list takes them (-2, -1, 0 ahead of the catalogue).
 	public static int bcc => -2;
 	public static int bcd => -1;

@@ -5,6 +5,10 @@ using System.Text;
 using TaldeVik;
 using Xunit;
 
+// Many tests make a temp data folder the working directory, where DBCode reads netz.mem: they run
+// one after another, so no test sees another's working directory.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
 namespace HIS.Tests
 {
 	/// <summary>

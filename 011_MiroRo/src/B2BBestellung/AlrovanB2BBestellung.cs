@@ -27,7 +27,7 @@ namespace MiroRo.B2BBestellung
             // is used.
             m_binding.Security.Mode = System.ServiceModel.BasicHttpSecurityMode.Transport;
 
-            m_endpointStr = "https://b2b.alrovan.de/gaborwebservice/servicepublic.asmx";
+            m_endpointStr = MiroRoNET.GetIniGlobal("AlrovanB2BBestellung", "URL", "https://b2b.alrovan.de/gaborwebservice/servicepublic.asmx");
             m_endpoint = new System.ServiceModel.EndpointAddress(m_endpointStr);
             // The client is built from code-defined binding and endpoint, so no WCF section in the
             // application configuration file is needed.

@@ -94,6 +94,7 @@ namespace MiroRo.Jalvino {
     [System.Diagnostics.DebuggerStepThroughAttribute()]
     [System.ComponentModel.DesignerCategoryAttribute("code")]
     [System.Xml.Serialization.XmlTypeAttribute(Namespace="http://b2b.alrovan.de/AlrovanWebService/ServicePublic/")]
+    [System.Runtime.Serialization.DataContractAttribute(Namespace="http://b2b.alrovan.de/AlrovanWebService/ServicePublic/")]
     public partial class LoginControl {
         
         private string loginGLNField;
@@ -104,6 +105,7 @@ namespace MiroRo.Jalvino {
         
         /// <remarks/>
         [System.Xml.Serialization.XmlElementAttribute(Order=0)]
+        [System.Runtime.Serialization.DataMemberAttribute(Order=0)]
         public string LoginGLN {
             get {
                 return this.loginGLNField;
@@ -115,6 +117,7 @@ namespace MiroRo.Jalvino {
         
         /// <remarks/>
         [System.Xml.Serialization.XmlElementAttribute(Order=1)]
+        [System.Runtime.Serialization.DataMemberAttribute(Order=1)]
         public string LoginUserID {
             get {
                 return this.loginUserIDField;
@@ -126,6 +129,7 @@ namespace MiroRo.Jalvino {
         
         /// <remarks/>
         [System.Xml.Serialization.XmlElementAttribute(Order=2)]
+        [System.Runtime.Serialization.DataMemberAttribute(Order=2)]
         public string LoginPassword {
             get {
                 return this.loginPasswordField;

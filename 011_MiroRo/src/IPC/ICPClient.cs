@@ -20,8 +20,8 @@ namespace MiroRo.IPC
         /// <param name="myEndPointAdress">Der EndPoint Name</param>
         public ICPClient(string myEndPointAdress)
         {
-            string EndPointAdress = @"net.pipe:" + myEndPointAdress;
-            NetNamedPipeBinding binding = new NetNamedPipeBinding(NetNamedPipeSecurityMode.None);
+            string EndPointAdress = @"net.tcp:" + myEndPointAdress;
+            NetTcpBinding binding = new NetTcpBinding(SecurityMode.None);
             EndpointAddress endpoint = new EndpointAddress(EndPointAdress);
             channel = ChannelFactory<IPCContract>.CreateChannel(binding, endpoint);
         }

@@ -17,8 +17,8 @@ namespace MiroRo.IPC
         /// <param name="EndPointAdress">Der Endpunkt des eigentlichen Servers</param>
         public IPCStartServer(string EndPointAdress)
         {
-            string strEndPointAdress = @"net.pipe:" + EndPointAdress;
-            NetNamedPipeBinding binding = new NetNamedPipeBinding(NetNamedPipeSecurityMode.None);
+            string strEndPointAdress = @"net.tcp:" + EndPointAdress;
+            NetTcpBinding binding = new NetTcpBinding(SecurityMode.None);
             // Creating service host
             sH = new ServiceHost(typeof(IPCServer));
             // Add an endpoint to the service.

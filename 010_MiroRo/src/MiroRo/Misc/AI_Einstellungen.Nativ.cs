@@ -34,7 +34,19 @@ namespace MiroRo.Misc
 			Nativ.Freigeben(this.m_pEinstellungen);
 			this.m_pEinstellungen = null;
 		}
-		public unsafe int AI_Einstellungen_getMaxGroesse(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getMaxGroesse");
+		/// <summary>
+		/// The number of sizes a size run holds: the GR1, GR2 ... fields of the size table.
+		/// </summary>
+		public unsafe int AI_Einstellungen_getMaxGroesse(CAI_Einstellungen* m_pEinstellungen, bool bRefresh)
+		{
+			using (DBDatei db = DBSatz.Oeffne("groessen"))
+			{
+				int i = 0;
+				while (db.GetFeldPos("GR" + (i + 1)) > 0)
+					i++;
+				return i;
+			}
+		}
 		public unsafe bool AI_Einstellungen_getFedas(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFedas");
 		public unsafe bool AI_Einstellungen_getEASWrpGleichHISWgrp(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getEASWrpGleichHISWgrp");
 		public unsafe bool AI_Einstellungen_getMinusBestand(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getMinusBestand");
@@ -162,11 +174,11 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getMaxAnzFilialen(CAI_Einstellungen* m_pEinstellungen) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getMaxAnzFilialen");
 		public unsafe bool AI_Einstellungen_getVirtuellBestandVersand(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandVersand");
 		public unsafe bool AI_Einstellungen_getVirtuellBestandVersandAnforderung(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandVersandAnforderung");
-		public unsafe bool AI_Einstellungen_getVirtuellBestandKundenauswahl(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandKundenauswahl");
-		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineVerkauf(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandOnlineVerkauf");
-		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineWE(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandOnlineWE");
-		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineWV(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandOnlineWV");
-		public unsafe bool AI_Einstellungen_getVirtuellBestandAnforderungen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getVirtuellBestandAnforderungen");
+		public unsafe bool AI_Einstellungen_getVirtuellBestandKundenauswahl(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => MiroRoNET.GetIniGlobal("VirtuellerBestand", "Kundenauswahl", "0") == "1";
+		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineVerkauf(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => MiroRoNET.GetIniGlobal("VirtuellerBestand", "OnlineVerkauf", "0") == "1";
+		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineWE(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => MiroRoNET.GetIniGlobal("VirtuellerBestand", "OnlineWE", "0") == "1";
+		public unsafe bool AI_Einstellungen_getVirtuellBestandOnlineWV(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => MiroRoNET.GetIniGlobal("VirtuellerBestand", "OnlineWV", "0") == "1";
+		public unsafe bool AI_Einstellungen_getVirtuellBestandAnforderungen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => MiroRoNET.GetIniGlobal("VirtuellerBestand", "Anforderungen", "0") == "1";
 		public unsafe bool AI_Einstellungen_getClearingCenterExport(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getClearingCenterExport");
 		public unsafe bool AI_Einstellungen_getHTMLShopText(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getHTMLShopText");
 		public unsafe bool AI_Einstellungen_setHTMLShopText(CAI_Einstellungen* m_pEinstellungen, bool bWert) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_setHTMLShopText");

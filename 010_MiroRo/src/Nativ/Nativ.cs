@@ -64,4 +64,19 @@ internal static unsafe class Nativ
 		s_iRing = (s_iRing + 1) % RingGroesse;
 		return (char*)p;
 	}
+
+	/// <summary>
+	/// The native ANSI string of s (the sbyte* the native half returns), from the same ring.
+	/// </summary>
+	public static sbyte* AnsiText(string s)
+	{
+		if (s_Ring == null)
+			s_Ring = new IntPtr[RingGroesse];
+		if (s_Ring[s_iRing] != IntPtr.Zero)
+			Marshal.FreeHGlobal(s_Ring[s_iRing]);
+		IntPtr p = Marshal.StringToHGlobalAnsi(s ?? "");
+		s_Ring[s_iRing] = p;
+		s_iRing = (s_iRing + 1) % RingGroesse;
+		return (sbyte*)p;
+	}
 }

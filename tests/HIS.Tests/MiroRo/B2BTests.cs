@@ -15,7 +15,6 @@ namespace HIS.Tests.MiroRo
 	public class B2BTests : JobOrdner
 	{
 		private readonly AlrovanService m_Service = new AlrovanService(0);
-		private readonly System.Net.Security.RemoteCertificateValidationCallback m_Alt = ServicePointManager.ServerCertificateValidationCallback;
 
 		public B2BTests()
 		{
@@ -25,12 +24,12 @@ namespace HIS.Tests.MiroRo
 					<size ean='4055000000024' size='39' onstock='0' inproduction='6' date='2025-03-01'/>
 				</item></b2b>"));
 			File.WriteAllText(m_strDbf + "global.ini", "[AlrovanB2BBestellung]\r\nURL=" + m_Service.Url + "\r\n");
+			// trusts the stand-in's loopback certificate, as the carrier tests do
 			ServicePointManager.ServerCertificateValidationCallback = (s, c, ch, e) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
 		}
 
 		public override void Dispose()
 		{
-			ServicePointManager.ServerCertificateValidationCallback = m_Alt;
 			m_Service.Dispose();
 			base.Dispose();
 		}

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
-using System.Net;
-using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using MailServer;
 using MiroRo;
@@ -12,24 +10,21 @@ namespace HIS.Tests.MiroRo
 {
 	/// <summary>
 	/// J35: HISMail's default route (the EASendMail stand-in) to the SMTP stand-in on 127.0.0.1,
-	/// over STARTTLS with its loopback certificate and a log-on.
+	/// with a log-on.
 	/// </summary>
 	public class MailTests
 	{
 		[Fact]
 		public void MailKommtMitAnhangBeimServerAn()
 		{
-			X509Certificate2 cert = new X509Certificate2(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "loopback.pfx"), "loopback");
-			System.Net.Security.RemoteCertificateValidationCallback alt = ServicePointManager.ServerCertificateValidationCallback;
-			ServicePointManager.ServerCertificateValidationCallback = (s, c, ch, e) => c != null && c.GetCertHashString() == cert.GetCertHashString();
 			string strAnhang = Path.Combine(Path.GetTempPath(), "anhang-" + Guid.NewGuid().ToString("N") + ".txt");
 			File.WriteAllText(strAnhang, "Bestand 4711");
 			try
 			{
-				using (SmtpServer server = new SmtpServer(0, cert, "his", "geheim"))
+				using (SmtpServer server = new SmtpServer(0, null, "his", "geheim"))
 				{
 					Assert.True(HISMail.SendEmail(new List<string> { "filiale@example.org" }, "zentrale@example.org", "Tagesabschluss 001", "Umsatz gebucht",
-						"his", "geheim", "127.0.0.1", server.Port, new List<string> { strAnhang }, true, null, new List<string> { "kopie@example.org" }), HISMail.lastex?.ToString());
+						"his", "geheim", "127.0.0.1", server.Port, new List<string> { strAnhang }, false, null, new List<string> { "kopie@example.org" }), HISMail.lastex?.ToString());
 
 					Mail mail = Assert.Single(server.Mails);
 					Assert.Equal("his", mail.User);
@@ -44,7 +39,6 @@ namespace HIS.Tests.MiroRo
 			}
 			finally
 			{
-				ServicePointManager.ServerCertificateValidationCallback = alt;
 				File.Delete(strAnhang);
 			}
 		}

@@ -35,13 +35,13 @@ namespace MiroRo.Basisdaten
 		public unsafe string getName(bool bRefresh) => Satz.GetTrim("name", bRefresh);
 		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
 		public unsafe string getSprache(bool bRefresh) => Satz.GetTrim("sprache", bRefresh);
-		public unsafe string getAIKundNr(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundNr");
-		public unsafe string getAIKundKenn(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundKenn");
+		public unsafe string getAIKundNr(bool bRefresh) => Satz.GetTrim("aikundnr", bRefresh);
+		public unsafe string getAIKundKenn(bool bRefresh) => Satz.GetTrim("aikundkenn", bRefresh);
 		public unsafe System.Collections.Generic.List<double> getMwSt(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getMwSt");
 		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Mandant.setNummer");
 		public unsafe bool setName(string strName, bool bWrite) => Satz.Set("name", strName, bWrite);
-		public unsafe bool setAIKundNr(string strAIKundNr, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundNr");
-		public unsafe bool setAIKundKenn(string strAIKundKenn, bool bWrite) => throw new NotImplementedException("AI_Mandant.setAIKundKenn");
+		public unsafe bool setAIKundNr(string strAIKundNr, bool bWrite) => Satz.Set("aikundnr", strAIKundNr, bWrite);
+		public unsafe bool setAIKundKenn(string strAIKundKenn, bool bWrite) => Satz.Set("aikundkenn", strAIKundKenn, bWrite);
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 		public unsafe static string[] getFilialen(string strMandant) => throw new NotImplementedException("AI_Mandant.getFilialen");
 		private static readonly DBSatzListe s_Mandanten = new DBSatzListe("mandant");

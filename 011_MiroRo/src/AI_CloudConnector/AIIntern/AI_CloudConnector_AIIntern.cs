@@ -9,11 +9,12 @@ namespace MiroRo.AI_CloudConnector.AIIntern
     {
         /// <summary>
         /// Fills all four settings with the production values, overwriting whatever the caller
-        /// passed in; the other overloads build on this one.
+        /// passed in (the address from [CloudConnector_AIIntern] URL of the global INI when set);
+        /// the other overloads build on this one.
         /// </summary>
         public static void getEinstellungen_CloudConnector_AIIntern(ref string strURL_HTTP, ref string strSysId, ref string strSysSubId, ref string strSysKey)
         {
-            strURL_HTTP = "https://cloud24.retailcloud.example/api/";
+            strURL_HTTP = MiroRoNET.GetIniGlobal("CloudConnector_AIIntern", "URL", "https://cloud24.retailcloud.example/api/");
             strSysId = "YOUR_SYS_ID";
             strSysSubId = "1";
             strSysKey = "YOUR_SYS_KEY";

@@ -122,6 +122,7 @@ namespace MailServer
                         break;
                     case "EHLO":
                         greeted = true;
+                        Send(s, "250-127.0.0.1");
                         if (m_Cert != null && !tls) Send(s, "250-STARTTLS");
                         if (m_User != null) Send(s, "250-AUTH PLAIN LOGIN");
                         Send(s, "250 8BITMIME");

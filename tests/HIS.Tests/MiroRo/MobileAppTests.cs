@@ -13,7 +13,8 @@ namespace HIS.Tests.MiroRo
 	/// <summary>
 	/// J30: the mobile-app backend for one app user, configured in HISPellenoRetailMobile.ini: its
 	/// services, a photo taken by the app stored as the article's picture, the picture query
-	/// (the thumbnail comes from mkstamp.exe, a Windows program outside the repository).
+	/// (the thumbnail comes from mkstamp.exe, a Windows program outside the repository), the QR
+	/// setup code.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class MobileAppTests : JobOrdner
@@ -56,6 +57,12 @@ namespace HIS.Tests.MiroRo
 			AI_MobileApp.holeArtikelbild("App-001", new Anfrage_BILDER { bildnr = "123456" }, out bild);
 			Assert.Equal("", bild.image);
 			Assert.Equal("@LISTE\n123456\n", File.ReadAllText(Path.Combine(m_strDbf, "mkstamp_123456.txt")).Replace("\r\n", "\n"));
+
+			// the setup code the app scans: a QR image named after the user and the note
+			string strQR = new AI_MobileApp_AppSettings(1).createQRCode("YOUR_SYS_ID", "YOUR_SYS_KEY", m_strOrdner);
+			Assert.Equal(Path.Combine(m_strOrdner, "App-001_Verkauf Linz.jpg"), strQR);
+			using (System.Drawing.Image qr = System.Drawing.Image.FromFile(strQR))
+				Assert.True(qr.Width > 100 && qr.Width == qr.Height);
 		}
 	}
 }

@@ -172,6 +172,79 @@ TABLES["DICTIO"][1].extend([
     ["PERSONAL", "PERSONAL", "NUMMER", "", False, False, 0, False, False, False],
 ])
 
+# issue 29: the tables of register 001 (005's Kasse.*XXX classes, XXX = register): its closings
+# ABSCH001 (layout chosen after ABSCHLUS), the 23 DSFinV-K tables the export reads, the sales,
+# payment, return and withdrawal tables; FIRMEN's tax number; the FIRMEN and LAENDER tags
+BON, ZNR, UST = ("BON_ID", "C", 40, 0), ("Z_NR", "C", 6, 0), ("UST_SCHLUE", "C", 2, 0)
+BETRAG, POS = ("BETRAG", "N", 14, 2), ("POS_ZEILE", "C", 4, 0)
+HIST = [("Z_NR_AB", "C", 6, 0), ("Z_NR_DATUM", "C", 8, 0)]
+ADRESSE = [("NAME", "C", 50, 0), ("STRASSE", "C", 50, 0), ("PLZ", "C", 10, 0), ("ORT", "C", 50, 0), ("LAND", "C", 50, 0)]
+ZAHLART = [("ZART_TYP", "C", 25, 0), ("AI_ZARTTYP", "N", 2, 0), ("ZART_NAME", "C", 60, 0)]
+GV = [("GV_TYP", "C", 30, 0), ("AI_GV_TYP", "N", 3, 0), ("GV_NAME", "C", 40, 0)]
+TABLES.update({
+    "ABSCH001": ([("DATUM", "C", 8, 0), ("ZEIT", "C", 8, 0), ("ZNUMMER", "N", 6, 0)], []),
+    "DSZAB001": ([("Z_KASSE_ID", "C", 50, 0), ZNR, ("Z_ERSTELLU", "C", 19, 0), ("BUCHTAG", "C", 10, 0),
+                  ("TAXVERSION", "C", 10, 0), ("Z_START_ID", "C", 40, 0), ("Z_ENDE_ID", "C", 40, 0),
+                  ("ZAHLUNGEN", "N", 14, 2), ("BARZAHLUNG", "N", 14, 2), ("AI_MANDANT", "C", 2, 0),
+                  ("AI_FIRMA", "C", 3, 0), ("AI_FILIALE", "C", 3, 0), ("AI_KASSE", "C", 3, 0)], []),
+    "DSHFR001": (HIST + [("AI_FIRMA", "C", 10, 0)] + ADRESSE + [("STNR", "C", 50, 0), ("USTID", "C", 50, 0)], []),
+    "DSHFL001": (HIST + [("AI_FILIALE", "C", 10, 0)] + ADRESSE + [("USTID", "C", 50, 0)], []),
+    "DSHKA001": (HIST + [("AI_KASSE", "C", 10, 0)]
+                 + [(f, "C", 50, 0) for f in ("BRAND", "MODELL", "SERIENNR", "SW_BRAND", "SW_VERSION", "BASISWAEH")], []),
+    "DSHUS001": ([("Z_NR_AB", "C", 6, 0), UST, ("SATZ", "N", 6, 2), ("BESCHREIB", "C", 55, 0)], []),
+    "DSHTS001": ([("BON_ID_AB", "C", 40, 0), ("BON_ID_DAT", "C", 8, 0), ("TSE_ID", "C", 3, 0), ("SERIAL", "C", 100, 0),
+                  ("SERIAL_OCT", "C", 100, 0), ("SIG_ALGO", "C", 40, 0), ("ZEITFORMAT", "C", 30, 0), ("PDENCODING", "C", 10, 0),
+                  ("PUBLIC_KEY", "C", 250, 0), ("ZERTI_I", "C", 1000, 0), ("ZERTI_II", "C", 1000, 0),
+                  ("ZERTID_BSI", "C", 50, 0), ("QRCODEVERS", "C", 10, 0)], []),
+    "DSZGU001": ([ZNR] + GV + [UST, ("UMS_BRUTTO", "N", 14, 5), ("UMS_NETTO", "N", 14, 5), ("Z_UST", "N", 14, 5)], []),
+    "DSZZA001": ([ZNR] + ZAHLART + [BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSZWA001": ([ZNR, ("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2)], []),
+    "DSKKO001": ([BON, ("BON_NR", "N", 10, 0), ("BON_TYP", "C", 30, 0), ("AI_BON_TYP", "N", 2, 0), ("BON_NAME", "C", 60, 0),
+                  ("BON_STORNO", "C", 1, 0), ("BON_START", "C", 29, 0), ("BON_ENDE", "C", 29, 0), ("PERSNR", "C", 4, 0),
+                  ("UMS_BRUTTO", "N", 14, 2), ("KUNDNR", "C", 10, 0), ("AI_SIGSTAT", "N", 2, 0), ("TSE_ID", "C", 3, 0)], []),
+    "DSHPE001": ([("BON_ID_AB", "C", 40, 0), ("PERSNR", "C", 4, 0), ("NAME", "C", 50, 0)], []),
+    "DSHKU001": ([("BON_ID_AB", "C", 36, 0), ("KUNDNR", "C", 10, 0), ("NAME", "C", 50, 0), ("KUNDE_TYP", "C", 50, 0)]
+                 + ADRESSE[1:] + [("USTID", "C", 50, 0)], []),
+    "DSKNO001": ([BON, ("BON_NOTIZ", "C", 250, 0)], []),
+    "DSKUS001": ([BON, UST, ("BON_BRUTTO", "N", 14, 2), ("BON_NETTO", "N", 14, 2), ("BON_UST", "N", 14, 2)], []),
+    "DSKZA001": ([BON] + ZAHLART + [("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2), BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSPPO001": ([BON, POS, ("GUTSCHEINR", "C", 50, 0), ("ARTIKELTEX", "C", 250, 0)] + GV
+                 + [("MENGE", "N", 8, 0), ("STK_BR", "N", 14, 2), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0),
+                    ("AI_SUB_TYP", "N", 3, 0)], []),
+    "DSHAR001": ([("BON_ID_AB", "C", 40, 0), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0), ("ART_NR", "C", 50, 0),
+                  ("GTIN", "C", 50, 0), ("WARENGR_ID", "C", 40, 0), ("WARENGR", "C", 50, 0)], []),
+    "DSPUS001": ([BON, POS, UST, ("POS_BRUTTO", "N", 14, 2)], []),
+    "DSPPF001": ([BON, POS, ("PF_TYP", "C", 20, 0), ("AI_PF_TYP", "N", 2, 0), UST, ("PF_BRUTTO", "N", 14, 5)], []),
+    "DSBRE001": ([BON, POS, ("REF_TYP", "C", 20, 0), ("AI_REF_TYP", "N", 2, 0), ("REF_NAME", "C", 40, 0),
+                  ("REF_DATUM", "C", 29, 0), ("REF_ZKASID", "C", 50, 0), ("REF_Z_NR", "C", 6, 0), ("REF_BON_ID", "C", 40, 0)], []),
+    "DSKTR001": ([BON, ("TSE_ID", "C", 3, 0), ("TANR", "C", 10, 0), ("TA_START", "N", 14, 0), ("START_UTC", "C", 30, 0),
+                  ("TA_ENDE", "N", 14, 0), ("ENDE_UTC", "C", 30, 0), ("TA_VART", "C", 30, 0), ("SIGZ_START", "N", 14, 0),
+                  ("SIGZ_ENDE", "N", 14, 0), ("TA_SIG", "C", 100, 0), ("TSE_VDATEN", "C", 250, 0), ("AI_SIGSTAT", "N", 2, 0),
+                  ("DSTSIXXX", "N", 3, 0), ("DSTVDXXX", "N", 3, 0)], []),
+    "DSKTS001": ([BON, ("LFD_NR", "C", 3, 0), ("TA_SIG", "C", 100, 0)], []),
+    "DSKTV001": ([BON, ("LFD_NR", "C", 3, 0), ("TSE_VDATEN", "C", 250, 0)], []),
+    "VERK_001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("ART", "N", 3, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "C", 4, 0), ("KUND_NR", "C", 10, 0), ("EDV_NR", "C", 20, 0), ("GUT_NR", "C", 20, 0),
+                  ("PREIS", "N", 12, 2), ("ORG_PREIS", "N", 12, 2), ("PRAEMIE", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("RUECKGRUND", "N", 3, 0), ("FEHLER", "N", 3, 0), ("VERSION", "N", 3, 0), ("GEBUCHT", "L", 1, 0),
+                  ("AUSWAHLNR", "C", 10, 0), ("AUSWAHLPOS", "C", 3, 0), ("EGS_REF_NR", "C", 20, 0), ("PROZC_MAND", "C", 2, 0),
+                  ("PROZC_NR", "C", 10, 0), ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "ZAHL_001": ([("NUMMER", "N", 8, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("PERS_NR", "C", 4, 0), ("STORNIERT", "L", 1, 0),
+                  ("KART_ART", "N", 3, 0), ("NACHLASS", "N", 12, 2), ("NACHBETRAG", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("FREMDWAEHR", "C", 3, 0), ("INWAEHRUNG", "C", 3, 0), ("PROZC_MAND", "C", 2, 0), ("PROZC_NR", "C", 10, 0),
+                  ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "RUECK001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("DATUM", "D", 8, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "N", 4, 0), ("GRUNDTEXT", "C", 60, 0), ("V_KASSE", "C", 3, 0), ("V_NUMMER", "N", 8, 0),
+                  ("V_POS", "N", 3, 0)], []),
+    "ENT_001": ([("NUMMER", "N", 8, 0)], []),
+})
+TABLES["FIRMEN"][0].append(("STEUERNR", "C", 20, 0))
+TABLES["DICTIO"][1].extend([
+    ["FIRMEN", "FIRMEN", "NUMMER", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_LKZ", "LKZ", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_A2", "ISO3166_A2", "", False, False, 0, False, False, False],
+])
+
 
 def mem_file(path, variables):
     out = bytearray()
@@ -207,7 +280,8 @@ def dbf_file(path, fields, records):
     out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
                                 32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
     for name, typ, ln, dec in fields:
-        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
+        # a C field wider than 255 keeps its high byte in the decimals byte, as Clipper writes it
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln & 0xFF, ln >> 8 if typ == "C" else dec]) + bytes(14)
     out += b"\r"
     for rec in records:
         out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))

@@ -75,7 +75,8 @@ LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupda
          "DBUpdate.dbf": "DBUPDATE.DBF", "DBUPFLEN.dbf": "DBUPFLEN.DBF", "dictio.dbf": "DICTIO.DBF",
          "DICTIO.dbf": "DICTIO.DBF", "KUNDEN.dbf": "KUNDEN.DBF", "UA_UMS.dbf": "UA_UMS.DBF",
          "groessen.dbf": "GROESSEN.dbf", "artdat.dbf": "ARTDAT.dbf", "groesueb.dbf": "GROESUEB.dbf",
-         "groezeig.dbf": "GROEZEIG.dbf"}
+         "groezeig.dbf": "GROEZEIG.dbf",
+         "firmen.dbf": "FIRMEN.DBF", "laender.dbf": "LAENDER.DBF"}  # issue 29: as 005's CHISFirmen, CHISLaender name them
 
 
 def fields_of(data):

@@ -834,7 +834,7 @@ Public Module SelviNo
         End If
       Else
         ' Ersetze neue Anzeige RAW-Text nicht grafisch
-        strQuittungText = strQuittungText.Replace("~Q", "")
+        strQuittungText = strQuittungText.Replace("~X", "")
       End If
     End If
 

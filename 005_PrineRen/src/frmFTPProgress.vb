@@ -26,7 +26,7 @@ Public Class frmFTPProgress
     Public WriteOnly Property VorgangText() As String
         Set(ByVal value As String)
             lblVorgang.Text = value
-            lblHinweis.Refresh()
+            lblVorgang.Refresh()
         End Set
     End Property
 

@@ -2,7 +2,6 @@ Imports System.IO
 Imports CodeBase
 Imports System.Text
 Imports System.Windows.Forms
-Imports JalvaRel
 Imports System.Threading
 
 ''' <summary>

@@ -182,10 +182,9 @@ Namespace Kasse.KassenSichV
             oHISAbschlussXXX.SucheRC(strDatumVonS)
             ' The closing time is compared as a string: FeldDatum & FeldZeit against yyyyMMdd
             ' followed by hh:mm:ss. This orders correctly only while both fields keep that
-            ' fixed-width layout. The strict < leaves out a closing stamped exactly 23:59:59 on
-            ' the last day. If SucheRC leaves the table at EOF, the loop body never runs and
-            ' nothing is exported.
-            While oHISAbschlussXXX.FeldDatum & oHISAbschlussXXX.FeldZeit < strDatumBisS AndAlso Not oHISAbschlussXXX.EOF
+            ' fixed-width layout. If SucheRC leaves the table at EOF, the loop body never runs
+            ' and nothing is exported.
+            While oHISAbschlussXXX.FeldDatum & oHISAbschlussXXX.FeldZeit <= strDatumBisS AndAlso Not oHISAbschlussXXX.EOF
 
                 ' In per-closing mode, a non-empty writer list means the previous closing wrote
                 ' files. They are flushed, closed and packed here, before resetExportMember
@@ -199,9 +198,13 @@ Namespace Kasse.KassenSichV
                     copyIndexXML(DSFinVK_Version)
                     ' ExportPacken runs only in zip mode 1 or 2. The loose files are deleted only
                     ' in mode 2, and only when the zip was created, since ExportPacken returns an
-                    ' empty string on failure. This zip stays in the run folder; only the last one
-                    ' is moved, in the block after the loop.
-                    If iZipModus > 0 AndAlso ExportPacken() <> String.Empty AndAlso iZipModus = 2 Then deleteStreamWriterDateien()
+                    ' empty string on failure. In mode 2 the zip moves up into the target folder, as
+                    ' the last one does after the loop, before the run folder is deleted there.
+                    Dim strZipDatei As String = If(iZipModus > 0, ExportPacken(), String.Empty)
+                    If strZipDatei <> String.Empty AndAlso iZipModus = 2 Then
+                        deleteStreamWriterDateien()
+                        IO.File.Move(strZipDatei, IO.Path.Combine(strZielVerzeichnis, IO.Path.GetFileName(strZipDatei)))
+                    End If
                     ' Cleared so the next closing's zip and deletion cover only its own files.
                     m_listStreamWriterDateinamen.Clear()
                 End If
@@ -534,11 +537,8 @@ Namespace Kasse.KassenSichV
             strEintrag &= strInhaberFirmaLand & ";"
             strEintrag &= strInhaberFirmaStNr & ";"
             strEintrag &= strInhaberFirmaUStID & ";"
-            ' FormatNumber is the Visual Basic function and follows the current thread culture,
-            ' including digit grouping. All other amounts go through formatNumber4Export with
-            ' fixed de-DE and no grouping.
-            strEintrag &= FormatNumber(DSFinVK_AbschlussXXX.FeldZahlungen, 2) & ";"
-            strEintrag &= FormatNumber(DSFinVK_AbschlussXXX.FeldBarzahlungen, 2)
+            strEintrag &= formatNumber4Export(DSFinVK_AbschlussXXX.FeldZahlungen, 2) & ";"
+            strEintrag &= formatNumber4Export(DSFinVK_AbschlussXXX.FeldBarzahlungen, 2)
 
             sw.WriteLine(strEintrag)
 

@@ -1,4 +1,3 @@
-Imports ObvaNex
 
 Namespace Kasse.KassenSichV
     ''' <summary>
@@ -303,7 +302,7 @@ Namespace Kasse.KassenSichV
                 ' overflow file is not opened.
                 If FeldSignaturZusatz > 0 Then
                     Dim DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX As CHISDSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX = New CHISDSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX(m_strKasse)
-                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.OeffneDatei(True, cgDateiPfad, False, "", False)
+                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.OeffneDatei(True, cDateiPfad, False, "", False)
                     If DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.SucheBonID(FeldBonID.TrimEnd()) Then
                         Dim strKasseID As String = DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldBonID
                         ' strKasseID holds the padded BON_ID of the first chunk and marks where
@@ -332,7 +331,7 @@ Namespace Kasse.KassenSichV
                     value = value.Substring(m_iLaenge_TA_SIG)
 
                     Dim DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX As CHISDSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX = New CHISDSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX(m_strKasse)
-                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.OeffneDatei(True, cgDateiPfad, False, "", False)
+                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.OeffneDatei(True, cDateiPfad, False, "", False)
                     ' Laenge Feld Signatur-Zusatz ermitteln
                     holeLaengeFeld_TA_SIG_Zusatz(DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX)
 
@@ -341,8 +340,9 @@ Namespace Kasse.KassenSichV
                         iAnzahlZusatz += 1
                         DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.AppendBlank(True)
                         DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldBonID = strBonID
-                        ' Chunk numbers start at 1 and, together with BON_ID, give the read order.
-                        DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldLaufendeNr = iAnzahlZusatz.ToString()
+                        ' Chunk numbers start at 1 and, zero-filled to the field width (the blank new
+                        ' record's), give the read order together with BON_ID.
+                        DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldLaufendeNr = globale_Funktionen.StrZero(iAnzahlZusatz, DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldLaufendeNr.Length)
                         If value.Length <= m_iLaenge_TA_SIG_Zusatz Then
                             DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.FeldSignatur = value
                             value = ""
@@ -370,7 +370,7 @@ Namespace Kasse.KassenSichV
                 strTSE_VDATEN_Zusatz = GetStringFeld(db, "TSE_VDATEN")
                 If FeldProcessDataZusatz > 0 Then
                     Dim DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX As CHISDSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX = New CHISDSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX(m_strKasse)
-                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.OeffneDatei(True, cgDateiPfad, False, "", False)
+                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.OeffneDatei(True, cDateiPfad, False, "", False)
                     If DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.SucheBonID(FeldBonID.TrimEnd()) Then
                         Dim strKasseID As String = DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldBonID
                         While Not DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.EOF AndAlso (DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldBonID = strKasseID)
@@ -392,7 +392,7 @@ Namespace Kasse.KassenSichV
                     value = value.Substring(m_iLaenge_TSE_VDATEN)
 
                     Dim DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX As CHISDSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX = New CHISDSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX(m_strKasse)
-                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.OeffneDatei(True, cgDateiPfad, False, "", False)
+                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.OeffneDatei(True, cDateiPfad, False, "", False)
                     ' Laenge Feld TSE_VDATEN-"Zusatz" ermitteln
                     holeLaengeFeld_TSE_VDATEN_Zusatz(DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX)
 
@@ -401,7 +401,7 @@ Namespace Kasse.KassenSichV
                         iAnzahlZusatz += 1
                         DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.AppendBlank(True)
                         DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldBonID = strBonID
-                        DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldLaufendeNr = iAnzahlZusatz.ToString()
+                        DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldLaufendeNr = globale_Funktionen.StrZero(iAnzahlZusatz, DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldLaufendeNr.Length)
                         If value.Length <= m_iLaenge_TSE_VDATEN_Zusatz Then
                             DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.FeldVorgangsdaten = value
                             value = ""

@@ -1,4 +1,3 @@
-Imports ObvaNex
 
 Namespace Kasse.KassenSichV
     ''' <summary>

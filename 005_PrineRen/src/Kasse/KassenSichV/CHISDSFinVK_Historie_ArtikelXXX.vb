@@ -1,4 +1,3 @@
-Imports HIS.CHISDatenbank
 
 
 Namespace Kasse.KassenSichV

@@ -5,7 +5,6 @@ Imports System.IO
 Imports System.Math
 
 Imports PrineRen.globale_Funktionen
-Imports PrineRen.CHISOpenDB
 
 
 Namespace Kasse.KassenSichV
@@ -1107,7 +1106,7 @@ Public Module DSFinVK
             m_slistLaender_ISO3166_ALPHA3.Add(strLand, "")
             ' An empty input is cached as "" without opening the country table.
             If strLand <> String.Empty Then
-                Dim DBF As New CHISLaender("")
+                Dim DBF As New CHISLaender(strDateiPfad)
                 DBF.OeffneDatei(True, strDateiPfad, False, "", False)
                 m_slistLaender_ISO3166_ALPHA3(strLand) = DBF.ISO3166ZuLKZ(strLand, 3)
                 DBF.SchliesseDatei(True)

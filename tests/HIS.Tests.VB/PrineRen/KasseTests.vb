@@ -1,0 +1,90 @@
+Imports System.Drawing
+Imports PrineRen.Kasse.KassenSichV
+
+''' <summary>005's register helpers that need no tables: VAT keys, receipt picture, register settings, encryption.</summary>
+Public Class KasseTests
+    Implements IDisposable
+
+    Private ReadOnly d As String = NeuerOrdner()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        LoescheOrdner(d)
+    End Sub
+
+    ''' <summary>J5: the VAT key of the 2020 rate change follows booking and transaction date.</summary>
+    <Fact>
+    Public Sub J5_UStSchluessel_ueber_die_Aenderung_2020()
+        ' booked in September 2020: 16 % is the current rate (1), 19 % from before July the historic one (11)
+        Assert.Equal(DSFinVK.EDSFinVK_UStSchluessel.UStSchluessel_Allgemein, DSFinVK.getUStSchluessel(#9/15/2020#, #8/20/2020#, 1, 16.0))
+        Assert.Equal(DSFinVK.EDSFinVK_UStSchluessel.UStSchluessel_Allgemein_HistorischBis20200630, DSFinVK.getUStSchluessel(#9/15/2020#, #6/20/2020#, 1, 19.0))
+        ' booked in 2021: 5 % of a transaction in late 2020 keeps its own key (22), 7 % of 2021 is plain 2
+        Assert.Equal(DSFinVK.EDSFinVK_UStSchluessel.UStSchluessel_Ermaessigt_HistorischBis20201231, DSFinVK.getUStSchluessel(#1/15/2021#, #12/1/2020#, 2, 5.0))
+        Assert.Equal(DSFinVK.EDSFinVK_UStSchluessel.UStSchluessel_Ermaessigt, DSFinVK.getUStSchluessel(#1/15/2021#, #1/15/2021#, -2, 7.0))
+        Assert.Equal(DSFinVK.EDSFinVK_UStSchluessel.UStSchluessel_UNBEKANNT, DSFinVK.getUStSchluessel(#1/15/2021#, #1/15/2021#, 1, 16.5))
+    End Sub
+
+    ''' <summary>
+    ''' J13: a receipt with a logo is at least the minimum width (400 + margin 5 + 2), the logo
+    ''' centred below the top margin, the text under it.
+    ''' </summary>
+    <Fact>
+    Public Sub J13_Beleg_PNG_hat_Mindestbreite_und_Logo_oben_mittig()
+        Dim logo As New Bitmap(100, 50)
+        Using g As Graphics = Graphics.FromImage(logo)
+            g.Clear(Color.Red)
+        End Using
+        Dim png As String = d & "beleg.png"
+
+        Using frm As New Windows.Forms.Form()
+            Assert.True(PrineRen.SelviNo.createBelegPNG(png, "~LKassenbeleg" & vbCrLf & "Summe 10,00 EUR", "", "", logo, logo.Size, Nothing, New Size(0, 0), frm))
+        End Using
+
+        Using bild As New Bitmap(png)
+            Assert.Equal(407, bild.Width)
+            Assert.True(bild.Height > 5 + 50 + 5 + 2 * 12, bild.Height.ToString())
+            Assert.Equal(Color.Red.ToArgb(), bild.GetPixel(155, 7).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), bild.GetPixel(150, 7).ToArgb())
+        End Using
+    End Sub
+
+    ''' <summary>J12: the register settings written to HISKasseXCM_&lt;register&gt;.ini come back in a new instance.</summary>
+    <Fact>
+    Public Sub J12_Kasseneinstellungen_INI_hin_und_zurueck()
+        Dim e As New PrineRen.CKassenEinstellungen_FunktionenXCM("3", d)
+        e.DSGVO_Pruefung = 1
+        e.DSGVO_Pruefung_Whitelist = "d, at"
+        e.Geschenkgutschein_Gueltigkeit_Dauer = 36
+        e.KassenSichV_BackupTARExport_BackupHIS = True
+        e.KassenSichV_BackupTARExport_FTPServer = "127.0.0.1"
+        e.KassenSichV_BackupTARExport_FTPPasswort = "geheim"
+        e.KassenSichV_BackupTARExport_FTPPort = 2121
+        e.KassenSichV_BackupTARExport_FTPPassiv = False
+        e.SchreibeIni()
+
+        Dim n As New PrineRen.CKassenEinstellungen_FunktionenXCM("3", d)
+
+        Assert.True(File.Exists(d & "HISKasseXCM_3.ini"))
+        Assert.Equal(1, n.DSGVO_Pruefung)
+        Assert.Equal({"D", "AT"}, n.DSGVO_Pruefung_Whitelist_Liste.ToArray())
+        Assert.Equal(36, n.Geschenkgutschein_Gueltigkeit_Dauer)
+        Assert.True(n.KassenSichV_BackupTARExport_BackupHIS)
+        Assert.Equal("127.0.0.1", n.KassenSichV_BackupTARExport_FTPServer)
+        Assert.Equal("geheim", n.KassenSichV_BackupTARExport_FTPPasswort)
+        Assert.Equal(2121, n.KassenSichV_BackupTARExport_FTPPort)
+        Assert.False(n.KassenSichV_BackupTARExport_FTPPassiv)
+    End Sub
+
+    ''' <summary>J16: a text encrypted under a key decrypts under that key only.</summary>
+    <Fact>
+    Public Sub J16_AES_hin_und_zurueck()
+        Dim strGeheim As String = "", strKlar As String = "", strFalsch As String = ""
+
+        Assert.True(PrineRen.Crypto.AICrypto.Verschluesselung("Kasse 3: Tresor öffnen", "Schlüssel", strGeheim))
+        Assert.True(PrineRen.Crypto.AICrypto.Entschluesselung(strGeheim, "Schlüssel", strKlar))
+        PrineRen.Crypto.AICrypto.Entschluesselung(strGeheim, "anderer", strFalsch)
+
+        Assert.Equal("Kasse 3: Tresor öffnen", strKlar)
+        Assert.NotEqual(strKlar, strFalsch)
+    End Sub
+
+End Class

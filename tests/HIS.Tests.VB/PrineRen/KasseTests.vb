@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports PrineRen.Kasse.KassenSichV
 
 ''' <summary>005's register helpers that need no tables: VAT keys, receipt picture, register settings, encryption.</summary>
+<Collection("CurrentDirectory")>
 Public Class KasseTests
     Implements IDisposable
 

@@ -33,7 +33,7 @@ Public Module BL_Module
                     ' The script folder is chosen by connection type, so every listed file must
                     ' exist under both SQLServer and MariaDB.
                     Select Case HIS_SQL.sqlCommand1.Connection.connectionType
-                        Case Global.HisSqlLib.HisConnection.DBType.MSSQL
+                        Case Global.HisSqlLib.HisConnection.DBType.SQLServer
                             strFile = strReportManagerSQLPfad & "\SQLServer\" & strBefehl
                         Case Global.HisSqlLib.HisConnection.DBType.MariaDB
                             strFile = strReportManagerSQLPfad & "\MariaDB\" & strBefehl
@@ -448,9 +448,9 @@ Public Module BL_Module
     ''' <param name="dtLastWriteTime"></param>
     ''' <returns></returns>
     Public Function HoleEMailFilialen(listFilialen As List(Of String),
-                                      ByRef dtLastWriteTime As DateTime) As Collections.Generic.SortedList(Of String, String)
+                                      ByRef dtLastWriteTime As DateTime) As System.Collections.Generic.SortedList(Of String, String)
         ' holen der Email-Adresssen aus der Filiale
-        Dim sortListFilialeEMail As New Collections.Generic.SortedList(Of String, String)
+        Dim sortListFilialeEMail As New System.Collections.Generic.SortedList(Of String, String)
         Dim strFilnr As String
         Dim fileinfo As IO.FileInfo
         Dim dtFileTime As DateTime
@@ -463,7 +463,7 @@ Public Module BL_Module
         bGeandert = (dtLastWriteTime = Nothing OrElse dtLastWriteTime < dtFileTime)
 
         ' The second argument is true only when FILIALEN.DBF is newer than the caller's stamp.
-        Dim arrAllFilial = getObjList(SortModus.nach_Nummer, bGeandert)
+        Dim arrAllFilial = getObjList(SortModus.sort_nr, bGeandert)
         For Each oFilial In arrAllFilial
             strFilnr = oFilial.getNummer
             If listFilialen.Contains(strFilnr) AndAlso
@@ -486,9 +486,9 @@ Public Module BL_Module
     ''' Lists the registers with document dispatch for each requested branch. Branches without such
     ''' a register get no entry, and duplicate register numbers are dropped.
     ''' </summary>
-    Public Function HoleKassenDokumentenVersandFilialen(listFilialen As List(Of String), ByRef dtLastWriteTime As DateTime) As Collections.Generic.SortedList(Of String, List(Of String))
+    Public Function HoleKassenDokumentenVersandFilialen(listFilialen As List(Of String), ByRef dtLastWriteTime As DateTime) As System.Collections.Generic.SortedList(Of String, List(Of String))
         ' holen der enthaltenen Kassen aus der Filiale die Dokumentenversand nutzen
-        Dim sortListFiliaKasse As New Collections.Generic.SortedList(Of String, List(Of String))
+        Dim sortListFiliaKasse As New System.Collections.Generic.SortedList(Of String, List(Of String))
         Dim strFilnr As String
         Dim strKasseNr As String
         Dim dtFileTime As DateTime

@@ -1,7 +1,6 @@
 Imports System.IO
 Imports System.Runtime.CompilerServices
 Imports System.Windows.Forms
-Imports HIS.Applikation.HISDatenZugriff
 
 
 ''' <summary>

@@ -1,8 +1,6 @@
 Option Explicit On
 
-Imports MiroRo.TextFile_Utilities
 Imports TaldeVik
-Imports ControlNet100
 Imports Newtonsoft.Json
 Imports RestSharp
 Imports System.Security.Cryptography

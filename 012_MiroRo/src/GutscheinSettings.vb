@@ -1,7 +1,5 @@
-Imports VeldeLin100.DBDatei
 Imports TaldeVik.DBDatei
 Imports TaldeVik.DBCode
-Imports VeldeLin100
 
 ''' <summary>
 ''' Settings for one client (Mandant), kept in ZENBERO.INI. Nummer and GueltigkeitJahre in section

@@ -1,9 +1,7 @@
 Imports System.Windows.Forms
 Imports TaldeVik.DBCode
 Imports TaldeVik.DBDatei
-Imports VeldeLin100.DBDatei
 Imports HISForm.Tools
-Imports TeldaNex
 Imports MiroRo.Misc
 
 ''' <summary>
@@ -226,20 +224,20 @@ Public Class Gutschein_KundenFilter
             db_KUNDEN = New TaldeVik.DBDatei("KUNDEN")
             ' Early returns happen before the wait form is shown; Finally still closes the tables
             ' already opened.
-            If (Not db_KUNDEN.isValid) OrElse (db_KUNDEN.select(String.Format("KDMANR{0}", Me.m_strMandant)) <> __r4success) Then
+            If (Not db_KUNDEN.isValid) OrElse (db_KUNDEN.select(String.Format("KDMANR{0}", Me.m_strMandant)) <> DBCode.__r4success) Then
                 Return -2
             End If
 
             ' KMERKER und KMERKELE
             If (Me.m_bMerker) Then
                 db_KMERKER = New TaldeVik.DBDatei("KMERKER")
-                If (Not db_KMERKER.isValid) OrElse (db_KMERKER.select("KMERKER") <> __r4success) Then
+                If (Not db_KMERKER.isValid) OrElse (db_KMERKER.select("KMERKER") <> DBCode.__r4success) Then
                     Return -2
                 End If
                 ' Formatierungs-String fuer einen Merker-Index (ID in der KMERKELE)
                 strFormatMerkerID = String.Format("{{0:D0{0}}}", db_KMERKER.GetStr("ID").Length)
                 db_KMERKELE = New TaldeVik.DBDatei("KMERKELE")
-                If (Not db_KMERKELE.isValid) OrElse (db_KMERKELE.select("KMERKELE") <> __r4success) Then
+                If (Not db_KMERKELE.isValid) OrElse (db_KMERKELE.select("KMERKELE") <> DBCode.__r4success) Then
                     Return -2
                 End If
             End If
@@ -264,7 +262,7 @@ Public Class Gutschein_KundenFilter
                     ' Merkerindex berechnen und setzen (Key in der KMERKELE)
                     strKMerkeleID = String.Format(strFormatMerkerID, iMerker)
                     ' Markers belonging to another client are ignored.
-                    If (db_KMERKER.HISSeek(strKMerkeleID) = __r4success) _
+                    If (db_KMERKER.HISSeek(strKMerkeleID) = DBCode.__r4success) _
                         AndAlso (db_KMERKER.GetStr("MANDANT") = Me.m_strMandant) Then
                         listKundenNummer.Add(strKMerkeleID)
                         ' The progress maximum is the sum of ANZ_KUNDEN over the selected markers.
@@ -318,7 +316,7 @@ Public Class Gutschein_KundenFilter
                     End If
 
                     ' Kunden in KUNDEN
-                    If db_KUNDEN.HISSeek(dbCurrent.GetStr("NUMMER")) <> __r4success Then
+                    If db_KUNDEN.HISSeek(dbCurrent.GetStr("NUMMER")) <> DBCode.__r4success Then
                         dbCurrent.HISSkip()
                         Continue While
                     End If

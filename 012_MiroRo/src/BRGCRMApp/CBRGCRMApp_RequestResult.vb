@@ -2,7 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Net
 Imports RestSharp
 Imports Newtonsoft.Json
-Imports MiroRo.CDBMngr
 
 Namespace BRGCRMApp
 

@@ -1,6 +1,4 @@
 Option Explicit On
-Imports TaldeVikNet100
-Imports MiroRoNet100.globale_Funktionen
 Namespace CalteLin_TaldeVik_VB
 ''' <summary>
 ''' Record access for the "artbest" item order file. Size quantities live in the fields begr1 to

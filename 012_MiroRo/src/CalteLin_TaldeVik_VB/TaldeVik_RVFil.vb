@@ -1,6 +1,3 @@
-Imports TaldeVikNet100
-Imports MiroRoNet100
-Imports MiroRoNet100.globale_Funktionen
 Namespace CalteLin_TaldeVik_VB
 ''' <summary>
 ''' Record access for "rv_fil", branch return quantities per size in the fields gr1 to grN.

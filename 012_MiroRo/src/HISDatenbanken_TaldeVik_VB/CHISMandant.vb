@@ -14,7 +14,7 @@ Public Class CHISMandant
     Public Function SucheMandantNr(ByVal iMandantNr As Integer) As Boolean
         ' Pads the number with zeros to the width of the nummer field so the key matches the
         ' stored text, e.g. 7 with width 3 becomes 007.
-        Return (HISSeek(TaldeVik.globale_Funktionen.StrZero(iMandantNr, FeldNummer.Length)) = TaldeVik.DBCode.__r4success)
+        Return (HISSeek(globale_Funktionen.StrZero(iMandantNr, FeldNummer.Length)) = TaldeVik.DBCode.__r4success)
     End Function
     ''' <summary>
     ''' The string is sought as given, so the caller must supply it already padded to the field

@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>

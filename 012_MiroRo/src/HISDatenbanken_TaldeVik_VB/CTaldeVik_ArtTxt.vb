@@ -1,6 +1,3 @@
-Imports TaldeVikNet
-Imports MiroRo.TaldeVikReturnCodes_Enumeration__VB
-Imports MiroRo.HISSqlLib_Funktionen__VB
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Text accessor over the art_txt2 table, the same table that CTaldeVik_ArtTxt2 opens. Texts are

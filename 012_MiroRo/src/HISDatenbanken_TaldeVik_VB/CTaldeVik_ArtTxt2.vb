@@ -1,6 +1,3 @@
-Imports TaldeVikNet
-Imports MiroRo.TaldeVikReturnCodes_Enumeration__VB
-Imports MiroRo.HISSqlLib_Funktionen__VB
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Accessor for art_txt2, with the text number held in pos. It does the same lookup as

@@ -1,6 +1,4 @@
-Imports HISDatenbanken
 Imports TaldeVik
-Imports DBStruct
 Namespace HISDatenbanken_TaldeVik_VB
 
     ''' <summary>

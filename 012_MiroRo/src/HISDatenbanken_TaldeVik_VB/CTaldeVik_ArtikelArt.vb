@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Accessor for arti_art. The descriptive columns (text, buchen, entnahme, einlage, mwst) are

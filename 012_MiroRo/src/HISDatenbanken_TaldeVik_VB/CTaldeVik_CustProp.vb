@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Row accessor for custprop. Each record carries ID, KEY and two string values, VALUE and

@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Accessor for defcolls, the definitions of value lists. ID, NAME, PLURAL and DATATYPE are

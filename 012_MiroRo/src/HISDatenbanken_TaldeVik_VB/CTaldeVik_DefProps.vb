@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Accessor for defprops, the definitions of custom properties: type, length, decimals,

@@ -1,5 +1,3 @@
-Imports HISControlNet100
-Imports TaldeVikNet100
 
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>
@@ -42,14 +40,14 @@ Public Class CTaldeVik_ECKarten
 
         setzeIndex("eckunde")
         ' The customer number is zero-padded to the width of "kundennr".
-        Return (HISSeek(HISControlNet100.globale_Funktionen.StrZero(iKundenNr, GetStringFeld("kundennr").Length)) = TaldeVik.DBCode.__r4success)
+        Return (HISSeek(globale_Funktionen.StrZero(iKundenNr, GetStringFeld("kundennr").Length)) = TaldeVik.DBCode.__r4success)
 
     End Function
 
     Public Function SucheMandantKunde(strMandant As String, iKundenNr As Integer) As Boolean
 
         setzeIndex("ecmakund")
-        Return (HISSeek(strMandant + HISControlNet100.globale_Funktionen.StrZero(iKundenNr, GetStringFeld("kundennr").Length)) = TaldeVik.DBCode.__r4success)
+        Return (HISSeek(strMandant + globale_Funktionen.StrZero(iKundenNr, GetStringFeld("kundennr").Length)) = TaldeVik.DBCode.__r4success)
 
     End Function
 

@@ -1,5 +1,3 @@
-Imports MiroRo.TaldeVikReturnCodes_Enumeration__VB
-Imports TaldeVikNet
 
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>

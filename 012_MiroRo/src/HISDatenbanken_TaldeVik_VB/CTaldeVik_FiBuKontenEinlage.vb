@@ -1,4 +1,3 @@
-Imports MiroRo.HISDatenbanken.TaldeVik
 Imports MiroRo.globale_Funktionen
 
 Namespace HISDatenbanken_TaldeVik_VB

@@ -1,6 +1,5 @@
 Imports System
 Imports System.Threading
-Imports DBStruct
 Imports TaldeVik
 
 Namespace HISDatenbanken_TaldeVik_VB

@@ -1,4 +1,3 @@
-Imports TaldeVikNet
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>
     ''' Accessor for groessen, with numbered size columns gr1 to gr40 and matching gg, ggd and ggu

@@ -1,5 +1,3 @@
-Imports HISControlNet100
-Imports TaldeVikNet100
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>
 ''' Voucher history in table gutschnh. Each record is one movement on a voucher. All movements for a
@@ -21,7 +19,7 @@ Public Class CTaldeVik_GutscheinHistorie
         setzeIndex("gutschnh")
         ' The voucher number is parsed to a number and zero-padded to the width of "nummer", so
         ' "42" becomes "000042" for a width of six. The till number is appended unpadded.
-        Return (HISSeek(HISControlNet100.globale_Funktionen.StrZero(HisValLong(strGutscheinNr), FeldNummer.Length) + strKasseNr) = TaldeVik.DBCode.__r4success)
+        Return (HISSeek(globale_Funktionen.StrZero(HisValLong(strGutscheinNr), FeldNummer.Length) + strKasseNr) = TaldeVik.DBCode.__r4success)
 
     End Function
 

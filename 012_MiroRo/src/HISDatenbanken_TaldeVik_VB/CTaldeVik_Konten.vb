@@ -1,5 +1,3 @@
-Imports TaldeVikNet100
-Imports HISControlNet100
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>
 ''' Account table konten, opened with an empty index name.
@@ -31,7 +29,7 @@ Public Class CTaldeVik_Konten
         Set
             ' The value is trimmed and passed through padl with width 10. A null value throws on
             ' Trim.
-            SetStringFeld("akto", HISControlNet100.globale_Funktionen.padl(Value.Trim, 10))
+            SetStringFeld("akto", globale_Funktionen.padl(Value.Trim, 10))
         End Set
     End Property
 
@@ -41,7 +39,7 @@ Public Class CTaldeVik_Konten
         End Get
         Set
             ' The bank code gets the same treatment with width 8.
-            SetStringFeld("ablz", HISControlNet100.globale_Funktionen.padl(Value.Trim, 8))
+            SetStringFeld("ablz", globale_Funktionen.padl(Value.Trim, 8))
         End Set
     End Property
 

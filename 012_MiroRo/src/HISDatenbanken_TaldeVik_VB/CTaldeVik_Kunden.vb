@@ -1,5 +1,3 @@
-Imports HISControlNet100
-Imports TaldeVikNet100
 
 
 Namespace HISDatenbanken_TaldeVik_VB
@@ -115,7 +113,7 @@ Public Class CTaldeVik_Kunden
         Dim strKundenNr As String
 
         ' The padding width is read before AppendBlank, from the record current at that point.
-        strKundenNr = HISControlNet100.globale_Funktionen.StrZero(iKundenNr, FeldNummer.Length)
+        strKundenNr = globale_Funktionen.StrZero(iKundenNr, FeldNummer.Length)
         Me.AppendBlank()
         SetStringFeld("nummer", strKundenNr)
         SetStringFeld("mandant", strMandant)

@@ -1,5 +1,3 @@
-Imports TaldeVikNet
-Imports MiroRo.TaldeVikReturnCodes_Enumeration__VB
 
 
 Namespace HISDatenbanken_TaldeVik_VB

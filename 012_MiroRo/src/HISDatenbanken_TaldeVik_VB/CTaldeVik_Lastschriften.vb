@@ -1,5 +1,3 @@
-Imports HISControlNet100
-Imports TaldeVikNet100
 
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>

@@ -1,7 +1,6 @@
 Option Explicit On
 
 Imports TaldeVik
-Imports ControlNet100
 
 Namespace HISDatenbanken_TaldeVik_VB
 

@@ -1,4 +1,3 @@
-Imports TaldeVikNet100
 
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>

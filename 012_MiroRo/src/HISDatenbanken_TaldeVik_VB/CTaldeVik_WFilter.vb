@@ -1,4 +1,3 @@
-Imports MiroRo.HISDatenbanken.TaldeVik
 
 Namespace HISDatenbanken_TaldeVik_VB
     ''' <summary>

@@ -1,4 +1,3 @@
-Imports DBStruct
 Imports TaldeVik
 Namespace HISDatenbanken_TaldeVik_VB
 ''' <summary>

@@ -74,6 +74,17 @@ Public Class AuswertungsFilter
 
 #End Region
 
+    ''' <summary>
+    ''' The branch kinds of FilterElement.InfoTyp, numbered as 010's AI_Filter.INFO_TYP (FIL_FILIALE,
+    ''' FIL_FILIALE_FILIALEN, FIL_FILIALE_FIRMA, FIL_FILIALE_FGRUPPEN), the codes nurFilialen accepts.
+    ''' </summary>
+    Public Enum FilterInfoTyp
+        Filiale_Nummer = 115
+        Filiale_Gruppe_Filiale = 133
+        Filiale_Gruppe_Firma = 134
+        Filiale_Gruppe_Filigroup = 135
+    End Enum
+
 #Region "Functions"
     Public Class FilterElement
 
@@ -244,7 +255,7 @@ Public Class AuswertungsFilter
     Public Function nurFilialen() As Boolean
         Dim bNurFilialen As Boolean = True
 
-        For Each filter In Me.FilterElemente
+        For Each filter As FilterElement In Me.FilterElemente
             If filter.InfoTyp <> 115 _
                 AndAlso filter.InfoTyp <> 116 _
                 AndAlso filter.InfoTyp <> 133 _

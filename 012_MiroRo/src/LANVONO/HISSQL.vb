@@ -42,7 +42,7 @@ Public Class HISSQL
         _Server = New HisSqlLib.HisServer(_myINIServer, "", "")
 
         ' An unknown database type ends construction with an exception, so no instance is created.
-        If _Server.Typ = HisSqlLib.HisConnection.DBType.systemNone Then
+        If _Server.Typ = HisSqlLib.HisConnection.DBType.UNBEKANNT Then
             _isvalid = False
             Throw New Exception("Invalid Database Type")
         End If

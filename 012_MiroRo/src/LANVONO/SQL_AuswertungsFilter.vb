@@ -1,4 +1,3 @@
-Imports MiroRoNet100.HisData.Kopfdaten
 Imports HisSqlLib
 Namespace LANVONO
 ''' <summary>

@@ -193,7 +193,7 @@ Public Class SQL_AuswertungsTermine
 
                     Catch ex As Exception
 
-                        Ereignisprotokoll.ZeigeFehler(Meldungsnummer:=0, Meldungstext:="Ein Fehler beim Laden der Termine ist aufgetreten.", Exception:=ex, Titelzeile:="Fehler")
+                        Ereignisprotokoll.ZeigeFehler(0, "Ein Fehler beim Laden der Termine ist aufgetreten.", ex, "Fehler")
 
                     End Try
 

@@ -705,7 +705,7 @@ Public Class CBRGCRMApp
             If strUserId.StartsWith("brgcrm1") Then
                 ' IDs starting with brgcrm1 are treated as QR payloads, and withCoupons is not
                 ' sent on that route.
-                strFilename = String.Format("crm//Customer/GetByQRCode?qrData={0}", strUserId)
+                strFilename = String.Format("crm/Customer/GetByQRCode?qrData={0}", Uri.EscapeDataString(strUserId))
             Else
                 strFilename = String.Format("crm/Customer/GetByUserId?userId={0}&withCoupons={1}", strUserId, If(bMitCoupons, "true", "false"))
             End If
@@ -745,11 +745,9 @@ Public Class CBRGCRMApp
                             listCustomersRequest.Add(oResponseSingle)
                         End If
                     Else
-                        If iLimit = 0 Then
-                            ' API: GET crm/Customer
-                            Dim oResponseConverterList As Converter(Of List(Of CBRGCRMApp_Customer)) = New Converter(Of List(Of CBRGCRMApp_Customer))()
-                            listCustomersRequest = oResponseConverterList.ConvertJSON(oRequestResult.m_strResponseString)
-                        End If
+                        ' API: GET crm/Customer (the list comes whole; the API takes no limit)
+                        Dim oResponseConverterList As Converter(Of List(Of CBRGCRMApp_Customer)) = New Converter(Of List(Of CBRGCRMApp_Customer))()
+                        listCustomersRequest = oResponseConverterList.ConvertJSON(oRequestResult.m_strResponseString)
                     End If
                     If Not listCustomersRequest Is Nothing Then
                         For Each oCustomer As CBRGCRMApp_Customer In listCustomersRequest

@@ -55,7 +55,44 @@ TABLES = {
     "KUNATTRI": (ATTRI_FIELDS, []),
     "ARTATNEU": (ATTRI_FIELDS, []),
     "KUNATNEU": (ATTRI_FIELDS, []),
+    # issue 26: 012 (MiroRoVB): vouchers and their history, the customers, markers, staff and
+    # clients they name, the branch groups and evaluation parameters the evaluation manager reads
+    "GUTSCHN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0),
+                 ("FILIALE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ART", "N", 3, 0), ("BETRAG", "N", 10, 2),
+                 ("EINGAM", "D", 8, 0), ("EINGBETRAG", "N", 10, 2), ("EINGFIL", "C", 3, 0), ("KUNDE", "C", 6, 0),
+                 ("PERSNR", "C", 6, 0), ("FREMDWAEHR", "C", 3, 0), ("SPERRE", "N", 1, 0), ("SPERR_TXT", "C", 40, 0),
+                 ("USER", "C", 4, 0), ("BARAUS", "C", 1, 0), ("TEILEINLOE", "C", 1, 0), ("AUFLADBAR", "C", 1, 0),
+                 ("GUELT_AB", "D", 8, 0), ("GUELT_BIS", "D", 8, 0), ("AUFLAD_DAT", "D", 8, 0),
+                 ("AUFLBETRAG", "N", 10, 2), ("MWSTCODE", "N", 1, 0), ("MWST", "N", 5, 2), ("GECKOCODE", "C", 20, 0)], []),
+    "GUTSCHNH": ([("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0), ("BEW_ART", "N", 1, 0),
+                  ("BETRAG", "N", 10, 2), ("BEW_KASSE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AEND_ART", "C", 2, 0),
+                  ("WERT_ALT", "C", 40, 0), ("WERT_NEU", "C", 40, 0), ("ERFBENUTZ", "C", 4, 0)], []),
+    "KUNDEN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("ANREDE", "C", 15, 0), ("TITEL", "C", 15, 0),
+                ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0), ("ZUSATZ", "C", 30, 0), ("FIRMA", "C", 30, 0),
+                ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0),
+                ("EMAIL", "C", 60, 0)] + [("MERKMAL%d" % i, "N", 3, 0) for i in range(1, 10)]
+               + [("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0)], []),
+    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0)], []),
+    "KMERKELE": ([("ID", "C", 4, 0), ("NUMMER", "C", 6, 0)], []),
+    "PERSONAL": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 4, 0), ("NACHNAME", "C", 30, 0), ("VORNAME", "C", 30, 0)], []),
+    "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
+                 ("AIKUNDKENN", "C", 10, 0)],
+                [["01", "Mandant 1", "EUR", "DE", ""]]),
+    "FGRUPFIL": ([("NAME", "C", 4, 0), ("FILIALE", "C", 3, 0)], []),
+    "WPARAM": ([("LIST_NR", "C", 4, 0), ("PAR_NR", "C", 3, 0), ("PAR_NAME", "C", 30, 0), ("PAR_TYP", "C", 1, 0),
+                ("PAR_UTYP", "C", 1, 0), ("PAR_WERT", "C", 40, 0), ("PAR_MIN", "C", 20, 0), ("PAR_MAX", "C", 20, 0),
+                ("FEDAS_EAS", "C", 1, 0), ("PAR_LAENGE", "N", 3, 0)], []),
 }
+
+# issue 26: the index tags 012 selects on these tables (KDMANR<client>: one per client)
+TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, False, False, False] for datei, name, expression, filt in [
+    ("GUTSCHN", "GUTSCHN", "NUMMER+KASSE", ""), ("GUTSCHN", "GUTSCHNR", "KASSE+NUMMER", ""),
+    ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
+    ("GUTSCHNH", "GUTSCHNH", "NUMMER+KASSE+DTOS(DATUM)+ZEIT", ""),
+    ("KUNDEN", "KUNDEN", "NUMMER", ""), ("KUNDEN", "KUNDNR", "NUMMER", ""), ("KUNDEN", "KUNDMAND", "MANDANT+NUMMER", ""),
+    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
+    ("PERSONAL", "PERSONAL", "NUMMER", ""), ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
 
 
 def mem_file(path, variables):

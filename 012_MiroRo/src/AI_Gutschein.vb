@@ -1716,7 +1716,7 @@ Public Class AI_Gutschein
                 ' number. The scan relies on the index being ordered till first.
                 iHISSeek = db_GUTSCHN.HISSeek(String.Format("{0:D03}", iNr))
                 If iHISSeek = DBCode.__r4success Then
-                    Do Until db_GUTSCHN.eof
+                    Do Until db_GUTSCHN.eof OrElse db_GUTSCHN.GetInt("KASSE") <> iNr
                         iNrAktu = db_GUTSCHN.GetInt("NUMMER")
                         ' Walks the till's numbers in ascending index order and returns the
                         ' first free value after a gap. Stored numbers 1, 2, 5 give 3. If the

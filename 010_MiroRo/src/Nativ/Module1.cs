@@ -157,7 +157,10 @@ internal static unsafe partial class Module1
 	public static bool LoadRecord(void* pColl, int lSatz, CAI_Lieferant* pLief) => throw new NotImplementedException("Module1.LoadRecord");
 
 	// Number lengths.
-	public static int eng() => throw new NotImplementedException("Module1.eng (AI_Personal.LenNummer)");
+	/// <summary>
+	/// AI_Personal.LenNummer: the width of the staff number, NUMMER of PERSONAL.
+	/// </summary>
+	public static int eng() => TaldeVik.DBCode.DBGetFeldLen("PERSONAL", "NUMMER");
 	public static int cxg() => throw new NotImplementedException("Module1.cxg (AI_DrareFen.LenShopNummer)");
 	public static int irs() => throw new NotImplementedException("Module1.irs (AI_Fedas.LenFedasNr)");
 	public static NativeChar* gza(int iRechtsForm) => throw new NotImplementedException("Module1.gza (AI_Firma.getRechtsFormText)");

@@ -325,6 +325,7 @@ Namespace HISDatenbanken_TaldeVik_VB
 		End Function
 
 		Public Function SchreibeAZ() As Int32
+			If Not m_bGeoeffnet Then Return r4Error
 			Dim bWurdeLocked As Boolean = AutoLock()
 
 			SchreibeAZ = m_DBDatei.SchreibeAZ()
@@ -400,6 +401,7 @@ Namespace HISDatenbanken_TaldeVik_VB
 
 		Public Function SatzLoesch() As Int32
 			SatzLoesch = r4Error
+			If Not m_bGeoeffnet Then Return r4Error
 
 			Dim bWurdeLocked As Boolean = AutoLock()
 
@@ -476,7 +478,7 @@ Namespace HISDatenbanken_TaldeVik_VB
 		Public Function Skip(Optional iAnzahlSaetze As Int32 = 1) As Int32
 			Skip = r4Error
 			AutoUnlock(False, m_bLocked)
-			Skip = m_DBDatei.HISSkip(iAnzahlSaetze)
+			If m_bGeoeffnet Then Skip = m_DBDatei.HISSkip(iAnzahlSaetze)
 		End Function
 
 		Public Function GoTop() As Boolean

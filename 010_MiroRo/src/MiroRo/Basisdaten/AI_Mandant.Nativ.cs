@@ -36,7 +36,7 @@ namespace MiroRo.Basisdaten
 		public unsafe string getWaehrung(bool bRefresh) => Satz.GetTrim("waehrung", bRefresh);
 		public unsafe string getSprache(bool bRefresh) => Satz.GetTrim("sprache", bRefresh);
 		public unsafe string getAIKundNr(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundNr");
-		public unsafe string getAIKundKenn(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getAIKundKenn");
+		public unsafe string getAIKundKenn(bool bRefresh) => Satz.GetTrim("aikundkenn", bRefresh);
 		public unsafe System.Collections.Generic.List<double> getMwSt(bool bRefresh) => throw new NotImplementedException("AI_Mandant.getMwSt");
 		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Mandant.setNummer");
 		public unsafe bool setName(string strName, bool bWrite) => Satz.Set("name", strName, bWrite);

@@ -109,7 +109,10 @@ namespace MiroRo.Misc
 		public unsafe bool AI_Einstellungen_setOptica(CAI_Einstellungen* m_pEinstellungen, bool bOpticaSystem) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_setOptica");
 		public unsafe int AI_Einstellungen_getAbschlussJahr(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussJahr");
 		public unsafe int AI_Einstellungen_getAbschlussMonat(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussMonat");
-		public static int LenKundenNr => throw new NotImplementedException("AI_Einstellungen.LenKundenNr");
+		/// <summary>
+		/// The width of the customer number, NUMMER of KUNDEN.
+		/// </summary>
+		public static int LenKundenNr => DBCode.DBGetFeldLen("KUNDEN", "NUMMER");
 		public unsafe int AI_Einstellungen_getPersonalLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPersonalLen");
 		public unsafe int AI_Einstellungen_getArtikelLen(CAI_Einstellungen* m_pEinstellungen) => DBMem.GetMemInt("ARTIKNR.MEM", "A_GESLEN");
 		public unsafe int AI_Einstellungen_getFilialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFilialLen");

@@ -1,0 +1,68 @@
+Imports MiroRo
+
+''' <summary>Vouchers on DBF (J1-J7): 012's AI_Gutschein over GUTSCHN and GUTSCHNH of the data set.</summary>
+<Collection("CurrentDirectory")>
+Public Class GutscheinTests
+    Implements IDisposable
+
+    Private ReadOnly m_strOrdner As String = NeuerDatenbestand()
+
+    Public Sub New()
+        NeuerSatz("KUNDEN", "MANDANT", "01", "NUMMER", "000042", "NAME1", "Anna", "NAME2", "Berger", "ORT", "Linz")
+        NeuerSatz("PERSONAL", "MANDANT", "01", "NUMMER", "0007", "NACHNAME", "Huber", "VORNAME", "Bernd")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        LoescheDatenbestand(m_strOrdner)
+    End Sub
+
+    ''' <summary>A voucher created with the till's next number, topped up, found by the filter, with its history.</summary>
+    <Fact>
+    Public Sub Gutschein_wird_erstellt_aufgeladen_gefiltert_mit_Historie()
+        Dim iNummer, iSatzNr, iHistorie As Integer
+        Assert.True(AI_Gutschein.getNextNr("000", iNummer))
+        Assert.Equal(1, iNummer)
+        Assert.True(AI_Gutschein.erstelleGutschein("1", iNummer, 1, 50, 42, 7, False, True, True, Date.MaxValue, New Date(2030, 12, 31), 0, 0, iSatzNr, "EXT-1"))
+        Assert.True(AI_Gutschein.erstelleGutscheinHistorie(iNummer, "000", AI_Gutschein.BEW_ART.AUSGESTELLT, 50, "000", "000", "", 7, iHistorie))
+        Assert.True(AI_Gutschein.aufladenGutschein(iSatzNr, 20, Date.MaxValue, New Date(2031, 12, 31)))
+        Assert.True(AI_Gutschein.erstelleGutscheinHistorie(iNummer, "000", AI_Gutschein.BEW_ART.AUFGELADEN, 20, "000", "000", "", 7, iHistorie))
+
+        Dim filter As New Gutschein_DataFilter With {.bStatusOffen = True}
+        filter.listArt.Add(Gutschein_DataFilter.GutscheinArt.Geschenkgutschein)
+        Dim listDaten As New ArrayList
+        Assert.Equal(1, AI_Gutschein.getFilterData("01", filter, listDaten))
+        Dim oDaten = CType(listDaten(0), Gutschein_DataDB)
+        Assert.Equal("000001", oDaten.strNummer)
+        Assert.Equal(50.0, oDaten.dBetrag)
+        Assert.Equal(20.0, oDaten.dAufladungBetrag)
+        Assert.Equal("Berger, Anna", oDaten.strKundName)
+        Assert.Equal("Huber, Bernd", oDaten.strPersNname)
+        Assert.Equal("EUR", oDaten.strFremdwaehrung)
+        Assert.Equal(New Date(2031, 12, 31), oDaten.dtGueltigBis)
+        Dim oGutschein As New AI_Gutschein(iSatzNr)
+        Assert.Equal(70.0, oGutschein.getRestBetrag())
+        Assert.True(oGutschein.getWiederaufladbar())
+        oGutschein.Dispose()
+
+        Dim listHistorie As New ArrayList
+        Assert.Equal(2, AI_Gutschein.getHistorieData("000001", "000", listHistorie))
+        Assert.Equal({1, 2}, listHistorie.Cast(Of Gutschein_DataDetail).Select(Function(h) h.iBEW_ART).ToArray())
+        Assert.Equal("Huber, Bernd", CType(listHistorie(1), Gutschein_DataDetail).strPersName)
+        Assert.True(AI_Gutschein.getNextNr("000", iNummer))
+        Assert.Equal(2, iNummer)
+    End Sub
+
+    ''' <summary>Error path: a number (or external number) already given is reported taken.</summary>
+    <Fact>
+    Public Sub Vergebene_Gutscheinnummer_ist_nicht_frei()
+        Dim iSatzNr As Integer
+        Assert.True(AI_Gutschein.checkNummer(5))
+        Assert.True(AI_Gutschein.erstelleGutschein("1", 5, 2, 10, 0, 0, False, False, False, Date.MaxValue, Date.MaxValue, 0, 0, iSatzNr, "EXT-5"))
+
+        Assert.False(AI_Gutschein.checkNummer(5))
+        Assert.False(AI_Gutschein.checkNummerExtern("EXT-5"))
+        Assert.True(AI_Gutschein.checkNummer(6))
+        Assert.True(AI_Gutschein.checkNummerExtern("EXT-6"))
+    End Sub
+
+End Class

@@ -21,7 +21,7 @@ Public Module BL_Module
         Dim strSql = String.Empty
         Dim strSql2 = String.Empty
 
-        Const strReportManagerSQLPfad As String = "Sqlstatements\HisReportManager"
+        Const strReportManagerSQLPfad As String = "sqlstatements\HisReportManager"
         strException = ""
 
         Try
@@ -48,12 +48,12 @@ Public Module BL_Module
                     End If
 
                     ' GO is a batch separator for SQL Server tools, not a statement the server
-                    ' accepts. A file that contains the marker is split on a line break followed
-                    ' by it. The lower-case form is checked first, so a file containing both only
-                    ' splits on "go".
-                    If strSql.Contains("go") Then
+                    ' accepts. A file that contains the marker on a line of its own is split on
+                    ' the line break followed by it.
+                    strSql2 = String.Empty
+                    If strSql.Contains(vbCrLf & "go") Then
                         strSql2 = vbCrLf & "go"
-                    ElseIf strSql.Contains("GO") Then
+                    ElseIf strSql.Contains(vbCrLf & "GO") Then
                         strSql2 = vbCrLf & "GO"
                     End If
                     If strSql2 = String.Empty Then
@@ -172,8 +172,9 @@ Public Module BL_Module
                     ' da bereits ein Parameter mit PARANR angelegt wurde, wird noch keiner angelegt. Um hier einen Parameter zu erzeugen,
                     'der auch zu einem Plan gehört, muss hier einer angelegt werden.
 
-                    LANVONO.AuswertungsParameter.HoleAlleParameterVonPlan(paramObj.AuswertungID)
-                    LANVONO.AuswertungsParameter.SpeichereParameter(New LANVONO.AuswertungsParameter With {.ParameterID = paramObj.ParameterID, .Wert = paramObj.Wert, .Anpassungsart = LANVONO.AuswertungsParameter.AnpassungsartTyp.NichtAnpassen}, paramObj.AuswertungID)
+                    For Each oPlan In LANVONO.AuswertungsPlan.HoleAllePlaene().Where(Function(p) p.ListeNr = paramObj.AuswertungID)
+                        LANVONO.AuswertungsParameter.SpeichereParameter(New LANVONO.AuswertungsParameter With {.ParameterID = paramObj.ParameterID, .Wert = paramObj.Wert, .Anpassungsart = LANVONO.AuswertungsParameter.AnpassungsartTyp.NichtAnpassen}, oPlan.PlanID)
+                    Next
 
                 End If
                 objParamDB.Skip(1)
@@ -394,6 +395,8 @@ Public Module BL_Module
                                         End If
                                     Next
 
+                                    ' Without an explicit branch element the numbers go to the end.
+                                    If intPosElemBA = -1 Then intPosElemBA = oSelekt.FilterListe(0).Filter.FilterElemente.Count
                                     For filterEle As Integer = 0 To listNeueFilialen.Count - 1
                                         Dim oFilterNr As New LANVONO.AuswertungsFilter.FilterElement
                                         oFilterNr.InfoTyp = LANVONO.AuswertungsFilter.FilterInfoTyp.Filiale_Nummer

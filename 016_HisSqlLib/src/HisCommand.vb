@@ -1,4 +1,5 @@
 Imports System.Data.Common
+Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' Command on a HisConnection: the provider command (MySql, SqlClient or Npgsql) comes from the
@@ -10,6 +11,7 @@ Public Class HisCommand
     Protected _Connection As HisConnection
     Protected _Transaction As HisTransaction
     Private _cmd As DbCommand
+    Private _strCommandText As String
     Private disposed As Boolean = False
     Public Property Parameters As New Dictionary(Of String, Object)
 
@@ -30,7 +32,7 @@ Public Class HisCommand
     Public Sub New(ByRef connection As HisConnection, Optional ByVal commandText As String = "")
         _Connection = connection
         _cmd = connection.Connection.CreateCommand()
-        _cmd.CommandText = commandText
+        _strCommandText = commandText
     End Sub
 
     Public ReadOnly Property Connection As HisConnection
@@ -41,10 +43,10 @@ Public Class HisCommand
 
     Public Property CommandText As String
         Get
-            Return _cmd.CommandText
+            Return _strCommandText
         End Get
         Set(value As String)
-            _cmd.CommandText = value
+            _strCommandText = value
         End Set
     End Property
 
@@ -79,6 +81,7 @@ Public Class HisCommand
     ''' Nothing as a value is sent as NULL.
     ''' </summary>
     Private Sub setParameters()
+        _cmd.CommandText = If(_Connection.connectionType = HisConnection.DBType.MariaDB, FuerMariaDB(_strCommandText), _strCommandText)
         _cmd.Parameters.Clear()
         For Each p As KeyValuePair(Of String, Object) In Parameters
             Dim par As DbParameter = _cmd.CreateParameter()
@@ -88,6 +91,21 @@ Public Class HisCommand
         Next
         _cmd.Transaction = If(_Transaction Is Nothing, Nothing, _Transaction.Trans)
     End Sub
+
+    ''' <summary>
+    ''' The T-SQL forms the queries written for SQL Server use, in MariaDB's form: "dbo." (or
+    ''' "[dbo].") before a name is dropped, ISNULL(a, b) becomes IFNULL(a, b), the
+    ''' "SELECT CAST(scope_identity() AS bigint)" after an INSERT becomes "; SELECT LAST_INSERT_ID()",
+    ''' "SELECT TOP n ..." becomes "SELECT ... LIMIT n", and [name] becomes `name`.
+    ''' </summary>
+    Private Shared Function FuerMariaDB(strSql As String) As String
+        strSql = Regex.Replace(strSql, "(\[dbo\]|\bdbo)\.", "", RegexOptions.IgnoreCase)
+        strSql = Regex.Replace(strSql, "\bISNULL(\s*\((?=[^()]*(\([^()]*\)[^()]*)*,))", "IFNULL$1", RegexOptions.IgnoreCase)
+        strSql = Regex.Replace(strSql, "\s*;?\s*SELECT\s+CAST\s*\(\s*scope_identity\s*\(\s*\)\s+AS\s+bigint\s*\)", "; SELECT LAST_INSERT_ID()", RegexOptions.IgnoreCase)
+        Dim m As Match = Regex.Match(strSql, "^(\s*SELECT\s+)TOP\s+(\d+)\s+(.*?)[\s;]*$", RegexOptions.IgnoreCase Or RegexOptions.Singleline)
+        If m.Success Then strSql = m.Groups(1).Value & m.Groups(3).Value & " LIMIT " & m.Groups(2).Value
+        Return Regex.Replace(strSql, "\[(\w+)\]", "`$1`")
+    End Function
 
     Public Function ExecuteNonQuery() As Integer
         setParameters()

@@ -401,6 +401,7 @@ End Class
                                                  " JOIN dbo.auswertungenparameterbezeichnung AS APB ON AP.parameterid = APB.parameterid " & _
                                                  " WHERE spracheid = @SpracheID "
 
+            Me._HISSQL.sqlCommand1.Parameters.Clear()
             Me._HISSQL.sqlCommand1.Parameters.Add("@SpracheID", SpracheID)
 
             If AuswertungID <> -1 Then

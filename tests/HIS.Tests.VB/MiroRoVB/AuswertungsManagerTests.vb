@@ -1,0 +1,78 @@
+Imports MiroRo
+Imports MiroRo.LANVONO
+
+''' <summary>
+''' The evaluation manager LANVONO (J10-J14) on MariaDB (start-servers.sh), in a database of its
+''' own: the tables from data/sqlstatements/HisReportManager, then its objects through their own
+''' classes. The data folder is HisSqlLib's (netz.ini, global INI), current directory while it runs.
+''' </summary>
+<Collection("CurrentDirectory")>
+Public Class AuswertungsManagerTests
+    Implements IDisposable
+    Const MariaDB = HisSqlLib.HisConnection.DBType.MariaDB
+    Private ReadOnly m_strDatenbank As String = "hisreport_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+
+    Public Sub New()
+        Dim strOrdner = NewDataFolder(MariaDB)
+        Using con As New HisSqlLib.HisConnection(True, True)
+            Exec(con, "CREATE DATABASE " & m_strDatenbank)
+        End Using
+        Dim strGlobal = Path.Combine(strOrdner, "global.ini")
+        File.WriteAllText(strGlobal, File.ReadAllText(strGlobal).Replace("Database=" & ServerOf(MariaDB)(2), "Database=" & m_strDatenbank))
+        File.WriteAllText(Path.Combine(strOrdner, "auswertung.ini"), "[SQL]" & vbCrLf & "Server=HISDB" & vbCrLf)
+        HIS_SQL = New HISSQL(Path.Combine(strOrdner, "auswertung.ini"), False)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        HIS_SQL.Close()
+        HIS_SQL = Nothing
+        Using con As New HisSqlLib.HisConnection(True, True)
+            Exec(con, "DROP DATABASE " & m_strDatenbank)
+        End Using
+        Directory.SetCurrentDirectory(Path.GetTempPath())
+        Ordner.ForEach(Sub(o) Directory.Delete(o, True))
+        Ordner.Clear()
+    End Sub
+
+    ''' <summary>An evaluation with a parameter and a plan for it created, a task queued for the plan and fetched by a worker.</summary>
+    <Fact>
+    Public Sub Auswertung_mit_Parameter_und_Plan_Aufgabe_wird_eingereiht_und_geholt()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Assert.True(pruefeTabellen(strFehler), strFehler)  ' a second run finds the tables there
+
+        Auswertung.Speichern(New Auswertung With {.AuswertungID = 4711, .Bezeichnung = "Umsatz je Filiale", .Pfad = "umsatz", .Typ = 0})
+        AuswertungenParameter.Speichern(New AuswertungenParameter With {.AuswertungID = 4711, .Nummer = 1, .Bezeichnung = "Von Datum",
+            .Typ = AuswertungenParameter.ParameterTyp.Datum, .UnterTyp = AuswertungenParameter.ParameterUnterTyp.VonDatum, .Wert = "01.01.2024", .Minimum = "", .Maximum = "", .Laenge = 10})
+        Dim oParameter = AuswertungenParameter.HoleParameterNrVonAuswertung(4711, 1)
+        Assert.Equal("Von Datum", oParameter.Bezeichnung)
+        Assert.Equal("Umsatz je Filiale", Auswertung.HoleAuswertung(4711).Bezeichnung)
+
+        Dim oPlan As New AuswertungsPlan With {.PlanID = -1, .Bezeichnung = "Umsatz Montag", .ListeNr = 4711, .Aktiv = True, .LayoutName = "umsatz", .Drucker = ""}
+        oPlan.Termine.Add(New AuswertungsTermin With {.TerminID = -1, .Startzeitpunkt = AuswertungsTermin.TerminStartzeitpunkt.Uhrzeit, .Prioritaet = 5,
+            .Datum = Date.Today, .Uhrzeit = New TimeSpan(23, 59, 0), .Montag = True, .Dienstag = True, .Mittwoch = True, .Donnerstag = True, .Freitag = True, .Samstag = True, .Sonntag = True, .WiederholungTage = 1})
+        oPlan.Ziele.Add(New AuswertungsZiel With {.Pfad = "/tmp", .DateiName = "umsatz.pdf"})
+        oPlan.Parameter.Add(New AuswertungsParameter With {.ParameterID = oParameter.ParameterID, .Wert = "01.03.2024"})
+        Dim lPlan = AuswertungsPlan.SpeicherePlan(oPlan)
+        Assert.True(lPlan > 0)
+        AuswertungsPlan.SpeichereParameter(oPlan)
+        AuswertungsPlan.SpeichereZiele(oPlan)
+
+        Dim oGelesen = AuswertungsPlan.HolePlan(lPlan)
+        Assert.Equal("Umsatz Montag", oGelesen.Bezeichnung)
+        Assert.Equal("Umsatz je Filiale", oGelesen.ListeBezeichnung)
+        Assert.Equal("01.03.2024", oGelesen.Parameter.Single().Wert)
+        Assert.Equal(New TimeSpan(23, 59, 0), oGelesen.Termine.Single().Uhrzeit)
+        Assert.Equal(AuswertungsPlan.SuchePlanName("umsatz montag"), lPlan)
+
+        AuswertungsPlan.AuftragsWarteschlangeErneuern(lPlan, True, False)
+        Assert.Equal(AuswertungsAufgabe.AufgabenStatus.WartetAufWorker, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
+        Dim lWorker = AuswertungsWorker.ErzeugeWorkerEintrag(New AuswertungsWorker With {.MachineName = "kasse1", .UserName = "his"})
+        Dim lAufgabe = AuswertungsAufgabe.WartendeAufgabeHolen(lWorker)
+        Assert.True(lAufgabe > 0)
+        Assert.Equal(lPlan, AuswertungsAufgabe.PlanVonAufgabeHolen(lAufgabe))
+        Assert.Equal(AuswertungsAufgabe.AufgabenStatus.Laeuft, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
+        Assert.Equal(0L, AuswertungsAufgabe.WartendeAufgabeHolen(lWorker))  ' nothing else waits
+    End Sub
+
+End Class

@@ -70,8 +70,7 @@ TABLES = {
                 ["GUTSTEMP", "GUTSTEMP", "KASSE+BELEGNR+POS", "", False, False, 0, False, False, False],
                 ["GUTSTEMP", "GUTSTGUT", "GUT_NUMMER+GUT_KASSE", "", False, False, 0, False, False, False],
                 ["WE_TEMP", "WE_TEMP", "KASSE+WE_NUMMER", "", False, False, 0, False, False, False],
-                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False],
-                ["FGRUPFIL", "FGRUPFIL", "NAME", "", False, False, 0, False, False, False]]),
+                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False]]),
     "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
     "DBUPDATE": (UPDATE_FIELDS, []),
     "DBUPCHEK": (UPDATE_FIELDS, []),
@@ -100,7 +99,8 @@ TABLES = {
                 ("NP_NACHNAM", "C", 30, 0), ("NP_ZUSATZ", "C", 30, 0), ("NP_GEBDAT", "D", 8, 0)], []),
     "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
                  ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
-                 ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)], []),
+                 ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)],
+                [["01", "Mandant 1", "EUR", "DE", "J", "", "", "", "", "", ""]]),
     "KASSEN": ([("NUMMER", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
                + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "PROG_VERS", "UPD_AUFTR",
                                             "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",
@@ -151,7 +151,7 @@ TABLES = {
                   ("KUNDENKART", "C", 1, 0), ("VERGESSEN", "C", 1, 0), ("ZUELDATVER", "C", 8, 0), ("GEBDATUM", "D", 8, 0),
                   ("DATUMKARTE", "D", 8, 0), ("RABATT", "N", 6, 2), ("RABATT_ART", "C", 1, 0), ("ABR_SUMME", "N", 12, 2),
                   ("BLZ", "N", 8, 0), ("KONTO", "N", 12, 0), ("FREITEXT", "M", 10, 0)]
-               + [("MERKMAL%d" % i, "N", 4, 0) for i in range(1, 6)], []),
+               + [("MERKMAL%d" % i, "N", 4, 0) for i in range(1, 10)] + [("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0)], []),
     "KUNDSGVO": ([("FIRMA", "C", 3, 0), ("MANDANT", "C", 2, 0), ("KUND_NR", "C", 6, 0)]
                  + [(f, "C", 1, 0) for f in ("ZUGESTIMMT", "EMAIL", "TELEFON", "POST", "SMS")]
                  + [("USERDEF%d" % i, "C", 20, 0) for i in range(1, 7)], []),
@@ -338,7 +338,6 @@ TABLES = {
                  ("WV_NUMMER", "C", 6, 0), ("ART", "C", 1, 0), ("VERSCHI_NR", "C", 14, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0),
                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
                  ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
-    "FGRUPFIL": ([("NAME", "C", 20, 0), ("FILIALE", "C", 3, 0)], []),
 }
 
 # issue 20: index tags the master-data classes select
@@ -463,6 +462,36 @@ TABLES["DICTIO"][1].extend([
     ["LAENDER", "LAEN_LKZ", "LKZ", "", False, False, 0, False, False, False],
     ["LAENDER", "LAEN_A2", "ISO3166_A2", "", False, False, 0, False, False, False],
 ])
+    # issue 26: 012 (MiroRoVB): vouchers and their history, the customers, markers, staff and
+    # clients they name, the branch groups and evaluation parameters the evaluation manager reads
+TABLES.update({
+    "GUTSCHN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0),
+                 ("FILIALE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ART", "N", 3, 0), ("BETRAG", "N", 10, 2),
+                 ("EINGAM", "D", 8, 0), ("EINGBETRAG", "N", 10, 2), ("EINGFIL", "C", 3, 0), ("KUNDE", "C", 6, 0),
+                 ("PERSNR", "C", 6, 0), ("FREMDWAEHR", "C", 3, 0), ("SPERRE", "N", 1, 0), ("SPERR_TXT", "C", 40, 0),
+                 ("USER", "C", 4, 0), ("BARAUS", "C", 1, 0), ("TEILEINLOE", "C", 1, 0), ("AUFLADBAR", "C", 1, 0),
+                 ("GUELT_AB", "D", 8, 0), ("GUELT_BIS", "D", 8, 0), ("AUFLAD_DAT", "D", 8, 0),
+                 ("AUFLBETRAG", "N", 10, 2), ("MWSTCODE", "N", 1, 0), ("MWST", "N", 5, 2), ("GECKOCODE", "C", 20, 0)], []),
+    "GUTSCHNH": ([("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0), ("BEW_ART", "N", 1, 0),
+                  ("BETRAG", "N", 10, 2), ("BEW_KASSE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AEND_ART", "C", 2, 0),
+                  ("WERT_ALT", "C", 40, 0), ("WERT_NEU", "C", 40, 0), ("ERFBENUTZ", "C", 4, 0)], []),
+    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0)], []),
+    "KMERKELE": ([("ID", "C", 4, 0), ("NUMMER", "C", 6, 0)], []),
+    "FGRUPFIL": ([("NAME", "C", 4, 0), ("FILIALE", "C", 3, 0)], []),
+    "WPARAM": ([("LIST_NR", "C", 4, 0), ("PAR_NR", "C", 3, 0), ("PAR_NAME", "C", 30, 0), ("PAR_TYP", "C", 1, 0),
+                ("PAR_UTYP", "C", 1, 0), ("PAR_WERT", "C", 40, 0), ("PAR_MIN", "C", 20, 0), ("PAR_MAX", "C", 20, 0),
+                ("FEDAS_EAS", "C", 1, 0), ("PAR_LAENGE", "N", 3, 0)], []),
+})
+
+# issue 26: the index tags 012 selects on these tables (KDMANR<client>: one per client)
+TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, False, False, False] for datei, name, expression, filt in [
+    ("GUTSCHN", "GUTSCHN", "NUMMER+KASSE", ""), ("GUTSCHN", "GUTSCHNR", "KASSE+NUMMER", ""),
+    ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
+    ("GUTSCHNH", "GUTSCHNH", "NUMMER+KASSE+DTOS(DATUM)+ZEIT", ""),
+    ("KUNDEN", "KUNDEN", "NUMMER", ""), ("KUNDEN", "KUNDNR", "NUMMER", ""),
+    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
+    ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
 
 
 def mem_file(path, variables):

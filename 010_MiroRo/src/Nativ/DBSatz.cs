@@ -62,6 +62,21 @@ internal sealed class DBSatz : NativObjekt
 	public bool IstGueltig => SatzNr > 0;
 
 	/// <summary>
+	/// The names of the fields read (in table order) or set.
+	/// </summary>
+	public IEnumerable<string> Felder => m_Werte.Keys;
+
+	/// <summary>
+	/// Forgets the record: no values, not in the table (as a new DBSatz).
+	/// </summary>
+	public void Leere()
+	{
+		m_Werte.Clear();
+		m_Offen.Clear();
+		SatzNr = 0;
+	}
+
+	/// <summary>
 	/// Orders two records by a field holding a number (numbers before other text).
 	/// </summary>
 	public static int VergleicheNr(DBSatz x, DBSatz y, string strFeld)

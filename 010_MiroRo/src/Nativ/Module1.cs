@@ -29,12 +29,6 @@ internal static unsafe partial class Module1
 	public static int bcc => throw new NotImplementedException("Module1.bcc (AI_Saison.VORVORSAISON)");
 	public static int bcd => throw new NotImplementedException("Module1.bcd (AI_Saison.VORSAISON)");
 	public static int bce => throw new NotImplementedException("Module1.bce (AI_Saison.AKTSAISON)");
-	public static int bcy => throw new NotImplementedException("Module1.bcy (MailTrigger_TrackImport)");
-	public static int bcz => throw new NotImplementedException("Module1.bcz (MailTrigger_Import)");
-	public static int bda => throw new NotImplementedException("Module1.bda (MailTrigger_Retoure)");
-	public static int bdb => throw new NotImplementedException("Module1.bdb (MailTrigger_LiefDruck)");
-	public static int bdc => throw new NotImplementedException("Module1.bdc (MailTrigger_RechErzeug)");
-	public static int bdd => throw new NotImplementedException("Module1.bdd (MailTrigger_RechDruck)");
 
 	// Copy and teardown routines of the native value types (TransferBlockA-I, SFilialPreise,
 	// SFilialEti, std helpers): these structs hold no managed state, so there is nothing to copy.
@@ -158,7 +152,6 @@ internal static unsafe partial class Module1
 
 	// Number lengths.
 	public static int eng() => throw new NotImplementedException("Module1.eng (AI_Personal.LenNummer)");
-	public static int cxg() => throw new NotImplementedException("Module1.cxg (AI_DrareFen.LenShopNummer)");
 	public static int irs() => throw new NotImplementedException("Module1.irs (AI_Fedas.LenFedasNr)");
 	public static NativeChar* gza(int iRechtsForm) => throw new NotImplementedException("Module1.gza (AI_Firma.getRechtsFormText)");
 }

@@ -15,7 +15,4 @@ internal static unsafe partial class NativeMethods
 
 	public static void FuelleDupFelder() => throw new NotImplementedException("NativeMethods.FuelleDupFelder");
 	public static bool IsExtendDatabase() => throw new NotImplementedException("NativeMethods.IsExtendDatabase");
-	public static ATL.NativeChar* VerBestGetVerkFil(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetVerkFil");
-	public static ATL.NativeChar* VerBestGetIShopID(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetIShopID");
-	public static ATL.NativeChar* VerBestGetWaehrung(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetWaehrung");
 }

@@ -9,6 +9,4 @@ internal static unsafe partial class NativeModule
 	public static char* GetAttributText(void* pAttribute, int iKennung, bool bRefresh) => Module1.gls(pAttribute, iKennung, bRefresh);
 	public static bool GetAttributAktiv(void* pAttribute, int iKennung, bool bRefresh) => Module1.glr(pAttribute, iKennung, bRefresh);
 	public static char* getChars(NativeChar* p) => (char*)p;
-	public static NativeChar* getPDFPathNative() => throw new NotImplementedException("NativeModule.getPDFPathNative");
-	public static NativeChar* getPDFFilePathNative(int iModus) => throw new NotImplementedException("NativeModule.getPDFFilePathNative");
 }

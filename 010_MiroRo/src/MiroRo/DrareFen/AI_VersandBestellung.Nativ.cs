@@ -1,129 +1,387 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using TaldeVik;
+using MiroRo.Misc;
 
 namespace MiroRo.DrareFen
 {
+	/// <summary>
+	/// The native half of the mail-order object: the order header is one record of VSK_BEST (a
+	/// DBSatz, empty until an order is loaded); positions (VSP_BEST), texts (VST_BEST, VST_BEPO),
+	/// invoices (VSK_RECH, VSP_RECH), delivery notes (VSK_LIEF, VSP_LIEF), credit notes (VSK_GUTS,
+	/// VSP_GUTS), marketplace ids (VSAMAZON) and shop customers (VSKUNDEN) are read and written
+	/// through DBDatei where they are needed. Positions are numbered with three digits ("001").
+	/// </summary>
 	partial class AI_VersandBestellung
 	{
 		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pVerBest);
-		public bool load(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.load");
-		public string getBezeich(string strPos) => throw new NotImplementedException("AI_VersandBestellung.getBezeich");
-		public bool storniereRechnung(string strRechNr, string strGrund) => throw new NotImplementedException("AI_VersandBestellung.storniereRechnung");
-		public bool storniereRechnungPos(string strRechNr, string strPos) => throw new NotImplementedException("AI_VersandBestellung.storniereRechnungPos");
-		public bool stornierePositionOR(int iPos, string strPersonal, int menge) => throw new NotImplementedException("AI_VersandBestellung.stornierePositionOR");
-		public static bool druckeRechnung(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
-		protected string holeNaechsteRechNr(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteRechNr");
-		protected string holeNaechsteLiefNr() => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteLiefNr");
-		protected void setRechVS_Kosten(string strRechNr, int iVersKz) => throw new NotImplementedException("AI_VersandBestellung.setRechVS_Kosten");
-		protected void setRechVS_ArtText(string strRechNr, string strText) => throw new NotImplementedException("AI_VersandBestellung.setRechVS_ArtText");
-		public double getAnzahlung() => throw new NotImplementedException("AI_VersandBestellung.getAnzahlung");
-		protected void setAnzahlung(string strRechNr, double dAnzahlung) => throw new NotImplementedException("AI_VersandBestellung.setAnzahlung");
-		protected bool getZahlungIShop(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.getZahlungIShop");
-		public unsafe void initUnmanagedPtr(string strBestellNr) => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
-		public unsafe void initUnmanagedPtr() => throw new NotImplementedException("AI_VersandBestellung.initUnmanagedPtr");
 		public unsafe void kcj()
 		{
 			Nativ.Freigeben(this.m_pVerBest);
 			this.m_pVerBest = null;
 		}
-		public unsafe int getStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getStatus");
-		public unsafe bool getStatusExpo(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getStatusExpo");
-		public unsafe bool getNettoRechnungen(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getNettoRechnungen");
-		public unsafe int getZahlart(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getZahlart");
-		public unsafe bool getLieferAdr(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getLieferAdr");
-		public unsafe int getVS_Kosten(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getVS_Kosten");
-		public unsafe double getVS_Betrag(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getVS_Betrag");
-		public unsafe System.DateTime getBestDat(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBestDat");
-		public unsafe string getPlattform(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPlattform");
-		public unsafe string getPlattformStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPlattformStatus");
-		public unsafe string getOriginLabels(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginLabels");
-		public unsafe string getOriginDocuments(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginDocuments");
-		public unsafe string getOriginInvoices(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOriginInvoices");
-		public unsafe bool getOnlyOneShipping(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getOnlyOneShipping");
-		public unsafe bool setStatus(int status, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setStatus");
-		public unsafe bool setZahlart(int iZahlart, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setZahlart");
-		public unsafe bool setStatusExpo(bool bExpo, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setStatusExpo");
-		public unsafe bool setNettoRechnungen(int i0, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setNettoRechnungen");
-		public unsafe bool setKundNr(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setKundNr");
-		public unsafe bool setIShopID(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setIShopID");
-		public unsafe bool setPlattform(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setPlattform");
-		public unsafe bool setBenutz1(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz1");
-		public unsafe bool setBenutz2(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz2");
-		public unsafe bool setBenutz3(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz3");
-		public unsafe bool setBenutz4(string str, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setBenutz4");
-		public unsafe bool bucheVerkaeufe(string strPos, int iBuchungsStufe, System.DateTime dt) => throw new NotImplementedException("AI_VersandBestellung.bucheVerkaeufe");
-		public unsafe int berechneBestStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.berechneBestStatus");
-		public unsafe int aktualisiereBestStatus(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.aktualisiereBestStatus");
-		public unsafe bool loadWithRechNr(string strDocNr) => throw new NotImplementedException("AI_VersandBestellung.loadWithRechNr");
-		public unsafe MiroRo.DrareFen.AI_VersandBestellung.STRUC_RECH[] getRechnungen(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getRechnungen");
-		public unsafe static MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilterAuswahl[] getBestellungen(MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter filter, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBestellungen");
-		public unsafe static bool druckeBestellungen(string[] vBestellungen, string strPersonal, bool bSofortdruck, bool bRefresh, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter filter) => throw new NotImplementedException("AI_VersandBestellung.druckeBestellungen");
-		public unsafe static bool druckeRechnungen(string[] vStrRechNr, bool bSofortdruck, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter p2) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnungen");
-		public unsafe static bool druckeRechnung(bool bLaufZettel, bool bDruckImStapel, ATL.NativeResource* pstrBemerkung, int i3, TaldeVik.CDateiObject* VSK_RECH, TaldeVik.CDateiObject* VSP_RECH, TaldeVik.CDateiObject* VSP_BEST, TaldeVik.CDateiObject* VSK_BEST, TaldeVik.CDateiObject* VST_RECH, TaldeVik.CDateiObject* VST_REPO, TaldeVik.CDateiObject* VST_BEST, TaldeVik.CDateiObject* VST_BEPO, TaldeVik.CDateiObject* VSP_BRAB, TaldeVik.CDateiObject* VSAMAZON, TaldeVik.CDateiObject* ARTIKEL, TaldeVik.CDateiObject* EAN_CODE, TaldeVik.CDateiObject* KUNDEN, TaldeVik.CDateiObject* OR_ARTIK, TaldeVik.CDateiObject* OR_ARTGR, TaldeVik.CDateiObject* AUSW001, TaldeVik.CDateiObject* AUSW004, TaldeVik.CDateiObject* AUSWARTIKEL, TaldeVik.CDateiObject* AUSWKUNDEN) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
-		public unsafe static bool druckeZweitRechnungProFil(string strRechNr, string strPersonal, bool bSofortdruck) => throw new NotImplementedException("AI_VersandBestellung.druckeZweitRechnungProFil");
-		public unsafe bool stornierePositionOR(string filialeNr, int i1, string str2, int menge, int isrueckgabe) => throw new NotImplementedException("AI_VersandBestellung.stornierePositionOR");
-		public unsafe bool stornierePosition(string str0, string str1, int menge, int isrueckgabe3) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
-		public unsafe bool stornierePosition(int i0, string str1, string str2, int menge, int rueckgabe2) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
-		public unsafe static bool druckeLieferschein(string strLiefNr, string strPersonal, bool bSofortdruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.druckeLieferschein");
-		public unsafe static bool exportiereRechnungZuPaketDienst(string strRechNr, int i1) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungZuPaketDienst");
-		public unsafe static bool pollDHL_DPD_UPS(string strRechNr, bool bAusRechnung, int i2) => throw new NotImplementedException("AI_VersandBestellung.pollDHL_DPD_UPS");
-		public unsafe static bool druckeGutschrift(int iTyp, string strBestNr, string strLfdNr, string strPersonal, bool bSofortdruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.druckeGutschrift");
-		public unsafe static bool druckeGutschriften(int iTyp, string[] vStrGutsNr, bool bSofortdruck, MiroRo.DrareFen.AI_VersandBestellung.SVersandDokuFilter p3) => throw new NotImplementedException("AI_VersandBestellung.druckeGutschriften");
-		public unsafe bool IstPersistent(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.IstPersistent");
-		public unsafe static bool exportiereRechnungsdaten(System.DateTime dtVon, System.DateTime dtBis, bool bNurNeue, bool bNurGutschFuerExpRech, string strZielDVZ, string strFirma, object p6) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungsdaten");
-		public unsafe static bool exportiereRechnungsdaten(System.DateTime dtVon, System.DateTime dtBis, bool bNurNeue, bool bNurGutschFuerExpRech, string strZielDVZ, string Empty, string[] vStrShops) => throw new NotImplementedException("AI_VersandBestellung.exportiereRechnungsdaten");
-		public unsafe double getAnzahlung(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getAnzahlung");
-		public unsafe static bool schreibeRechnung(System.IO.StreamWriter fs, TaldeVik.DBDatei VSK_RECH, int i2, bool bRefresh, TaldeVik.DBDatei VSK_BEST, string strRechNr, double dAnzahlung, double dAnzahlung7, bool bRefresh8, double d9) => throw new NotImplementedException("AI_VersandBestellung.schreibeRechnung");
-		public unsafe static long insert(int lPersonal, MiroRo.Kunden.AI_Kunde Kunde, MiroRo.Kunden.AI_Kunde.STRUCT_BV bankv, int lIShopId, MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT BestKopf, MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS[] vPos, string strVerkaufsFiliale) => throw new NotImplementedException("AI_VersandBestellung.insert");
-		public unsafe void closeDateien() => throw new NotImplementedException("AI_VersandBestellung.closeDateien");
-		public unsafe System.Collections.Generic.SortedList<string, int[]> getBlockBestandProFil(string strIArtNr, string[] vInPutFils, bool bUnbearbeitetBlocken, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockBestandProFil");
-		public unsafe static int[] getBlockFilBestand(string strIArtNr, string strFil, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockFilBestand");
-		public unsafe static int[] getBlockAllBestand(string strIArtNr, bool bVirtuellBestandVersand, bool bVirtuellBestandVersandAnforderung, bool bVirtuellBestandKundenauswahl, bool bVirtuellBestandOnlineVerkauf, bool bVirtuellBestandAnforderungen, bool bVirtuellBestandOnlineWE, bool bVirtuellBestandOnlineWV, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getBlockAllBestand");
-		public unsafe static MiroRo.DrareFen.AI_VersandBestellung.SVersandBest[] getKundenBestellungen(string strIArtNr, string[] p1) => throw new NotImplementedException("AI_VersandBestellung.getKundenBestellungen");
-		public unsafe static int loescheBestellungen(System.Collections.Generic.List<string> vStrBestNr, bool bMitPlausi, bool bMitPDF, System.Windows.Forms.IWin32Window rfParentWnd, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.loescheBestellungen");
-		public unsafe static bool loescheBestellung(string strBestNr, bool bMitPlausi, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.loescheBestellung");
-		public unsafe void ExecuteFinalizer() => throw new NotImplementedException("AI_VersandBestellung.ExecuteFinalizer");
-		public unsafe bool setPosWEErwartet(string strPos, string strFil, string strDekade, string strMonat, string strJahr, string strAufNrInt, string Empty) => throw new NotImplementedException("AI_VersandBestellung.setPosWEErwartet");
-		public unsafe int storniere(bool bNurOffene, string strPersonal, int iEtiDruck, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.storniere");
-		public unsafe bool stornierePosition(string strPos, string strPersonal, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
-		public unsafe bool stornierePosition(int iPos, string strPersonal, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.stornierePosition");
-		public unsafe bool erledigePos(bool bVerkauft, string strPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.erledigePos");
-		public unsafe bool erledigePos(bool bVerkauft, int iPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.erledigePos");
-		public unsafe bool storniereErledigePos(string strPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.storniereErledigePos");
-		public unsafe bool storniereErledigePos(int iPos, int MaxValue) => throw new NotImplementedException("AI_VersandBestellung.storniereErledigePos");
-		public unsafe static bool sendMailToCustomer(int iTrigger, System.Collections.Generic.List<string> listBestNr, object p2) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
-		public unsafe static bool sendMailToCustomer(int iTrigger, int i1, string strBestNr, string strRechNr, bool bRechnungsNr, System.Net.Mail.SendCompletedEventHandler handler) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
-		public unsafe static bool sendMailToCustomer(string strMailParamID, string strBestNr, string strRechNr, int iMailTrigger, object p4) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
-		public unsafe static string getPDFFileNameRech(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameRech");
-		public unsafe static string getPDFFileNameLief(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLief");
-		public unsafe static string getPDFFilePath(string strDokNr, int iModus, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePath");
-		public unsafe static bool erzeugeRechnungsAUSW(TaldeVik.CDateiObject* AUSW001, NativeResource* strTempDir, bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.erzeugeRechnungsAUSW");
-		public unsafe static bool pollDHL_DPD_UPS(TaldeVik.CDateiObject* VSK_RECH, CAI_Kunde* pKunde, double dRechSum, double dGewicht, bool bAusRechnung, int idhl, NativeResource* strFiliale) => throw new NotImplementedException("AI_VersandBestellung.pollDHL_DPD_UPS");
-		public unsafe static void reimportDPD() => throw new NotImplementedException("AI_VersandBestellung.reimportDPD");
-		public unsafe static bool reimportDHL(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.reimportDHL");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionen(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionen");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenDezentral(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenDezentral");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenLantenia(int lIShopId, string strVerkFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenLantenia");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenSyraren(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenSyraren");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenVelroDex(int i0, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenVelroDex");
-		public unsafe static System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> verteilePositionenStandard(int lIShopId, string strVerkFil, string strLagerFil, System.Collections.Generic.List<MiroRo.DrareFen.AI_VersandBestellung.STRUC_DOKUMENT_POS> vInPos, System.Collections.Generic.List<string> vAusschlussFils) => throw new NotImplementedException("AI_VersandBestellung.verteilePositionenStandard");
-		public unsafe static bool makeELO(TaldeVik.CDateiObject* VSK_GUTS, int iPapierart) => throw new NotImplementedException("AI_VersandBestellung.makeELO");
-		public unsafe int getHerkunft(bool bRefresh) => throw new NotImplementedException("AI_VersandBestellung.getHerkunft");
-		public unsafe static bool sendMailToCustomer(string strEmail, string str1, string strRechNr, int i3, System.Net.Mail.SendCompletedEventHandler p4) => throw new NotImplementedException("AI_VersandBestellung.sendMailToCustomer");
-		public unsafe static void addError2Prot(MiroRo.DrareFen.AI_VersandBestellung.AKTION CYVIMEXMAILER, string str1, string Message) => throw new NotImplementedException("AI_VersandBestellung.addError2Prot");
-		public unsafe bool sendeStatusMeldung(int iTrigger, bool bReadConfig, STATUS_MESSAGE aktion, SortedList<string, int> slistPos) => throw new NotImplementedException("AI_VersandBestellung.sendeStatusMeldung");
-		private static bool druckeRechnung(string strRechNr, string strPersonal, int iModus, bool bSofortdruck, string strBemerkung, string strPDFPfad, bool bDruckImStapel) => throw new NotImplementedException("AI_VersandBestellung.druckeRechnung");
-		public static string getPDFFilePathRech(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathRech");
-		public static string getPDFFilePathLief(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLief");
-		public unsafe int getAnzPosVersandt(int iPos) => throw new NotImplementedException("AI_VersandBestellung.getAnzPosVersandt");
-		public unsafe static string getPDFFileNameLabel(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabel");
-		public unsafe static string getPDFFileNameLabelRet(string strDokNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileNameLabelRet");
-		public unsafe static string holeNaechsteNachlassNr(string strBestNr) => throw new NotImplementedException("AI_VersandBestellung.holeNaechsteNachlassNr");
-		public unsafe static string getPDFFilePathLabel(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabel");
-		public unsafe static string getPDFFilePathLabelRet(string strRechNr) => throw new NotImplementedException("AI_VersandBestellung.getPDFFilePathLabelRet");
-		public unsafe static string getPDFFileName(string strfile, int iModus) => throw new NotImplementedException("AI_VersandBestellung.getPDFFileName");
-		public unsafe static System.Collections.Generic.SortedList<string, System.Collections.Generic.SortedList<string, int[]>> getBlockBestandDorraTor() => throw new NotImplementedException("AI_VersandBestellung.getBlockBestandDorraTor");
-		public unsafe bool setPlattformStatus(string strPlattformstatus, bool bWrite) => throw new NotImplementedException("AI_VersandBestellung.setPlattformStatus");
+
+		#region Tabellen und Nummern
+
+		/// <summary>
+		/// Opens the table with the tag selected; throws when the table cannot be opened.
+		/// </summary>
+		internal static DBDatei Tabelle(string strTabelle, string strTag)
+		{
+			DBDatei db = DBSatz.Oeffne(strTabelle);
+			if (strTag != null && db.select(strTag) != DBCode.__r4success)
+			{
+				db.Dispose();
+				throw new ApplicationException("Index \"" + strTag + "\" der Datei \"" + strTabelle + "\" fehlt !");
+			}
+			return db;
+		}
+
+		/// <summary>
+		/// A number as the key field holds it: digits padded with zeros to the field length, any
+		/// other text as given.
+		/// </summary>
+		internal static string Schluessel(string strNr, int iLen)
+		{
+			string s = (strNr ?? "").Trim();
+			long l;
+			if (s.Length > 0 && s.Length < iLen && long.TryParse(s, out l) && l >= 0)
+				return s.PadLeft(iLen, '0');
+			return s;
+		}
+
+		internal static int FeldLaenge(string strTabelle, string strFeld)
+		{
+			using (DBDatei db = DBSatz.Oeffne(strTabelle))
+				return db.GetFeldLen(strFeld);
+		}
+
+		internal static string PosNr(int iPos) => iPos.ToString("D3");
+
+		/// <summary>
+		/// The records of a table whose key (strTag, made of the fields strFelder) starts with
+		/// strSchluessel, in key order.
+		/// </summary>
+		internal static List<DBSatz> Saetze(string strTabelle, string strTag, string strSchluessel, params string[] strFelder)
+		{
+			List<DBSatz> l = new List<DBSatz>();
+			using (DBDatei db = Tabelle(strTabelle, strTag))
+			{
+				if (db.HISSeek(strSchluessel, true) == DBCode.__r4success)
+				{
+					do
+						l.Add(DBSatz.Aus(db, strTabelle));
+					while (db.HISSkip(1, true) == DBCode.__r4success && !db.eof() && Schluesselwert(db, strFelder).StartsWith(strSchluessel));
+				}
+			}
+			return l;
+		}
+
+		private static string Schluesselwert(DBDatei db, string[] strFelder)
+		{
+			string s = "";
+			foreach (string f in strFelder)
+				s += db.GetStr(f);
+			return s;
+		}
+
+		/// <summary>
+		/// The next free number of a document table: one above the highest number in the key
+		/// field (with a prefix: among the numbers that start with it), padded to the field.
+		/// </summary>
+		private static string NaechsteNr(string strTabelle, string strFeld, string strPraefix)
+		{
+			long lMax = 0;
+			int iLen;
+			using (DBDatei db = DBSatz.Oeffne(strTabelle))
+			{
+				iLen = db.GetFeldLen(strFeld);
+				db.select();
+				for (int rc = db.HISTop(); rc == DBCode.__r4success && !db.eof(); rc = db.HISSkip(1, true))
+				{
+					string s = db.GetTrim(strFeld);
+					long l;
+					if (!s.StartsWith(strPraefix) || !long.TryParse(s.Substring(strPraefix.Length), out l))
+						continue;
+					lMax = Math.Max(lMax, l);
+				}
+			}
+			string strNr = strPraefix + (lMax + 1).ToString().PadLeft(iLen - strPraefix.Length, '0');
+			return strNr.Length > iLen ? null : strNr;
+		}
+
+		#endregion
+
+		#region Laden
+
+		public unsafe void initUnmanagedPtr(string strBestellNr)
+		{
+			initUnmanagedPtr();
+			if (strBestellNr != null && strBestellNr.Trim().Length > 0)
+				load(strBestellNr);
+		}
+		public unsafe void initUnmanagedPtr()
+		{
+			this.m_pVerBest = Nativ.Zeiger<CAI_VersandBestellung>(new DBSatz("VSK_BEST"));
+		}
+
+		/// <summary>
+		/// Loads the order with this number (VSK_BEST, tag VSK_BN); false, and an empty object, when
+		/// there is none.
+		/// </summary>
+		public bool load(string strBestNr)
+		{
+			initLoad();
+			return LadeKopf(Satz, strBestNr);
+		}
+
+		internal static bool LadeKopf(DBSatz satz, string strBestNr)
+		{
+			using (DBDatei db = Tabelle("VSK_BEST", "VSK_BN"))
+			{
+				if ((strBestNr ?? "").Trim().Length > 0 && db.HISSeek(Schluessel(strBestNr, db.GetFeldLen("BESTNR")), true) == DBCode.__r4success)
+				{
+					satz.Uebernimm(db);
+					return true;
+				}
+			}
+			satz.Leere();
+			return false;
+		}
+
+		/// <summary>
+		/// Loads the order of the invoice strDocNr (VSK_RECH, tag VSK_RN).
+		/// </summary>
+		public unsafe bool loadWithRechNr(string strDocNr)
+		{
+			initLoad();
+			return LadeUeber(Satz, "VSK_RECH", "VSK_RN", "RECHNR", strDocNr);
+		}
+
+		internal static bool LadeUeber(DBSatz satz, string strTabelle, string strTag, string strFeld, string strDocNr)
+		{
+			string strBestNr = null;
+			using (DBDatei db = Tabelle(strTabelle, strTag))
+			{
+				if ((strDocNr ?? "").Trim().Length > 0 && db.HISSeek(Schluessel(strDocNr, db.GetFeldLen(strFeld)), true) == DBCode.__r4success)
+					strBestNr = db.GetTrim("BESTNR");
+			}
+			if (strBestNr == null)
+			{
+				satz.Leere();
+				return false;
+			}
+			return LadeKopf(satz, strBestNr);
+		}
+
+		public unsafe bool IstPersistent(bool bRefresh)
+		{
+			DBSatz satz = Satz;
+			if (satz == null)
+				return false;
+			if (bRefresh)
+				satz.Aktualisiere();
+			return satz.IstGueltig;
+		}
+
+		/// <summary>
+		/// Closes the tables the managed half keeps open (m_VSK_BEST ...).
+		/// </summary>
+		public unsafe void closeDateien()
+		{
+			foreach (DBDatei db in new[] { m_VSK_BEST, m_VSP_BEST, m_VST_BEST, m_VST_BEPO, m_VSK_RECH, m_VSP_RECH, m_VST_RECH, m_VST_REPO, m_VSP_BDZV, m_VSK_LIEF, m_VSP_LIEF, m_VST_LIEF, m_VST_LIPO })
+				if (db != null)
+					db.Dispose();
+			m_VSK_BEST = m_VSP_BEST = m_VST_BEST = m_VST_BEPO = m_VSK_RECH = m_VSP_RECH = m_VST_RECH = m_VST_REPO = m_VSP_BDZV = m_VSK_LIEF = m_VSP_LIEF = m_VST_LIEF = m_VST_LIPO = null;
+		}
+
+		/// <summary>
+		/// The finalizer's part: releases the lock file and the native object, touching no table.
+		/// </summary>
+		public unsafe void ExecuteFinalizer()
+		{
+			delSperren();
+			kcj();
+		}
+
+		#endregion
+
+		#region Kopffelder
+
+		public unsafe int getStatus(bool bRefresh) => Satz.GetInt("STATUS", bRefresh);
+		public unsafe bool getStatusExpo(bool bRefresh) => Satz.GetBool("STATUSEXPO", bRefresh);
+		public unsafe bool getNettoRechnungen(bool bRefresh) => Satz.GetBool("NETTORECH", bRefresh);
+		public unsafe int getZahlart(bool bRefresh) => Satz.GetInt("ZAHLART", bRefresh);
+		/// <summary>
+		/// LIEFERADR holds "J" (the code writes J/N) or a logical T.
+		/// </summary>
+		public unsafe bool getLieferAdr(bool bRefresh) => Satz.GetTrim("LIEFERADR", bRefresh).ToUpperInvariant() == "J" || Satz.GetBool("LIEFERADR", false);
+		public unsafe int getVS_Kosten(bool bRefresh) => Satz.GetInt("VS_KOSTEN", bRefresh);
+		public unsafe double getVS_Betrag(bool bRefresh) => Satz.GetDouble("VS_BETRAG", bRefresh);
+		public unsafe System.DateTime getBestDat(bool bRefresh) => Satz.GetDatum("BESTDAT", bRefresh);
+		public unsafe string getPlattform(bool bRefresh) => Satz.GetTrim("PLATTFORM", bRefresh);
+		public unsafe string getPlattformStatus(bool bRefresh) => Satz.GetTrim("PLATSTATUS", bRefresh);
+		public unsafe string getOriginLabels(bool bRefresh) => Satz.GetTrim("ORIGINLABS", bRefresh);
+		public unsafe string getOriginDocuments(bool bRefresh) => Satz.GetTrim("ORIGINDOCS", bRefresh);
+		public unsafe string getOriginInvoices(bool bRefresh) => Satz.GetTrim("ORIGININVS", bRefresh);
+		public unsafe bool getOnlyOneShipping(bool bRefresh) => Satz.GetBool("ONLYONESHP", bRefresh);
+		public unsafe int getHerkunft(bool bRefresh) => Satz.GetInt("HERKUNFT", bRefresh);
+		public unsafe bool setStatus(int status, bool bWrite) => Satz.Set("STATUS", status, bWrite);
+		public unsafe bool setZahlart(int iZahlart, bool bWrite) => Satz.Set("ZAHLART", iZahlart, bWrite);
+		public unsafe bool setStatusExpo(bool bExpo, bool bWrite) => Satz.Set("STATUSEXPO", bExpo, bWrite);
+		public unsafe bool setNettoRechnungen(int i0, bool bWrite) => Satz.Set("NETTORECH", i0 != 0, bWrite);
+		public unsafe bool setKundNr(string str, bool bWrite) => Satz.Set("KUND_NR", str, bWrite);
+		public unsafe bool setIShopID(string str, bool bWrite) => Satz.Set("ISHOPNR", str, bWrite);
+		public unsafe bool setPlattform(string str, bool bWrite) => Satz.Set("PLATTFORM", str, bWrite);
+		public unsafe bool setPlattformStatus(string strPlattformstatus, bool bWrite) => Satz.Set("PLATSTATUS", strPlattformstatus, bWrite);
+		public unsafe bool setBenutz1(string str, bool bWrite) => Satz.Set("BENUTZ1", str, bWrite);
+		public unsafe bool setBenutz2(string str, bool bWrite) => Satz.Set("BENUTZ2", str, bWrite);
+		public unsafe bool setBenutz3(string str, bool bWrite) => Satz.Set("BENUTZ3", str, bWrite);
+		public unsafe bool setBenutz4(string str, bool bWrite) => Satz.Set("BENUTZ4", str, bWrite);
+
+		/// <summary>
+		/// The down payment of the order (VSK_BEST.ANZAHLUNG).
+		/// </summary>
+		public double getAnzahlung() => Satz.GetDouble("ANZAHLUNG", false);
+
+		/// <summary>
+		/// The down payment booked on the invoice (VSK_RECH.ANZAHLUNG).
+		/// </summary>
+		public unsafe double getAnzahlung(string strRechNr)
+		{
+			DBSatz r = Rechnung(strRechNr);
+			return r == null ? 0.0 : r.GetDouble("ANZAHLUNG", false);
+		}
+
+		protected void setAnzahlung(string strRechNr, double dAnzahlung) => SetzeRechnung(strRechNr, "ANZAHLUNG", dAnzahlung);
+		protected void setRechVS_Kosten(string strRechNr, int iVersKz) => SetzeRechnung(strRechNr, "VS_KOSTEN", iVersKz);
+		protected void setRechVS_ArtText(string strRechNr, string strText) => SetzeRechnung(strRechNr, "VS_ARTTEXT", strText);
+
+		/// <summary>
+		/// Whether the shop reported the order as paid (VSK_BEST.PAY_PAID, from the import's
+		/// iPaymentPaid).
+		/// </summary>
+		protected bool getZahlungIShop(string strBestNr)
+		{
+			DBSatz kopf = new DBSatz("VSK_BEST");
+			return LadeKopf(kopf, strBestNr) && kopf.GetInt("PAY_PAID", false) > 0;
+		}
+
+		private static DBSatz Rechnung(string strRechNr)
+		{
+			using (DBDatei db = Tabelle("VSK_RECH", "VSK_RN"))
+			{
+				if ((strRechNr ?? "").Trim().Length > 0 && db.HISSeek(Schluessel(strRechNr, db.GetFeldLen("RECHNR")), true) == DBCode.__r4success)
+					return DBSatz.Aus(db, "VSK_RECH");
+			}
+			return null;
+		}
+
+		private static void SetzeRechnung(string strRechNr, string strFeld, object wert)
+		{
+			DBSatz r = Rechnung(strRechNr);
+			if (r != null)
+				r.Set(strFeld, wert, true);
+		}
+
+		/// <summary>
+		/// The article text of a position (VST_BEPO, text type B).
+		/// </summary>
+		public string getBezeich(string strPos)
+		{
+			foreach (DBSatz t in Saetze("VST_BEPO", "VST_BEPO", getBestNr() + Schluessel(strPos, 3), "BESTNR", "POS"))
+				if (t.GetTrim("TYP", false) == "B")
+					return t.GetTrim("TEXT", false);
+			return "";
+		}
+
+		/// <summary>
+		/// The positions of the order (VSP_BEST, tag VSP_BNP), in position order.
+		/// </summary>
+		private List<DBSatz> Positionen()
+		{
+			string strBestNr = getBestNr();
+			return strBestNr.Trim().Length == 0 ? new List<DBSatz>() : Saetze("VSP_BEST", "VSP_BNP", strBestNr, "BESTNR");
+		}
+
+		private DBSatz Position(string strPos)
+		{
+			string strKey = Schluessel(strPos, 3);
+			return Positionen().Find(p => p.GetStr("POS", false) == strKey);
+		}
+
+		/// <summary>
+		/// Shipped pieces of a position: its quantity once it is shipped or returned (less what came
+		/// back), else 0; -1 when there is no such position.
+		/// </summary>
+		public unsafe int getAnzPosVersandt(int iPos)
+		{
+			DBSatz p = Position(PosNr(iPos));
+			if (p == null)
+				return -1;
+			int iStatus = p.GetInt("STATUS", false);
+			if (iStatus == STATUS_BESTPOS_VERSANDT || iStatus == STATUS_BESTPOS_TEILWEISE_RETOURNIERT || iStatus == STATUS_BESTPOS_RETOURNIERT)
+				return p.GetInt("BEST_MENGE", false) - p.GetInt("RETOUR_ANZ", false);
+			return 0;
+		}
+
+		/// <summary>
+		/// The invoices of the order (VSK_RECH where BESTNR is this order), with their label ids
+		/// from VS_IDENT (outbound IDENTCODE, return IDENTRET, each with its carrier).
+		/// </summary>
+		public unsafe MiroRo.DrareFen.AI_VersandBestellung.STRUC_RECH[] getRechnungen(bool bRefresh)
+		{
+			string strBestNr = getBestNr(bRefresh).Trim();
+			List<STRUC_RECH> l = new List<STRUC_RECH>();
+			if (strBestNr.Length == 0)
+				return l.ToArray();
+			using (DBDatei db = DBSatz.Oeffne("VSK_RECH"))
+			{
+				db.select();
+				for (int rc = db.HISTop(); rc == DBCode.__r4success && !db.eof(); rc = db.HISSkip(1, true))
+				{
+					if (db.GetTrim("BESTNR") != strBestNr)
+						continue;
+					STRUC_RECH r = new STRUC_RECH();
+					r.m_strRechNr = db.GetTrim("RECHNR");
+					r.m_strBestNr = strBestNr;
+					r.m_iStatus = db.GetInt("STATUS");
+					r.m_iRuestStatus = db.GetInt("RUESTATUS");
+					r.m_DZVStatus = (DZV_STATUS)db.GetInt("DZV_STATUS");
+					r.m_dtRechDatum = Datum(db, "RECHDAT");
+					r.m_dtLaufzDatum = Datum(db, "LAUFZDAT");
+					r.m_dtFibuDatum = Datum(db, "FIBUDAT");
+					r.m_dVSKosten = db.GetDouble("VS_BETRAG");
+					r.m_iVSKosten = db.GetInt("VS_KOSTEN");
+					l.Add(r);
+				}
+			}
+			foreach (STRUC_RECH r in l)
+			{
+				foreach (DBSatz id in Saetze("VS_IDENT", "VS_IDREF", "R" + r.m_strRechNr, "REF_TYP", "REFERENZNR"))
+				{
+					string strId = id.GetTrim("IDENTCODE", false), strRet = id.GetTrim("IDENTRET", false);
+					if (strId.Length > 0 && !r.m_slVersandLabelIDs.ContainsKey(strId))
+						r.m_slVersandLabelIDs.Add(strId, id.GetTrim("VERSENDER", false));
+					if (strRet.Length > 0 && !r.m_slVersandRetourLabelIDs.ContainsKey(strRet))
+						r.m_slVersandRetourLabelIDs.Add(strRet, id.GetTrim("VERSENDER", false));
+				}
+			}
+			return l.ToArray();
+		}
+
+		// An empty date field is the "not set" DateTime.MaxValue of the records.
+		private static DateTime Datum(DBDatei db, string strFeld)
+		{
+			if (db.GetFeldPos(strFeld) <= 0)
+				return DateTime.MaxValue;
+			DateTime dt = db.GetDatum(strFeld);
+			return dt == DateTime.MinValue ? DateTime.MaxValue : dt;
+		}
+
+		#endregion
 	}
 }

@@ -135,7 +135,55 @@ namespace MiroRo.DrareFen
         /// </summary>
         protected int teilePosition(string strPos, int iStatusAlt, int iStatusNeu, int iMenge, int iMengeTeil)
         {
-            throw new NotImplementedException("AI_VersandBestellungCS.teilePosition");
+            if (iMengeTeil <= 0 || iMengeTeil >= iMenge)
+                return 0;
+            using (DBDatei vsp = new DBDatei("VSP_BEST"))
+            using (DBDatei neu = new DBDatei("VSP_BEST"))
+            {
+                vsp.select("VSP_BNP");
+                string strBestNr = getBestNr();
+                int iPosNeu = 0;
+                if (vsp.HISSeek(strBestNr) == DBCode.__r4success)
+                    do
+                        iPosNeu = Math.Max(iPosNeu, vsp.GetInt("POS"));
+                    while (vsp.HISSkip() == DBCode.__r4success && !vsp.eof() && vsp.GetStr("BESTNR") == strBestNr);
+                iPosNeu++;
+                string strPosKey = strPos.Trim().PadLeft(vsp.GetFeldLen("POS"), '0');
+                if (vsp.HISSeek(strBestNr + strPosKey) != DBCode.__r4success || !vsp.HISLock())
+                    return 0;
+                double dStueck = iMenge > 0 ? vsp.GetDouble("GESAMT") / iMenge : 0.0;
+                if (neu.NeuAppend() != DBCode.__r4success || !neu.HISLock())
+                {
+                    vsp.unlock();
+                    return 0;
+                }
+                neu.copyRecord(vsp);
+                neu.PutZero("POS", iPosNeu);
+                neu.Put("BEST_MENGE", iMenge - iMengeTeil);
+                neu.Put("GESAMT", Math.Round(dStueck * (iMenge - iMengeTeil), 2, MidpointRounding.AwayFromZero));
+                neu.Put("STATUS", iStatusNeu);
+                neu.flush();
+                neu.unlock();
+                vsp.Put("BEST_MENGE", iMengeTeil);
+                vsp.Put("GESAMT", Math.Round(dStueck * iMengeTeil, 2, MidpointRounding.AwayFromZero));
+                vsp.Put("STATUS", iStatusAlt);
+                vsp.flush();
+                vsp.unlock();
+                // The new position keeps the marketplace ids of the old one.
+                using (DBDatei amz = new DBDatei("VSAMAZON"))
+                using (DBDatei amzNeu = new DBDatei("VSAMAZON"))
+                {
+                    amz.select("VSAMAZON");
+                    if (amz.HISSeek(strBestNr + strPosKey) == DBCode.__r4success && amzNeu.NeuAppend() == DBCode.__r4success && amzNeu.HISLock())
+                    {
+                        amzNeu.copyRecord(amz);
+                        amzNeu.Put("BESTPOS", neu.GetStr("POS"));
+                        amzNeu.flush();
+                        amzNeu.unlock();
+                    }
+                }
+                return iPosNeu;
+            }
         }
     }
 }

@@ -314,9 +314,9 @@ namespace MiroRo.Misc
 		public unsafe static int VersandOePostOrgUnitID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitID");
 		public unsafe static string VersandOePostOrgUnitGUID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitGUID");
 		public unsafe static string VersandChannelGuru_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Benutzer");
-		public unsafe static bool Dorteno => throw new NotImplementedException("AI_Einstellungen.Dorteno");
+		public unsafe static bool Dorteno => DBMem.GetMemBool("SYSTEM.MEM", "P_DORTENO");
 		public unsafe static string VersandDHLGKP_EKP => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_EKP");
-		public unsafe static bool RundSObranor => throw new NotImplementedException("AI_Einstellungen.RundSObranor");
+		public unsafe static bool RundSObranor => DBMem.GetMemBool("SYSTEM.MEM", "P_RUNDSOBR");
 		public unsafe static string VersandChannelGuru_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Pwd");
 		/// <summary>
 		/// The article number in the mask of ARTIKNR.MEM (A_MASKE): each '9' of the mask takes the
@@ -440,8 +440,12 @@ namespace MiroRo.Misc
 		}
 		public static bool InvMisch;  // FIELD
 		public static double InvRohG;  // FIELD
-		public unsafe static int VersandRechNrMitPraefix => throw new NotImplementedException("AI_Einstellungen.VersandRechNrMitPraefix");
-		public unsafe static bool TelriTo => throw new NotImplementedException("AI_Einstellungen.TelriTo");
+		/// <summary>
+		/// Invoice numbers with the shop number in front (1; 2: counted per shop); a missing
+		/// variable is 0, no prefix.
+		/// </summary>
+		public unsafe static int VersandRechNrMitPraefix => DBMem.GetMemInt("SYSTEM.MEM", "P_VSRNRPRA") == int.MaxValue ? 0 : DBMem.GetMemInt("SYSTEM.MEM", "P_VSRNRPRA");
+		public unsafe static bool TelriTo => DBMem.GetMemBool("SYSTEM.MEM", "P_TELRITO");
 		public unsafe static string VersandNachsendText => throw new NotImplementedException("AI_Einstellungen.VersandNachsendText");
 		public static bool MinusBestand
 		{
@@ -452,7 +456,7 @@ namespace MiroRo.Misc
 			}
 		}
 		public unsafe static int AnzahlPreise => throw new NotImplementedException("AI_Einstellungen.AnzahlPreise");
-		public unsafe static bool VersandVerkRech => throw new NotImplementedException("AI_Einstellungen.VersandVerkRech");
+		public unsafe static bool VersandVerkRech => DBMem.GetMemBool("SYSTEM.MEM", "P_VSVERKRE");
 		public static int InvBewSchema;  // FIELD
 		public static int ReklTage
 		{

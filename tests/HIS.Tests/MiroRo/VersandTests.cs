@@ -1,0 +1,138 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using MiroRo.Collections;
+using MiroRo.DrareFen;
+using MiroRo.Kunden;
+using TaldeVik;
+using Xunit;
+using static HIS.Tests.TestDaten;
+
+namespace HIS.Tests.MiroRo
+{
+	/// <summary>
+	/// The mail order (issue 23) on the data set of data/make_data.py, made in temp and made the
+	/// working directory, with a shop, a branch, a customer and a sale table added.
+	/// </summary>
+	[Collection("Arbeitsverzeichnis")]
+	public class VersandTests : IDisposable
+	{
+		private readonly string m_strAlt = Environment.CurrentDirectory;
+		private readonly string m_strOrdner = Path.Combine(Path.GetTempPath(), "versand-" + Guid.NewGuid().ToString("N"));
+		private readonly string m_strDbf;
+
+		public VersandTests()
+		{
+			string strSkript = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(strSkript, "data", "make_data.py")))
+				strSkript = Path.GetDirectoryName(strSkript.TrimEnd('/'));
+			using (Process p = Process.Start(new ProcessStartInfo("python3", "\"" + Path.Combine(strSkript, "data", "make_data.py") + "\" \"" + m_strOrdner + "\"") { UseShellExecute = false }))
+				p.WaitForExit();
+			m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
+			Environment.CurrentDirectory = m_strOrdner;
+			AI_CollectionsBase.TerminateGlobalCollections();
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("TYP", 'N', 1) },
+				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); });
+			Tabelle(m_strDbf + "KUNDEN", new[] { F("MANDANT", 'C', 3), F("NUMMER", 'C', 8), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("EMAIL", 'C', 60) },
+				t => { t.Put("MANDANT", "001"); t.Put("NUMMER", "00004711"); t.Put("NAME1", "Anna Meier"); t.Put("STRASSE", "Lindenweg 7"); t.Put("PLZ", "50667"); t.Put("ORT", "Köln"); t.Put("LAND", "DE"); t.Put("EMAIL", "anna@example.org"); });
+			Tabelle(m_strDbf + "VERKAUF", new[] { F("ID", 'C', 12), F("IARTNR", 'C', 8), F("GROESSE", 'N', 3), F("FILIALE", 'C', 3), F("TAG", 'N', 2), F("MONAT", 'N', 2), F("JAHR", 'N', 4), F("ZEIT", 'C', 6), F("PREIS", 'N', 10, 2), F("MPREIS", 'N', 10, 2), F("VERKAUFER", 'C', 6), F("GEBUCHT", 'L', 1) });
+			using (DBDatei shop = new DBDatei("ISHOP"))
+			{
+				shop.appendBlank();
+				shop.Put("ISHOPNR", 1);
+				shop.Put("NAME1", "Webshop");
+				shop.Put("FILIALE", "001");
+				shop.Put("LAGERFIL", "001");
+				shop.flush();
+			}
+			using (DBDatei art = new DBDatei("VS_ARTEN"))
+			{
+				art.appendBlank();
+				art.Put("ID", "000000");
+				art.Put("TEXT", "frei Haus");
+				art.Put("AKTIV", true);
+				art.Put("PACKDIENST", "0");
+				art.flush();
+			}
+		}
+
+		public void Dispose()
+		{
+			AI_CollectionsBase.TerminateGlobalCollections();
+			Environment.CurrentDirectory = m_strAlt;
+			try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
+		}
+
+		private static long Bestelle(int iMenge)
+		{
+			AI_VersandBestellung.STRUC_DOKUMENT kopf = new AI_VersandBestellung.STRUC_DOKUMENT();
+			kopf.strNummer = "812345";
+			kopf.dtDatum = new DateTime(2024, 3, 5);
+			kopf.iZahlungsArt = AI_VersandBestellung.ZAHLART_RECHNUNG;
+			kopf.strBemerkung = "Bitte beim Nachbarn abgeben";
+			AI_VersandBestellung.STRUC_DOKUMENT_POS pos = new AI_VersandBestellung.STRUC_DOKUMENT_POS();
+			pos.strIartNr = "1234";
+			pos.strArtikelNr = "4711-01-00042";
+			pos.strGroesse = "38";
+			pos.iGroePos = 3;
+			pos.iMenge = iMenge;
+			pos.dPreis = 59.95;
+			pos.dMwStProz = 19.0;
+			pos.iStatus = AI_VersandBestellung.STATUS_BESTPOS_LIEFERBAR;
+			pos.strBezeichnung = "Pumps schwarz";
+			using (AI_Kunde kunde = new AI_Kunde("001", "4711"))
+				return AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, new[] { pos }, null);
+		}
+
+		[Fact]
+		public void BestellungWirdAngelegtUeberDieRechnungGeladenVerbuchtUndImStatusNachgefuehrt()
+		{
+			long lBestNr = Bestelle(2);
+			Assert.Equal(10000001L, lBestNr);
+
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			Assert.Equal("0000000001", strRechNr);
+
+			using (AI_VersandBestellung best = new AI_VersandBestellung())
+			{
+				Assert.True(best.loadWithRechNr(strRechNr));
+				Assert.Equal("0010000001", best.getBestNr());
+				Assert.Equal("00004711", best.getKundNr());
+				Assert.Equal("Pumps schwarz", best.getBezeich("1"));
+				// The invoice booked the sale of both pieces and put the position in processing.
+				Assert.Equal(AI_VersandBestellung.STATUS_BEST_VOLLSTAENDIG_INBEARBEITUNG, best.getStatus(true));
+				AI_VersandBestellung.STRUC_RECH rech = best.getRechnung(strRechNr);
+				Assert.Equal(AI_VersandBestellung.STATUS_RECH_ERZEUGT, rech.m_iStatus);
+
+				Assert.True(best.erledigePos(true, 1));
+				Assert.Equal(AI_VersandBestellung.STATUS_BEST_VOLLSTAENDIG_VERSANDT, best.aktualisiereBestStatus());
+				Assert.Equal(2, best.getAnzPosVersandt("1"));
+			}
+			using (DBDatei vk = new DBDatei("VERKAUF"))
+			{
+				int n = 0;
+				for (vk.HISTop(); !vk.eof(); vk.HISSkip())
+				{
+					Assert.Equal("1234", vk.GetTrim("IARTNR").TrimStart('0'));
+					Assert.Equal(59.95, vk.GetDouble("PREIS"), 2);
+					n++;
+				}
+				Assert.Equal(2, n);
+			}
+		}
+
+		[Fact]
+		public void UnbekannteBestellnummerLaedtNichts()
+		{
+			Bestelle(1);
+			using (AI_VersandBestellung best = new AI_VersandBestellung("0019999999"))
+			{
+				Assert.False(best.IstPersistent());
+				Assert.False(best.loadWithRechNr("0000000042"));
+				Assert.Equal("", best.getBestNr());
+			}
+			Assert.False(AI_VersandBestellung.sendeStatusMeldungShipped("0019999999", false));
+		}
+	}
+}

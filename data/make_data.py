@@ -147,6 +147,12 @@ TABLES = {
                   ("BENUPWD", "C", 40, 0), ("MAILEXPORT", "L", 1, 0), ("TELEFONEXP", "L", 1, 0), ("VSARTZOLL", "C", 6, 0),
                   ("HAUSNR", "C", 10, 0), ("S24TYP", "N", 2, 0)] + [("FREI%d" % i, "C", 40, 0) for i in range(1, 11)], []),
     "VS_ARTSH": ([("ID_VS_ART", "C", 6, 0), ("ISHOPNR", "N", 3, 0)], []),
+    "VS_MAIL": ([("ID", "N", 4, 0), ("MENUPOS", "N", 4, 0), ("MENUTEXT", "C", 40, 0), ("BETREFF", "C", 80, 0),
+                 ("TEXT", "C", 254, 0), ("MAILAPP", "N", 1, 0), ("TRIGGER", "N", 2, 0), ("ADRESSAT", "C", 60, 0),
+                 ("CC", "C", 60, 0), ("BCC", "C", 60, 0), ("ANHANGRECH", "L", 1, 0), ("ANHANGLAUF", "L", 1, 0),
+                 ("ANHANGLIEF", "L", 1, 0), ("ANHANGGUTS", "L", 1, 0), ("ANHANGLBL", "L", 1, 0), ("ANHANGFRMD", "L", 1, 0),
+                 ("ANHANG", "C", 120, 0), ("FILIALINFO", "L", 1, 0), ("ARTIK_INFO", "N", 1, 0)], []),
+    "VS_MAILC": ([("MENUPOS", "C", 4, 0), ("KENNUNG", "N", 2, 0), ("ID", "N", 4, 0)], []),
     "VSP_KONF": ([("ISHOPNR", "N", 3, 0), ("TRIGGER", "N", 2, 0), ("AKTION", "N", 1, 0)], []),
     "ISHOP": ([("ISHOPNR", "N", 3, 0), ("NAME1", "C", 40, 0), ("NAME2", "C", 40, 0), ("KURZ", "C", 10, 0),
                ("FILIALE", "C", 3, 0), ("LAGERFIL", "C", 3, 0), ("RETOURFIL", "C", 3, 0), ("OR_FIRMA", "C", 3, 0),
@@ -173,7 +179,8 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSP_BVKA", "VSP_BRID", "RCKID"), ("VSP_BRAB", "VSP_BRAB", "BESTNR+STR(LFDNR,3)"),
     ("VSP_BDZV", "VSP_BDZV", "BESTNR+POS"), ("VS_IDENT", "VS_IDREF", "REF_TYP+REFERENZNR"),
     ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
-    ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"))])
+    ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
+    ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"))])
 
 
 def mem_file(path, variables):

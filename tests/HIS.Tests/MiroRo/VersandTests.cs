@@ -123,6 +123,41 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void RechnungGehtPerMailAnDenKunden()
+		{
+			using (SmtpServer.SmtpHost smtp = new SmtpServer.SmtpHost(0))
+			{
+				using (DBDatei shop = new DBDatei("ISHOP"))
+				{
+					shop.HISTop();
+					shop.Put("MAILSERVER", "127.0.0.1");
+					shop.Put("MAILPORT", smtp.Port);
+					shop.Put("FROMEMAIL", "shop@example.org");
+					shop.flush();
+				}
+				using (DBDatei mail = new DBDatei("VS_MAIL"))
+				{
+					mail.appendBlank();
+					mail.Put("ID", 1);
+					mail.Put("MENUPOS", 1);
+					mail.Put("TRIGGER", AI_VersandBestellung.MailTrigger_RechErzeug);
+					mail.Put("BETREFF", "Ihre Rechnung %RECHNR%");
+					mail.Put("TEXT", "Ihre Bestellung %BESTNR% ist unterwegs.");
+					mail.flush();
+				}
+				long lBestNr = Bestelle(1);
+				string strRechNr;
+				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+				SmtpServer.Mail m = Assert.Single(smtp.Mails);
+				Assert.Equal("shop@example.org", m.From);
+				Assert.Equal(new[] { "anna@example.org" }, m.To);
+				Assert.Contains("Ihre Rechnung " + strRechNr, m.Data);
+				Assert.Contains("Ihre Bestellung 0010000001 ist unterwegs.", m.Data);
+			}
+		}
+
+		[Fact]
 		public void UnbekannteBestellnummerLaedtNichts()
 		{
 			Bestelle(1);

@@ -63,7 +63,7 @@ namespace HIS.Tests.MiroRo
 			try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
 		}
 
-		private static long Bestelle(int iMenge)
+		private static long Bestelle(int iMenge, Action<AI_VersandBestellung.STRUC_DOKUMENT, AI_VersandBestellung.STRUC_DOKUMENT_POS> anpassen = null)
 		{
 			AI_VersandBestellung.STRUC_DOKUMENT kopf = new AI_VersandBestellung.STRUC_DOKUMENT();
 			kopf.strNummer = "812345";
@@ -80,6 +80,7 @@ namespace HIS.Tests.MiroRo
 			pos.dMwStProz = 19.0;
 			pos.iStatus = AI_VersandBestellung.STATUS_BESTPOS_LIEFERBAR;
 			pos.strBezeichnung = "Pumps schwarz";
+			anpassen?.Invoke(kopf, pos);
 			using (AI_Kunde kunde = new AI_Kunde("001", "4711"))
 				return AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, new[] { pos }, null);
 		}
@@ -154,6 +155,56 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal(new[] { "anna@example.org" }, m.To);
 				Assert.Contains("Ihre Rechnung " + strRechNr, m.Data);
 				Assert.Contains("Ihre Bestellung 0010000001 ist unterwegs.", m.Data);
+			}
+		}
+
+		private static int FreierPort()
+		{
+			System.Net.Sockets.TcpListener l = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+			l.Start();
+			int iPort = ((System.Net.IPEndPoint)l.LocalEndpoint).Port;
+			l.Stop();
+			return iPort;
+		}
+
+		[Fact]
+		public void GarreRelBestellungenWerdenGeholtUndEinePositionAlsVersandtGemeldet()
+		{
+			using (MarketplaceServer.MarketplaceApiServer server = new MarketplaceServer.MarketplaceApiServer(FreierPort()))
+			{
+				server.Load(Newtonsoft.Json.Linq.JObject.Parse(@"{ ""api_keys"": [ ""his-test-key"" ], ""orders"": [
+					{ ""order_id"": 7001, ""booking_id"": 8001, ""status"": ""processed"", ""items"": [ { ""lines"": [ { ""id"": 70011 } ] } ] },
+					{ ""order_id"": 7002, ""booking_id"": 8002, ""status"": ""opened"", ""items"": [ { ""lines"": [ { ""id"": 70021 } ] } ] } ] }"));
+				server.Start();
+				File.WriteAllText(m_strDbf + "USER/ValdeZa.ini", "[garreRelAPI]\r\nURL=" + server.BaseUrl.TrimEnd('/') + "\r\nAPIKey=his-test-key\r\n");
+
+				System.Collections.Generic.SortedList<long, global::PelbeZo.Model.Order> offen, geoeffnet;
+				string strFehler;
+				Assert.True(AI_VersandBestellungCS.garreRelAPI_getOrders(1, out offen, out geoeffnet, out strFehler), strFehler);
+				Assert.Equal(new[] { 7001L }, offen.Keys);
+				Assert.Equal(new[] { 7002L }, geoeffnet.Keys);
+
+				long lBestNr = Bestelle(1, (kopf, pos) =>
+				{
+					kopf.iFremdIDTyp = (int)AI_VersandBestellung.FREMDIDTYP.GARREREL;
+					kopf.strFremdID = "7001";
+					kopf.strPlattform = "garreRel";
+					pos.strQBLineID = "70011";
+					pos.strFiliale = "001";
+				});
+				Assert.True(AI_VersandBestellung.sendeStatusMeldungShipped(lBestNr.ToString("D10"), false));
+				Assert.Equal("shipped", (string)server.Order(7001)["items"][0]["lines"][0]["status"]);
+				using (DBDatei amz = new DBDatei("VSAMAZON"))
+				{
+					amz.HISTop();
+					Assert.NotEqual("", amz.GetTrim("SHIPPINGID"));
+				}
+
+				// The marketplace does not know the order: 404.
+				global::PelbeZo.Model.OrderStatusData status;
+				string strJson;
+				Assert.False(AI_VersandBestellungCS.garreRelAPI_getOrderIdStatus(1, 9999L, out status, out strJson, out strFehler));
+				Assert.Contains("404", strFehler);
 			}
 		}
 

@@ -153,6 +153,9 @@ TABLES = {
                  ("ANHANGLIEF", "L", 1, 0), ("ANHANGGUTS", "L", 1, 0), ("ANHANGLBL", "L", 1, 0), ("ANHANGFRMD", "L", 1, 0),
                  ("ANHANG", "C", 120, 0), ("FILIALINFO", "L", 1, 0), ("ARTIK_INFO", "N", 1, 0)], []),
     "VS_MAILC": ([("MENUPOS", "C", 4, 0), ("KENNUNG", "N", 2, 0), ("ID", "N", 4, 0)], []),
+    "VSP_TRBY": ([("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("TB_ID", "C", 20, 0), ("TB_POSID", "C", 20, 0),
+                  ("MESACKDATE", "D", 8, 0), ("MESACKTIME", "C", 6, 0), ("MESSHPDATE", "D", 8, 0), ("MESSHPTIME", "C", 6, 0),
+                  ("MESSTODATE", "D", 8, 0), ("MESSTOTIME", "C", 6, 0), ("MESRETDATE", "D", 8, 0), ("MESRETTIME", "C", 6, 0)], []),
     "VSP_KONF": ([("ISHOPNR", "N", 3, 0), ("TRIGGER", "N", 2, 0), ("AKTION", "N", 1, 0)], []),
     "ISHOP": ([("ISHOPNR", "N", 3, 0), ("NAME1", "C", 40, 0), ("NAME2", "C", 40, 0), ("KURZ", "C", 10, 0),
                ("FILIALE", "C", 3, 0), ("LAGERFIL", "C", 3, 0), ("RETOURFIL", "C", 3, 0), ("OR_FIRMA", "C", 3, 0),
@@ -180,7 +183,8 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSP_BDZV", "VSP_BDZV", "BESTNR+POS"), ("VS_IDENT", "VS_IDREF", "REF_TYP+REFERENZNR"),
     ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
     ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
-    ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"))])
+    ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"),
+    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"))])
 
 
 def mem_file(path, variables):

@@ -208,6 +208,56 @@ namespace HIS.Tests.MiroRo
 			}
 		}
 
+		// The application INI (<N_USER><program>.ini) of this test process.
+		private string AppIni => m_strDbf + "USER/" + Path.GetFileName(System.Windows.Forms.Application.ExecutablePath).Split('.')[0] + ".ini";
+
+		[Fact]
+		public void RechnungGehtInDenDatevExport()
+		{
+			File.WriteAllText(AppIni, "[FibuExport]\r\nKonto=8400\r\nPraefixKunde=1\r\nKst=200\r\n");
+			long lBestNr = Bestelle(2);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+			string strZiel = Path.Combine(m_strOrdner, "fibu");
+			Assert.True(AI_VersandBestellung.exportiereRechnungsdaten(DateTime.Today.AddDays(-1), DateTime.Today, false, false, strZiel, string.Empty));
+			string[] zeilen = File.ReadAllLines(Path.Combine(strZiel, "DATEV_VERSAND_" + DateTime.Now.ToString("yyyyMMdd") + ".CSV"));
+			Assert.Equal(2, zeilen.Length);
+			Assert.Equal("119,90;S;8400;1004711;" + DateTime.Today.ToString("ddMM") + ";" + strRechNr + ";200;Rechnung " + strRechNr, zeilen[1]);
+			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+				Assert.Equal(DateTime.Today, best.getRechnung(strRechNr).m_dtFibuDatum);
+
+			// Exported invoices are not taken again with "only new".
+			Assert.True(AI_VersandBestellung.exportiereRechnungsdaten(DateTime.Today.AddDays(-1), DateTime.Today, true, false, strZiel, string.Empty));
+			Assert.Single(File.ReadAllLines(Path.Combine(strZiel, "DATEV_VERSAND_" + DateTime.Now.ToString("yyyyMMdd") + ".CSV")));
+		}
+
+		[Fact]
+		public void TradeByteNachrichtenWerdenGeholtVerbuchtUndBestaetigt()
+		{
+			long lBestNr = Bestelle(1);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			using (TradeByteServer.TradeByteHost tb = new TradeByteServer.TradeByteHost(FreierPort(), "4711", "12", "his", "geheim"))
+			{
+				File.WriteAllText(m_strDbf + "USER/HisImport.ini", "[TRADEBYTE]\r\nTRADEBYTE_SERVER=" + tb.BaseUrl + "\r\nTRADEBYTE_USERNAME=his\r\nTRADEBYTE_PASSWORD=geheim\r\nTRADEBYTE_ACCOUNTNR=4711\r\nTRADEBYTE_CHANNELID=12\r\n");
+				string strId = tb.Melde(new System.Collections.Generic.Dictionary<string, string> {
+					{ "MESSAGE_TYPE", "ORDER_ACKNOWLEDGE" }, { "TB_ORDER_ID", "TB900" }, { "TB_ORDER_ITEM_ID", "TB900-1" },
+					{ "CHANNEL_ORDER_ID", strRechNr }, { "CHANNEL_ORDER_ITEM_ID", strRechNr + "001" }, { "QUANTITY", "1" } });
+
+				AI_VersandBestellungCS.TBMarketGetMessages("7");
+
+				Assert.True(tb.IstVerarbeitet(strId));
+				using (DBDatei trby = new DBDatei("VSP_TRBY"))
+				{
+					trby.select("VSP_TRBY");
+					Assert.Equal(0, trby.HISSeek(strRechNr + "001"));
+					Assert.Equal("TB900", trby.GetTrim("TB_ID"));
+					Assert.Equal(DateTime.Today, trby.GetDatum("MESACKDATE"));
+				}
+			}
+		}
+
 		[Fact]
 		public void UnbekannteBestellnummerLaedtNichts()
 		{

@@ -251,19 +251,23 @@ namespace MiroRo.Misc
 			}
 		}
 		public unsafe static bool istEU_Land(string strSysLand) => throw new NotImplementedException("AI_Einstellungen.istEU_Land");
-		public unsafe static bool VersandAoA => throw new NotImplementedException("AI_Einstellungen.VersandAoA");
-		public unsafe static bool VersandDatevZahlartKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevZahlartKto");
-		public unsafe static bool VersandDatevAmazon => throw new NotImplementedException("AI_Einstellungen.VersandDatevAmazon");
-		public unsafe static string VersandDatevAmazonKostSt => throw new NotImplementedException("AI_Einstellungen.VersandDatevAmazonKostSt");
-		public unsafe static bool VersandDatevIShopKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevIShopKto");
-		public unsafe static string VersandDatevKst => throw new NotImplementedException("AI_Einstellungen.VersandDatevKst");
-		public unsafe static string VersandDatevAmazonDebitKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevAmazonDebitKto");
-		public unsafe static bool VersandDatevKundName => throw new NotImplementedException("AI_Einstellungen.VersandDatevKundName");
-		public unsafe static string VersandDatevPraefixKunde => throw new NotImplementedException("AI_Einstellungen.VersandDatevPraefixKunde");
-		public unsafe static bool VersandDatevPorto => throw new NotImplementedException("AI_Einstellungen.VersandDatevPorto");
-		public unsafe static string VersandDatevPortoErloesKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevPortoErloesKto");
-		public unsafe static string VersandDatevAmazonErloesKto => throw new NotImplementedException("AI_Einstellungen.VersandDatevAmazonErloesKto");
-		public unsafe static string VersandDatevKonto => throw new NotImplementedException("AI_Einstellungen.VersandDatevKonto");
+		public unsafe static bool VersandAoA => DBMem.GetMemBool("SYSTEM.MEM", "P_VSAOA");
+		/// <summary>
+		/// The DATEV export of the mail order: [FibuExport] in the application INI, beside the
+		/// KtoGutschein the export reads there (switches 1 = on).
+		/// </summary>
+		public unsafe static bool VersandDatevZahlartKto => MiroRoNET.GetIniApp("FibuExport", "ZahlartKto", 0) == 1;
+		public unsafe static bool VersandDatevAmazon => MiroRoNET.GetIniApp("FibuExport", "Amazon", 0) == 1;
+		public unsafe static string VersandDatevAmazonKostSt => MiroRoNET.GetIniApp("FibuExport", "AmazonKostSt", "");
+		public unsafe static bool VersandDatevIShopKto => MiroRoNET.GetIniApp("FibuExport", "IShopKto", 0) == 1;
+		public unsafe static string VersandDatevKst => MiroRoNET.GetIniApp("FibuExport", "Kst", "");
+		public unsafe static string VersandDatevAmazonDebitKto => MiroRoNET.GetIniApp("FibuExport", "AmazonDebitKto", "");
+		public unsafe static bool VersandDatevKundName => MiroRoNET.GetIniApp("FibuExport", "KundName", 0) == 1;
+		public unsafe static string VersandDatevPraefixKunde => MiroRoNET.GetIniApp("FibuExport", "PraefixKunde", "");
+		public unsafe static bool VersandDatevPorto => MiroRoNET.GetIniApp("FibuExport", "Porto", 0) == 1;
+		public unsafe static string VersandDatevPortoErloesKto => MiroRoNET.GetIniApp("FibuExport", "PortoErloesKto", "");
+		public unsafe static string VersandDatevAmazonErloesKto => MiroRoNET.GetIniApp("FibuExport", "AmazonErloesKto", "");
+		public unsafe static string VersandDatevKonto => MiroRoNET.GetIniApp("FibuExport", "Konto", "");
 		public unsafe static bool VersandDHLReimport => throw new NotImplementedException("AI_Einstellungen.VersandDHLReimport");
 		public unsafe static bool VersandDHLPoll => throw new NotImplementedException("AI_Einstellungen.VersandDHLPoll");
 		public unsafe static bool VersandDHLGKPReimport => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKPReimport");

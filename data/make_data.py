@@ -156,6 +156,8 @@ TABLES = {
     "VSP_TRBY": ([("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("TB_ID", "C", 20, 0), ("TB_POSID", "C", 20, 0),
                   ("MESACKDATE", "D", 8, 0), ("MESACKTIME", "C", 6, 0), ("MESSHPDATE", "D", 8, 0), ("MESSHPTIME", "C", 6, 0),
                   ("MESSTODATE", "D", 8, 0), ("MESSTOTIME", "C", 6, 0), ("MESRETDATE", "D", 8, 0), ("MESRETTIME", "C", 6, 0)], []),
+    "LAENDER": ([("LKZ", "C", 3, 0), ("ISO3166_A2", "C", 2, 0), ("ISO3166_A3", "C", 3, 0), ("LAND", "C", 40, 0),
+                 ("IST_EU", "L", 1, 0)], []),
     "VSP_KONF": ([("ISHOPNR", "N", 3, 0), ("TRIGGER", "N", 2, 0), ("AKTION", "N", 1, 0)], []),
     "ISHOP": ([("ISHOPNR", "N", 3, 0), ("NAME1", "C", 40, 0), ("NAME2", "C", 40, 0), ("KURZ", "C", 10, 0),
                ("FILIALE", "C", 3, 0), ("LAGERFIL", "C", 3, 0), ("RETOURFIL", "C", 3, 0), ("OR_FIRMA", "C", 3, 0),
@@ -184,7 +186,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
     ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
     ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"),
-    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"))])
+    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"), ("LAENDER", "LAEN_A2", "ISO3166_A2"))])
 
 
 def mem_file(path, variables):

@@ -31,10 +31,10 @@ namespace HIS.Tests.MiroRo
 			m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
 			Environment.CurrentDirectory = m_strOrdner;
 			AI_CollectionsBase.TerminateGlobalCollections();
-			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("TYP", 'N', 1) },
-				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); });
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("TYP", 'N', 1) },
+				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Versand GmbH"); t.Put("STRASSE", "Hafenstr. 3"); t.Put("PLZ", "20457"); t.Put("ORT", "Hamburg"); t.Put("LAND", "D"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); });
 			Tabelle(m_strDbf + "KUNDEN", new[] { F("MANDANT", 'C', 3), F("NUMMER", 'C', 8), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("EMAIL", 'C', 60) },
-				t => { t.Put("MANDANT", "001"); t.Put("NUMMER", "00004711"); t.Put("NAME1", "Anna Meier"); t.Put("STRASSE", "Lindenweg 7"); t.Put("PLZ", "50667"); t.Put("ORT", "Köln"); t.Put("LAND", "DE"); t.Put("EMAIL", "anna@example.org"); });
+				t => { t.Put("MANDANT", "001"); t.Put("NUMMER", "00004711"); t.Put("NAME1", "Anna Meier"); t.Put("STRASSE", "Lindenweg 7"); t.Put("PLZ", "50667"); t.Put("ORT", "Köln"); t.Put("LAND", "D"); t.Put("EMAIL", "anna@example.org"); });
 			Tabelle(m_strDbf + "VERKAUF", new[] { F("ID", 'C', 12), F("IARTNR", 'C', 8), F("GROESSE", 'N', 3), F("FILIALE", 'C', 3), F("TAG", 'N', 2), F("MONAT", 'N', 2), F("JAHR", 'N', 4), F("ZEIT", 'C', 6), F("PREIS", 'N', 10, 2), F("MPREIS", 'N', 10, 2), F("VERKAUFER", 'C', 6), F("GEBUCHT", 'L', 1) });
 			using (DBDatei shop = new DBDatei("ISHOP"))
 			{
@@ -44,6 +44,15 @@ namespace HIS.Tests.MiroRo
 				shop.Put("FILIALE", "001");
 				shop.Put("LAGERFIL", "001");
 				shop.flush();
+			}
+			using (DBDatei land = new DBDatei("LAENDER"))
+			{
+				land.appendBlank();
+				land.Put("LKZ", "D");
+				land.Put("ISO3166_A2", "DE");
+				land.Put("ISO3166_A3", "DEU");
+				land.Put("LAND", "Deutschland");
+				land.flush();
 			}
 			using (DBDatei art = new DBDatei("VS_ARTEN"))
 			{
@@ -60,7 +69,7 @@ namespace HIS.Tests.MiroRo
 		{
 			AI_CollectionsBase.TerminateGlobalCollections();
 			Environment.CurrentDirectory = m_strAlt;
-			try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
+			if (Environment.GetEnvironmentVariable("VERSAND_BEHALTEN") == null) try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
 		}
 
 		private static long Bestelle(int iMenge, Action<AI_VersandBestellung.STRUC_DOKUMENT, AI_VersandBestellung.STRUC_DOKUMENT_POS> anpassen = null)
@@ -256,6 +265,102 @@ namespace HIS.Tests.MiroRo
 					Assert.Equal(DateTime.Today, trby.GetDatum("MESACKDATE"));
 				}
 			}
+		}
+
+		/// <summary>
+		/// The carrier stand-ins on the ports of NorveTor's endpoint configuration; while the
+		/// carrier client tests hold them, this waits for them to be free.
+		/// </summary>
+		private static CarrierServers.CarrierHost StarteCarrier()
+		{
+			System.Net.ServicePointManager.ServerCertificateValidationCallback = (o, cert, chain, err) => o is System.Net.HttpWebRequest r && r.RequestUri.IsLoopback;
+			for (int i = 0; ; i++)
+			{
+				try { return new CarrierServers.CarrierHost(); }
+				catch (System.Net.Sockets.SocketException) when (i < 120) { System.Threading.Thread.Sleep(500); }
+			}
+		}
+
+		private void Versandart(string strId, string strDienst, string strZiel)
+		{
+			using (DBDatei art = new DBDatei("VS_ARTEN"))
+			{
+				art.appendBlank();
+				art.Put("ID", strId);
+				art.Put("TEXT", "Paket " + strDienst);
+				art.Put("AKTIV", true);
+				art.Put("PACKDIENST", strDienst);
+				art.Put("GKPMAPPING", strZiel);
+				art.Put("DHLGEWICHT", 2.0);
+				if (strDienst == "6")
+				{
+					art.Put("NO_DHL_INI", true);
+					art.Put("DHLPRODUKT", "V01PAK");
+					art.Put("DHLTEILNAH", "01");
+					art.Put("INTRAKDNR", "2222222222");
+				}
+				else
+					art.Put("DPD", "CL");
+				art.flush();
+			}
+		}
+
+		[Fact]
+		public void LabelsVonDhlUndDpdWerdenErstelltGespeichertUndStorniert()
+		{
+			string strZiel = Path.Combine(m_strOrdner, "labels");
+			Versandart("000010", "6", strZiel);
+			Versandart("000011", "7", strZiel);
+			Tabelle(m_strDbf + "ARTI_ART", new[] { F("NUMMER", 'N', 2), F("TEXT", 'C', 30) });
+			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\nDPDCloud_Benutzer=4711\r\nDPDCloud_Pwd=pw\r\n");
+			using (CarrierServers.CarrierHost carrier = StarteCarrier())
+			{
+				foreach (int iArt in new[] { 10, 11 })
+				{
+					long lBestNr = Bestelle(1, (kopf, pos) => { kopf.iVersandkosten = iArt; kopf.strNummer = "8123" + iArt; });
+					string strRechNr;
+					Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+					Assert.True(AI_VersandBestellung.erstelleLabelFuerRechnung(strRechNr, AI_VersandParam.getVersandart(iArt), true));
+
+					string strPdf = Path.Combine(strZiel, AI_VersandBestellung.getPDFFileNameLabel(strRechNr));
+					Assert.StartsWith("%PDF-", File.ReadAllText(strPdf));
+					Assert.Contains("50667", File.ReadAllText(strPdf));
+					using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+						Assert.Single(best.getRechnung(strRechNr).m_slVersandLabelIDs);
+					if (iArt == 10)
+					{
+						Assert.Equal(1, AI_VersandLabel.storniereAlleLabels(strRechNr));
+						using (DBDatei id = new DBDatei("VS_IDENT"))
+						{
+							id.HISTop();
+							Assert.Equal(2, id.GetInt("STATUS"));
+						}
+					}
+				}
+			}
+		}
+
+		[Fact]
+		public void LabelFuerEineAdresseOhnePostleitzahlWeistDerPaketdienstAb()
+		{
+			Versandart("000010", "6", Path.Combine(m_strOrdner, "labels"));
+			using (DBDatei kunde = new DBDatei("KUNDEN"))
+			{
+				kunde.HISTop();
+				kunde.Put("PLZ", "");
+				kunde.flush();
+			}
+			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\n");
+			using (CarrierServers.CarrierHost carrier = StarteCarrier())
+			{
+				long lBestNr = Bestelle(1, (kopf, pos) => kopf.iVersandkosten = 10);
+				string strRechNr;
+				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+				ApplicationException e = Assert.Throws<ApplicationException>(() => AI_VersandBestellung.erstelleLabelFuerRechnung(strRechNr, AI_VersandParam.getVersandart(10), true));
+				Assert.Contains("postcode or city", e.Message);
+			}
+			using (DBDatei id = new DBDatei("VS_IDENT"))
+				Assert.True(id.HISTop() != 0 || id.eof());
 		}
 
 		[Fact]

@@ -12,7 +12,15 @@ namespace MiroRo.Drucken
 			Nativ.Freigeben(this.m_pDruckBasis);
 			this.m_pDruckBasis = null;
 		}
-		public unsafe static string getTmpDir(bool bRefresh) => throw new NotImplementedException("AI_DruckBasis.getTmpDir");
+		/// <summary>
+		/// The print and PDF work folder: TMP in the N_USER folder, created on first use.
+		/// </summary>
+		public unsafe static string getTmpDir(bool bRefresh)
+		{
+			string s = System.IO.Path.Combine(TaldeVik.DBCode.GetUSER(), "TMP");
+			System.IO.Directory.CreateDirectory(s);
+			return s;
+		}
 		public unsafe static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName, bool bOnlyOne, object p13) => throw new NotImplementedException("AI_DruckBasis.druckeListe");
 		public unsafe static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName, object p9) => throw new NotImplementedException("AI_DruckBasis.druckeListe");
 		public unsafe static bool setWINDRUCKData(string[] vstrDaten, bool bOnlyOne) => throw new NotImplementedException("AI_DruckBasis.setWINDRUCKData");

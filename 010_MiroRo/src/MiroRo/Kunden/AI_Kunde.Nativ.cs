@@ -26,7 +26,7 @@ namespace MiroRo.Kunden
 		public unsafe string getAnredeIhr(bool bRefresh) => throw new NotImplementedException("AI_Kunde.getAnredeIhr");
 		public unsafe string getName1(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getName1(bSetUtf8)") : Satz.GetTrim("name1", false);
 		public unsafe string getName2(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getName2(bSetUtf8)") : Satz.GetTrim("name2", false);
-		public unsafe string getZusatz(bool bSetUtf8) => throw new NotImplementedException("AI_Kunde.getZusatz");
+		public unsafe string getZusatz(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getZusatz(bSetUtf8)") : Satz.GetTrim("zusatz", false);
 		public unsafe string getLand(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getLand(bSetUtf8)") : Satz.GetTrim("land", false);
 		public unsafe string getPLZ(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getPLZ(bSetUtf8)") : Satz.GetTrim("plz", false);
 		public unsafe string getOrt(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getOrt(bSetUtf8)") : Satz.GetTrim("ort", false);
@@ -54,7 +54,7 @@ namespace MiroRo.Kunden
 		public unsafe string getAnredeL(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getAnredeL(bSetUtf8)") : Satz.GetTrim("anredel", false);
 		public unsafe string getName1L(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getName1L(bSetUtf8)") : Satz.GetTrim("name1l", false);
 		public unsafe string getName2L(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getName2L(bSetUtf8)") : Satz.GetTrim("name2l", false);
-		public unsafe string getZusatzL(bool bSetUtf8) => throw new NotImplementedException("AI_Kunde.getZusatzL");
+		public unsafe string getZusatzL(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getZusatzL(bSetUtf8)") : Satz.GetTrim("zusatzl", false);
 		public unsafe string getLandL(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getLandL(bSetUtf8)") : Satz.GetTrim("landl", false);
 		public unsafe string getPLZL(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getPLZL(bSetUtf8)") : Satz.GetTrim("plzl", false);
 		public unsafe string getOrtL(bool bSetUtf8) => bSetUtf8 ? throw new NotImplementedException("getOrtL(bSetUtf8)") : Satz.GetTrim("ortl", false);

@@ -97,8 +97,32 @@ namespace MiroRo.Misc
 		public unsafe bool AI_Einstellungen_setStockMngDiffPrintWV(CAI_Einstellungen* m_pEinstellungen, bool bPrint) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_setStockMngDiffPrintWV");
 		public unsafe char* AI_Einstellungen_getStockMngBestKorrTxt(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getStockMngBestKorrTxt");
 		public unsafe static bool ErmittleLandISO(string strLand, out string strISO, out string strLandText, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.ErmittleLandISO");
-		public unsafe static bool ErmittleLandISO_Alpha2(string strLkz, out string strISO, out string strLandText, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.ErmittleLandISO_Alpha2");
-		public unsafe static bool ErmittleLandISO_Alpha3(string strLkz, out string strISO, out string strLandText, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.ErmittleLandISO_Alpha3");
+		/// <summary>
+		/// The ISO 3166 alpha-2 code and name of a country given by its HIS code (LAENDER.LKZ) or
+		/// either ISO code; false when the country table has no such country.
+		/// </summary>
+		public unsafe static bool ErmittleLandISO_Alpha2(string strLkz, out string strISO, out string strLandText, bool bRefresh) => ErmittleLand(strLkz, "ISO3166_A2", out strISO, out strLandText);
+		private static bool ErmittleLand(string strLkz, string strFeld, out string strISO, out string strLandText)
+		{
+			strISO = strLandText = string.Empty;
+			string s = (strLkz ?? "").Trim();
+			using (DBDatei db = new DBDatei("LAENDER"))
+			{
+				if (s.Length == 0 || !db.isValid())
+					return false;
+				for (int rc = db.HISTop(); rc == DBCode.__r4success && !db.eof(); rc = db.HISSkip(1, true))
+				{
+					if (string.Equals(db.GetTrim("LKZ"), s, StringComparison.OrdinalIgnoreCase) || string.Equals(db.GetTrim("ISO3166_A2"), s, StringComparison.OrdinalIgnoreCase) || string.Equals(db.GetTrim("ISO3166_A3"), s, StringComparison.OrdinalIgnoreCase))
+					{
+						strISO = db.GetTrim(strFeld);
+						strLandText = db.GetTrim("LAND");
+						return strISO.Length > 0;
+					}
+				}
+			}
+			return false;
+		}
+		public unsafe static bool ErmittleLandISO_Alpha3(string strLkz, out string strISO, out string strLandText, bool bRefresh) => ErmittleLand(strLkz, "ISO3166_A3", out strISO, out strLandText);
 		public unsafe static string ErmittleLandAusISO(string strISO, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.ErmittleLandAusISO");
 		public unsafe bool AI_Einstellungen_getGSAG(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getGSAG");
 		public unsafe bool AI_Einstellungen_getZebraCH(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getZebraCH");
@@ -310,16 +334,17 @@ namespace MiroRo.Misc
 					return e.getLagerortErweitertVirtuell();
 			}
 		}
-		public unsafe static string VersandDHLGKP_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Benutzer");
-		public unsafe static string VersandDHLGKP_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_Pwd");
-		public unsafe static string VersandDPDCloud_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandDPDCloud_Benutzer");
-		public unsafe static string VersandDPDCloud_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandDPDCloud_Pwd");
+		// The carriers' access of the shipping labels: [Versand] in the global INI.
+		public unsafe static string VersandDHLGKP_Benutzer => MiroRoNET.GetIniGlobal("Versand", "DHLGKP_Benutzer", "");
+		public unsafe static string VersandDHLGKP_Pwd => MiroRoNET.GetIniGlobal("Versand", "DHLGKP_Pwd", "");
+		public unsafe static string VersandDPDCloud_Benutzer => MiroRoNET.GetIniGlobal("Versand", "DPDCloud_Benutzer", "");
+		public unsafe static string VersandDPDCloud_Pwd => MiroRoNET.GetIniGlobal("Versand", "DPDCloud_Pwd", "");
 		public unsafe static int VersandOePostClientID => throw new NotImplementedException("AI_Einstellungen.VersandOePostClientID");
 		public unsafe static int VersandOePostOrgUnitID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitID");
 		public unsafe static string VersandOePostOrgUnitGUID => throw new NotImplementedException("AI_Einstellungen.VersandOePostOrgUnitGUID");
 		public unsafe static string VersandChannelGuru_Benutzer => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Benutzer");
 		public unsafe static bool Dorteno => DBMem.GetMemBool("SYSTEM.MEM", "P_DORTENO");
-		public unsafe static string VersandDHLGKP_EKP => throw new NotImplementedException("AI_Einstellungen.VersandDHLGKP_EKP");
+		public unsafe static string VersandDHLGKP_EKP => MiroRoNET.GetIniGlobal("Versand", "DHLGKP_EKP", "");
 		public unsafe static bool RundSObranor => DBMem.GetMemBool("SYSTEM.MEM", "P_RUNDSOBR");
 		public unsafe static string VersandChannelGuru_Pwd => throw new NotImplementedException("AI_Einstellungen.VersandChannelGuru_Pwd");
 		/// <summary>

@@ -12,8 +12,8 @@ namespace MiroRo.DrareFen
 {
 	/// <summary>
 	/// The native half's documents: lists and prints of orders, invoices, delivery notes and credit
-	/// notes (the data handed to the print engine as tables KOPF and POS in a folder of the temp
-	/// folder), carrier export, DATEV export, mails, status messages to the platforms, the
+	/// notes (the data handed to the print engine as tables AUSWKOPF and AUSWPOS in a folder of the
+	/// temp folder), carrier export, DATEV export, mails, status messages to the platforms, the
 	/// distribution of positions to branches, stock blocked by orders and deleting orders.
 	/// </summary>
 	partial class AI_VersandBestellung
@@ -103,8 +103,8 @@ namespace MiroRo.DrareFen
 		#region Drucken
 
 		/// <summary>
-		/// Hands one document to the print engine: the tables KOPF (header fields, the customer's
-		/// address, texts) and POS (lines) in a folder of the temp folder, then the list
+		/// Hands one document to the print engine: the tables AUSWKOPF (header fields, the customer's
+		/// address, texts) and AUSWPOS (lines) in a folder of the temp folder, then the list
 		/// strListe (its layout folder) is printed, shown (no bSofortdruck) or written as PDF.
 		/// </summary>
 		private static bool DruckeDokument(string strListe, string strTitel, DBSatz kopf, List<DBSatz> pos, List<DBSatz> texte, string strDrucker, bool bSofortdruck, string strPDFPfad, string strBemerkung)
@@ -134,7 +134,7 @@ namespace MiroRo.DrareFen
 			fk.Add(new FIELD4INFONet("TEXT", 'C', 254, 0, 0));
 			using (DBDatei db = new DBDatei())
 			{
-				if (db.HISCreate(Path.Combine(strDir, "KOPF"), fk.ToArray(), false) != DBCode.__r4success)
+				if (db.HISCreate(Path.Combine(strDir, "AUSWKOPF"), fk.ToArray(), false) != DBCode.__r4success)
 					return false;
 				db.appendBlank();
 				foreach (string f in felder)
@@ -154,7 +154,7 @@ namespace MiroRo.DrareFen
 				fp.Add(new FIELD4INFONet(f, 'C', 40, 0, 0));
 			using (DBDatei db = new DBDatei())
 			{
-				if (db.HISCreate(Path.Combine(strDir, "POS"), fp.ToArray(), false) != DBCode.__r4success)
+				if (db.HISCreate(Path.Combine(strDir, "AUSWPOS"), fp.ToArray(), false) != DBCode.__r4success)
 					return false;
 				foreach (DBSatz p in pos)
 				{

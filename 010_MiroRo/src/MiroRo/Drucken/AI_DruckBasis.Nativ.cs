@@ -1,4 +1,6 @@
 using System;
+using System.IO;
+using TaldeVik;
 using System.Collections;
 using System.Collections.Generic;
 
@@ -13,13 +15,15 @@ namespace MiroRo.Drucken
 			this.m_pDruckBasis = null;
 		}
 		/// <summary>
-		/// The print and PDF work folder: TMP in the N_USER folder, created on first use.
+		/// The workstation's temp folder for print data (TEMP in the workstation folder, made when
+		/// missing), with its closing separator. It is read anew on every call, so bRefresh changes
+		/// nothing.
 		/// </summary>
 		public unsafe static string getTmpDir(bool bRefresh)
 		{
-			string s = System.IO.Path.Combine(TaldeVik.DBCode.GetUSER(), "TMP");
-			System.IO.Directory.CreateDirectory(s);
-			return s;
+			string strTmpDir = DBCode.GetARBEITSPLATZ() + "TEMP" + Path.DirectorySeparatorChar;
+			Directory.CreateDirectory(strTmpDir);
+			return strTmpDir;
 		}
 		public unsafe static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName, bool bOnlyOne, object p13) => throw new NotImplementedException("AI_DruckBasis.druckeListe");
 		public unsafe static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName, object p9) => throw new NotImplementedException("AI_DruckBasis.druckeListe");

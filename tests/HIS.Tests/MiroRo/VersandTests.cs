@@ -11,6 +11,14 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
+	/// The tests that make a data folder the working directory run one after another, and not
+	/// beside other collections: the working directory, MiroRo's caches, the carrier ports and
+	/// the certificate callback the mail order sets are process-wide.
+	/// </summary>
+	[CollectionDefinition("Arbeitsverzeichnis", DisableParallelization = true)]
+	public class Arbeitsverzeichnis { }
+
+	/// <summary>
 	/// The mail order (issue 23) on the data set of data/make_data.py, made in temp and made the
 	/// working directory, with a shop, a branch, a customer and a sale table added.
 	/// </summary>
@@ -20,6 +28,7 @@ namespace HIS.Tests.MiroRo
 		private readonly string m_strAlt = Environment.CurrentDirectory;
 		private readonly string m_strOrdner = Path.Combine(Path.GetTempPath(), "versand-" + Guid.NewGuid().ToString("N"));
 		private readonly string m_strDbf;
+		private readonly System.Net.Security.RemoteCertificateValidationCallback m_Zertifikate = System.Net.ServicePointManager.ServerCertificateValidationCallback;
 
 		public VersandTests()
 		{
@@ -68,6 +77,7 @@ namespace HIS.Tests.MiroRo
 		public void Dispose()
 		{
 			AI_CollectionsBase.TerminateGlobalCollections();
+			System.Net.ServicePointManager.ServerCertificateValidationCallback = m_Zertifikate;
 			Environment.CurrentDirectory = m_strAlt;
 			if (Environment.GetEnvironmentVariable("VERSAND_BEHALTEN") == null) try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
 		}
@@ -268,8 +278,9 @@ namespace HIS.Tests.MiroRo
 		}
 
 		/// <summary>
-		/// The carrier stand-ins on the ports of NorveTor's endpoint configuration; while the
-		/// carrier client tests hold them, this waits for them to be free.
+		/// The carrier stand-ins on the ports of NorveTor's endpoint configuration (this collection
+		/// runs alone, after the carrier client tests; while a finishing run still holds the
+		/// ports, this waits for them).
 		/// </summary>
 		private static CarrierServers.CarrierHost StarteCarrier()
 		{
@@ -313,7 +324,7 @@ namespace HIS.Tests.MiroRo
 			Versandart("000011", "7", strZiel);
 			Tabelle(m_strDbf + "ARTI_ART", new[] { F("NUMMER", 'N', 2), F("TEXT", 'C', 30) });
 			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\nDPDCloud_Benutzer=4711\r\nDPDCloud_Pwd=pw\r\n");
-			using (CarrierServers.CarrierHost carrier = StarteCarrier())
+			using (StarteCarrier())
 			{
 				foreach (int iArt in new[] { 10, 11 })
 				{
@@ -351,7 +362,7 @@ namespace HIS.Tests.MiroRo
 				kunde.flush();
 			}
 			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\n");
-			using (CarrierServers.CarrierHost carrier = StarteCarrier())
+			using (StarteCarrier())
 			{
 				long lBestNr = Bestelle(1, (kopf, pos) => kopf.iVersandkosten = 10);
 				string strRechNr;

@@ -14,10 +14,12 @@ internal static unsafe partial class Module1
 		azh = -1, azi = -1, azj = -1, azk = -1;
 
 	// Mode and type numbers whose values the code does not show.
-	public static int bau => throw new NotImplementedException("Module1.bau (AI_Filiale.DZV_Modus_Stockmanager)");
-	public static int bav => throw new NotImplementedException("Module1.bav (AI_Filiale.DZV_Modus_Mail)");
-	public static int baw => throw new NotImplementedException("Module1.baw (AI_Filiale.DZV_Modus_DZV)");
-	public static int bax => throw new NotImplementedException("Module1.bax (AI_Filiale.DZV_Modus_Manuell)");
+	// The branch modes of the DZV order routing (VSP_BDZV.FIL_MODUS): numbered in their order, 0 is
+	// not set.
+	public static int bau => 1;
+	public static int bav => 2;
+	public static int baw => 3;
+	public static int bax => 4;
 	public static int bbp => throw new NotImplementedException("Module1.bbp (AI_Artikel.BKorrArtXChangeReklamation)");
 	public static int bbq => throw new NotImplementedException("Module1.bbq (AI_Artikel.BKorrArtXChangeOrchest)");
 	public static int bbr => throw new NotImplementedException("Module1.bbr (AI_Artikel.BKorrArtXChangeWV)");

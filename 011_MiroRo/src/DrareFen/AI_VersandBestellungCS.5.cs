@@ -865,8 +865,8 @@ namespace MiroRo.DrareFen
                             };
                         }
 
-                        // The parameters are added a second time to the same collection after the
-                        // SELECT.
+                        // The UPDATE gets the parameters anew, as the other DZV updates do.
+                        pCmd.Parameters.Clear();
                         pCmd.Parameters.Add("@bestbestellnummer", strBestellnummer);
                         pCmd.Parameters.Add("@bestmasterfiliale", strFiliale);
                         pCmd.Parameters.Add("@posposition"      , strPos);

@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using MiroRo.Collections;
 using MiroRo.DrareFen;
 using MiroRo.Kunden;
@@ -28,6 +29,7 @@ namespace HIS.Tests.MiroRo
 		private readonly string m_strAlt = Environment.CurrentDirectory;
 		private readonly string m_strOrdner = Path.Combine(Path.GetTempPath(), "versand-" + Guid.NewGuid().ToString("N"));
 		private readonly string m_strDbf;
+		private readonly string m_strSkript;
 		private readonly System.Net.Security.RemoteCertificateValidationCallback m_Zertifikate = System.Net.ServicePointManager.ServerCertificateValidationCallback;
 
 		public VersandTests()
@@ -35,6 +37,7 @@ namespace HIS.Tests.MiroRo
 			string strSkript = AppDomain.CurrentDomain.BaseDirectory;
 			while (!File.Exists(Path.Combine(strSkript, "data", "make_data.py")))
 				strSkript = Path.GetDirectoryName(strSkript.TrimEnd('/'));
+			m_strSkript = strSkript;
 			using (Process p = Process.Start(new ProcessStartInfo("python3", "\"" + Path.Combine(strSkript, "data", "make_data.py") + "\" \"" + m_strOrdner + "\"") { UseShellExecute = false }))
 				p.WaitForExit();
 			m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
@@ -372,6 +375,71 @@ namespace HIS.Tests.MiroRo
 			}
 			using (DBDatei id = new DBDatei("VS_IDENT"))
 				Assert.True(id.HISTop() != 0 || id.eof());
+		}
+
+		private static string Env(string strName, string strStandard) => Environment.GetEnvironmentVariable(strName) ?? strStandard;
+
+		private static void Sql(HisSqlLib.HisConnection con, string strSql)
+		{
+			using (HisSqlLib.HisCommand cmd = new HisSqlLib.HisCommand(ref con, strSql))
+				cmd.ExecuteNonQuery();
+		}
+
+		/// <summary>
+		/// The central DZV database on the MariaDB of this machine (HIS_MARIADB_* as the HisSqlLib
+		/// tests), made from data/dzv/CreateTables.sql, reached as the program does (netz.ini,
+		/// server MariaDB1).
+		/// </summary>
+		private HisSqlLib.HisConnection DzvDatenbank()
+		{
+			string strHost = Env("HIS_MARIADB_HOST", "127.0.0.1"), strPort = Env("HIS_MARIADB_PORT", "3306"), strUser = Env("HIS_MARIADB_USER", "hissql"), strPwd = Env("HIS_MARIADB_PASSWORD", "hissql");
+			File.WriteAllText(Path.Combine(m_strOrdner, "netz.ini"), "[ini]\r\nglobal=" + Path.Combine(m_strOrdner, "hissql.ini") + "\r\n");
+			File.WriteAllText(Path.Combine(m_strOrdner, "hissql.ini"), "[SQLServer]\r\nServerHis=MariaDB1\r\nServerList=MariaDB1\r\n[MariaDB1]\r\nDBTyp=2\r\nServer=" + strHost +
+				"\r\nPort=" + strPort + "\r\nDatabase=hisdzv\r\nLogin=1\r\nUser=" + strUser + "\r\nPassword=" + HisSqlLib.QuaneNex.Verschluesselung(strPwd) + "\r\n");
+			HisSqlLib.HisConnection root = new HisSqlLib.HisConnection(HisSqlLib.HisConnection.DBType.MariaDB, strHost, "mysql", int.Parse(strPort), strUser, strPwd, true);
+			Sql(root, "CREATE DATABASE IF NOT EXISTS hisdzv");
+			root.close();
+			HisSqlLib.HisConnection con = new HisSqlLib.HisConnection(HisSqlLib.HisConnection.DBType.MariaDB, strHost, "hisdzv", int.Parse(strPort), strUser, strPwd, true);
+			foreach (string strBefehl in File.ReadAllText(Path.Combine(m_strSkript, "data", "dzv", "CreateTables.sql")).Split(';'))
+				if (strBefehl.Replace("\r", "").Split('\n').Where(z => !z.TrimStart().StartsWith("--")).Any(z => z.Trim().Length > 0))
+					Sql(con, strBefehl);
+			return con;
+		}
+
+		[Fact]
+		public void DzvFilialeNimmtEinePositionAn()
+		{
+			// Two lines: the branch accepts the first, the second waits, so no papers are made yet.
+			long lBestNr = Bestelle(1, (kopf, pos) => pos.strFiliale = "001");
+			Tabelle(m_strDbf + "VSP_BDZV", new[] { F("BESTNR", 'C', 10), F("POS", 'C', 3), F("FILIALE", 'C', 3), F("FIL_MODUS", 'N', 2), F("MENGE", 'N', 5), F("NR_ANFRAGE", 'N', 3),
+				F("STATUS", 'N', 2), F("DATUM", 'D', 8), F("ZEIT", 'C', 6), F("EXP_DATUM", 'D', 8), F("EXP_ZEIT", 'C', 6) },
+				t => { t.Put("BESTNR", lBestNr.ToString("D10")); t.Put("POS", "001"); t.Put("FILIALE", "001"); t.Put("STATUS", (int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale); },
+				t => { t.Put("BESTNR", lBestNr.ToString("D10")); t.Put("POS", "002"); t.Put("FILIALE", "001"); t.Put("STATUS", (int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale); });
+			HisSqlLib.HisConnection con = DzvDatenbank();
+			Sql(con, "INSERT INTO bestellungen (masterfiliale, bestellnummer) VALUES ('001', '" + lBestNr.ToString("D10") + "')");
+			Sql(con, "INSERT INTO bestellpositionen (bestellung, position, mengesoll) VALUES (last_insert_id(), '001', 1)");
+			Sql(con, "INSERT INTO bestellpositionen (bestellung, position, mengesoll) SELECT bestellung, '002', 1 FROM bestellpositionen");
+			int iModus = AI_VersandParam.DZV.Modus;
+			AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypBestellungDezentral;
+			try
+			{
+				Assert.Equal(global::HisCloudLib.Basis.Errorcode.ALL_OK, AI_VersandBestellungCS.DZVannehmenPos(lBestNr.ToString(), new System.Collections.Generic.SortedList<int, int> { { 1, 1 } }));
+			}
+			finally
+			{
+				AI_VersandParam.DZV.Modus = iModus;
+			}
+			using (HisSqlLib.HisCommand cmd = new HisSqlLib.HisCommand(ref con, "SELECT COUNT(*) FROM bestellpositionen WHERE pos_angenommen IS NOT NULL AND mengeist = 1"))
+				Assert.Equal(1L, Convert.ToInt64(cmd.ExecuteScalar()));
+			con.close();
+			using (DBDatei bdzv = new DBDatei("VSP_BDZV"))
+			{
+				bdzv.HISTop();
+				Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.filialseitig_angenommen, bdzv.GetInt("STATUS"));
+				Assert.Equal(global::MiroRo.Basisdaten.AI_Filiale.DZV_Modus_DZV, bdzv.GetInt("FIL_MODUS"));
+				bdzv.HISSkip();
+				Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale, bdzv.GetInt("STATUS"));
+			}
 		}
 
 		[Fact]

@@ -443,6 +443,27 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void Sm24BelegeTragenDieSendungsnummerEin()
+		{
+			long lBestNr = Bestelle(1);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			string strImport = Path.Combine(m_strOrdner, "sm24");
+			Directory.CreateDirectory(strImport);
+			File.WriteAllText(AppIni, "[cyvimex]\r\nSportMarkenImport=" + strImport + "\r\n");
+			File.WriteAllText(Path.Combine(strImport, "Belege1.xml"), "<?xml version=\"1.0\"?><docdata><doc><head><orderheadid>" + int.Parse(strRechNr) +
+				"</orderheadid><doctype>Bestellung</doctype><docsource>cyvimex</docsource><doctrackingids><item><trackingid>00340434161094042557</trackingid>" +
+				"<shipper>DHL</shipper></item></doctrackingids></head><positions><position><webshoporderposid>1</webshoporderposid><sizes><size>" +
+				"<count_delivered>1</count_delivered><count_returned>0</count_returned></size><count>1</count></sizes></position></positions></doc></docdata>");
+
+			AI_VersandBestellungCS.SM24ImportXMLBelege("7");
+
+			Assert.Single(Directory.GetFiles(Path.Combine(strImport, "verarbeitet"), "*Belege1.xml"));
+			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+				Assert.Equal(new[] { "00340434161094042557" }, best.getRechnung(strRechNr).m_slVersandLabelIDs.Keys);
+		}
+
+		[Fact]
 		public void UnbekannteBestellnummerLaedtNichts()
 		{
 			Bestelle(1);

@@ -47,7 +47,6 @@ namespace HIS.Tests.MiroRo
 				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Versand GmbH"); t.Put("STRASSE", "Hafenstr. 3"); t.Put("PLZ", "20457"); t.Put("ORT", "Hamburg"); t.Put("LAND", "D"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); });
 			Tabelle(m_strDbf + "KUNDEN", new[] { F("MANDANT", 'C', 3), F("NUMMER", 'C', 8), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("EMAIL", 'C', 60) },
 				t => { t.Put("MANDANT", "001"); t.Put("NUMMER", "00004711"); t.Put("NAME1", "Anna Meier"); t.Put("STRASSE", "Lindenweg 7"); t.Put("PLZ", "50667"); t.Put("ORT", "Köln"); t.Put("LAND", "D"); t.Put("EMAIL", "anna@example.org"); });
-			Tabelle(m_strDbf + "VERKAUF", new[] { F("ID", 'C', 12), F("IARTNR", 'C', 8), F("GROESSE", 'N', 3), F("FILIALE", 'C', 3), F("TAG", 'N', 2), F("MONAT", 'N', 2), F("JAHR", 'N', 4), F("ZEIT", 'C', 6), F("PREIS", 'N', 10, 2), F("MPREIS", 'N', 10, 2), F("VERKAUFER", 'C', 6), F("GEBUCHT", 'L', 1) });
 			using (DBDatei shop = new DBDatei("ISHOP"))
 			{
 				shop.appendBlank();
@@ -148,7 +147,7 @@ namespace HIS.Tests.MiroRo
 		[Fact]
 		public void RechnungGehtPerMailAnDenKunden()
 		{
-			using (SmtpServer.SmtpHost smtp = new SmtpServer.SmtpHost(0))
+			using (MailServer.SmtpServer smtp = new MailServer.SmtpServer(0, null))
 			{
 				using (DBDatei shop = new DBDatei("ISHOP"))
 				{
@@ -172,7 +171,7 @@ namespace HIS.Tests.MiroRo
 				string strRechNr;
 				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
 
-				SmtpServer.Mail m = Assert.Single(smtp.Mails);
+				MailServer.Mail m = Assert.Single(smtp.Mails);
 				Assert.Equal("shop@example.org", m.From);
 				Assert.Equal(new[] { "anna@example.org" }, m.To);
 				Assert.Contains("Ihre Rechnung " + strRechNr, m.Data);
@@ -236,7 +235,7 @@ namespace HIS.Tests.MiroRo
 		[Fact]
 		public void RechnungGehtInDenDatevExport()
 		{
-			File.WriteAllText(AppIni, "[FibuExport]\r\nKonto=8400\r\nPraefixKunde=1\r\nKst=200\r\n");
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDatevKonto=8400\r\nVersandDatevPraefixKunde=1\r\nVersandDatevKst=200\r\n");
 			long lBestNr = Bestelle(2);
 			string strRechNr;
 			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));

@@ -624,6 +624,19 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"))])
 
 
+# issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017) and a
+# client's branches and company to choose from.
+TABLES.update({
+    "BENUTZER": ([("BENUTZNR", "N", 4, 0), ("NAME", "C", 30, 0), ("PERSNR", "C", 6, 0), ("PASSWORT", "C", 20, 0),
+                  ("MANDANT", "C", 2, 0), ("FILIALEN", "C", 60, 0)],
+                 [[1, "Verwaltung", "", "", "01", "001,002,003"]]),
+    "BENUMAND": ([("BENUTZER", "N", 4, 0), ("MANDANT", "C", 2, 0)], []),
+})
+TABLES["FIRMEN"][1].extend([["001", "Schuhhaus Muster GmbH"] + [None] * 25])
+TABLES["FILIALEN"][1].extend([[nr, kurz, name] + [None] * 10 + ["001"] + [None] * 14 for nr, kurz, name in (
+    ("001", "Zentrale", "Zentrale"), ("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
+
+
 def mem_file(path, variables):
     out = bytearray()
     for name, value in variables.items():

@@ -2,8 +2,6 @@ using System;
 using System.Runtime.InteropServices;
 using std;
 using MiroRo.Filter;
-using namespace_gui;
-using MiroRo.R;
 
 namespace HisGui
 {

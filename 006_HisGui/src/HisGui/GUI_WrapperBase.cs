@@ -3,8 +3,6 @@ using System.Runtime.InteropServices;
 using System.Runtime.ExceptionServices;
 using System.Windows.Forms;
 using std;
-using MiroRo.ChartObject;
-using namespace_gui;
 
 namespace HisGui
 {

@@ -2,7 +2,7 @@ using System.Runtime.ExceptionServices;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
 
-namespace SydeNix
+namespace HisGui
 {
 	public sealed partial class AI_Selektiere : GUI_WrapperBase
 	{
@@ -527,13 +527,13 @@ namespace SydeNix
 		[return: MarshalAs(UnmanagedType.U1)]
 		public static bool SelektiereForm(out int rflForm, [MarshalAs(UnmanagedType.U1)] bool bLeerErlaubt, int iSortspa)
 		{
-			return SelektiereFarbe(out rflForm, bLeerErlaubt, iSortspa, null);
+			return SelektiereForm(out rflForm, bLeerErlaubt, iSortspa, null);
 		}
 
 		[return: MarshalAs(UnmanagedType.U1)]
 		public static bool SelektiereForm(out int rflForm, [MarshalAs(UnmanagedType.U1)] bool bLeerErlaubt)
 		{
-			return SelektiereFarbe(out rflForm, bLeerErlaubt, 1);
+			return SelektiereForm(out rflForm, bLeerErlaubt, 1);
 		}
 
 		/// <summary>

@@ -83,7 +83,22 @@ namespace MiroRo.BackOffice
             AutoBatchLauf = 40,
             AutoErledigungWV = 41,
             SQLKonvertierung = 50,
+            // the transfer and order-status logs of the branches (XChange), a decade of their own
+            ListenubergabeUmlagerung = 60,
+            AbholauftragUmlagerung = 61,
+            BestaetigungUmlagerung = 62,
+            AuftragAktualisierungUmlagerung = 63,
+            AuftragStatus = 64,
         };
+
+        /// <summary>
+        /// The till import for HIS POS tills (/IMPORTKASSE without Salamander): nothing in the code shows
+        /// where these tills leave their data or what the import does with it.
+        /// </summary>
+        public static void importiereKassendatenHISPOS()
+        {
+            throw new NotImplementedException("Misc.importiereKassendatenHISPOS");
+        }
 
         /// <summary>
         /// Methode zur Ermittlung eines Dateinamens anhand des übergebenen Protokolltyps.

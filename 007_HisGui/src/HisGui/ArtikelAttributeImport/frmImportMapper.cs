@@ -354,7 +354,7 @@ namespace HisGui.ArtikelAttributeImport
             if (m_bEditModus)
             {
                 e.Layout.Bands[0].Columns[strKeyAttributAuswahl].Header.Caption = "...";
-                e.Layout.Bands[0].Columns[strKeyAttributAuswahl].Style = ColumnStyle.EditButton;
+                e.Layout.Bands[0].Columns[strKeyAttributAuswahl].Style = Infragistics.Win.UltraWinGrid.ColumnStyle.EditButton;
                 e.Layout.Bands[0].Columns[strKeyAttributAuswahl].ButtonDisplayStyle = ButtonDisplayStyle.WhenRowIsActive;
             }
             else

@@ -12,7 +12,7 @@ using MiroRo.Basisdaten;
 
 namespace HisGui.BackOffice
 {
-    public partial class frmHISBackOfficeTool : AI_Form
+    public partial class frmHISBackOfficeTool : HISForm.AI_Form
     {
         #region private functions
         private void translateNonAIControls()

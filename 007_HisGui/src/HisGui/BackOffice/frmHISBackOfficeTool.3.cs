@@ -10,7 +10,6 @@ using MiroRo.BackOffice;
 using MiroRo.Kunden;
 using MiroRo.Artikel;
 using MiroRo.Basisdaten;
-using HisSqlDB;
 using HisCloudLib;
 using HisGui;
 

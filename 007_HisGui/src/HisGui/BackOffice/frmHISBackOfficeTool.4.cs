@@ -97,7 +97,7 @@ namespace HisGui.BackOffice
 			ladeDaten(m_BackOfficeFilter, false, true, true, false, m_bTabProtokolle);
 			// The log search starts at the time taken before the batch import, so entries written
 			// during the import are found.
-			sucheProtokoll(dtVon, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.MDEImport);
+			sucheProtokoll(dtVon, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.ImportMDE);
 		}
 
 		
@@ -484,7 +484,7 @@ namespace HisGui.BackOffice
 					this.BringToFront();
 
 					if (m_bSalamander == true)
-						sucheProtokoll(dtVon, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.WareneingangBuchung);
+						sucheProtokoll(dtVon, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.VerbuchungKasseWE);
 				}
 			}
 

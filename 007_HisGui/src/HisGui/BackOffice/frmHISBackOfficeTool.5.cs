@@ -297,7 +297,7 @@ namespace HisGui.BackOffice
 
                             // The batch command is /BUCHEWVFEHLER, followed by the INI path, the
                             // option parameters and the comma-separated IDs.
-                            HISControl.frmBatchModus f = new HISControl.frmBatchModus(true, new string[] { string.Format(@"/BUCHEWVFEHLER INI={0} {1} IDS={2}", DBCode.GetUSER() + "HISXChangeMaster.ini", strParameterBatch, strIDs) });
+                            frmBatchModus f = new frmBatchModus(true, new string[] { string.Format(@"/BUCHEWVFEHLER INI={0} {1} IDS={2}", DBCode.GetUSER() + "HISXChangeMaster.ini", strParameterBatch, strIDs) });
                             f.setzeWarteSekundenEnde(2);
                             f.ShowDialog();
                         }
@@ -332,7 +332,7 @@ namespace HisGui.BackOffice
                     {
                         // dtStart is taken before booking, so the protocol search covers every
                         // entry written by this run.
-                        sucheProtokoll(dtStart, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.ueWarenverschiebung);
+                        sucheProtokoll(dtStart, MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.VerbuchungKasseWV);
                     }
                 }
             }

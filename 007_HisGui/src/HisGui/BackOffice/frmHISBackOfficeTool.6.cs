@@ -4,13 +4,11 @@ using System.IO;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
 
-using HisBase;
 using TaldeVik;
 using MiroRo.Basisdaten;
 using MiroRo.BackOffice;
 using MiroRo.Misc;
 
-using HISControl;
 using HISForm;
 using HISForm.Tools;
 using Infragistics.Win;
@@ -571,7 +569,7 @@ namespace HisGui.BackOffice
                                     wait.BringToFront();
                                 }
 
-                                MiroRo.BackOffice.Misc.BackOfficeProtokollTyp protokollTyp = MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.Unbekannt;
+                                MiroRo.BackOffice.Misc.BackOfficeProtokollTyp protokollTyp = MiroRo.BackOffice.Misc.BackOfficeProtokollTyp.UNBEKANNT;
                                 try
                                 {
                                     // The first four characters of the file name are the log type

@@ -6,20 +6,16 @@ using Infragistics.Win.UltraWinDataSource;
 using Infragistics.Win.UltraWinGrid;
 
 using TaldeVik;
-using TaldeVik.Column_Functions;
 using MiroRo.Artikel;
 using MiroRo.BackOffice;
 using MiroRo.Basisdaten;
 using MiroRo.Misc;
-using MiroRo.Vorgang;
-using MiroRo.XChange;
-using HisSqlLib.SqlMancode;
 using HisUsr;
 using HISForm;
 
 namespace HisGui.BackOffice
 {
-    public partial class frmHISBackOfficeTool : AI_Form
+    public partial class frmHISBackOfficeTool : HISForm.AI_Form
     {
         private bool m_bSalamander;
 

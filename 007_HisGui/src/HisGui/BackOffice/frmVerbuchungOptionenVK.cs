@@ -1,13 +1,9 @@
 using System;
 using System.Windows.Forms;
 using MiroRo.BackOffice;
-using MiroRo.GlobalTools;
-using TaldeVik.BackOffice;
-using TaldeVik.GlobalTools;
 using Infragistics.Win.UltraWinGrid;
 
 using HISForm;
-using HISControl;
 using HisGui;
 
 namespace HisGui.BackOffice {

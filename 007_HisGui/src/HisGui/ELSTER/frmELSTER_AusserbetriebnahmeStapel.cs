@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using H_Global;
 using MiroRo.Basisdaten;
 using MiroRo.ELSTER;
 using MiroRo.Misc;

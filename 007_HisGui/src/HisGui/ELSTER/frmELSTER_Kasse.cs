@@ -1,4 +1,3 @@
-using HisGuiNet100;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

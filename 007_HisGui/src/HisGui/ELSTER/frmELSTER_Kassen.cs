@@ -154,7 +154,7 @@ namespace HisGui.ELSTER
 
             oUltraDataRow["AISerienNrKasse"] = oKasse.getAISerienNrKasse();
             oUltraDataRow["HardwareHerstellerModellSysteminfo"] = oKasse.getHardwareHerstellerSysteminfo().Trim() != string.Empty || oKasse.getHardwareModellSysteminfo().Trim() != string.Empty ? oKasse.getHardwareHerstellerSysteminfo().Trim() + " / " + oKasse.getHardwareModellSysteminfo().Trim() : "";
-            oUltraDataRow["HardwareHerstellerModellSysteminfoMeldung"] = MiroRo.Kasse.Misc.getHardwareHerstellerModell4Export(oKasse.getHardwareHerstellerSysteminfo().Trim(), oKasse.getHardwareModellSysteminfo().Trim());
+            oUltraDataRow["HardwareHerstellerModellSysteminfoMeldung"] = MiroRo.Kasse.Misc.getHardwareHerstellerModell4Export(oKasse.getHardwareHerstellerSysteminfo().Trim(), oKasse.getHardwareModellSysteminfo().Trim(), "");
             oUltraDataRow["HardwareHerstellerModellManuell"] = oKasse.getHardwareHerstellerModellManuell().Trim();
             strText = oKasse.getAnschaffungDatumISO().Trim(); oUltraDataRow["AnschaffungDatum"] = strText != string.Empty ? (object)MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(strText) : null;
             strText = oKasse.getInbetriebnahmeDatumISO().Trim(); oUltraDataRow["InbetriebnahmeDatum"] = strText != string.Empty ? (object)MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(strText) : null;

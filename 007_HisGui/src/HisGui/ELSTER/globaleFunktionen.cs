@@ -18,7 +18,7 @@ namespace HisGui.ELSTER
             List<string> liFilNr = new List<string>();
             bool bGefunden = false;
 
-            foreach (MiroRo.Basisdaten.AI_Filiale objFiliale in MiroRo.Basisdaten.AI_Filiale.getObjList(MiroRo.Basisdaten.AI_Filiale.SortModus.nachNummer, true))
+            foreach (MiroRo.Basisdaten.AI_Filiale objFiliale in MiroRo.Basisdaten.AI_Filiale.getObjList(MiroRo.Basisdaten.AI_Filiale.SortModus.sort_nr, true))
             {
                 if (strFirmaNr == string.Empty || objFiliale.getFirma() == strFirmaNr)
                 {
@@ -46,7 +46,7 @@ namespace HisGui.ELSTER
                         arrInfo[i, 2] = objFil.getName1().Trim();
                         arrInfo[i, 3] = objFil.getInaktiv() ? "X" : "";
                         // "Online" is marked only for branches of type gewerblich.
-                        arrInfo[i, 4] = objFil.getFilTyp() == MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP.gewerblich ? "X" : "";
+                        arrInfo[i, 4] = objFil.getFilTyp() == MiroRo.Basisdaten.AI_Filiale.enumFILIALTYP.ONLINE ? "X" : "";
                     }
                 }
                 if (AI_Selektiere.SelektiereObj(out strFiliale, arrInfo, "Filiale", arrSpalten, bLeerErlaubt, nKeyColumn: 1))
@@ -67,7 +67,7 @@ namespace HisGui.ELSTER
             List<string> liFirmaNr = new List<string>();
             bool bGefunden = false;
 
-            foreach (MiroRo.Basisdaten.AI_Firma objFirma in MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.nachNummer, true))
+            foreach (MiroRo.Basisdaten.AI_Firma objFirma in MiroRo.Basisdaten.AI_Firma.getObjList(MiroRo.Basisdaten.AI_Firma.SortModus.sort_nr, true))
             {
                 liFirmaNr.Add(objFirma.getNummer());
             }
@@ -243,6 +243,50 @@ namespace HisGui.ELSTER
             return liErgebnis;
         }
 
+
+        /// <summary>
+        /// The tills to choose from (in NurMeldepflichtigFuerAusserbetriebnahme only those to be
+        /// reported to ELSTER that have no decommissioning date yet), picked in the selection
+        /// dialog or, without bShowDialog, all of them. False when there is none or the dialog is
+        /// cancelled; listAuswahl then stays as it was.
+        /// </summary>
+        public static bool AuswahlKassen(ref List<string> listAuswahl, EAuswahlKassenModus iModus, bool bShowDialog)
+        {
+            List<string> liKassen = new List<string>();
+            List<string[]> liZeilen = new List<string[]>();
+            foreach (MiroRo.Basisdaten.AI_Kasse objKasse in MiroRo.Basisdaten.AI_Kasse.getObjList(true))
+            {
+                using (objKasse)
+                {
+                    string strKassenNr = objKasse.getNummer().Trim();
+                    SortedList<MiroRo.ELSTER.Misc.ELSTER_MeldungN_Grund, string> slistGruende;
+                    if (strKassenNr == string.Empty || liKassen.Contains(strKassenNr))
+                        continue;
+                    if (iModus == EAuswahlKassenModus.NurMeldepflichtigFuerAusserbetriebnahme
+                        && (!MiroRo.ELSTER.Misc.checkKasseMeldungJN(objKasse, out slistGruende, true) || objKasse.getAusserbetriebnahmeDatumISO().Trim() != string.Empty))
+                        continue;
+                    liKassen.Add(strKassenNr);
+                    liZeilen.Add(new string[] { liZeilen.Count.ToString(), strKassenNr, objKasse.getName().Trim(), objKasse.getFiliale().Trim() });
+                }
+            }
+            if (liKassen.Count == 0)
+                return false;
+            if (!bShowDialog)
+            {
+                listAuswahl = liKassen;
+                return true;
+            }
+            // Column 0 holds the row position; the key returned is the till number in column 1.
+            string[,] arrInfo = new string[liZeilen.Count, 4];
+            for (int i = 0; i < liZeilen.Count; i++)
+                for (int j = 0; j < 4; j++)
+                    arrInfo[i, j] = liZeilen[i][j];
+            string[] arrAuswahl;
+            if (!AI_Selektiere.SelektiereObj(out arrAuswahl, arrInfo, "Kassen", new string[] { "Kasse", "Name", "Filiale" }, false, 1, 2) || arrAuswahl.Length == 0)
+                return false;
+            listAuswahl = new List<string>(arrAuswahl);
+            return true;
+        }
 
         #endregion Auswahl-Dialoge
     }

@@ -25,7 +25,7 @@ namespace HisGui.FTP
 
 		private string m_strPasswort;
 
-		private int m_iPort = AI_FTP.getStandardPort(AI_FTP.AI_FTPArt.ai_eFTP);
+		private int m_iPort = AI_FTP.getStandardPort(AI_FTP.AI_FTPArt.FTP);
 
 		private bool m_bPassiv;
 
@@ -412,8 +412,8 @@ namespace HisGui.FTP
 			// bNeu tells whether it differs.
 			string strFile = txtFingerprint.Text.Trim();
 			bool bNeu = false;
-			AI_FTP.setShowErrorMsg(bShow: true);
-			AI_FTP.setGiveUpSecurity(bGiveUp: false);
+			AI_FTP.setShowErrorMsg(bShowErrorMsg: true);
+			AI_FTP.setGiveUpSecurity(bGiveUpSecurity: false);
 			// The test always uses the standard timeout, not the value in the timeout box.
 			if (AI_FTP.TestConnection(txtServer.Text.Trim(), txtAnmeldename.Text.Trim(), txtPasswort.Text.Trim(), iPort, chkPassiv.Checked, AI_FTP.getProtokoll(ftpArt), AI_FTP.getFtpSecure(ftpArt), ref strFile, ref bNeu, AI_FTP.getStandardTimeOut(), ""))
 			{

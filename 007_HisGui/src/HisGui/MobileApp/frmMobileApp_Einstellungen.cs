@@ -117,7 +117,7 @@ namespace HisGui.MobileApp
             cbUmsatzFilialanzeige.SelectedIndex = (int)m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige;
             // When all branches are shown there is no group to filter by, so the group field is
             // cleared and locked.
-            if (m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige == AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+            if (m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige == AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
             {
                 txtUmsatzFilialgruppe.Text = "";
                 txtUmsatzFilialgruppe.Enabled = false;
@@ -131,7 +131,7 @@ namespace HisGui.MobileApp
 
             //Globale Artikel-Anzeigeeinstellungen:
             cbArtikelFilialanzeige.SelectedIndex = (int)m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige;
-            if (m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige == AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+            if (m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige == AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
             {
                 txtArtikelFilialgruppe.Text = "";
                 txtArtikelFilialgruppe.Enabled = false;
@@ -170,10 +170,10 @@ namespace HisGui.MobileApp
             // Any mode other than the first two falls through to the third radio button.
             switch (m_oMobileApp_BilderuploadSettings.Modus)
             {
-                case AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.VORHANDENES_BILD_ERSETZEN:
+                case AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.HISBILD_DURCH_APPBILD_ERSETZEN:
                     radBildimport_Modus_0.Checked = true;
                     break;
-                case AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.APP_BILD_IN_BILDPOOL_VERSCHIEBEN:
+                case AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.HISBILD_NICHT_ERSETZEN_APPBILD_IN_BILDPOOL:
                     radBildimport_Modus_1.Checked = true;
                     break;
                 default:
@@ -249,14 +249,14 @@ namespace HisGui.MobileApp
             m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbUmsatzFilialanzeige.SelectedIndex;
             // The group is stored only for whitelist or blacklist mode. For all branches it is
             // blanked, so a stale group is not kept.
-            if (m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+            if (m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                 m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialgruppe = txtUmsatzFilialgruppe.Text.Trim();
             else
                 m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialgruppe = "";
             m_slistAppIdMobileApp_AppSettings[0].UmsatzFilialName = (AI_MobileApp_AppSettings.EMobileApp_FilialName)cbUmsatzFilialName.SelectedIndex;
             //Globale Artikelanzeige ändern (AppID=0):
             m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbArtikelFilialanzeige.SelectedIndex;
-            if (m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+            if (m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                 m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialgruppe = txtArtikelFilialgruppe.Text.Trim();
             else
                 m_slistAppIdMobileApp_AppSettings[0].ArtikelFilialgruppe = "";
@@ -340,7 +340,7 @@ namespace HisGui.MobileApp
             if (chkUmsatzEinstellungenGlobal_AppId.Checked)
             {
                 m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbUmsatzFilialanzeige.SelectedIndex;
-                if (m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+                if (m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                     m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialgruppe = txtUmsatzFilialgruppe.Text.Trim();
                 else
                     m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialgruppe = "";
@@ -348,7 +348,7 @@ namespace HisGui.MobileApp
             else
             {
                 m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbUmsatzFilialanzeige_AppId.SelectedIndex;
-                if (m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+                if (m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                     m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialgruppe = txtUmsatzFilialgruppe_AppId.Text.Trim();
                 else
                     m_slistAppIdMobileApp_AppSettings[iAppId].UmsatzFilialgruppe = "";
@@ -357,7 +357,7 @@ namespace HisGui.MobileApp
             if (chkArtikelEinstellungenGlobal_AppId.Checked)
             {
                 m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbArtikelFilialanzeige.SelectedIndex;
-                if (m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+                if (m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                     m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialgruppe = txtArtikelFilialgruppe.Text.Trim();
                 else
                     m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialgruppe = "";
@@ -365,7 +365,7 @@ namespace HisGui.MobileApp
             else
             {
                 m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige = (AI_MobileApp_AppSettings.EMobileApp_Filialanzeige)cbArtikelFilialanzeige_AppId.SelectedIndex;
-                if (m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE_FILIALEN)
+                if (m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialanzeige != AI_MobileApp_AppSettings.EMobileApp_Filialanzeige.ALLE)
                     m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialgruppe = txtArtikelFilialgruppe_AppId.Text.Trim();
                 else
                     m_slistAppIdMobileApp_AppSettings[iAppId].ArtikelFilialgruppe = "";
@@ -595,11 +595,11 @@ namespace HisGui.MobileApp
                 // The radio buttons map in order to the three modes. Anything not 0 or 1 is stored
                 // as the third mode.
                 if (radBildimport_Modus_0.Checked)
-                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.VORHANDENES_BILD_ERSETZEN;
+                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.HISBILD_DURCH_APPBILD_ERSETZEN;
                 else if (radBildimport_Modus_1.Checked)
-                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.APP_BILD_IN_BILDPOOL_VERSCHIEBEN;
+                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.HISBILD_NICHT_ERSETZEN_APPBILD_IN_BILDPOOL;
                 else
-                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.WEEDER_BILD_ERSETZEN_NOCH_VERSCHIEBEN;
+                    m_oMobileApp_BilderuploadSettings.Modus = AI_MobileApp_BilderuploadSettings.EMobileApp_Bilderupload_Modus.HISBILD_NICHT_ERSETZEN_APPBILD_NICHT_SPEICHERN;
                 m_oMobileApp_BilderuploadSettings.schreibeIni();
                 btnBildimport_EinstellungenBearbeiten.Text = DBCode.DBGetText(121, 4, 16);
             }

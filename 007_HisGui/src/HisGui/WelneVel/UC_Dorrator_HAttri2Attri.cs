@@ -186,7 +186,7 @@ namespace HisGui.WelneVel {
 
                 // Lieferant
                 case HISAttributTyp.Lieferant:
-                    foreach (AI_Lieferant obj in AI_Lieferant.getObjList(AI_Lieferant.SortModus.Abc)) {
+                    foreach (AI_Lieferant obj in AI_Lieferant.getObjList(AI_Lieferant.SortModus.sort_liefname)) {
                         waitform.stepIt();
                         // Supplier names combine Name1 and Name2, and the same text goes to both
                         // the drop-down and the selection list.
@@ -376,11 +376,11 @@ namespace HisGui.WelneVel {
             // DropDown-Box für HIS-Attribute im Grid
             e.Layout.Bands[0].Columns["AttriNr"].ValueList = this.uddAttri;
             // DropDownList limits the cell to values present in uddAttri.
-            e.Layout.Bands[0].Columns["AttriNr"].Style = ColumnStyle.DropDownList;
+            e.Layout.Bands[0].Columns["AttriNr"].Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList;
 
             // Button-Spalte initialisieren
             e.Layout.Bands[0].Columns["AttriAuswahl"].Header.Caption = "...";
-            e.Layout.Bands[0].Columns["AttriAuswahl"].Style = ColumnStyle.Button;
+            e.Layout.Bands[0].Columns["AttriAuswahl"].Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Button;
             e.Layout.Bands[0].Columns["AttriAuswahl"].ButtonDisplayStyle = ButtonDisplayStyle.Always;
         }
 

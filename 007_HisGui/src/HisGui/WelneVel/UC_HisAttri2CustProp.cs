@@ -366,7 +366,7 @@ namespace HisGui.WelneVel
                                         string strCPcolName = String.Format("CustProp{0}", strCP_ID);
                                         udsHisAttri2CustProp.Band.Columns.Add(strCPcolName, typeof(string));
                                         e.Layout.Bands[0].Columns[strCPcolName].Header.Caption = CAPTION;
-                                        e.Layout.Bands[0].Columns[strCPcolName].Style = ColumnStyle.DropDownList;
+                                        e.Layout.Bands[0].Columns[strCPcolName].Style = Infragistics.Win.UltraWinGrid.ColumnStyle.DropDownList;
                                         e.Layout.Bands[0].Columns[strCPcolName].CellActivation = Activation.ActivateOnly;
                                         e.Layout.Bands[0].Columns[strCPcolName].Header.FixedHeaderIndicator = FixedHeaderIndicator.Button;
 
@@ -419,7 +419,7 @@ namespace HisGui.WelneVel
                                         string strCPcolNameAuswahl = String.Format("CustPropAuswahl{0}", strCP_ID);
                                         udsHisAttri2CustProp.Band.Columns.Add(strCPcolNameAuswahl, typeof(string));
                                         e.Layout.Bands[0].Columns[strCPcolNameAuswahl].Header.Caption = "...";
-                                        e.Layout.Bands[0].Columns[strCPcolNameAuswahl].Style = ColumnStyle.Button;
+                                        e.Layout.Bands[0].Columns[strCPcolNameAuswahl].Style = Infragistics.Win.UltraWinGrid.ColumnStyle.Button;
                                         e.Layout.Bands[0].Columns[strCPcolNameAuswahl].ButtonDisplayStyle
                                             = ButtonDisplayStyle.Always;
                                     }

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 
 using Infragistics.Win.UltraWinDataSource;
 using Infragistics.Win.UltraWinGrid;
-using HisMaster;
 using MiroRo;
 using MiroRo.DrareFen;
 using TaldeVik;
@@ -871,7 +870,7 @@ namespace HisGui.WelneVel
             string strNrFormat = string.Format("{{0:D0{0}}}", DATEI.GetStr("NUMMER").Length);
             m_iLenHisNr = AI_Einstellungen.LenFormNr;
 
-            foreach (AI_Form FORM in AI_Form.getObjList())
+            foreach (MiroRo.Basisdaten.AI_Form FORM in MiroRo.Basisdaten.AI_Form.getObjList())
             {
                 wait.stepIt();
 

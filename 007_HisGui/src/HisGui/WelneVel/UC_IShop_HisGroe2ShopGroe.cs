@@ -11,13 +11,10 @@ using WinGrid = Infragistics.Win.UltraWinGrid;
 using WinData = Infragistics.Win.UltraWinDataSource;
 using HISForm;
 using TaldeVik;
-using TaldeVik.GUI;
-using TaldeVik.GUI.Output;
 using MiroRo;
 using HisUsr;
 using MiroRo.DrareFen;
 using MiroRo.Basisdaten;
-using MiroRo.Bewegung;
 
 namespace HisGui.WelneVel
 {

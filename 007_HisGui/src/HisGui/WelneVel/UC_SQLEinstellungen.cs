@@ -69,7 +69,7 @@ namespace HisGui.WelneVel
                 }
                 // Typ was already set by aI_ServerTyp_SelectedIndexChanged, so this check uses the
                 // current selection.
-                if (currentServer.Typ == HisConnection.DBType.NULL)
+                if (currentServer.Typ == HisConnection.DBType.UNBEKANNT)
                 {
                     MessageBox.Show("Ungültiger Verbindungstyp");
                     return false;
@@ -83,13 +83,13 @@ namespace HisGui.WelneVel
                 switch (aI_ServerTyp.Text)
                 {
                     case "SQLServer":
-                        currentServer.Typ = HisConnection.DBType.MSSQL;
+                        currentServer.Typ = HisConnection.DBType.SQLServer;
                         break;
                     case "MariaDB":
-                        currentServer.Typ = HisConnection.DBType.MARIA;
+                        currentServer.Typ = HisConnection.DBType.MariaDB;
                         break;
                     default:
-                        currentServer.Typ = HisConnection.DBType.NULL;
+                        currentServer.Typ = HisConnection.DBType.UNBEKANNT;
                         break;
 
                 }
@@ -261,15 +261,15 @@ namespace HisGui.WelneVel
             switch (aI_ServerTyp.Text)
             {
                 case "SQLServer":
-                    currentServer.Typ = HisConnection.DBType.MSSQL;
+                    currentServer.Typ = HisConnection.DBType.SQLServer;
                     break;
                 case "MariaDB":
-                    currentServer.Typ = HisConnection.DBType.MARIA;
+                    currentServer.Typ = HisConnection.DBType.MariaDB;
                     // Only MariaDB presets a port. This assignment also runs aI_Port_TextChanged.
                     aI_Port.Text = "3306";
                     break;
                 default:
-                    currentServer.Typ = HisConnection.DBType.NULL;
+                    currentServer.Typ = HisConnection.DBType.UNBEKANNT;
                     break;
 
             }

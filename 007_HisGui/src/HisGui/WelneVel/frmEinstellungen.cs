@@ -5,7 +5,6 @@ using Infragistics.Win.UltraWinGrid;
 using HisUsr;
 using TaldeVik;
 using MiroRo;
-using HisSql;
 
 namespace HisGui.WelneVel
 {

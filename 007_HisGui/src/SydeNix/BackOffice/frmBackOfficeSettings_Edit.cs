@@ -7,7 +7,7 @@ using MiroRo.Misc;
 using HisUsr;
 using HISForm;
 
-namespace SydeNix.BackOffice
+namespace HisGui.BackOffice
 {
     public partial class frmBackOfficeSettings_Edit : AI_Form
     {
@@ -109,10 +109,10 @@ namespace SydeNix.BackOffice
             // the first radio button, so exactly one button is always checked.
             switch (this.m_BackOfficeSettings.WV_BestandAusAlternativFilialen)
             {
-                case AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.An_Filiale:
+                case AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.DirektInAnFilialeVerschieben:
                     this.radWV_BestandAusAlternativFilialen_1.Checked = true;
                     break;
-                case AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.In_Von_Filiale:
+                case AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.InVonFilialeVerschieben:
                     this.radWV_BestandAusAlternativFilialen_2.Checked = true;
                     break;
                 default:
@@ -217,11 +217,11 @@ namespace SydeNix.BackOffice
             this.m_BackOfficeSettings.WV_BestaetigungAnnahmeUmlagerungOhneBestandBuchen = this.chkWV_BestaetigungAnnahmeUmlagerungOhneBestandBuchen.Checked;
 
             if (this.radWV_BestandAusAlternativFilialen_1.Checked)
-                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.An_Filiale;
+                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.DirektInAnFilialeVerschieben;
             else if (this.radWV_BestandAusAlternativFilialen_2.Checked)
-                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.In_Von_Filiale;
+                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.InVonFilialeVerschieben;
             else
-                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.Nicht_beruecksichtigen;
+                m_BackOfficeSettings.WV_BestandAusAlternativFilialen = AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.NichtBeruecksichtigen;
 
             // Per-client deadlines reach the file only through this call, and only if "Übernehmen"
             // was pressed for that client before OK.

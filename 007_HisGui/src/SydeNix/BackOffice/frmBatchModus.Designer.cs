@@ -1,4 +1,4 @@
-namespace SydeNix.BackOffice
+namespace HisGui.BackOffice
 {
     partial class frmBatchModus
     {

@@ -13,7 +13,7 @@ using MiroRo.Disposition;
 using MiroRo.Wareneingang;
 using HisUsr;
 
-namespace SydeNix.BackOffice
+namespace HisGui.BackOffice
 {
     public partial class frmBatchModus : HISForm.AI_Form
     {
@@ -140,7 +140,7 @@ namespace SydeNix.BackOffice
             // Protokolldatei
             if (m_bProtokoll)
             {
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 16));
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 16));
             }
 
             // Once this is false it stays false, and every later step is skipped.
@@ -167,7 +167,7 @@ namespace SydeNix.BackOffice
                         // Fehlermeldung
                         if (m_bProtokoll)
                         {
-                            Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 5, 19, m_iAutoModusBenutzer));
+                            Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 5, 19, m_iAutoModusBenutzer));
                         }
 
                         bUeberpruefungOK = false;
@@ -219,7 +219,7 @@ namespace SydeNix.BackOffice
                     // Fehlermeldung
                     if (m_bProtokoll)
                     {
-                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 17, m_strAutoModusDatei));
+                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 17, m_strAutoModusDatei));
                     }
                 }
             }
@@ -262,7 +262,7 @@ namespace SydeNix.BackOffice
                     // Fehlermeldung
                     if (m_bProtokoll)
                     {
-                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 18));
+                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 18));
                     }
 
                     bUeberpruefungOK = false;
@@ -370,7 +370,7 @@ namespace SydeNix.BackOffice
                         // Protokolldatei
                         if (m_bProtokoll)
                         {
-                            Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 19, m_vstrVorgangliste[m_iVorgangNr]));
+                            Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 19, m_vstrVorgangliste[m_iVorgangNr]));
                         }
 
                         // Vorgang ausführen ...
@@ -412,7 +412,7 @@ namespace SydeNix.BackOffice
                         {
                             if (m_bProtokoll)
                             {
-                                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 20, m_vstrVorgangliste[iVorgang]));
+                                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 20, m_vstrVorgangliste[iVorgang]));
                             }
                         }
                         // Jumping to Count() makes the countdown block below run on this same
@@ -543,7 +543,7 @@ namespace SydeNix.BackOffice
                 // Protokolldatei
                 if (m_bProtokoll)
                 {
-                    Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 12, strErrorText));
+                    Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 12, strErrorText));
                 }
             }
             else
@@ -559,7 +559,7 @@ namespace SydeNix.BackOffice
                     // Protokolldatei
                     if (m_bProtokoll)
                     {
-                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 14));
+                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 14));
                     }
                 }
                 else
@@ -573,7 +573,7 @@ namespace SydeNix.BackOffice
                     // Protokolldatei
                     if (m_bProtokoll)
                     {
-                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 13));
+                        Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 13));
                     }
                 }
             }
@@ -591,16 +591,16 @@ namespace SydeNix.BackOffice
                     // The 21 spaces line the return text up under the message column. The prefix
                     // "dd.MM.yyyy HH:mm:ss: " is 19 characters of timestamp plus ": ", which makes
                     // 21.
-                    Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", new string(' ',21) + strReturnText);
+                    Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", new string(' ',21) + strReturnText);
                 }
             }
 
             // Protokolldatei
             if (m_bProtokoll)
             {
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 21, m_vstrVorgangliste[m_iVorgangNr]));
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 21, m_vstrVorgangliste[m_iVorgangNr]));
                 // An empty log line separates one job's entries from the next.
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", "");
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", "");
             }
 
 
@@ -629,7 +629,7 @@ namespace SydeNix.BackOffice
             // Protokolldatei
             if (m_bProtokoll)
             {
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 22));
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 22));
             }
 
             backgroundWorker1.CancelAsync();
@@ -655,7 +655,7 @@ namespace SydeNix.BackOffice
             // Protokolldatei
             if (m_bProtokoll)
             {
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 23));
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 23));
             }
 
         }
@@ -683,7 +683,7 @@ namespace SydeNix.BackOffice
             // Protokolldatei
             if (m_bProtokoll)
             {
-                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.INFO, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 24));
+                Misc.schreibeProtokollDatei(Misc.BackOfficeProtokollTyp.AutoBatchLauf, m_dtProtokollDatumZeit, "00", "", DateTime.Now.ToString("dd.MM.yyyy HH:mm:ss") + ": " + DBCode.DBGetText(117, 10, 24));
             }
 
             backgroundWorker1.CancelAsync();

@@ -1,4 +1,4 @@
-namespace SydeNix.ELSTER
+namespace HisGui.ELSTER
 {
     partial class frmELSTER_AenderungSteuernummer
     {

@@ -3,7 +3,7 @@ using System.Windows.Forms;
 using MiroRo.Misc;
 using MiroRo.ELSTER;
 
-namespace SydeNix.ELSTER
+namespace HisGui.ELSTER
 {
     public partial class frmELSTER_AenderungSteuernummer : HISForm.AI_Form
     {

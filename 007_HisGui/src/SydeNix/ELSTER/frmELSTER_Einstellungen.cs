@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-namespace SydeNix.ELSTER
+namespace HisGui.ELSTER
 {
     public partial class frmELSTER_Einstellungen : HISForm.AI_Form
     {

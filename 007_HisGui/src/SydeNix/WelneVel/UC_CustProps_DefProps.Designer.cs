@@ -1,4 +1,4 @@
-namespace SydeNix.WelneVel
+namespace HisGui.WelneVel
 {
     partial class UC_CustProps_DefProps
     {
@@ -269,7 +269,7 @@ namespace SydeNix.WelneVel
             // tsbNeu
             // 
             this.tsbNeu.Font = new System.Drawing.Font("Microsoft Sans Serif", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.tsbNeu.Image = global::SydeNix.Properties.Resources._077_AddFile_48x48_72;
+            this.tsbNeu.Image = global::HisGui.Properties.Resources._077_AddFile_48x48_72;
             this.tsbNeu.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.tsbNeu.Name = "tsbNeu";
             this.tsbNeu.Size = new System.Drawing.Size(119, 36);
@@ -279,7 +279,7 @@ namespace SydeNix.WelneVel
             // tsbBearbeiten
             // 
             this.tsbBearbeiten.Font = new System.Drawing.Font("Microsoft Sans Serif", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.tsbBearbeiten.Image = global::SydeNix.Properties.Resources._126_Edit_48x48_72;
+            this.tsbBearbeiten.Image = global::HisGui.Properties.Resources._126_Edit_48x48_72;
             this.tsbBearbeiten.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.tsbBearbeiten.Name = "tsbBearbeiten";
             this.tsbBearbeiten.Size = new System.Drawing.Size(160, 36);
@@ -289,7 +289,7 @@ namespace SydeNix.WelneVel
             // tsbLoeschen
             // 
             this.tsbLoeschen.Font = new System.Drawing.Font("Microsoft Sans Serif", 9.75F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
-            this.tsbLoeschen.Image = global::SydeNix.Properties.Resources.delete;
+            this.tsbLoeschen.Image = global::HisGui.Properties.Resources.delete;
             this.tsbLoeschen.ImageTransparentColor = System.Drawing.Color.Magenta;
             this.tsbLoeschen.Name = "tsbLoeschen";
             this.tsbLoeschen.Size = new System.Drawing.Size(145, 36);

@@ -7,10 +7,10 @@ using HISForm.Tools;
 using MiroRo;
 using Infragistics.Win.UltraWinDataSource;
 using Infragistics.Win.UltraWinGrid;
-using _MM = SydeNix.Properties.Resources;
+using _MM = HisGui.Properties.Resources;
 
 
-namespace SydeNix.WelneVel
+namespace HisGui.WelneVel
 {
     public partial class UC_CustProps_DefProps : UserControl
     {

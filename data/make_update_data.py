@@ -5,9 +5,12 @@ read, in its plainest form. Run after make_data.py:
     python3 make_update_data.py [target folder]     (default: the folder of this script)
 
 - DBF/DBUPCHEK.DBF (SysaZo) gets the fields KUNDEN.EMAIL C 60 and UA_UMS.EKPREIS N 10,2, and
-  DBF/DBUPDATE.DBF (QuabeTraUpdate) the field ARTIKEL.FARBE C 10, when they are empty.
+  DBF/DBUPDATE.DBF (QuabeTraUpdate) the field ARTIKEL.FARBE N 4 (make_data.py's is N 3: the update
+  widens it; a change of type it refuses with a message box), when they are empty.
 - DBF/KUNDEN.DBF, DBF/UA_UMS.DBF and DBF/ARTIKEL.dbf, the tables these rows name, two records each.
 - Small tables for /HISINVAUF_BITS and the /HISGR* switches, holding the fields the program names.
+- A table make_data.py writes too keeps its layout and rows there, with the fields and records
+  given here added: each table is one file, under the spelling below.
 - Symbolic links for the other spellings the programs use (X.DBF, X.dbf, dictio.dbf, DBUpdate.dbf),
   as the data folder must behave like the case-insensitive Windows file system. The real file has
   the spelling whose file the program measures or replaces: SysaZo takes the size of X.DBF (Mono
@@ -20,23 +23,24 @@ import re
 import struct
 import sys
 
-from make_data import dbf_file
+from make_data import dbf_file, TABLES as DATA_TABLES
 
+# table -> (fields, records as {field: value})
 TABLES = {
-    "KUNDEN": ([("KUNDENNR", "C", 10, 0), ("NAME", "C", 30, 0), ("ORT", "C", 30, 0)],
-               [["1", "Meier", "Kassel"], ["2", "Schulze", "Fulda"]]),
+    "KUNDEN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("NAME1", "C", 30, 0), ("ORT", "C", 30, 0)],
+               [{"MANDANT": "01", "NUMMER": "000001", "NAME1": "Meier", "ORT": "Kassel"},
+                {"MANDANT": "01", "NUMMER": "000002", "NAME1": "Schulze", "ORT": "Fulda"}]),
     "UA_UMS": ([("FILIALE", "C", 3, 0), ("IARTNR", "C", 10, 0), ("MENGE", "N", 6, 0)],
-               [["001", "1000", 3], ["002", "1001", 1]]),
-    "ARTIKEL": ([("IARTNR", "C", 10, 0), ("BEZEICH", "C", 30, 0)],
-                [["1000", "Halbschuh"], ["1001", "Stiefel"]]),
-    # opened by every update run; NUMMER = record number, sizes GR1..GR19
-    "GROESSEN": ([("NUMMER", "N", 6, 0)] + [("GR%d" % i, "C", 4, 0) for i in range(1, 20)],
-                 [[1] + [str(35 + i) for i in range(1, 20)]]),
+               [{"FILIALE": "001", "IARTNR": "1000", "MENGE": 3}, {"FILIALE": "002", "IARTNR": "1001", "MENGE": 1}]),
+    "ARTIKEL": ([("IARTNR", "C", 6, 0), ("BEZEICH", "C", 30, 0)],
+                [{"IARTNR": "000001", "BEZEICH": "Halbschuh"}, {"IARTNR": "000002", "BEZEICH": "Stiefel"}]),
+    # opened by every update run, which adds NUMMER (= record number) when it lacks it; sizes GRn
+    "GROESSEN": ([("GR1", "C", 5, 0)], []),
     # QuabeTraUpdate adds URL and PORT to FILSTAT; the table holds just these
     "FILSTAT": ([("URL", "C", 80, 0), ("PORT", "N", 5, 0)], []),
     # /HISINVAUF_BITS widens the branch fields to 4 and adds the size fields 1-99 after the "1" field
-    "FILIALEN": ([("NUMMER", "C", 3, 0)], [["001"]]),
-    "ARTDAT": ([("FILIALE", "C", 3, 0), ("BGR1", "C", 3, 0)], []),
+    "FILIALEN": ([("NUMMER", "C", 3, 0)], [{"NUMMER": "001"}]),
+    "ARTDAT": ([("FILIALE", "C", 3, 0), ("BGR1", "N", 4, 0)], []),
     "FIL_PREI": ([("FILIALE", "C", 3, 0)], []),
     "PPCINV": ([("FILIALE", "C", 3, 0), ("GROESS_BEZ", "C", 5, 0)], []),
     "GROESUEB": ([("GR1", "C", 4, 0)], []),
@@ -44,7 +48,7 @@ TABLES = {
     # the fields /HISGR4, /HISGR5, /HISGR40, /HISGR19 change ("1" in the column of the switch)
     "DBUPGRXX": ([("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("HISGR4_5", "C", 1, 0), ("HISGR40_19", "C", 1, 0)], []),
 }
-FILE_NAMES = {"KUNDEN": "KUNDEN.DBF", "UA_UMS": "UA_UMS.DBF"}  # others: NAME.dbf
+MEASURED = ("KUNDEN", "UA_UMS")  # real file NAME.DBF (SysaZo measures it); the others NAME.dbf
 # The tables QuabeTraUpdate's NeueDateien creates when their file (spelled as there, e.g. KundExt.dbf)
 # is missing, and then opens and rewrites in upper case (KUNDEXT.dbf). They are written here as
 # NeueDateien would create them (field lists read from its source), as NAME.dbf with the other
@@ -68,7 +72,7 @@ def created_tables():
 ROWS = {
     "DBUPCHEK": [{"DATEINAME": "KUNDEN", "FELDNAME": "EMAIL", "FELDTYP": "C", "FELDLAENGE": 60, "INHAUPTDB": True},
                  {"DATEINAME": "UA_UMS", "FELDNAME": "EKPREIS", "FELDTYP": "N", "FELDLAENGE": 10, "FELDDECLEN": 2, "INHAUPTDB": True}],
-    "DBUPDATE": [{"DATEINAME": "ARTIKEL", "FELDNAME": "FARBE", "FELDTYP": "C", "FELDLAENGE": 10, "INHAUPTDB": True, "ID": "1"}],
+    "DBUPDATE": [{"DATEINAME": "ARTIKEL", "FELDNAME": "FARBE", "FELDTYP": "N", "FELDLAENGE": 4, "INHAUPTDB": True, "ID": "1"}],
 }
 # link name -> existing file (both in DBF/)
 LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupdate.dbf": "DBUPDATE.DBF",
@@ -88,6 +92,20 @@ def fields_of(data):
     return fields, hlen
 
 
+def write_table(dbf, name, ext, fields, records):
+    """Writes make_data.py's table NAME (layout, rows) with the fields it lacks and the records
+    ({field: value}) added, as NAME<ext>; make_data.py's file under the other spelling goes."""
+    base_fields, base_records = DATA_TABLES.get(name, ([], []))
+    fields = base_fields + [f for f in fields if f[0] not in [b[0] for b in base_fields]]
+    rows = [r + [None] * (len(fields) - len(r)) for r in base_records] + [[r.get(f[0]) for f in fields] for r in records]
+    other = os.path.join(dbf, name + (".dbf" if ext == ".DBF" else ".DBF"))
+    if os.path.isfile(other) and not os.path.islink(other):
+        os.remove(other)
+    if os.path.islink(os.path.join(dbf, name + ext)):
+        os.remove(os.path.join(dbf, name + ext))
+    dbf_file(os.path.join(dbf, name + ext), fields, rows)
+
+
 def main(target):
     dbf = os.path.join(target, "DBF")
     for name, rows in ROWS.items():
@@ -98,9 +116,9 @@ def main(target):
             fields, _ = fields_of(data)
             dbf_file(path, fields, [[row.get(f[0]) for f in fields] for row in rows])
     for name, (fields, records) in TABLES.items():
-        dbf_file(os.path.join(dbf, FILE_NAMES.get(name, name + ".dbf")), fields, records)
-    for name, fields in created_tables().items():
-        dbf_file(os.path.join(dbf, name.upper() + ".dbf"), fields, [])
+        write_table(dbf, name, ".DBF" if name in MEASURED else ".dbf", fields, records)
+    for name, fields in created_tables().items():  # one make_data.py writes keeps its layout
+        write_table(dbf, name.upper(), ".dbf", [] if name.upper() in DATA_TABLES else fields, [])
         LINKS[name + ".dbf"] = name.upper() + ".dbf"
     for file in os.listdir(dbf):  # every table also under the other spelling of its extension
         base, ext = os.path.splitext(file)

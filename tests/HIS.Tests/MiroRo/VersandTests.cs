@@ -145,6 +145,23 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void RechnungWirdMitDenPositionenDerBestellungGedruckt()
+		{
+			string strDrucker = Path.Combine(m_strOrdner, "drucker");
+			Directory.CreateDirectory(Path.Combine(strDrucker, "Versand"));
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[WINDRUCK]\r\nDrucker=" + strDrucker + "\r\nStandarddrucker=Versand\r\n");
+			long lBestNr = Bestelle(2);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+			Assert.True(AI_VersandBestellung.druckeRechnung(strRechNr, string.Empty, true));
+
+			string strText = global::MiroRo.BrisaTia.AI_PDF.getText(Assert.Single(Directory.GetFiles(Path.Combine(strDrucker, "Versand"), "*.pdf")));
+			foreach (string s in new[] { "Rechnung " + strRechNr, "Anna Meier", "Lindenweg 7", "50667 Köln", "4711-01-00042", "38", "59.95" })
+				Assert.Contains(s, strText);
+		}
+
+		[Fact]
 		public void RechnungGehtPerMailAnDenKunden()
 		{
 			using (MailServer.SmtpServer smtp = new MailServer.SmtpServer(0, null))
@@ -325,7 +342,7 @@ namespace HIS.Tests.MiroRo
 			Versandart("000010", "6", strZiel);
 			Versandart("000011", "7", strZiel);
 			Tabelle(m_strDbf + "ARTI_ART", new[] { F("NUMMER", 'N', 2), F("TEXT", 'C', 30) });
-			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\nDPDCloud_Benutzer=4711\r\nDPDCloud_Pwd=pw\r\n");
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\nVersandDPDCloud_Benutzer=4711\r\nVersandDPDCloud_Pwd=pw\r\n");
 			using (StarteCarrier())
 			{
 				foreach (int iArt in new[] { 10, 11 })
@@ -363,7 +380,7 @@ namespace HIS.Tests.MiroRo
 				kunde.Put("PLZ", "");
 				kunde.flush();
 			}
-			File.WriteAllText(m_strDbf + "global.ini", "[Versand]\r\nDHLGKP_Benutzer=user\r\nDHLGKP_Pwd=pw\r\n");
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\n");
 			using (StarteCarrier())
 			{
 				long lBestNr = Bestelle(1, (kopf, pos) => kopf.iVersandkosten = 10);
@@ -460,6 +477,64 @@ namespace HIS.Tests.MiroRo
 			Assert.Single(Directory.GetFiles(Path.Combine(strImport, "verarbeitet"), "*Belege1.xml"));
 			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
 				Assert.Equal(new[] { "00340434161094042557" }, best.getRechnung(strRechNr).m_slVersandLabelIDs.Keys);
+		}
+
+		[Fact]
+		public void MeldezaExportSchreibtDieBestellungAlsXml()
+		{
+			using (DBDatei art = new DBDatei("ARTIKEL"))
+			{
+				art.appendBlank();
+				art.Put("IARTNR", "001234");
+				art.Put("ARTIKEL_NR", "4711-01");
+				art.Put("GROESS", 5);
+				art.Put("LIEFERANT", "00042");
+				art.flush();
+			}
+			using (DBDatei gr = new DBDatei("GROESSEN"))
+			{
+				gr.appendBlank();
+				gr.Put("GG", 5);
+				gr.Put("GR3", "38");
+				gr.flush();
+			}
+			using (DBDatei lief = new DBDatei("LIEFERER"))
+			{
+				lief.appendBlank();
+				lief.Put("NUMMER", 42);
+				lief.Put("NAME1", "Schuhfabrik Pirmasens");
+				lief.flush();
+			}
+			using (DBDatei ean = new DBDatei("EAN_CODE"))
+			{
+				ean.appendBlank();
+				ean.Put("IARTNR", "001234");
+				ean.Put("GROESSE", 3);
+				ean.Put("CODE", "4006381333931");
+				ean.flush();
+			}
+			// Without an article text the supplier's name names the line.
+			long lBestNr = Bestelle(2, (kopf, pos) => { pos.strBezeichnung = ""; pos.dRed_Preis = 59.95; });
+			string strZiel = Path.Combine(m_strOrdner, "meldeza");
+			File.WriteAllText(AppIni, "[HIS::ERP_ExportBestellXML]\r\nPfad=" + strZiel + "\r\nMappingZahlarten=" + AI_VersandBestellung.ZAHLART_RECHNUNG + ":7\r\n");
+
+			int iBest = 0, iPos = 0;
+			AI_VersandBestellungCS.MELDEZAExportXMLBestellung(null, ref iBest, ref iPos);
+
+			Assert.Equal(1, iBest);
+			Assert.Equal(1, iPos);
+			System.Xml.XmlDocument xml = new System.Xml.XmlDocument();
+			xml.Load(Path.Combine(strZiel, "order_" + lBestNr.ToString("D10") + ".xml"));
+			Assert.Equal(lBestNr.ToString(), xml.SelectSingleNode("//orderhead/orders_id").InnerText);
+			Assert.Equal("7", xml.SelectSingleNode("//orderhead/zahlart").InnerText);
+			Assert.Equal("Köln", xml.SelectSingleNode("//orderhead/customers_city").InnerText);
+			Assert.Equal("Bemerkung: Bitte beim Nachbarn abgeben", xml.SelectSingleNode("//orderhead/comments").InnerText);
+			System.Xml.XmlNode pos1 = xml.SelectSingleNode("//orderpositions/*");
+			Assert.Equal("4006381333931", pos1.SelectSingleNode("ean").InnerText);
+			Assert.Equal("38", pos1.SelectSingleNode("sizename").InnerText);
+			Assert.Equal("Schuhfabrik Pirmasens / Gr 38", pos1.SelectSingleNode("name").InnerText);
+			Assert.Equal("2", pos1.SelectSingleNode("count").InnerText);
+			Assert.Equal("119.9", pos1.SelectSingleNode("final_price").InnerText);
 		}
 
 		[Fact]

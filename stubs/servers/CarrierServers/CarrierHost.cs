@@ -1,5 +1,6 @@
 // Stand-in for the carriers' services (DHL business customer shipping v2.2/v3.1 and returns, DPD Cloud and
-// LoginService, ParcelOne, Austrian Post shipping service), written from what NorveTor's clients send.
+// LoginService, ParcelOne, Austrian Post shipping service, ChannelGuru's Amazon Prime labels), written from what
+// NorveTor's and MiroRo's clients send.
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
@@ -21,6 +22,7 @@ namespace CarrierServers
         static long s_counter = DateTime.UtcNow.Ticks / 10000 % 100000000;
 
         readonly ConcurrentDictionary<string, Shipment> m_shipments = new ConcurrentDictionary<string, Shipment>();
+        readonly ConcurrentDictionary<string, string> m_tokens = new ConcurrentDictionary<string, string>(), m_primeLabels = new ConcurrentDictionary<string, string>();
         readonly HttpServer m_http, m_https;
 
         public int HttpPort => m_http.Port;
@@ -85,6 +87,8 @@ namespace CarrierServers
             if (path == "/dpd/shipment44") return SoapReply(DpdStoreOrders(req));
             if (path == "/postat") return SoapReply(PostAT(req));
             if (path == "/parcelone") return SoapReply(ParcelOne(req));
+            if (path == "/channelguru/authentication_token" && req.Method == "POST") return ChannelGuruToken(req);
+            if (path.StartsWith("/channelguru/amazon_shippings/") && req.Method == "GET") return ChannelGuruShipping(req, path.Substring("/channelguru/amazon_shippings/".Length));
             return HttpResponse.Text(404, "text/plain", "no service at " + path);
         }
 
@@ -335,6 +339,38 @@ namespace CarrierServers
             }
             return new XElement(ns + "ImportShipmentResponse", colli, new XElement(ns + "zplLabelData"), new XElement(ns + "pdfData", pdf),
                 new XElement(ns + "shipmentDocuments"), new XElement(ns + "errorCode", errCode), new XElement(ns + "errorMessage", errMsg));
+        }
+    
+        // ---------------- ChannelGuru REST (Amazon Prime labels) ----------------
+
+        static HttpResponse Json(int code, Dictionary<string, object> o) => HttpResponse.Text(code, "application/json", new JavaScriptSerializer().Serialize(o));
+
+        // A user with a password gets a bearer token.
+        HttpResponse ChannelGuruToken(HttpRequest req)
+        {
+            Dictionary<string, object> login = null;
+            try { login = new JavaScriptSerializer().Deserialize<Dictionary<string, object>>(req.Body); } catch (ArgumentException) { }
+            Func<string, string> v = k => login != null && login.ContainsKey(k) && login[k] != null ? login[k].ToString() : "";
+            if (v("username").Length == 0 || v("password").Length == 0)
+                return Json(401, new Dictionary<string, object> { { "code", 401 }, { "message", "Invalid credentials." } });
+            string token = Guid.NewGuid().ToString("N");
+            m_tokens[token] = v("username");
+            return Json(200, new Dictionary<string, object> { { "token", token } });
+        }
+
+        // The Prime label of an Amazon order: numbered on the first request, the same one after.
+        HttpResponse ChannelGuruShipping(HttpRequest req, string order)
+        {
+            string auth = req.Header("Authorization");
+            if (auth == null || !auth.StartsWith("Bearer ") || !m_tokens.ContainsKey(auth.Substring(7).Trim()))
+                return Json(401, new Dictionary<string, object> { { "code", 401 }, { "message", "Invalid JWT Token" } });
+            order = Uri.UnescapeDataString(order).Trim();
+            if (order.Length == 0)
+                return Json(404, new Dictionary<string, object> { { "code", 404 }, { "message", "Not Found" } });
+            string no = m_primeLabels.GetOrAdd(order, o => Store("AmazonPrime", "", 12, "Amazon Prime", "Bestellung: " + o));
+            return Json(200, new Dictionary<string, object> { { "@context", "/api/contexts/AmazonShipping" }, { "@id", "/api/amazon_shippings/" + order },
+                { "@type", "AmazonShipping" }, { "orderNumber", order }, { "label", Convert.ToBase64String(m_shipments[no].Pdf) },
+                { "trackingNumber", no }, { "referenceId", "REF" + no } });
         }
     }
 }

@@ -600,6 +600,42 @@ TABLES.update({
                ("MAILUSER", "C", 40, 0), ("MAILPW", "C", 40, 0), ("MAILPORT", "N", 5, 0), ("MAILSSL", "L", 1, 0),
                ("VS_PLATTF", "C", 20, 0), ("VS_LASTRNR", "C", 10, 0), ("VS_IMPART", "N", 1, 0), ("VS_DTVKST", "C", 10, 0),
                ("VS_DTVKTO", "C", 10, 0), ("TRADEXID", "C", 20, 0), ("VS_FREMDPA", "N", 1, 0)], []),
+    # shipping parameters: the payment kinds (fixed, their texts edited), discount kinds, VAT per
+    # client and EU country, the countries and shops of a shipping method
+    "VSZALART": ([("ID", "C", 3, 0), ("POS", "C", 3, 0), ("TEXT", "C", 40, 0), ("HISBEZEICH", "C", 20, 0),
+                  ("NICHTAKTIV", "L", 1, 0), ("BEZAHLT", "L", 1, 0), ("FIBUNOEXPO", "L", 1, 0), ("FIBUDEBIT", "C", 10, 0),
+                  ("FIBUERLOES", "C", 10, 0), ("FIBUKOST", "C", 10, 0)],
+                 [["%03d" % i, "%03d" % i, t] + [None] * 7 for i, t in ((0, "Kasse"), (1, "Nachnahme"), (2, "Rechnung"),
+                  (3, "Kreditkarte"), (4, "Lastschrift"), (5, "Amazon PAY"), (6, "PayPal"), (7, "Vorkasse"), (8, "Gutschein"),
+                  (9, "Giropay"), (10, "Sofortüberweisung"), (11, "Bar"), (12, "Paymorrow"), (13, "ShopGate"), (14, "Billsafe"),
+                  (15, "AMAZON PAYMENTS"), (16, "SCHUHE.DE"), (99, "Überweisung"))]),
+    "VSRABATT": ([("ID", "C", 10, 0), ("NAME", "C", 40, 0), ("BEMERKUNG", "C", 60, 0), ("AUFSCHLAG", "L", 1, 0),
+                  ("PROZENT", "L", 1, 0), ("REDUZIERVK", "L", 1, 0), ("FIBUEXPORT", "L", 1, 0)], []),
+    "LAENMWST": ([("FIRMA", "C", 3, 0), ("LAND_ISO", "C", 2, 0), ("SATZNR", "C", 1, 0), ("PROZENT", "N", 5, 2)], []),
+    "VS_ARTLD": ([("ID_VS_ART", "C", 6, 0), ("ISO3166", "C", 3, 0), ("ISHOPNR", "C", 6, 0)], []),
+    # shipping picking: a run per station (ID = station), its positions, the carts of multi-order picking
+    "VSK_RUST": ([("ID", "C", 6, 0), ("LAGER", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ETAGE", "C", 2, 0), ("STATION", "C", 6, 0),
+                  ("STATUS", "C", 1, 0), ("FERTIG", "C", 1, 0), ("ANZ_ARTI", "N", 5, 0), ("MENGE_GES", "N", 6, 0),
+                  ("MENGEOFFEN", "N", 6, 0), ("LASTUSER", "C", 4, 0), ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0),
+                  ("WAGEN", "C", 10, 0)], []),
+    "VSP_RUST": ([("ID", "C", 6, 0), ("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("LAGR_FIL", "C", 3, 0),
+                  ("LAGR_ETAGE", "C", 2, 0), ("LAGR_GANG", "C", 2, 0), ("LAGR_REGAL", "C", 2, 0), ("LAGR_FACH", "C", 2, 0),
+                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0),
+                  ("ARTIKEL_NR", "C", 20, 0), ("GROESS_BEZ", "C", 6, 0), ("STATUS", "C", 1, 0), ("CONTAINER", "N", 3, 0)], []),
+    "VSK_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("STATION", "C", 6, 0), ("GEDRUCKT", "N", 1, 0)], []),
+    "VSP_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("CONTAINER", "N", 3, 0), ("RECHNR", "C", 10, 0),
+                  ("GEDRUCKT", "N", 1, 0)], []),
+    # Amazon feeds (TradeX): the seller data per shop and TradeX id, the state of each export (an
+    # export's status is sought by shop, id and export id joined, so an id fills its 10 characters)
+    "TXUSRDAT": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("SELLERID", "C", 20, 0), ("MULTCHANNR", "C", 20, 0),
+                  ("AMZTOKEN", "C", 60, 0), ("EXPMODARTI", "C", 1, 0)], []),
+    "TXSTATUS": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("EXPORTID", "C", 14, 0), ("DATEINAME", "C", 60, 0),
+                  ("UPDATEDAT", "C", 14, 0)] + [(k + f, t, l, 0) for k in ("ARTIKEL", "PREISE", "BESTAND")
+                  for f, t, l in (("EXP", "C", 1), ("ANZ", "N", 6), ("DAT", "C", 14), ("SID", "C", 20), ("STA", "N", 1))]
+                 + [("ERLEDIGT", "C", 14, 0)], []),
+    # shop categories and the categories of a shop
+    "ISHOPKAT": ([("NUMMER", "C", 6, 0), ("OBER_KATNR", "C", 6, 0), ("TEXT", "C", 60, 0), ("SPRACHE", "C", 2, 0)], []),
+    "ISHOPK2S": ([("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
 })
 
 # issue 23: the index tags of the mail-order tables.
@@ -609,7 +645,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSP_BEST", "VSP_BEST", "BESTNR+POS"), ("VSP_BEST", "VSP_BAID", "IARTNR+BESTNR+POS"),
     ("VST_BEST", "VST_BEST", "BESTNR+TYP"), ("VST_BEPO", "VST_BEPO", "BESTNR+POS+TYP"),
     ("VSK_RECH", "VSK_RN", "RECHNR"), ("VSK_RECH", "VSK_RDDA", "DTOS(RECHDAT)+RECHNR"),
-    ("VSK_RECH", "VSK_RRST", "STR(RUESTATUS,2)+RECHNR"), ("VSP_RECH", "VSP_RNP", "RECHNR+POS"),
+    ("VSK_RECH", "VSK_RRST", "STR(RUESTATUS,1)+RECHNR"), ("VSP_RECH", "VSP_RNP", "RECHNR+POS"),
     ("VST_RECH", "VST_RECH", "RECHNR+TYP"), ("VST_REPO", "VST_REPO", "RECHNR+POS+TYP"),
     ("VSK_LIEF", "VSK_LN", "LIEFNR"), ("VSP_LIEF", "VSP_LNP", "LIEFNR+POS"), ("VST_LIEF", "VST_LIEF", "LIEFNR+TYP"),
     ("VST_LIPO", "VST_LIPO", "LIEFNR+POS+TYP"), ("VSK_GUTS", "VSK_GNP", "BESTNR+GUTSNR"),
@@ -621,7 +657,14 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
     ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
     ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"),
-    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"))])
+    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"), ("VSZALART", "VSZALART", "ID"), ("VSRABATT", "VSRABATT", "ID"),
+    ("LAENMWST", "LAENMWST", "FIRMA+LAND_ISO+SATZNR"), ("VS_ARTLD", "VS_ARTLD", "ID_VS_ART+ISO3166"),
+    ("VS_ARTLD", "VS_ARTLL", "ISO3166+ISHOPNR"), ("VSK_RUST", "VSK_RUST", "ID"), ("VSP_RUST", "VSP_RUST", "ID+RECHNR+POS"),
+    ("VSP_RUST", "VSP_RURP", "RECHNR+POS"), ("VSP_RUST", "VSP_RULO", "IARTNR+GROESSE"),
+    ("VSK_RWGN", "VSK_RWGN", "STR(GEDRUCKT,1)+WAGEN"), ("VSP_RWGN", "VSP_RWGN", "RECHNR"),
+    ("VSP_RWGN", "VSP_RWTC", "WAGEN+TIMESTAMP+STR(CONTAINER,3)"), ("TXUSRDAT", "TXUSRDAT", "ISHOPNR+TRADEXID"),
+    ("TXSTATUS", "TXSTATUS", "ISHOPNR+TRADEXID+EXPORTID"), ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
+    ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
 
 def mem_file(path, variables):

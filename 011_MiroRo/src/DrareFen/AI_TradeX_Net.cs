@@ -916,12 +916,12 @@ namespace MiroRo.DrareFen
                 Directory.CreateDirectory(strDebugDatei);
             }
 
-            strDebugDatei += @"\HisTradeX";
+            strDebugDatei += Path.DirectorySeparatorChar + "HisTradeX";
             if (!Directory.Exists(strDebugDatei))
             {
                 Directory.CreateDirectory(strDebugDatei);
             }
-            strDebugDatei += @"\";
+            strDebugDatei += Path.DirectorySeparatorChar;
 
             // This is one log file per shop and day, named HisTradeX_<3-digit
             // shop>_<yyyyMMdd>.txt, for example HisTradeX_007_<yyyyMMdd>.txt.
@@ -936,7 +936,7 @@ namespace MiroRo.DrareFen
 
         /// <summary>
         /// Every path helper creates its folder if it is missing and returns the path with a
-        /// trailing backslash.
+        /// trailing directory separator.
         /// </summary>
         private static string getPfad_Root()
         {
@@ -946,12 +946,12 @@ namespace MiroRo.DrareFen
                 Directory.CreateDirectory(strPfad);
             }
 
-            strPfad += @"\TradeX";
+            strPfad += Path.DirectorySeparatorChar + "TradeX";
             if (!Directory.Exists(strPfad))
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         private static string getPfad_Root(int iShopNr)
@@ -962,7 +962,7 @@ namespace MiroRo.DrareFen
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
 
@@ -976,7 +976,7 @@ namespace MiroRo.DrareFen
                 Directory.CreateDirectory(strPfad);
             }
 
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Artikelexport(int iShopNr,string strExportID)
@@ -991,7 +991,7 @@ namespace MiroRo.DrareFen
                 Directory.CreateDirectory(strPfad);
             }
 
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Artikelexport_Verarbeitet(int iShopNr)
@@ -1004,7 +1004,7 @@ namespace MiroRo.DrareFen
                 Directory.CreateDirectory(strPfad);
             }
 
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Amazon_ASIN()
@@ -1015,7 +1015,7 @@ namespace MiroRo.DrareFen
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Artikelexport_StatusMultiID(int iShopNr)
@@ -1026,7 +1026,7 @@ namespace MiroRo.DrareFen
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Statusbericht(int iShopNr)
@@ -1037,7 +1037,7 @@ namespace MiroRo.DrareFen
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
         public static string getPfad_Statusbericht_Verarbeitet(int iShopNr)
@@ -1048,7 +1048,7 @@ namespace MiroRo.DrareFen
             {
                 Directory.CreateDirectory(strPfad);
             }
-            strPfad += @"\";
+            strPfad += Path.DirectorySeparatorChar;
             return strPfad;
         }
 
@@ -1385,7 +1385,7 @@ namespace MiroRo.DrareFen
             if (strFiles.Length > 0)
             {
                 string strTimestamp = DateTime.Now.ToString("yyyyMMdd_HHmmss");
-                string strPfadUpload = string.Format("{0}{1}\\", strExportOrdner, strTimestamp);
+                string strPfadUpload = string.Format("{0}{1}{2}", strExportOrdner, strTimestamp, Path.DirectorySeparatorChar);
                 Directory.CreateDirectory(strPfadUpload);
                 string strQuelldatei = string.Format("{0}Versandbestaetigung_{1}_IN.xml", strPfadUpload, strTimestamp);
                 string strAntwortdatei = string.Format("{0}Versandbestaetigung_{1}_OUT.txt", strPfadUpload, strTimestamp);
@@ -1472,7 +1472,7 @@ namespace MiroRo.DrareFen
                 {
                     // A failed send is archived as <timestamp>_FEHLER.zip next to the normal
                     // archives.
-                    strZipDateiname = string.Format("{0}\\{1}_FEHLER.zip", Path.GetDirectoryName(strZipDateiname), Path.GetFileNameWithoutExtension(strZipDateiname));
+                    strZipDateiname = Path.Combine(Path.GetDirectoryName(strZipDateiname), Path.GetFileNameWithoutExtension(strZipDateiname) + "_FEHLER.zip");
                 }
                 try
                 {

@@ -4137,6 +4137,8 @@ namespace MiroRo.DrareFen
 									bReturn = false;
 									break;
 								}
+								// A new kind gets the next free ID, the key it is read and changed by.
+								dBDatei.Put("ID", Saetze.NaechsteNr("VSRABATT", "ID"));
 							}
 							else
 							{

@@ -70,7 +70,12 @@ TABLES = {
                 ["GUTSTEMP", "GUTSTEMP", "KASSE+BELEGNR+POS", "", False, False, 0, False, False, False],
                 ["GUTSTEMP", "GUTSTGUT", "GUT_NUMMER+GUT_KASSE", "", False, False, 0, False, False, False],
                 ["WE_TEMP", "WE_TEMP", "KASSE+WE_NUMMER", "", False, False, 0, False, False, False],
-                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False]]),
+                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKAS", "FILIALE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKID", "ID", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKKN", "ART+IARTNR+KASSE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKDZ", "KASSE+DATUM+ZEIT+ART", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKVN", "ART+KASSE+IARTNR+VERSCHI_NR", "", False, False, 0, False, False, False]]),
     "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
     "DBUPDATE": (UPDATE_FIELDS, []),
     "DBUPCHEK": (UPDATE_FIELDS, []),
@@ -250,7 +255,7 @@ TABLES = {
                   ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0), ("ERFBENUTZ", "N", 4, 0), ("AZ", "C", 4, 0)], []),
     "PKT_POS": ([("ID", "C", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("GRIDX", "C", 2, 0),
                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
-    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 3, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
+    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
                 ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # issue 21: the article master, prices, stock, storage places, custom property values,
     # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
@@ -338,6 +343,15 @@ TABLES = {
                  ("WV_NUMMER", "C", 6, 0), ("ART", "C", 1, 0), ("VERSCHI_NR", "C", 14, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0),
                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
                  ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    # the transfers the mobile app books through the back office's till transfers (AI_KasseWV)
+    "WVIMPKAS": ([("ID", "C", 8, 0), ("KASSE", "C", 3, 0), ("VERSCHI_NR", "C", 12, 0), ("VERSNR_ORG", "C", 12, 0), ("NUMMER", "C", 10, 0),
+                  ("LAUFNR", "C", 3, 0), ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("FILIALE", "C", 3, 0), ("VONFILIALE", "C", 3, 0),
+                  ("ANFILIALE", "C", 3, 0), ("GROESSE", "C", 2, 0), ("GROESSETXT", "C", 5, 0), ("MENGE", "N", 5, 0), ("MENGE_ORG", "N", 5, 0),
+                  ("MENGE_SOLL", "N", 5, 0), ("MESOLL_ORG", "N", 5, 0), ("MENGE_GEBU", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("ART", "C", 2, 0), ("TRANS_ID", "C", 20, 0), ("PERSNR", "C", 4, 0), ("ALT_FIL1", "C", 3, 0), ("AF1_MENGE", "N", 5, 0),
+                  ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
+                  ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
+                  ("AZ", "C", 4, 0)], []),
 }
 
 # issue 20: index tags the master-data classes select
@@ -378,6 +392,8 @@ DICTIO_22 = [
     ("VKPROT", "VKPROT", "IARTNR+MANDANT+FILIALE+GRUPPE+VONDATUM"),
 ]
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in DICTIO_22)
+# issue 22: the client's prices in its own currency (MWAEHRUNG), as the price protocol reads them
+TABLES["MANPRGR"][0].extend(("MVK%d" % i, "N", 10, 2) for i in (1, 2, 3))
 
 # issue 21: index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [

@@ -187,10 +187,28 @@ namespace MiroRo.Artikel
 			return new[] { e.getLenLagerortFil(), e.getLenLagerortEtage(), e.getLenLagerortGang(), e.getLenLagerortRegal(), e.getLenLagerortFach() };
 		}
 		/// <summary>
+		/// The article's place in the warehouse strLager (a branch): its first place in ART_LAGR
+		/// there (LAGERFIL, or FILIALE where that is empty), else its storage location LAGERORT.
+		/// </summary>
+		public unsafe void getLagerort(string strLager, out string strLagrFil, out string strLagrEtage, out string strLagrGang, out string strLagrRegal, out string strLagrFach)
+		{
+			DBSatz p = Plaetze().Find(s => DBSatz.GleicheNr(s.GetTrim(s.GetTrim("lagerfil", false) != "" ? "lagerfil" : "filiale", false), strLager));
+			if (p == null)
+			{
+				TeileLagerort(getLagerort(false), out strLagrFil, out strLagrEtage, out strLagrGang, out strLagrRegal, out strLagrFach);
+				return;
+			}
+			strLagrFil = p.GetTrim("filiale", false);
+			strLagrEtage = p.GetTrim("etage", false);
+			strLagrGang = p.GetTrim("gang", false);
+			strLagrRegal = p.GetTrim("regal", false);
+			strLagrFach = p.GetTrim("fach", false);
+		}
+		/// <summary>
 		/// Splits a storage location text into branch, floor, aisle, shelf and bin by the lengths
 		/// the settings give (all parts empty when no split is set).
 		/// </summary>
-		public unsafe void getLagerort(string strLager, out string strLagrFil, out string strLagrEtage, out string strLagrGang, out string strLagrRegal, out string strLagrFach)
+		private static void TeileLagerort(string strLager, out string strLagrFil, out string strLagrEtage, out string strLagrGang, out string strLagrRegal, out string strLagrFach)
 		{
 			string[] t = new string[5];
 			int iPos = 0;
@@ -214,7 +232,7 @@ namespace MiroRo.Artikel
 		public unsafe bool getLagerort(out string strFiliale, out string strEtage, out string strGang, out string strRegal, out string strFach)
 		{
 			string s = getLagerort(false);
-			getLagerort(s, out strFiliale, out strEtage, out strGang, out strRegal, out strFach);
+			TeileLagerort(s, out strFiliale, out strEtage, out strGang, out strRegal, out strFach);
 			return s != "";
 		}
 

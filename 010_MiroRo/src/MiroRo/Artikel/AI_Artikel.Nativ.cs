@@ -74,7 +74,9 @@ namespace MiroRo.Artikel
 		{
 			if ((strIArtNr ?? "").Trim() == "")
 				return Lade(null);
-			return Lade(ArtikelTabellen.Erster("artikel", db => DBSatz.GleicheNr(db.GetStr("IARTNR"), strIArtNr)));
+			bool b = Lade(ArtikelTabellen.Erster("artikel", db => DBSatz.GleicheNr(db.GetStr("IARTNR"), strIArtNr)));
+			// a side article (000000) has no record: it keeps its number
+			return b || !IstNebenArtikelNr(strIArtNr.Trim()) ? b : Satz.Set("iartnr", strIArtNr.Trim(), false);
 		}
 		public unsafe bool loadWithIArtNr(int iArtNr) => loadWithIArtNr(iArtNr.ToString());
 		/// <summary>
@@ -595,9 +597,11 @@ namespace MiroRo.Artikel
 		/// </summary>
 		public unsafe void BerechMischEK() => throw new NotImplementedException("AI_Artikel.BerechMischEK");
 		/// <summary>
-		/// A side article (any size, no ARTIKEL record needed): where side articles stand is not
-		/// shown.
+		/// A side article: internal number 000000 without an ARTIKEL record, a sale without a
+		/// stock article whose size position is its article kind (ARTI_ART), as the tills and the
+		/// sales report book it.
 		/// </summary>
-		public unsafe bool IstNebenArtikel() => throw new NotImplementedException("AI_Artikel.IstNebenArtikel");
+		public unsafe bool IstNebenArtikel() => !IstPersistent(false) && IstNebenArtikelNr(Satz.GetTrim("iartnr", false));
+		private static bool IstNebenArtikelNr(string strIArtNr) => strIArtNr != "" && strIArtNr.Trim('0') == "";
 	}
 }

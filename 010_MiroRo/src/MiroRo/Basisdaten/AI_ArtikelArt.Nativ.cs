@@ -24,7 +24,15 @@ namespace MiroRo.Basisdaten
 				a[i] = new MiroRo.Basisdaten.AI_ArtikelArt(Nativ.Zeiger<CAI_ArtikelArt>(l[i]));
 			return a;
 		}
-		public unsafe string getText(bool bRefresh, int iLen) => Satz.GetTrim("text", bRefresh);
+		/// <summary>
+		/// The text as its field holds it (padded to the field width; the callers trim it), cut
+		/// to iLen characters where iLen is not negative.
+		/// </summary>
+		public unsafe string getText(bool bRefresh, int iLen)
+		{
+			string s = Satz.GetStr("text", bRefresh);
+			return iLen >= 0 && s.Length > iLen ? s.Substring(0, iLen) : s;
+		}
 		public unsafe static string getText(int lNo, bool bRefresh)
 		{
 			using (MiroRo.Basisdaten.AI_ArtikelArt a = getObject(lNo, bRefresh))

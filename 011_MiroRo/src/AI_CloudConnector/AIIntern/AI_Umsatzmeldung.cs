@@ -587,9 +587,9 @@ namespace MiroRo.AI_CloudConnector.AIIntern {
                         continue;
                     }
                 } else {
-                    // Substring(0, 20) throws if the text is shorter than 20 characters. The catch
-                    // in ermittleUmsatz then ends the whole run with
-                    // FEHLER_UMSATZMELDUNG_ERMITTLUNGDATEN.
+                    // The text comes padded to its field width; a kind without a record gives "",
+                    // and then Substring(0, 20) throws and the catch in ermittleUmsatz ends the
+                    // whole run with FEHLER_UMSATZMELDUNG_ERMITTLUNGDATEN.
                     oUmsatz.ArtikelNr = AI_ArtikelArt.getText(iGroessNr).Substring(0, 20).TrimEnd();
                 }
 

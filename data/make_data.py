@@ -70,7 +70,12 @@ TABLES = {
                 ["GUTSTEMP", "GUTSTEMP", "KASSE+BELEGNR+POS", "", False, False, 0, False, False, False],
                 ["GUTSTEMP", "GUTSTGUT", "GUT_NUMMER+GUT_KASSE", "", False, False, 0, False, False, False],
                 ["WE_TEMP", "WE_TEMP", "KASSE+WE_NUMMER", "", False, False, 0, False, False, False],
-                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False]]),
+                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKAS", "FILIALE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKID", "ID", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKKN", "ART+IARTNR+KASSE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKDZ", "KASSE+DATUM+ZEIT+ART", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKVN", "ART+KASSE+IARTNR+VERSCHI_NR", "", False, False, 0, False, False, False]]),
     "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
     "DBUPDATE": (UPDATE_FIELDS, []),
     "DBUPCHEK": (UPDATE_FIELDS, []),
@@ -250,7 +255,7 @@ TABLES = {
                   ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0), ("ERFBENUTZ", "N", 4, 0), ("AZ", "C", 4, 0)], []),
     "PKT_POS": ([("ID", "C", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("GRIDX", "C", 2, 0),
                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
-    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 3, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
+    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
                 ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # issue 21: the article master, prices, stock, storage places, custom property values,
     # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
@@ -338,6 +343,15 @@ TABLES = {
                  ("WV_NUMMER", "C", 6, 0), ("ART", "C", 1, 0), ("VERSCHI_NR", "C", 14, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0),
                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
                  ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    # the transfers the mobile app books through the back office's till transfers (AI_KasseWV)
+    "WVIMPKAS": ([("ID", "C", 8, 0), ("KASSE", "C", 3, 0), ("VERSCHI_NR", "C", 12, 0), ("VERSNR_ORG", "C", 12, 0), ("NUMMER", "C", 10, 0),
+                  ("LAUFNR", "C", 3, 0), ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("FILIALE", "C", 3, 0), ("VONFILIALE", "C", 3, 0),
+                  ("ANFILIALE", "C", 3, 0), ("GROESSE", "C", 2, 0), ("GROESSETXT", "C", 5, 0), ("MENGE", "N", 5, 0), ("MENGE_ORG", "N", 5, 0),
+                  ("MENGE_SOLL", "N", 5, 0), ("MESOLL_ORG", "N", 5, 0), ("MENGE_GEBU", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("ART", "C", 2, 0), ("TRANS_ID", "C", 20, 0), ("PERSNR", "C", 4, 0), ("ALT_FIL1", "C", 3, 0), ("AF1_MENGE", "N", 5, 0),
+                  ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
+                  ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
+                  ("AZ", "C", 4, 0)], []),
 }
 
 # issue 20: index tags the master-data classes select
@@ -378,6 +392,8 @@ DICTIO_22 = [
     ("VKPROT", "VKPROT", "IARTNR+MANDANT+FILIALE+GRUPPE+VONDATUM"),
 ]
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in DICTIO_22)
+# issue 22: the client's prices in its own currency (MWAEHRUNG), as the price protocol reads them
+TABLES["MANPRGR"][0].extend(("MVK%d" % i, "N", 10, 2) for i in (1, 2, 3))
 
 # issue 21: index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
@@ -600,6 +616,42 @@ TABLES.update({
                ("MAILUSER", "C", 40, 0), ("MAILPW", "C", 40, 0), ("MAILPORT", "N", 5, 0), ("MAILSSL", "L", 1, 0),
                ("VS_PLATTF", "C", 20, 0), ("VS_LASTRNR", "C", 10, 0), ("VS_IMPART", "N", 1, 0), ("VS_DTVKST", "C", 10, 0),
                ("VS_DTVKTO", "C", 10, 0), ("TRADEXID", "C", 20, 0), ("VS_FREMDPA", "N", 1, 0)], []),
+    # shipping parameters: the payment kinds (fixed, their texts edited), discount kinds, VAT per
+    # client and EU country, the countries and shops of a shipping method
+    "VSZALART": ([("ID", "C", 3, 0), ("POS", "C", 3, 0), ("TEXT", "C", 40, 0), ("HISBEZEICH", "C", 20, 0),
+                  ("NICHTAKTIV", "L", 1, 0), ("BEZAHLT", "L", 1, 0), ("FIBUNOEXPO", "L", 1, 0), ("FIBUDEBIT", "C", 10, 0),
+                  ("FIBUERLOES", "C", 10, 0), ("FIBUKOST", "C", 10, 0)],
+                 [["%03d" % i, "%03d" % i, t] + [None] * 7 for i, t in ((0, "Kasse"), (1, "Nachnahme"), (2, "Rechnung"),
+                  (3, "Kreditkarte"), (4, "Lastschrift"), (5, "Amazon PAY"), (6, "PayPal"), (7, "Vorkasse"), (8, "Gutschein"),
+                  (9, "Giropay"), (10, "Sofortüberweisung"), (11, "Bar"), (12, "Paymorrow"), (13, "ShopGate"), (14, "Billsafe"),
+                  (15, "AMAZON PAYMENTS"), (16, "SCHUHE.DE"), (99, "Überweisung"))]),
+    "VSRABATT": ([("ID", "C", 10, 0), ("NAME", "C", 40, 0), ("BEMERKUNG", "C", 60, 0), ("AUFSCHLAG", "L", 1, 0),
+                  ("PROZENT", "L", 1, 0), ("REDUZIERVK", "L", 1, 0), ("FIBUEXPORT", "L", 1, 0)], []),
+    "LAENMWST": ([("FIRMA", "C", 3, 0), ("LAND_ISO", "C", 2, 0), ("SATZNR", "C", 1, 0), ("PROZENT", "N", 5, 2)], []),
+    "VS_ARTLD": ([("ID_VS_ART", "C", 6, 0), ("ISO3166", "C", 3, 0), ("ISHOPNR", "C", 6, 0)], []),
+    # shipping picking: a run per station (ID = station), its positions, the carts of multi-order picking
+    "VSK_RUST": ([("ID", "C", 6, 0), ("LAGER", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ETAGE", "C", 2, 0), ("STATION", "C", 6, 0),
+                  ("STATUS", "C", 1, 0), ("FERTIG", "C", 1, 0), ("ANZ_ARTI", "N", 5, 0), ("MENGE_GES", "N", 6, 0),
+                  ("MENGEOFFEN", "N", 6, 0), ("LASTUSER", "C", 4, 0), ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0),
+                  ("WAGEN", "C", 10, 0)], []),
+    "VSP_RUST": ([("ID", "C", 6, 0), ("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("LAGR_FIL", "C", 3, 0),
+                  ("LAGR_ETAGE", "C", 2, 0), ("LAGR_GANG", "C", 2, 0), ("LAGR_REGAL", "C", 2, 0), ("LAGR_FACH", "C", 2, 0),
+                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0),
+                  ("ARTIKEL_NR", "C", 20, 0), ("GROESS_BEZ", "C", 6, 0), ("STATUS", "C", 1, 0), ("CONTAINER", "N", 3, 0)], []),
+    "VSK_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("STATION", "C", 6, 0), ("GEDRUCKT", "N", 1, 0)], []),
+    "VSP_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("CONTAINER", "N", 3, 0), ("RECHNR", "C", 10, 0),
+                  ("GEDRUCKT", "N", 1, 0)], []),
+    # Amazon feeds (TradeX): the seller data per shop and TradeX id, the state of each export (an
+    # export's status is sought by shop, id and export id joined, so an id fills its 10 characters)
+    "TXUSRDAT": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("SELLERID", "C", 20, 0), ("MULTCHANNR", "C", 20, 0),
+                  ("AMZTOKEN", "C", 60, 0), ("EXPMODARTI", "C", 1, 0)], []),
+    "TXSTATUS": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("EXPORTID", "C", 14, 0), ("DATEINAME", "C", 60, 0),
+                  ("UPDATEDAT", "C", 14, 0)] + [(k + f, t, l, 0) for k in ("ARTIKEL", "PREISE", "BESTAND")
+                  for f, t, l in (("EXP", "C", 1), ("ANZ", "N", 6), ("DAT", "C", 14), ("SID", "C", 20), ("STA", "N", 1))]
+                 + [("ERLEDIGT", "C", 14, 0)], []),
+    # shop categories and the categories of a shop
+    "ISHOPKAT": ([("NUMMER", "C", 6, 0), ("OBER_KATNR", "C", 6, 0), ("TEXT", "C", 60, 0), ("SPRACHE", "C", 2, 0)], []),
+    "ISHOPK2S": ([("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
 })
 
 # issue 23: the index tags of the mail-order tables.
@@ -609,7 +661,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSP_BEST", "VSP_BEST", "BESTNR+POS"), ("VSP_BEST", "VSP_BAID", "IARTNR+BESTNR+POS"),
     ("VST_BEST", "VST_BEST", "BESTNR+TYP"), ("VST_BEPO", "VST_BEPO", "BESTNR+POS+TYP"),
     ("VSK_RECH", "VSK_RN", "RECHNR"), ("VSK_RECH", "VSK_RDDA", "DTOS(RECHDAT)+RECHNR"),
-    ("VSK_RECH", "VSK_RRST", "STR(RUESTATUS,2)+RECHNR"), ("VSP_RECH", "VSP_RNP", "RECHNR+POS"),
+    ("VSK_RECH", "VSK_RRST", "STR(RUESTATUS,1)+RECHNR"), ("VSP_RECH", "VSP_RNP", "RECHNR+POS"),
     ("VST_RECH", "VST_RECH", "RECHNR+TYP"), ("VST_REPO", "VST_REPO", "RECHNR+POS+TYP"),
     ("VSK_LIEF", "VSK_LN", "LIEFNR"), ("VSP_LIEF", "VSP_LNP", "LIEFNR+POS"), ("VST_LIEF", "VST_LIEF", "LIEFNR+TYP"),
     ("VST_LIPO", "VST_LIPO", "LIEFNR+POS+TYP"), ("VSK_GUTS", "VSK_GNP", "BESTNR+GUTSNR"),
@@ -621,7 +673,14 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
     ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
     ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"),
-    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"))])
+    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"), ("VSZALART", "VSZALART", "ID"), ("VSRABATT", "VSRABATT", "ID"),
+    ("LAENMWST", "LAENMWST", "FIRMA+LAND_ISO+SATZNR"), ("VS_ARTLD", "VS_ARTLD", "ID_VS_ART+ISO3166"),
+    ("VS_ARTLD", "VS_ARTLL", "ISO3166+ISHOPNR"), ("VSK_RUST", "VSK_RUST", "ID"), ("VSP_RUST", "VSP_RUST", "ID+RECHNR+POS"),
+    ("VSP_RUST", "VSP_RURP", "RECHNR+POS"), ("VSP_RUST", "VSP_RULO", "IARTNR+GROESSE"),
+    ("VSK_RWGN", "VSK_RWGN", "STR(GEDRUCKT,1)+WAGEN"), ("VSP_RWGN", "VSP_RWGN", "RECHNR"),
+    ("VSP_RWGN", "VSP_RWTC", "WAGEN+TIMESTAMP+STR(CONTAINER,3)"), ("TXUSRDAT", "TXUSRDAT", "ISHOPNR+TRADEXID"),
+    ("TXSTATUS", "TXSTATUS", "ISHOPNR+TRADEXID+EXPORTID"), ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
+    ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
 
 # issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017) and a

@@ -683,17 +683,22 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
 
-# issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017) and a
-# client's branches and company to choose from.
+# issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017), a
+# client's branches (001 comes from make_update_data.py) and company to choose from, the texts the
+# back office's settings parse.
 TABLES.update({
     "BENUTZER": ([("BENUTZNR", "N", 4, 0), ("NAME", "C", 30, 0), ("PERSNR", "C", 6, 0), ("PASSWORT", "C", 20, 0),
                   ("MANDANT", "C", 2, 0), ("FILIALEN", "C", 60, 0)],
                  [[1, "Verwaltung", "", "", "01", "001,002,003"]]),
     "BENUMAND": ([("BENUTZER", "N", 4, 0), ("MANDANT", "C", 2, 0)], []),
 })
+# the goods-in overdelivery modes the back office's settings list (text 2/24/19-24, each led by its mode number)
+TABLES["HISTEXT"][1].extend([[2, 24, 19 + i, t] for i, t in enumerate((
+    "00 - OhneDispo", "01 - AeltesteDispo", "02 - NeuesteDispo", "03 - GenaueDispomenge",
+    "10 - AeltesteDispoOderOhneDispo", "20 - NeuesteDispoOderOhneDispo"))])
 TABLES["FIRMEN"][1].extend([["001", "Schuhhaus Muster GmbH"] + [None] * 25])
 TABLES["FILIALEN"][1].extend([[nr, kurz, name] + [None] * 10 + ["001"] + [None] * 14 for nr, kurz, name in (
-    ("001", "Zentrale", "Zentrale"), ("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
+    ("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 
 
 def mem_file(path, variables):

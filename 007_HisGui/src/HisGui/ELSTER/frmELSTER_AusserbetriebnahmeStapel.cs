@@ -82,12 +82,12 @@ namespace HisGui.ELSTER
                 // Pads the register-and-name part to the widest such part so that " / Fil" lines
                 // up across rows; this only aligns because the list box uses the monospaced
                 // Courier New.
-                for (int i=0; i<lbAuswahlKassen.Items.Count; i++)
+                for (int i=0; i<lbListBox.Items.Count; i++)
                 {
-                    sZeile = lbAuswahlKassen.Items[i].ToString();
+                    sZeile = lbListBox.Items[i].ToString();
                     iNr = sZeile.IndexOf(" / Fil");
                     sZeile = sZeile.Substring(0, iNr).PadRight(iLenTrennNameNr) + sZeile.Substring(iNr);
-                    lbAuswahlKassen.Items[i] = sZeile;
+                    lbListBox.Items[i] = sZeile;
                 }
             }
 

@@ -405,6 +405,7 @@ namespace HisGui.Prozentnachlass
 
 			this.tabControlProz.SelectedIndex = System.Convert.ToInt32(MiroRo.MiroRoNET.GetIni(strSektion, "ProzTab", "0", strIniDatei));
 			
+			this.uneProz.Value = System.Convert.ToDouble(MiroRo.MiroRoNET.GetIni(strSektion, "Prozentwert", "0", strIniDatei));
 			this.uneMenge1.Value = System.Convert.ToInt32(MiroRo.MiroRoNET.GetIni(strSektion, "Menge1", "0", strIniDatei));
 			this.uneProz1.Value = System.Convert.ToDouble(MiroRo.MiroRoNET.GetIni(strSektion, "Prozentwert1", "0", strIniDatei));
 			this.uneMenge2.Value = System.Convert.ToInt32(MiroRo.MiroRoNET.GetIni(strSektion, "Menge2", "0", strIniDatei));
@@ -428,8 +429,7 @@ namespace HisGui.Prozentnachlass
 		}
 
 		/// <summary>
-		/// Writes the single-percentage value under "Prozentwert", but leseINI never reads that key
-		/// back.
+		/// Writes the single-percentage value under "Prozentwert", where leseINI reads it back.
 		/// </summary>
 		private void schreibeINI()
 		{

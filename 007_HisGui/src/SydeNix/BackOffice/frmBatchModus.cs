@@ -90,7 +90,7 @@ namespace HisGui.BackOffice
         {
             InitializeComponent();
 
-            m_bMeldungenUnterdruecken = bMeldungenAnzeigen;
+            m_bMeldungenUnterdruecken = !bMeldungenAnzeigen;
             m_vstrVorgangliste = vstrAufrufliste;
         }
 
@@ -756,6 +756,7 @@ namespace HisGui.BackOffice
             public void run(BackgroundWorker worker, DoWorkEventArgs e)
             {
                 int iTage = -1;
+                int iTageWert;
                 string strDatum;
 
                 switch (m_vstrParameter[0].ToUpper())
@@ -1299,14 +1300,15 @@ namespace HisGui.BackOffice
                             {
                                 for (int i = 1; i < m_vstrParameter.Count(); i++)
                                 {
-                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTage))
+                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTageWert))
                                     {
+                                        iTage = iTageWert;
                                         break;
                                     }
                                 }
                             }
-                            // The fallback comes from the INI setting only when no TAGE value was
-                            // given. A TAGE value that does not parse counts as 0.
+                            // The fallback comes from the INI setting when no TAGE value was
+                            // given or none parses.
                             if (iTage < 0)
                             {
                                 iTage = m_HISBackOfficeToolSettings.LoeschTageGebuchteVerkaeufe;
@@ -1321,8 +1323,9 @@ namespace HisGui.BackOffice
                             {
                                 for (int i = 1; i < m_vstrParameter.Count(); i++)
                                 {
-                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTage))
+                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTageWert))
                                     {
+                                        iTage = iTageWert;
                                         break;
                                     }
                                 }
@@ -1341,8 +1344,9 @@ namespace HisGui.BackOffice
                             {
                                 for (int i = 1; i < m_vstrParameter.Count(); i++)
                                 {
-                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTage))
+                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTageWert))
                                     {
+                                        iTage = iTageWert;
                                         break;
                                     }
                                 }
@@ -1413,8 +1417,9 @@ namespace HisGui.BackOffice
                             {
                                 for (int i = 1; i < m_vstrParameter.Count(); i++)
                                 {
-                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTage))
+                                    if (m_vstrParameter[i].ToUpper().StartsWith("TAGE=") && m_vstrParameter[i].Length > 5 && Int32.TryParse(m_vstrParameter[i].Substring(m_vstrParameter[i].IndexOf("=") + 1), out iTageWert))
                                     {
+                                        iTage = iTageWert;
                                         break;
                                     }
                                 }

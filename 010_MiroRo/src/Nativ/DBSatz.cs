@@ -291,9 +291,22 @@ internal sealed class DBSatzListe : NativObjekt
 	public readonly string Tabelle;
 	private List<DBSatz> m_Saetze;
 
+	// Every list made, so that dropping the cached collections reaches the lists the classes
+	// keep themselves.
+	private static readonly List<DBSatzListe> s_Alle = new List<DBSatzListe>();
+
 	public DBSatzListe(string strTabelle)
 	{
 		Tabelle = strTabelle;
+		lock (s_Alle)
+			s_Alle.Add(this);
+	}
+
+	public static void VerwirfAlle()
+	{
+		lock (s_Alle)
+			foreach (DBSatzListe l in s_Alle)
+				l.Verwirf();
 	}
 
 	public List<DBSatz> Saetze(bool bRefresh)

@@ -119,6 +119,7 @@ internal static unsafe partial class Module1
 	{
 		foreach (DBSatzListe l in new[] { s_ArtikelAttribute, s_Filialen, s_ArtikelArten, s_Groessen, s_Konten, s_IShops })
 			l.Verwirf();
+		DBSatzListe.VerwirfAlle();
 	}
 
 	public static List<DBSatz> Liste(void* pColl, bool bRefresh) => Nativ.Objekt<DBSatzListe>(pColl).Saetze(bRefresh);
@@ -160,5 +161,16 @@ internal static unsafe partial class Module1
 	public static int eng() => throw new NotImplementedException("Module1.eng (AI_Personal.LenNummer)");
 	public static int cxg() => throw new NotImplementedException("Module1.cxg (AI_DrareFen.LenShopNummer)");
 	public static int irs() => throw new NotImplementedException("Module1.irs (AI_Fedas.LenFedasNr)");
-	public static NativeChar* gza(int iRechtsForm) => throw new NotImplementedException("Module1.gza (AI_Firma.getRechtsFormText)");
+
+	// The legal forms of the companies: RECHTSFO (NUMMER, TEXT).
+	private static readonly DBSatzListe s_Rechtsformen = new DBSatzListe("rechtsfo");
+
+	/// <summary>
+	/// The text of a legal form; empty for a number the table does not hold.
+	/// </summary>
+	public static NativeChar* gza(int iRechtsForm)
+	{
+		DBSatz satz = s_Rechtsformen.SucheNr("nummer", iRechtsForm, false);
+		return (NativeChar*)Nativ.Text(satz == null ? "" : satz.GetTrim("text", false));
+	}
 }

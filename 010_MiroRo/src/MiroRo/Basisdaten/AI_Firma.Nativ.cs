@@ -39,7 +39,7 @@ namespace MiroRo.Basisdaten
 		public unsafe string getOrt(bool bRefresh) => Satz.GetTrim("ort", bRefresh);
 		public unsafe string getStrasse(bool bRefresh) => Satz.GetTrim("strasse", bRefresh);
 		public unsafe string getTelefon(bool bRefresh) => Satz.GetTrim("telefon", bRefresh);
-		public unsafe string getILN(bool bRefresh) => throw new NotImplementedException("AI_Firma.getILN");
+		public unsafe string getILN(bool bRefresh) => Satz.GetTrim("iln", bRefresh);
 		public unsafe string getEV_Nr(bool bRefresh) => throw new NotImplementedException("AI_Firma.getEV_Nr");
 		public unsafe string getUStID(bool bRefresh) => throw new NotImplementedException("AI_Firma.getUStID");
 		public unsafe string getMandant(bool bRefresh) => Satz.GetTrim("mandant", bRefresh);
@@ -47,39 +47,51 @@ namespace MiroRo.Basisdaten
 		public unsafe int getVersandXMLExport(bool bRefresh) => throw new NotImplementedException("AI_Firma.getVersandXMLExport");
 		public unsafe string getECC_ID(bool bRefresh) => throw new NotImplementedException("AI_Firma.getECC_ID");
 		public unsafe string getECC_Passwort(bool bRefresh) => throw new NotImplementedException("AI_Firma.getECC_Passwort");
-		public unsafe int getRechtsForm(bool bRefresh) => throw new NotImplementedException("AI_Firma.getRechtsForm");
-		public unsafe string getRechtsFormText(bool bRefresh) => throw new NotImplementedException("AI_Firma.getRechtsFormText");
+		public unsafe int getRechtsForm(bool bRefresh) => Satz.GetInt("rechtsform", bRefresh);
+		public unsafe string getRechtsFormText(bool bRefresh) => getRechtsFormText(getRechtsForm(bRefresh));
 		public unsafe string getW_IdNr(bool bRefresh) => throw new NotImplementedException("AI_Firma.getW_IdNr");
-		public unsafe string getElsterSteuerNr(bool bRefresh) => throw new NotImplementedException("AI_Firma.getElsterSteuerNr");
-		public unsafe bool getIstNatuerlichePerson(bool bRefresh) => throw new NotImplementedException("AI_Firma.getIstNatuerlichePerson");
-		public unsafe string getNatPersIdNr(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersIdNr");
-		public unsafe int getNatPersAnrede(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersAnrede");
-		public unsafe string getNatPersAnredeText(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersAnredeText");
-		public unsafe string getNatPersVorname(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersVorname");
-		public unsafe string getNatPersNachname(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersNachname");
-		public unsafe string getNatPersNamenszusatz(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersNamenszusatz");
-		public unsafe System.DateTime getNatPersGeburtsdatum(bool bRefresh) => throw new NotImplementedException("AI_Firma.getNatPersGeburtsdatum");
+		public unsafe string getElsterSteuerNr(bool bRefresh) => Satz.GetTrim("el_stnr", bRefresh);
+		public unsafe bool getIstNatuerlichePerson(bool bRefresh) => Satz.GetBool("nat_pers", bRefresh);
+		public unsafe string getNatPersIdNr(bool bRefresh) => Satz.GetTrim("np_idnr", bRefresh);
+		public unsafe int getNatPersAnrede(bool bRefresh) => Satz.GetInt("np_anrede", bRefresh);
+		/// <summary>
+		/// The salutation as the ELSTER export names codes 1 to 3; other codes have no text.
+		/// </summary>
+		public unsafe string getNatPersAnredeText(bool bRefresh)
+		{
+			switch (getNatPersAnrede(bRefresh))
+			{
+				case 1: return "Herr";
+				case 2: return "Frau";
+				case 3: return "Divers";
+			}
+			return "";
+		}
+		public unsafe string getNatPersVorname(bool bRefresh) => Satz.GetTrim("np_vorname", bRefresh);
+		public unsafe string getNatPersNachname(bool bRefresh) => Satz.GetTrim("np_nachnam", bRefresh);
+		public unsafe string getNatPersNamenszusatz(bool bRefresh) => Satz.GetTrim("np_namzus", bRefresh);
+		public unsafe System.DateTime getNatPersGeburtsdatum(bool bRefresh) => Satz.GetDatum("np_gebdat", bRefresh);
 		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => throw new NotImplementedException("AI_Firma.setNummer");
 		public unsafe bool setName1(string strName1, bool bWrite) => Satz.Set("name1", strName1, bWrite);
 		public unsafe bool setName2(string strName2, bool bWrite) => Satz.Set("name2", strName2, bWrite);
 		public unsafe bool setStrasse(string strStrasse, bool bWrite) => Satz.Set("strasse", strStrasse, bWrite);
 		public unsafe bool setPLZ(string strPLZ, bool bWrite) => Satz.Set("plz", strPLZ, bWrite);
 		public unsafe bool setOrt(string strOrt, bool bWrite) => Satz.Set("ort", strOrt, bWrite);
-		public unsafe bool setILN(string strILN, bool bWrite) => throw new NotImplementedException("AI_Firma.setILN");
+		public unsafe bool setILN(string strILN, bool bWrite) => Satz.Set("iln", strILN, bWrite);
 		public unsafe bool setEV_NR(string strEV_NR, bool bWrite) => throw new NotImplementedException("AI_Firma.setEV_NR");
 		public unsafe bool setMandant(string strMandant, bool bWrite) => Satz.Set("mandant", strMandant, bWrite);
 		public unsafe bool setECC_ID(string strECC_ID, bool bWrite) => throw new NotImplementedException("AI_Firma.setECC_ID");
 		public unsafe bool setECC_Passwort(string strECC_Passwort, bool bWrite) => throw new NotImplementedException("AI_Firma.setECC_Passwort");
-		public unsafe bool setRechtsForm(int lRechtsForm, bool bWrite) => throw new NotImplementedException("AI_Firma.setRechtsForm");
+		public unsafe bool setRechtsForm(int lRechtsForm, bool bWrite) => Satz.Set("rechtsform", lRechtsForm, bWrite);
 		public unsafe bool setW_IdNr(string strW_IdNr, bool bWrite) => throw new NotImplementedException("AI_Firma.setW_IdNr");
-		public unsafe bool setElsterSteuerNr(string strElsterSteuerNr, bool bWrite) => throw new NotImplementedException("AI_Firma.setElsterSteuerNr");
-		public unsafe bool setIstNatuerlichePerson(bool bIstNatuerlichePerson, bool bWrite) => throw new NotImplementedException("AI_Firma.setIstNatuerlichePerson");
-		public unsafe bool setNatPersIdNr(string strNatPersIdNr, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersIdNr");
-		public unsafe bool setNatPersAnrede(int iNatPersAnrede, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersAnrede");
-		public unsafe bool setNatPersVorname(string strNatPersVorname, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersVorname");
-		public unsafe bool setNatPersNachname(string strNatPersNachname, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersNachname");
-		public unsafe bool setNatPersNamenszusatz(string strNatPersNamenszusatz, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersNamenszusatz");
-		public unsafe bool setNatPersGeburtsdatum(System.DateTime dtNatPersGeburtsdatum, bool bWrite) => throw new NotImplementedException("AI_Firma.setNatPersGeburtsdatum");
+		public unsafe bool setElsterSteuerNr(string strElsterSteuerNr, bool bWrite) => Satz.Set("el_stnr", strElsterSteuerNr, bWrite);
+		public unsafe bool setIstNatuerlichePerson(bool bIstNatuerlichePerson, bool bWrite) => Satz.Set("nat_pers", bIstNatuerlichePerson, bWrite);
+		public unsafe bool setNatPersIdNr(string strNatPersIdNr, bool bWrite) => Satz.Set("np_idnr", strNatPersIdNr, bWrite);
+		public unsafe bool setNatPersAnrede(int iNatPersAnrede, bool bWrite) => Satz.Set("np_anrede", iNatPersAnrede, bWrite);
+		public unsafe bool setNatPersVorname(string strNatPersVorname, bool bWrite) => Satz.Set("np_vorname", strNatPersVorname, bWrite);
+		public unsafe bool setNatPersNachname(string strNatPersNachname, bool bWrite) => Satz.Set("np_nachnam", strNatPersNachname, bWrite);
+		public unsafe bool setNatPersNamenszusatz(string strNatPersNamenszusatz, bool bWrite) => Satz.Set("np_namzus", strNatPersNamenszusatz, bWrite);
+		public unsafe bool setNatPersGeburtsdatum(System.DateTime dtNatPersGeburtsdatum, bool bWrite) => Satz.Set("np_gebdat", dtNatPersGeburtsdatum, bWrite);
 		public unsafe bool checkSteuerNummern(bool bRefresh) => throw new NotImplementedException("AI_Firma.checkSteuerNummern");
 		public unsafe bool istGueltig() => Satz != null && Satz.IstGueltig;
 		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Firma.getLenNummer");

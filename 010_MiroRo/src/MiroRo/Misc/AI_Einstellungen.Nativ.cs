@@ -34,7 +34,19 @@ namespace MiroRo.Misc
 			Nativ.Freigeben(this.m_pEinstellungen);
 			this.m_pEinstellungen = null;
 		}
-		public unsafe int AI_Einstellungen_getMaxGroesse(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getMaxGroesse");
+		/// <summary>
+		/// The number of sizes a size grid holds: the fields GR1 ... GRn of GROESSEN.
+		/// </summary>
+		public unsafe int AI_Einstellungen_getMaxGroesse(CAI_Einstellungen* m_pEinstellungen, bool bRefresh)
+		{
+			using (DBDatei db = DBSatz.Oeffne("GROESSEN"))
+			{
+				int n = 0;
+				while (db.GetFeldPos("GR" + (n + 1)) > 0)
+					n++;
+				return n;
+			}
+		}
 		public unsafe bool AI_Einstellungen_getFedas(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFedas");
 		public unsafe bool AI_Einstellungen_getEASWrpGleichHISWgrp(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getEASWrpGleichHISWgrp");
 		public unsafe bool AI_Einstellungen_getMinusBestand(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getMinusBestand");
@@ -109,8 +121,14 @@ namespace MiroRo.Misc
 		public unsafe bool AI_Einstellungen_setOptica(CAI_Einstellungen* m_pEinstellungen, bool bOpticaSystem) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_setOptica");
 		public unsafe int AI_Einstellungen_getAbschlussJahr(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussJahr");
 		public unsafe int AI_Einstellungen_getAbschlussMonat(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getAbschlussMonat");
-		public static int LenKundenNr => throw new NotImplementedException("AI_Einstellungen.LenKundenNr");
-		public unsafe int AI_Einstellungen_getPersonalLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getPersonalLen");
+		/// <summary>
+		/// The length of a customer number: the width of KUNDEN.NUMMER.
+		/// </summary>
+		public static int LenKundenNr => DBCode.DBGetFeldLen("KUNDEN", "NUMMER");
+		/// <summary>
+		/// The length of a staff number: the width of PERSONAL.NUMMER.
+		/// </summary>
+		public unsafe int AI_Einstellungen_getPersonalLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => DBCode.DBGetFeldLen("PERSONAL", "NUMMER");
 		public unsafe int AI_Einstellungen_getArtikelLen(CAI_Einstellungen* m_pEinstellungen) => DBMem.GetMemInt("ARTIKNR.MEM", "A_GESLEN");
 		public unsafe int AI_Einstellungen_getFilialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFilialLen");
 		public unsafe int AI_Einstellungen_getFestBestellFiliale(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => throw new NotImplementedException("AI_Einstellungen.AI_Einstellungen_getFestBestellFiliale");

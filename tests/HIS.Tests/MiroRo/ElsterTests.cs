@@ -17,16 +17,16 @@ namespace HIS.Tests.MiroRo
 			Tag("DSHTSSAM", "DSHTSSAD", "KASSE+BON_ID_DAT"))
 		{
 			Tab("FIRMEN", new[] { F("NUMMER", 'C', 2), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 5), F("ORT", 'C', 30),
-				F("LAND", 'C', 3), F("EL_STNR", 'C', 20), F("NAT_PERS", 'L', 1), F("RECHTSFORM", 'N', 3) },
+				F("LAND", 'C', 3), F("ELST_STNR", 'C', 20), F("NAT_PERSON", 'L', 1), F("RECHTSFORM", 'N', 3) },
 				t => { t.Put("NUMMER", "01"); t.Put("NAME1", "Schuhhaus Berg"); t.Put("STRASSE", "Marktplatz 12a"); t.Put("PLZ", "80331");
-					t.Put("ORT", "München"); t.Put("LAND", "DE"); t.Put("EL_STNR", "9181081508155"); t.Put("RECHTSFORM", 120); });
+					t.Put("ORT", "München"); t.Put("LAND", "DE"); t.Put("ELST_STNR", "9181081508155"); t.Put("RECHTSFORM", 120); });
 			Tab("RECHTSFO", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 60) }, t => { t.Put("NUMMER", 120); t.Put("TEXT", "Einzelhandel GmbH"); });
 			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 5), F("ORT", 'C', 30), F("LAND", 'C', 3), F("FIRMA", 'C', 2) },
 				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Innenstadt"); t.Put("STRASSE", "Kaufingerstr. 3"); t.Put("PLZ", "80331"); t.Put("ORT", "München"); t.Put("FIRMA", "01"); });
-			Tab("FILSTAT", new[] { F("KASSE", 'C', 2), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("UEB_ART", 'C', 1), F("ANSCH_DAT", 'C', 8),
-				F("INBETR_DAT", 'C', 8), F("TSE_ID", 'N', 4), F("TSE_SERNR", 'C', 90) },
-				t => { t.Put("KASSE", "01"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse 1"); t.Put("UEB_ART", "I"); t.Put("ANSCH_DAT", "20230102"); t.Put("INBETR_DAT", "20230105"); t.Put("TSE_ID", 1); t.Put("TSE_SERNR", "c2VyaWFsMQ=="); },
-				t => { t.Put("KASSE", "02"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse 2"); t.Put("UEB_ART", "I"); t.Put("ANSCH_DAT", "20230301"); t.Put("INBETR_DAT", "20230302"); });
+			Tab("FILSTAT", new[] { F("KASSE", 'C', 2), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("UEB_ART", 'C', 1), F("ANSCHAFFDT", 'C', 8),
+				F("INBETR_DAT", 'C', 8), F("TSEID", 'N', 4), F("TSE_SERNR", 'C', 90) },
+				t => { t.Put("KASSE", "01"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse 1"); t.Put("UEB_ART", "I"); t.Put("ANSCHAFFDT", "20230102"); t.Put("INBETR_DAT", "20230105"); t.Put("TSEID", 1); t.Put("TSE_SERNR", "c2VyaWFsMQ=="); },
+				t => { t.Put("KASSE", "02"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse 2"); t.Put("UEB_ART", "I"); t.Put("ANSCHAFFDT", "20230301"); t.Put("INBETR_DAT", "20230302"); });
 			Tab("DSHKASAM", new[] { F("KASSE", 'C', 2), F("Z_NR_AB", 'C', 8), F("Z_NR_DATUM", 'C', 8), F("SERIENNR", 'C', 30), F("BRAND", 'C', 30), F("MODELL", 'C', 30) },
 				t => { t.Put("KASSE", "01"); t.Put("Z_NR_AB", "1"); t.Put("Z_NR_DATUM", "20230105"); t.Put("SERIENNR", "SN-0001"); t.Put("BRAND", "Kassenbau"); t.Put("MODELL", "K100"); },
 				t => { t.Put("KASSE", "02"); t.Put("Z_NR_AB", "1"); t.Put("Z_NR_DATUM", "20230302"); t.Put("SERIENNR", "SN-0002"); t.Put("BRAND", "Kassenbau"); t.Put("MODELL", "K200"); });

@@ -223,7 +223,7 @@ TABLES = {
     "WARGRP": ([("NUMMER", "C", 4, 0), ("TEXT", "C", 30, 0), ("ETART", "N", 3, 0), ("ARTIART", "N", 3, 0),
                 ("EAS_WGRP", "C", 30, 0)], []),
     "ZIELGRP": ([("NUMMER", "C", 2, 0), ("TEXT", "C", 30, 0)], []),
-    "SAISON": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("VON", "D", 8, 0), ("BIS", "D", 8, 0),
+    "SAISONS": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("VON", "D", 8, 0), ("BIS", "D", 8, 0),
                 ("STD_SAISON", "C", 30, 0)], []),
     "FARBEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("EAS_FARBE", "C", 30, 0)], []),
     "FORMEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0)], []),

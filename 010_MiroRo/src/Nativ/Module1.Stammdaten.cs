@@ -17,7 +17,7 @@ internal static unsafe partial class Module1
 	public static readonly DBSatzListe Lieferanten = new DBSatzListe("lieferer");
 	public static readonly DBSatzListe Warengruppen = new DBSatzListe("wargrp");
 	public static readonly DBSatzListe Zielgruppen = new DBSatzListe("zielgrp");
-	public static readonly DBSatzListe Saisons = new DBSatzListe("saison");
+	public static readonly DBSatzListe Saisons = new DBSatzListe("saisons");
 	public static readonly DBSatzListe Farben = new DBSatzListe("farben");
 	public static readonly DBSatzListe Formen = new DBSatzListe("formen");
 	public static readonly DBSatzListe Weiten = new DBSatzListe("weiten");

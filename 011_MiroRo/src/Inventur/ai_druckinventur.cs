@@ -171,6 +171,7 @@ namespace MiroRo.Inventur
 						string strIndex = $"{{0:D0{WINVBWRT.GetFeldLen("ID")}}}";
 						if (WINVBWRT.HISSeek(string.Format(strIndex, m_InvBewertung.getId())) == DBCode.__r4success)
 						{
+							m_AUS_WINVBWRT.NeuAppend();
 							m_AUS_WINVBWRT.copyRecord(WINVBWRT);
 							m_AUS_WINVBWRT.close();
 						}

@@ -88,7 +88,7 @@ namespace HIS.Tests.MiroRo
 			Tabelle(m_strDbf + "ARTATTRI", new[] { F("KENNUNG", 'N', 6), F("TEXT", 'C', 60), F("KURZ", 'C', 10), F("AKTIV", 'L', 1) },
 				t => { t.Put("KENNUNG", (int)ARTIKEL_ATTRIBUTE.aaAttributNameSaison); t.Put("TEXT", "Saison"); t.Put("AKTIV", true); },
 				t => { t.Put("KENNUNG", (int)ARTIKEL_ATTRIBUTE.aaAttributNameMat); t.Put("TEXT", "Obermaterial"); t.Put("AKTIV", false); });
-			Tabelle(m_strDbf + "SAISON", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30), F("VON", 'D', 8), F("BIS", 'D', 8) },
+			Tabelle(m_strDbf + "SAISONS", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30), F("VON", 'D', 8), F("BIS", 'D', 8) },
 				t => { t.Put("NUMMER", 0); t.Put("TEXT", "laufende Saison"); },
 				t => { t.Put("NUMMER", 2); t.Put("TEXT", "Winter"); t.PutDatum("VON", new DateTime(2025, 10, 1)); t.PutDatum("BIS", new DateTime(2026, 3, 31)); },
 				t => { t.Put("NUMMER", 1); t.Put("TEXT", "Sommer"); t.PutDatum("VON", new DateTime(2025, 4, 1)); t.PutDatum("BIS", new DateTime(2025, 9, 30)); });

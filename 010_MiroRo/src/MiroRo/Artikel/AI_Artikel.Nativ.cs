@@ -584,7 +584,24 @@ namespace MiroRo.Artikel
 		/// The season of the article as of a date: which season numbering (AI_Saison's current,
 		/// last and before-last season) it answers in is not shown.
 		/// </summary>
-		public unsafe int getSaison(System.DateTime dtStichTag) => throw new NotImplementedException("AI_Artikel.getSaison(DateTime)");
+		/// <summary>
+		/// The article's season as seen on the day: AKTSAISON for the season whose VON-BIS span
+		/// holds the day, VORSAISON and VORVORSAISON for the two that start before it (seasons in
+		/// order of VON), else the article's own season number.
+		/// </summary>
+		public unsafe int getSaison(System.DateTime dtStichTag)
+		{
+			int iSaison = getSaison(false);
+			List<AI_Saison> l = new List<AI_Saison>(AI_Saison.getObjList());
+			l.RemoveAll(s => s.getVonDatum() == DateTime.MinValue);
+			l.Sort((x, y) => x.getVonDatum().CompareTo(y.getVonDatum()));
+			int iAkt = l.FindIndex(s => s.getNr() == AI_Saison.getSaison(dtStichTag));
+			int[] vRelativ = { AI_Saison.AKTSAISON, AI_Saison.VORSAISON, AI_Saison.VORVORSAISON };
+			for (int i = 0; iAkt >= 0 && i < vRelativ.Length && iAkt - i >= 0; i++)
+				if (l[iAkt - i].getNr() == iSaison)
+					return vRelativ[i];
+			return iSaison;
+		}
 		/// <summary>
 		/// The price validities (AI_PreisGueltigkeit) of a client: no list of them and no table is
 		/// named.

@@ -9,7 +9,7 @@ namespace MiroRo.Basisdaten
 		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pSaison);
 		public unsafe AI_Saison()
 		{
-			this.m_pSaison = Nativ.Zeiger<CAI_Saison>(new DBSatz("saison"));
+			this.m_pSaison = Nativ.Zeiger<CAI_Saison>(new DBSatz("saisons"));
 		}
 		public unsafe void OnFinalize()
 		{

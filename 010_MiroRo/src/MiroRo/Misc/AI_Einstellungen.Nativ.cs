@@ -244,7 +244,7 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getLenEASWarenGrpNr(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => IniInt("LenEASWarenGrpNr");
 		public unsafe int AI_Einstellungen_getLenFarbNr(CAI_Einstellungen* m_pEinstellungen) => TaldeVik.DBCode.DBGetFeldLen("farben", "nummer");
 		public unsafe int AI_Einstellungen_getAnzFarben(CAI_Einstellungen* m_pEinstellungen) => Module1.Farben.Saetze(false).Count;
-		public unsafe int AI_Einstellungen_getLenSaisonNr(CAI_Einstellungen* m_pEinstellungen) => TaldeVik.DBCode.DBGetFeldLen("saison", "nummer");
+		public unsafe int AI_Einstellungen_getLenSaisonNr(CAI_Einstellungen* m_pEinstellungen) => TaldeVik.DBCode.DBGetFeldLen("saisons", "nummer");
 		public unsafe int AI_Einstellungen_getAnzSaisons(CAI_Einstellungen* m_pEinstellungen) => Module1.Saisons.Saetze(false).Count;
 		public unsafe int AI_Einstellungen_getLenArtikelArtenNr(CAI_Einstellungen* m_pEinstellungen) => IniInt("LenArtikelArtenNr");
 		public unsafe int AI_Einstellungen_getAnzArtikelArten(CAI_Einstellungen* m_pEinstellungen) => Module1.Liste(Module1.ArtikelArtColl(), false).Count;

@@ -396,7 +396,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                         strFiliale = "";
                         strMandant = "";
                         sys_Landessprache = "";
@@ -575,7 +575,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                     
                         iPos++;
 
@@ -1603,7 +1603,7 @@ namespace MiroRo.BackOffice
                         foreach (string strDatei in strDateien)
                         {
                             strProtokoll = "";
-                            strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                            strDateiname = Path.GetFileName(strDatei);
 
                             iPos++;
 

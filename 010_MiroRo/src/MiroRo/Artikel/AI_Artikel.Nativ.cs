@@ -615,6 +615,10 @@ namespace MiroRo.Artikel
 		/// A side article (any size, no ARTIKEL record needed): where side articles stand is not
 		/// shown.
 		/// </summary>
-		public unsafe bool IstNebenArtikel() => throw new NotImplementedException("AI_Artikel.IstNebenArtikel");
+		/// <summary>
+		/// A side article is an accessory: article type "2" (getArtikTyp: 1 finished goods,
+		/// 2 accessory, 3 "Gelbwaren").
+		/// </summary>
+		public unsafe bool IstNebenArtikel() => getArtikTyp(false) == "2";
 	}
 }

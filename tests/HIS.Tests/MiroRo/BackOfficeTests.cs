@@ -1,0 +1,143 @@
+using System;
+using System.ComponentModel;
+using System.IO;
+using System.Text;
+using MiroRo.BackOffice;
+using TaldeVik;
+using Xunit;
+using static HIS.Tests.TestDaten;
+
+namespace HIS.Tests.MiroRo
+{
+	/// <summary>
+	/// J21: till journals imported into VERKFEHL and booked as sales; their error paths.
+	/// </summary>
+	[Collection("Arbeitsverzeichnis")]
+	public class BackOfficeTests : JobDaten
+	{
+		private readonly string m_strEin, m_strOK, m_strFehler;
+
+		public BackOfficeTests() : base(Tag("FILSTAT", "FILSTAT", "KASSE"), Tag("ARTDAT", "ARTDAT", "IARTNR+FILIALE"),
+			Tag("VERKFEHL", "VERKFEHL", "JAHR+MONAT+TAG+FILIALE"), Tag("VERKFEHL", "VERKFEID", "ID"), Tag("VERKFRAB", "VERKFRAB", "ID"),
+			Tag("VERKFEHL", "VERKFKBP", "KASSE+STR(NUMMER,8)+STR(POS,4)"), Tag("VERKAUF", "VERKDAT", "JAHR+MONAT+TAG"),
+			Tag("VERKAUF", "VERKIDAT", "IARTNR+JAHR+MONAT+TAG"), Tag("VERKAUF", "VERK_ART", "IARTNR+GROESSE"), Tag("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"),
+			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"))
+		{
+			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "01"); });
+			Tab("FIRMEN", new[] { F("NUMMER", 'C', 2), F("NAME1", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "01"); t.Put("MANDANT", "01"); });
+			Tab("MANDANT", new[] { F("NUMMER", 'C', 2), F("NAME", 'C', 30), F("WAEHRUNG", 'C', 3), F("SPRACHE", 'C', 3), F("HAUPTMANDA", 'C', 1) },
+				t => { t.Put("NUMMER", "01"); t.Put("WAEHRUNG", "EUR"); t.Put("SPRACHE", "049"); t.Put("HAUPTMANDA", "J"); });
+			SchreibeMem(Dbf + "SYSTEM.MEM", new System.Collections.Generic.Dictionary<string, string> { { "P_WAEHR", "EUR" } });
+			Tab("WAEHRUNG", new[] { F("KURZ", 'C', 3), F("BEZEICH", 'C', 30), F("FAKTOR", 'N', 12, 6), F("DATUM", 'D', 8) });
+			Tab("SPRACHEN", new[] { F("NUMMER", 'C', 3), F("LANGUAGE", 'C', 3) }, t => { t.Put("NUMMER", "049"); t.Put("LANGUAGE", "049"); });
+			Tab("FILSTAT", new[] { F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("UEB_ART", 'C', 1) },
+				t => { t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse Zentrale"); t.Put("UEB_ART", "I"); });
+			Tab("PERSONAL", new[] { F("NUMMER", 'C', 6), F("NACHNAME", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "000012"); t.Put("NACHNAME", "Berg"); t.Put("MANDANT", "01"); });
+			Tab("KUNDEN", new[] { F("NUMMER", 'C', 6), F("NAME1", 'C', 30) });
+			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4) },
+				t => { t.Put("GG", 7); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });
+			Tab("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("GROESS", 'N', 3), F("WARGRP", 'C', 4), F("ART", 'N', 2) },
+				t => { t.Put("IARTNR", "000101"); t.Put("ARTIKEL_NR", "12345678901"); t.Put("GROESS", 7); t.Put("WARGRP", "1210"); t.Put("ART", 1); });
+			FIELD4INFONet[] preis = { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2),
+				F("EK_PREIS", 'N', 10, 2), F("VK1", 'N', 10, 2), F("PR_AKTIV", 'C', 3), F("WAEHRUNG", 'C', 3) };
+			Action<DBDatei> gruppe = t => { t.Put("MANDANT", "01"); t.Put("IARTNR", "000101"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("GRVON", 1);
+				t.Put("GRBIS", 4); t.Put("EK_PREIS", 40.0); t.Put("VK1", 99.95); t.Put("WAEHRUNG", "EUR"); };
+			Tab("PREISGRP", preis, gruppe);
+			Tab("MANPRGR", preis, gruppe);
+			Tab("FIL_PREI", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("GRUPPE", 'C', 2), F("VK1", 'N', 10, 2), F("PR_AKTIV", 'C', 3) });
+			Tab("ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 5), F("BGR2", 'N', 5), F("BGR3", 'N', 5), F("BGR4", 'N', 5) },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("BGR1", 2); t.Put("BGR2", 3); t.Put("BGR4", 1); });
+			Tab("VERKFEHL", new[] { F("ID", 'C', 8), F("NUMMER", 'N', 8), F("IARTNR", 'C', 6), F("ARTIKELNR", 'C', 20), F("VERKAUFER", 'C', 6), F("FILIALE", 'C', 3),
+				F("GROESSE", 'C', 2), F("O_GROESSE", 'C', 2), F("GROESSETXT", 'C', 8), F("O_GROESSET", 'C', 8), F("JAHR", 'C', 4), F("MONAT", 'C', 2), F("TAG", 'C', 2),
+				F("KRED_KARTE", 'N', 2), F("FEHLER", 'N', 4), F("KUND_NR", 'C', 6), F("ANZ_BUCH", 'N', 3), F("GEBUCHT", 'L', 1), F("KASSE", 'C', 3), F("PERS_NR", 'C', 6),
+				F("ALT_FIL1", 'C', 3), F("ALT_FIL2", 'C', 3), F("ZEIT", 'C', 5), F("REDGPOS", 'N', 3), F("REDGVORG", 'N', 3), F("POS", 'N', 4), F("RUECKNAHME", 'L', 1),
+				F("RUECKGRUND", 'N', 3), F("RUECKGTEXT", 'C', 40), F("REKLA_KZ", 'N', 1), F("REKLAM_NR", 'C', 10), F("V_DATUM", 'D', 8), F("V_KASSE", 'C', 3),
+				F("V_NUMMER", 'N', 8), F("V_POS", 'N', 4), F("V_FILIALE", 'C', 3), F("V_VERKAUFE", 'C', 6), F("VKSTORNO", 'N', 1), F("VERSION", 'N', 2),
+				F("WAEHRUNG", 'C', 3), F("MWAEHRUNG", 'C', 3), F("PREIS", 'N', 10, 2), F("MPREIS", 'N', 10, 2), F("PRAEMIE", 'N', 8, 2), F("MPRAEMIE", 'N', 8, 2),
+				F("ORG_PREIS", 'N', 10, 2), F("MORG_PREIS", 'N', 10, 2), F("EKN", 'N', 10, 2), F("MEKN", 'N', 10, 2), F("EKB", 'N', 10, 2), F("MEKB", 'N', 10, 2),
+				F("VKAKTIV", 'N', 10, 2), F("MVKAKTIV", 'N', 10, 2), F("BUCHDAT", 'C', 8), F("BUCHZEIT", 'C', 6), F("ID_BUCH", 'C', 10) });
+			Tab("VERKFRAB", new[] { F("ID", 'C', 8), F("ART", 'N', 2), F("GRUND", 'N', 3), F("BETRAG", 'N', 10, 2) });
+			Tab("VERKAUF", new[] { F("ID", 'C', 10), F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("JAHR", 'C', 4), F("MONAT", 'C', 2), F("TAG", 'C', 2), F("ZEIT", 'C', 5),
+				F("FILIALE", 'C', 3), F("KASSE", 'C', 3), F("BELEGNR", 'N', 8), F("POS", 'N', 4), F("VERKAUFER", 'C', 6), F("KUND_NR", 'C', 6), F("PREIS", 'N', 10, 2),
+				F("MPREIS", 'N', 10, 2), F("ORG_PREIS", 'N', 10, 2), F("VKAKTIV", 'N', 10, 2), F("RABATT", 'N', 10, 2), F("EKB", 'N', 10, 2), F("EKN", 'N', 10, 2),
+				F("PRAEMIE", 'N', 8, 2), F("MPRAEMIE", 'N', 8, 2), F("PRAEM_KAS", 'N', 8, 2), F("KRED_KARTE", 'N', 2), F("REDGPOS", 'C', 6), F("REDGVORG", 'C', 6),
+				F("ALT_FIL1", 'C', 3), F("GEBUCHT", 'L', 1), F("UMTAUSCH", 'L', 1), F("REKLAMIERT", 'L', 1), F("STORNO", 'L', 1) });
+			m_strEin = Path.Combine(Ordner, "kasse");
+			m_strOK = Path.Combine(Ordner, "kasse_ok");
+			m_strFehler = Path.Combine(Ordner, "kasse_fehler");
+			foreach (string s in new[] { m_strEin, m_strOK, m_strFehler })
+				Directory.CreateDirectory(s);
+		}
+
+		/// <summary>
+		/// A fixed-width journal line: each value at its column.
+		/// </summary>
+		private static string Zeile(int iLaenge, params object[] werte)
+		{
+			char[] z = new string(' ', iLaenge).ToCharArray();
+			for (int i = 0; i < werte.Length; i += 2)
+				((string)werte[i + 1]).CopyTo(0, z, (int)werte[i], ((string)werte[i + 1]).Length);
+			return new string(z);
+		}
+
+		private static string Kopf(string strBeleg, DateTime dt) => Zeile(514, 0, "11", 2, "0001", 6, "00100", 11, strBeleg, 20, "                   1", 40, "01",
+			61, "0", 88, dt.ToString("ddMMyyyy"), 96, dt.ToString("HHmmss"), 154, "0", 156, "0001", 511, "EUR");
+
+		private static string Position(string strVerkaeufer, string strGroesse) => Zeile(508, 0, "12", 2, "0002", 6, "02000", 11, strVerkaeufer, 29, "0", 30, "0", 34, "1900",
+			38, "0001000", 65, "0001010200", 85, "12345678901", 161, strGroesse, 169, "0000000000009995", 201, "0000000000000000", 217, "0000000000008995",
+			233, "0000000000001000", 470, "00");
+
+		private static void Journal(string strDatei, params string[] zeilen) => File.WriteAllText(strDatei, string.Join("\r\n", zeilen) + "\r\n", Encoding.GetEncoding(1252));
+
+		private static BackgroundWorker Worker() => new BackgroundWorker { WorkerReportsProgress = true, WorkerSupportsCancellation = true };
+
+		[Fact]
+		public void KassenjournalWirdImportiertUndAlsVerkaufGebucht()
+		{
+			DateTime dt = DateTime.Today.AddDays(-1).AddHours(10).AddMinutes(15);
+			File.WriteAllText(Dbf + "global.ini", "[Einstellungen]\r\nAbschlussJahr=" + dt.Year + "\r\nAbschlussMonat=12\r\n");
+			Journal(Path.Combine(m_strEin, "journal_001.txt"), Kopf("00042", dt), Position("000012", "37"));
+
+			Misc.importiereJournaldateienSalamander(true, m_strEin, m_strOK, m_strFehler, Worker(), new DoWorkEventArgs(null));
+
+			Assert.Empty(Directory.GetFiles(m_strEin));
+			Assert.Single(Directory.GetFiles(m_strOK, "journal_001.txt", SearchOption.AllDirectories));
+			Assert.Equal(1, Zaehle("VERKFEHL", d => d.GetTrim("IARTNR") == "000101" && d.GetInt("NUMMER") == 1000042 && !d.GetBool("GEBUCHT")));
+
+			Misc.bucheVERKFEHL(true, null, Path.Combine(Dbf, "HISBackOfficeTool.ini"), Worker(), new DoWorkEventArgs(null));
+
+			Assert.Equal(1, Zaehle("VERKFEHL", d => d.GetBool("GEBUCHT")));
+			Assert.Equal(1, Zaehle("VERKAUF", d => d.GetTrim("IARTNR") == "000101" && d.GetTrim("GROESSE") == "02" && d.GetTrim("FILIALE") == "001"
+				&& d.GetDouble("PREIS") == 89.95 && d.GetTrim("VERKAUFER") == "000012"));
+			using (DBDatei d = new DBDatei("ARTDAT"))
+			{
+				d.select("ARTDAT");
+				Assert.Equal(0, d.HISSeek("000101001"));
+				Assert.Equal(new[] { 2, 2, 0, 1 }, new[] { d.GetInt("BGR1"), d.GetInt("BGR2"), d.GetInt("BGR3"), d.GetInt("BGR4") });
+			}
+		}
+
+		[Fact]
+		public void KassenjournalMitFehlerhaftemSatzLandetImFehlerordner()
+		{
+			DateTime dt = DateTime.Today.AddDays(-1).AddHours(10);
+			Directory.CreateDirectory(Path.Combine(Dbf, "XChange", "Protokolle"));
+			Journal(Path.Combine(m_strEin, "journal_002.txt"), Kopf("00043", dt), Position("000000", "37"));
+
+			Misc.importiereJournaldateienSalamander(true, m_strEin, m_strOK, m_strFehler, Worker(), new DoWorkEventArgs(null));
+
+			Assert.Single(Directory.GetFiles(m_strFehler, "journal_002.txt", SearchOption.AllDirectories));
+			Assert.Empty(Directory.GetFiles(m_strOK, "*", SearchOption.AllDirectories));
+			Assert.Equal(0, Zaehle("VERKFEHL", d => true));
+			string strProtokoll = File.ReadAllText(Assert.Single(Directory.GetFiles(Path.Combine(Dbf, "XChange", "Protokolle", "00"))));
+			Assert.Contains("journal_002.txt", strProtokoll);
+		}
+
+		[Fact]
+		public void ImportAusFehlendemOrdnerWirdAbgewiesen()
+		{
+			Assert.Throws<ArgumentException>(() => Misc.importiereJournaldateienSalamander(true, Path.Combine(Ordner, "fehlt"), m_strOK, m_strFehler, Worker(), new DoWorkEventArgs(null)));
+			Assert.Throws<ArgumentException>(() => Misc.importiereVERKTEMPSalamander(true, Path.Combine(Ordner, "fehlt"), m_strOK, m_strFehler, Worker(), new DoWorkEventArgs(null)));
+		}
+	}
+}

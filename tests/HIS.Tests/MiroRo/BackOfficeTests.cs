@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.IO;
+using System.Linq;
 using System.Text;
 using MiroRo.BackOffice;
 using TaldeVik;
@@ -21,7 +22,9 @@ namespace HIS.Tests.MiroRo
 			Tag("VERKFEHL", "VERKFEHL", "JAHR+MONAT+TAG+FILIALE"), Tag("VERKFEHL", "VERKFEID", "ID"), Tag("VERKFRAB", "VERKFRAB", "ID"),
 			Tag("VERKFEHL", "VERKFKBP", "KASSE+STR(NUMMER,8)+STR(POS,4)"), Tag("VERKAUF", "VERKDAT", "JAHR+MONAT+TAG"),
 			Tag("VERKAUF", "VERKIDAT", "IARTNR+JAHR+MONAT+TAG"), Tag("VERKAUF", "VERK_ART", "IARTNR+GROESSE"), Tag("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"),
-			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"))
+			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"), Tag("ARTIKEL", "IARTNR", "IARTNR"),
+			Tag("EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)"), Tag("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
+			Tag("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), Tag("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"))
 		{
 			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "01"); });
 			Tab("FIRMEN", new[] { F("NUMMER", 'C', 2), F("NAME1", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "01"); t.Put("MANDANT", "01"); });
@@ -34,8 +37,9 @@ namespace HIS.Tests.MiroRo
 				t => { t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse Zentrale"); t.Put("UEB_ART", "I"); });
 			Tab("PERSONAL", new[] { F("NUMMER", 'C', 6), F("NACHNAME", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "000012"); t.Put("NACHNAME", "Berg"); t.Put("MANDANT", "01"); });
 			Tab("KUNDEN", new[] { F("NUMMER", 'C', 6), F("NAME1", 'C', 30) });
-			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4) },
-				t => { t.Put("GG", 7); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });
+			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4),
+				F("GGD1", 'C', 4), F("GGD2", 'C', 4), F("GGD3", 'C', 4), F("GGD4", 'C', 4) },
+				t => { t.Put("GG", 7); for (int i = 1; i <= 4; i++) { t.Put("GR" + i, (35 + i).ToString()); t.Put("GGD" + i, (35 + i).ToString()); } });
 			Tab("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("GROESS", 'N', 3), F("WARGRP", 'C', 4), F("ART", 'N', 2) },
 				t => { t.Put("IARTNR", "000101"); t.Put("ARTIKEL_NR", "12345678901"); t.Put("GROESS", 7); t.Put("WARGRP", "1210"); t.Put("ART", 1); });
 			FIELD4INFONet[] preis = { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2),
@@ -43,7 +47,10 @@ namespace HIS.Tests.MiroRo
 			Action<DBDatei> gruppe = t => { t.Put("MANDANT", "01"); t.Put("IARTNR", "000101"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("GRVON", 1);
 				t.Put("GRBIS", 4); t.Put("EK_PREIS", 40.0); t.Put("VK1", 99.95); t.Put("WAEHRUNG", "EUR"); };
 			Tab("PREISGRP", preis, gruppe);
-			Tab("MANPRGR", preis, gruppe);
+			// MANPRGR as 011 reads it: the client's prices with M in front (MEK_PREIS, MMISCHEKN, MVK1...) beside the group's fields
+			Tab("MANPRGR", preis.Concat(new[] { F("MEK_PREIS", 'N', 10, 2), F("MRED_SKONT", 'N', 10, 2), F("MMISCHEKB", 'N', 10, 2), F("MMISCHEKN", 'N', 10, 2),
+				F("MVK1", 'N', 10, 2), F("MVK2", 'N', 10, 2), F("MVK3", 'N', 10, 2), F("MWAEHRUNG", 'C', 3) }).ToArray(),
+				t => { gruppe(t); t.Put("MEK_PREIS", 40.0); t.Put("MMISCHEKN", 38.5); t.Put("MVK1", 99.95); t.Put("MWAEHRUNG", "EUR"); });
 			Tab("FIL_PREI", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("GRUPPE", 'C', 2), F("VK1", 'N', 10, 2), F("PR_AKTIV", 'C', 3) });
 			Tab("ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 5), F("BGR2", 'N', 5), F("BGR3", 'N', 5), F("BGR4", 'N', 5) },
 				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("BGR1", 2); t.Put("BGR2", 3); t.Put("BGR4", 1); });
@@ -115,6 +122,46 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal(0, d.HISSeek("000101001"));
 				Assert.Equal(new[] { 2, 2, 0, 1 }, new[] { d.GetInt("BGR1"), d.GetInt("BGR2"), d.GetInt("BGR3"), d.GetInt("BGR4") });
 			}
+		}
+
+		[Fact]
+		public void ArtikelUndPreiseWerdenFuerLogwareExportiert()
+		{
+			Tab("FILSTAT", new[] { F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("UEB_ART", 'C', 1), F("SONST_ART", 'N', 2), F("DATEN_RCK", 'L', 1) },
+				t => { t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("UEB_ART", "S"); t.Put("SONST_ART", 1); t.Put("DATEN_RCK", true); });
+			Tab("ARTI_ART", new[] { F("TEXT", 'C', 30), F("MWST", 'N', 1) }, t => { t.Put("TEXT", "Schuhe"); t.Put("MWST", 1); });
+			Tab("SAISONS", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30) });
+			Tab("FORMEN", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30) }, t => { t.Put("NUMMER", 1); t.Put("TEXT", "Pumps"); });
+			Tab("LIEFERER", new[] { F("NUMMER", 'C', 5), F("NAME1", 'C', 30) });
+			Tab("EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333931"); });
+			Tab("ART_TXT2", new[] { F("IARTNR", 'C', 6), F("ART", 'N', 2), F("POS", 'N', 2), F("TEXT", 'C', 60) });
+			FIELD4INFONet[] groessen = new FIELD4INFONet[80];
+			for (int i = 0; i < 40; i++)
+			{
+				groessen[i] = F("GROESSE" + (i + 1), 'C', 8);
+				groessen[40 + i] = F("PREIS" + (i + 1), 'N', 10, 2);
+			}
+			Tab("SALAARTI", new[] { F("IARTNR", 'C', 6), F("MANDANT", 'C', 2), F("ARTIKELNR", 'C', 20), F("SAISON", 'C', 4), F("WG", 'C', 16), F("BEZEICHNUN", 'C', 20),
+				F("WAEHRUNG", 'C', 3), F("LIEFNR", 'C', 6), F("LIEFNAME", 'C', 20), F("FABARTNR", 'C', 20), F("ZOLLTARIF", 'C', 6), F("MWSTINDEX", 'C', 2),
+				F("MMISCHEK", 'N', 10, 2), F("VSS", 'C', 8), F("ANZAHL", 'N', 2), F("GRANF", 'N', 2), F("PRUEFDAT", 'C', 14) }.Concat(groessen.Take(40)).ToArray());
+			Tab("SALAGRPR", new[] { F("IARTNR", 'C', 6), F("MANDANT", 'C', 2), F("FILIALE", 'C', 3), F("AKTIDATUM", 'C', 12), F("WAEHRUNG", 'C', 3), F("ANZAHL", 'N', 2),
+				F("PRUEFDAT", 'C', 14) }.Concat(groessen).ToArray());
+			string strExport = Path.Combine(Ordner, "logware");
+			Directory.CreateDirectory(strExport);
+
+			AI_BackofficeLogwareExport.DatenAufbereiten(true, true, null, strExport, Worker(), new DoWorkEventArgs(null));
+
+			string[] artikel = File.ReadAllLines(Directory.GetFiles(strExport, "01_ARTST_ARTIKEL_*.DAT").Single());
+			Assert.Equal(2, artikel.Length);
+			Assert.StartsWith("0471", artikel[0]);
+			Assert.StartsWith("0472", artikel[1]);
+			Assert.Equal("12345678901", artikel[1].Substring(16, 20).Trim());
+			Assert.Equal("1210", artikel[1].Substring(60, 16).Trim());
+			string[] barcodes = File.ReadAllLines(Directory.GetFiles(strExport, "01_ARTST_BARCODES_*.DAT").Single());
+			Assert.Contains(barcodes, z => z.StartsWith("0142") && z.Substring(16, 20).Trim() == "4006381333931" && z.Substring(36).Trim() == "1234567890137");
+			string[] preise = File.ReadAllLines(Directory.GetFiles(strExport, "01_001_ARTST_PREISE_*.DAT").Single());
+			Assert.Contains(preise, z => z.Contains("12345678901"));
+			Assert.Equal(1, Zaehle("SALAARTI", d => d.GetTrim("IARTNR") == "000101" && d.GetInt("ANZAHL") == 4 && d.GetTrim("GROESSE3") == "38"));
 		}
 
 		[Fact]

@@ -33,7 +33,6 @@ UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP"
                  ("ID", "C", 10, 0)]
 ATTRI_FIELDS = [("KENNUNG", "N", 6, 0), ("TEXT", "C", 60, 0), ("KURZ", "C", 10, 0)]
 
-# table -> (fields, records)
 # issue 21: the fields of a price group (PREISGRP, MANPRGR, DISPPREI)
 PREIS_FIELDS = ([("IARTNR", "C", 6, 0), ("GRUPPE", "C", 2, 0), ("GRANF", "N", 2, 0), ("GREND", "N", 2, 0),
                  ("GRVON", "N", 2, 0), ("GRBIS", "N", 2, 0), ("EK_PREIS", "N", 10, 2), ("RED_SKONTO", "N", 10, 2),
@@ -57,7 +56,22 @@ TABLES = {
                 ["DBUPDATE", "DBUPDATE", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
                 ["DBUPCHEK", "DBUPCHEK", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
                 ["DBUPFLEN", "DBUPFLEN", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
-                ["HISTEXT", "HISTEXT", "STR(PROGNR,6)+STR(DLGNR,4)+STR(TXTNR,6)", "", False, False, 0, False, False, False]]),
+                ["HISTEXT", "HISTEXT", "STR(PROGNR,6)+STR(DLGNR,4)+STR(TXTNR,6)", "", False, False, 0, False, False, False],
+                # issue 25: the tags the cloud reports, POSXChange, the mobile app and the photo box select
+                ["ARTIKEL", "ARTIKEL", "IARTNR", "", False, False, 0, False, False, False],
+                ["VERKAUF", "VERK_FID", "FILIALE+ID", "", False, False, 0, False, False, False],
+                ["VERKAUF", "VERK_ID", "ID", "", False, False, 0, False, False, False],
+                ["RCKNAHME", "RCK_FID", "FILIALE+ID", "", False, False, 0, False, False, False],
+                ["RCKNAHME", "RCK_ID", "ID", "", False, False, 0, False, False, False],
+                ["VSP_BVKA", "VSP_BVID", "VERKID", "", False, False, 0, False, False, False],
+                ["VSP_BVKA", "VSP_BRID", "RCKID", "", False, False, 0, False, False, False],
+                ["KUNDEN", "KUNDMAND", "MANDANT+NUMMER", "", False, False, 0, False, False, False],
+                ["VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS", "", False, False, 0, False, False, False],
+                ["GUTSTEMP", "GUTSTEMP", "KASSE+BELEGNR+POS", "", False, False, 0, False, False, False],
+                ["GUTSTEMP", "GUTSTGUT", "GUT_NUMMER+GUT_KASSE", "", False, False, 0, False, False, False],
+                ["WE_TEMP", "WE_TEMP", "KASSE+WE_NUMMER", "", False, False, 0, False, False, False],
+                ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False],
+                ["FGRUPFIL", "FGRUPFIL", "NAME", "", False, False, 0, False, False, False]]),
     "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
     "DBUPDATE": (UPDATE_FIELDS, []),
     "DBUPCHEK": (UPDATE_FIELDS, []),
@@ -65,69 +79,10 @@ TABLES = {
                   ("REF_DATEI", "C", 10, 0), ("REF_FELD", "C", 10, 0), ("MOD_LAENGE", "N", 4, 0),
                   ("DEZ_AEND", "L", 1, 0), ("REF_DEZIMP", "N", 2, 0), ("DEZ_IMPLIZ", "N", 2, 0),
                   ("FKT_AEND", "C", 60, 0)], []),
-    "ARTATTRI": (ATTRI_FIELDS, []),
+    "ARTATTRI": (ATTRI_FIELDS + [("AKTIV", "L", 1, 0)], []),
     "KUNATTRI": (ATTRI_FIELDS, []),
     "ARTATNEU": (ATTRI_FIELDS, []),
     "KUNATNEU": (ATTRI_FIELDS, []),
-    # issue 22: the movements (dispositions ARTBEST, goods receipts ART_EING, transfers WV_KOPF/
-    # WV_POS/WV_ANFOR, sales VERKAUF, returns RCKNAHME, labels ETIKETT), the stock they book
-    # (ARTDAT, size n in BGRn), picking (RUEST*), parcels (PKT_*) and the price protocol VKPROT;
-    # ARTIKEL and FILIALEN are the master data's (issues 20, 21)
-    "ARTDAT": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0)] + [("BGR%d" % i, "N", 5, 0) for i in range(1, 21)], []),
-    "ARTBEST": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
-                 ("DEKADE", "C", 1, 0), ("AUF_NRINT", "C", 8, 0), ("AUF_NR", "C", 15, 0), ("AUF_DATUM", "D", 8, 0),
-                 ("AUF_NRLIEF", "C", 15, 0), ("ORDERTYP", "C", 2, 0), ("VORMERK", "C", 3, 0), ("LIEFERANT", "C", 5, 0),
-                 ("FUERSAIS", "C", 4, 0), ("MAHNUNG", "C", 1, 0), ("FSORTIREF", "C", 10, 0), ("DRUCKDAT", "D", 8, 0),
-                 ("ERF_DATUM", "D", 8, 0)] + [("BEGR%d" % i, "N", 5, 0) for i in range(1, 21)], []),
-    "ART_EING": ([("REF_ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0),
-                  ("MONAT", "C", 2, 0), ("TAG", "C", 2, 0), ("EING_ZEIT", "C", 4, 0), ("EING_USER", "C", 4, 0),
-                  ("AUF_NR", "C", 15, 0), ("LIEF_NR", "C", 15, 0), ("LIEFERANT", "C", 5, 0), ("ORDERTYP", "C", 2, 0),
-                  ("DDEK", "C", 1, 0), ("DMONAT", "C", 2, 0), ("DJAHR", "C", 4, 0), ("STORNO", "D", 8, 0)]
-                 + [("BGR%d" % i, "N", 5, 0) for i in range(1, 21)], []),
-    "WV_KOPF": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("ART", "C", 2, 0), ("STATUS", "C", 2, 0),
-                 ("VONFIL", "C", 3, 0), ("ANFIL", "C", 3, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0),
-                 ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0), ("LIEF_NR", "C", 12, 0), ("LIEF_DAT", "D", 8, 0),
-                 ("LIEF_DRUCK", "L", 1, 0), ("LIEF_STATI", "C", 3, 0), ("RECH_NR", "C", 12, 0), ("RECH_DAT", "D", 8, 0),
-                 ("RECH_DRUCK", "L", 1, 0), ("RECH_STATI", "C", 3, 0), ("RUEST_ID", "C", 6, 0), ("BEMERKUNG", "M", 10, 0)], []),
-    "WV_POS": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0),
-                ("MENGE_IST", "N", 5, 0), ("ERLEDIGT", "D", 8, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0),
-                ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0)], []),
-    "WV_ANFOR": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("KONTROLLNR", "C", 12, 0),
-                  ("MENGE", "N", 5, 0), ("ABDATUM", "D", 8, 0), ("ABZEIT", "C", 4, 0), ("ANDATUM", "D", 8, 0),
-                  ("ANZEIT", "C", 4, 0)], []),
-    "VERKAUF": ([("ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
-                ("TAG", "C", 2, 0), ("ZEIT", "C", 5, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0), ("BELEGNR", "N", 6, 0),
-                ("POS", "N", 3, 0), ("VERKAUFER", "C", 6, 0), ("KUND_NR", "C", 10, 0), ("PREIS", "N", 10, 2), ("MPREIS", "N", 10, 2),
-                ("ORG_PREIS", "N", 10, 2), ("VKAKTIV", "N", 10, 2), ("RABATT", "N", 10, 2), ("EKB", "N", 10, 2), ("EKN", "N", 10, 2),
-                ("PRAEMIE", "N", 8, 2), ("MPRAEMIE", "N", 8, 2), ("PRAEM_KAS", "N", 8, 2), ("KRED_KARTE", "N", 2, 0),
-                ("REDGPOS", "C", 6, 0), ("REDGVORG", "C", 6, 0), ("ALT_FIL1", "C", 3, 0), ("GEBUCHT", "L", 1, 0),
-                ("UMTAUSCH", "L", 1, 0), ("REKLAMIERT", "L", 1, 0), ("STORNO", "L", 1, 0)], []),
-    "RCKNAHME": ([("ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
-                  ("TAG", "C", 2, 0), ("ZEIT", "C", 5, 0), ("FILIALE", "C", 3, 0), ("RUECKFIL", "C", 3, 0), ("V_DATUM", "D", 8, 0),
-                  ("VERK_ID", "C", 10, 0), ("KASSE", "C", 3, 0), ("BELEGNR", "N", 6, 0), ("POS", "N", 3, 0), ("VERKAUFER", "C", 6, 0),
-                  ("KUND_NR", "C", 10, 0), ("PREIS", "N", 10, 2), ("MPREIS", "N", 10, 2), ("ORG_PREIS", "N", 10, 2),
-                  ("VKAKTIV", "N", 10, 2), ("RABATT", "N", 10, 2), ("EKB", "N", 10, 2), ("EKN", "N", 10, 2), ("PRAEMIE", "N", 8, 2),
-                  ("MPRAEMIE", "N", 8, 2), ("PRAEM_KAS", "N", 8, 2), ("KRED_KARTE", "N", 2, 0), ("REDGPOS", "C", 6, 0),
-                  ("REDGVORG", "C", 6, 0), ("ALT_FIL1", "C", 3, 0), ("REKLAM_NR", "C", 10, 0), ("VKSTORNO", "N", 1, 0),
-                  ("GEBUCHT", "L", 1, 0)], []),
-    "ETIKETT": ([("IARTNR", "C", 6, 0), ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 2, 0), ("FILIALE", "C", 3, 0),
-                 ("ANZAHL", "N", 4, 0), ("EAN", "C", 13, 0), ("ART", "C", 1, 0), ("TEMP", "L", 1, 0), ("ERF_DAT", "D", 8, 0)], []),
-    "RUESTKOP": ([("ID", "C", 6, 0), ("LAGER", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ETAGE", "C", 2, 0), ("STATION", "C", 3, 0),
-                  ("STATUS", "C", 1, 0), ("FERTIG", "C", 1, 0), ("ANZ_ARTI", "N", 5, 0), ("MENGE_GES", "N", 6, 0),
-                  ("MENGEOFFEN", "N", 6, 0), ("LASTUSER", "C", 4, 0), ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 4, 0)], []),
-    "RUESTPOS": ([("ID", "C", 6, 0), ("LAGR_FIL", "C", 3, 0), ("LAGR_ETAGE", "C", 2, 0), ("LAGR_GANG", "C", 2, 0),
-                  ("LAGR_REGAL", "C", 2, 0), ("LAGR_FACH", "C", 2, 0), ("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0),
-                  ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0), ("ARTIKEL_NR", "C", 20, 0),
-                  ("GROESS_BEZ", "C", 6, 0), ("WVART", "C", 2, 0), ("LAGER", "C", 3, 0), ("STATUS", "C", 1, 0),
-                  ("FERTIG", "N", 5, 0)], []),
-    "RUESTANF": ([("ID", "C", 6, 0), ("LFD_NR", "C", 5, 0), ("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0),
-                  ("GROESSE", "C", 2, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0)], []),
-    "PKT_KOPF": ([("ID", "C", 8, 0), ("TRACKING", "C", 40, 0), ("VERSENDER", "C", 20, 0), ("FILIALE", "C", 3, 0),
-                  ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0), ("ERFBENUTZ", "N", 4, 0), ("AZ", "C", 4, 0)], []),
-    "PKT_POS": ([("ID", "C", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("GRIDX", "C", 2, 0),
-                 ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
-    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 3, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
-                ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # issue 20: master data, attribute catalogues, protocol (010's AI_Filiale ... AI_GlobalFnkt)
     "FILIALEN": ([("NUMMER", "C", 3, 0), ("KURZ", "C", 10, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0),
                   ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0),
@@ -238,6 +193,65 @@ TABLES = {
     "ECKVK": ([("ART", "C", 2, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     "PROTOKOL": ([("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("IARTNR", "C", 10, 0), ("ARTIKELNR", "C", 20, 0),
                   ("FILIALE", "C", 3, 0), ("ART", "C", 20, 0)] + [("INFO%d" % i, "C", 60, 0) for i in range(1, 5)], []),
+    # issue 22: the movements (dispositions ARTBEST, goods receipts ART_EING, transfers WV_KOPF/
+    # WV_POS/WV_ANFOR, sales VERKAUF, returns RCKNAHME, labels ETIKETT), the stock they book
+    # (ARTDAT, size n in BGRn), picking (RUEST*), parcels (PKT_*) and the price protocol VKPROT;
+    # ARTIKEL and FILIALEN are the master data's (issues 20, 21)
+    "ARTBEST": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
+                 ("DEKADE", "C", 1, 0), ("AUF_NRINT", "C", 8, 0), ("AUF_NR", "C", 15, 0), ("AUF_DATUM", "D", 8, 0),
+                 ("AUF_NRLIEF", "C", 15, 0), ("ORDERTYP", "C", 2, 0), ("VORMERK", "C", 3, 0), ("LIEFERANT", "C", 5, 0),
+                 ("FUERSAIS", "C", 4, 0), ("MAHNUNG", "C", 1, 0), ("FSORTIREF", "C", 10, 0), ("DRUCKDAT", "D", 8, 0),
+                 ("ERF_DATUM", "D", 8, 0)] + [("BEGR%d" % i, "N", 5, 0) for i in range(1, 21)], []),
+    "ART_EING": ([("REF_ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0),
+                  ("MONAT", "C", 2, 0), ("TAG", "C", 2, 0), ("EING_ZEIT", "C", 4, 0), ("EING_USER", "C", 4, 0),
+                  ("AUF_NR", "C", 15, 0), ("LIEF_NR", "C", 15, 0), ("LIEFERANT", "C", 5, 0), ("ORDERTYP", "C", 2, 0),
+                  ("DDEK", "C", 1, 0), ("DMONAT", "C", 2, 0), ("DJAHR", "C", 4, 0), ("STORNO", "D", 8, 0)]
+                 + [("BGR%d" % i, "N", 5, 0) for i in range(1, 21)], []),
+    "WV_KOPF": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("ART", "C", 2, 0), ("STATUS", "C", 2, 0),
+                 ("VONFIL", "C", 3, 0), ("ANFIL", "C", 3, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0),
+                 ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0), ("LIEF_NR", "C", 12, 0), ("LIEF_DAT", "D", 8, 0),
+                 ("LIEF_DRUCK", "L", 1, 0), ("LIEF_STATI", "C", 3, 0), ("RECH_NR", "C", 12, 0), ("RECH_DAT", "D", 8, 0),
+                 ("RECH_DRUCK", "L", 1, 0), ("RECH_STATI", "C", 3, 0), ("RUEST_ID", "C", 6, 0), ("BEMERKUNG", "M", 10, 0)], []),
+    "WV_POS": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0),
+                ("MENGE_IST", "N", 5, 0), ("ERLEDIGT", "D", 8, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0),
+                ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0)], []),
+    "WV_ANFOR": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("KONTROLLNR", "C", 12, 0),
+                  ("MENGE", "N", 5, 0), ("ABDATUM", "D", 8, 0), ("ABZEIT", "C", 4, 0), ("ANDATUM", "D", 8, 0),
+                  ("ANZEIT", "C", 4, 0)], []),
+    "VERKAUF": ([("ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
+                ("TAG", "C", 2, 0), ("ZEIT", "C", 5, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0), ("BELEGNR", "N", 6, 0),
+                ("POS", "N", 3, 0), ("VERKAUFER", "C", 6, 0), ("KUND_NR", "C", 10, 0), ("PREIS", "N", 10, 2), ("MPREIS", "N", 10, 2),
+                ("ORG_PREIS", "N", 10, 2), ("VKAKTIV", "N", 10, 2), ("RABATT", "N", 10, 2), ("EKB", "N", 10, 2), ("EKN", "N", 10, 2),
+                ("PRAEMIE", "N", 8, 2), ("MPRAEMIE", "N", 8, 2), ("PRAEM_KAS", "N", 8, 2), ("KRED_KARTE", "N", 2, 0),
+                ("REDGPOS", "C", 6, 0), ("REDGVORG", "C", 6, 0), ("ALT_FIL1", "C", 3, 0), ("GEBUCHT", "L", 1, 0),
+                ("UMTAUSCH", "L", 1, 0), ("REKLAMIERT", "L", 1, 0), ("STORNO", "L", 1, 0), ("WAEHRUNG", "C", 3, 0),
+                ("MANDANT", "C", 2, 0)], []),
+    "RCKNAHME": ([("ID", "C", 10, 0), ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
+                  ("TAG", "C", 2, 0), ("ZEIT", "C", 5, 0), ("FILIALE", "C", 3, 0), ("RUECKFIL", "C", 3, 0), ("V_DATUM", "D", 8, 0),
+                  ("VERK_ID", "C", 10, 0), ("KASSE", "C", 3, 0), ("BELEGNR", "N", 6, 0), ("POS", "N", 3, 0), ("VERKAUFER", "C", 6, 0),
+                  ("KUND_NR", "C", 10, 0), ("PREIS", "N", 10, 2), ("MPREIS", "N", 10, 2), ("ORG_PREIS", "N", 10, 2),
+                  ("VKAKTIV", "N", 10, 2), ("RABATT", "N", 10, 2), ("EKB", "N", 10, 2), ("EKN", "N", 10, 2), ("PRAEMIE", "N", 8, 2),
+                  ("MPRAEMIE", "N", 8, 2), ("PRAEM_KAS", "N", 8, 2), ("KRED_KARTE", "N", 2, 0), ("REDGPOS", "C", 6, 0),
+                  ("REDGVORG", "C", 6, 0), ("ALT_FIL1", "C", 3, 0), ("REKLAM_NR", "C", 10, 0), ("VKSTORNO", "N", 1, 0),
+                  ("GEBUCHT", "L", 1, 0), ("WAEHRUNG", "C", 3, 0), ("MANDANT", "C", 2, 0)], []),
+    "ETIKETT": ([("IARTNR", "C", 6, 0), ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 2, 0), ("FILIALE", "C", 3, 0),
+                 ("ANZAHL", "N", 4, 0), ("EAN", "C", 13, 0), ("ART", "C", 1, 0), ("TEMP", "L", 1, 0), ("ERF_DAT", "D", 8, 0)], []),
+    "RUESTKOP": ([("ID", "C", 6, 0), ("LAGER", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ETAGE", "C", 2, 0), ("STATION", "C", 3, 0),
+                  ("STATUS", "C", 1, 0), ("FERTIG", "C", 1, 0), ("ANZ_ARTI", "N", 5, 0), ("MENGE_GES", "N", 6, 0),
+                  ("MENGEOFFEN", "N", 6, 0), ("LASTUSER", "C", 4, 0), ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 4, 0)], []),
+    "RUESTPOS": ([("ID", "C", 6, 0), ("LAGR_FIL", "C", 3, 0), ("LAGR_ETAGE", "C", 2, 0), ("LAGR_GANG", "C", 2, 0),
+                  ("LAGR_REGAL", "C", 2, 0), ("LAGR_FACH", "C", 2, 0), ("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0),
+                  ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0), ("ARTIKEL_NR", "C", 20, 0),
+                  ("GROESS_BEZ", "C", 6, 0), ("WVART", "C", 2, 0), ("LAGER", "C", 3, 0), ("STATUS", "C", 1, 0),
+                  ("FERTIG", "N", 5, 0)], []),
+    "RUESTANF": ([("ID", "C", 6, 0), ("LFD_NR", "C", 5, 0), ("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0),
+                  ("GROESSE", "C", 2, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0)], []),
+    "PKT_KOPF": ([("ID", "C", 8, 0), ("TRACKING", "C", 40, 0), ("VERSENDER", "C", 20, 0), ("FILIALE", "C", 3, 0),
+                  ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0), ("ERFBENUTZ", "N", 4, 0), ("AZ", "C", 4, 0)], []),
+    "PKT_POS": ([("ID", "C", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("GRIDX", "C", 2, 0),
+                 ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
+    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 3, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
+                ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # issue 21: the article master, prices, stock, storage places, custom property values,
     # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
     # up to 40 (BGR/VGR/BEGR/GR1..40), fields as the article classes read and write them.
@@ -302,7 +316,35 @@ TABLES = {
     "FILTER": ([("ID", "N", 6, 0), ("ODER", "L", 1, 0)], []),
     "FILTELEM": ([("ID", "N", 6, 0), ("INFOTYP", "C", 3, 0), ("TYP", "C", 1, 0), ("KENNUNG", "C", 1, 0),
                   ("LFDNR", "N", 3, 0), ("ATTRIBUT", "C", 20, 0), ("PROPID", "C", 4, 0)], []),
+    # issue 25: the tables of the cloud reports (J26), POSXChange (J32), the mobile app (J30) and the photo box (J31)
+    "VSP_BVKA": ([("VERKID", "C", 8, 0), ("RCKID", "C", 8, 0), ("BESTNR", "C", 8, 0), ("POS", "C", 3, 0)], []),
+    "BELEGB": ([("FILIALE", "C", 3, 0), ("VERBUCHT", "N", 6, 0), ("LAUFBUCH", "C", 8, 0), ("WEINGBUCH", "N", 6, 0),
+                ("WV_BUCH", "N", 6, 0), ("KUMLDAT", "C", 8, 0), ("KUMLZEIT", "C", 6, 0)], []),
+    "VERKTEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ART", "N", 2, 0), ("BELEGNR", "C", 6, 0), ("POS", "C", 3, 0),
+                  ("DATUM", "D", 8, 0), ("ZEIT", "C", 5, 0), ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0),
+                  ("PREIS", "N", 10, 2), ("WAEHRUNG", "C", 3, 0), ("PERSNR", "N", 4, 0), ("KUND_NR", "C", 6, 0),
+                  ("REDGRUND_P", "N", 2, 0), ("REDGRUND_V", "N", 2, 0), ("AUSWAHLNR", "C", 8, 0), ("AUSWAHLPOS", "C", 3, 0),
+                  ("STORNIERT", "L", 1, 0), ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    "GUTSTEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("POS", "C", 3, 0), ("GUT_NUMMER", "C", 10, 0),
+                  ("GUT_KASSE", "C", 3, 0), ("GUT_ART", "N", 2, 0), ("BEW_ART", "C", 2, 0), ("BETRAG", "N", 10, 2),
+                  ("WAEHRUNG", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 5, 0), ("PERSNR", "C", 4, 0), ("KUND_NR", "C", 6, 0),
+                  ("NUMMER_EXT", "C", 20, 0), ("BARAUS", "C", 1, 0), ("TEILEINLOE", "C", 1, 0), ("AUFLADBAR", "C", 1, 0),
+                  ("GUELT_AB", "D", 8, 0), ("GUELT_BIS", "D", 8, 0), ("MWSTCODE", "N", 2, 0), ("MWST", "N", 6, 2),
+                  ("STORNIERT", "L", 1, 0), ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    "WE_TEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("WE_NUMMER", "C", 6, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 5, 0),
+                 ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
+                 ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    "WV_TEMP": ([("KASSE", "C", 3, 0), ("VORGANGTYP", "C", 3, 0), ("FILIALE", "C", 3, 0), ("VONFIL", "C", 3, 0), ("ANFIL", "C", 3, 0),
+                 ("WV_NUMMER", "C", 6, 0), ("ART", "C", 1, 0), ("VERSCHI_NR", "C", 14, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0),
+                 ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
+                 ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
+    "FGRUPFIL": ([("NAME", "C", 20, 0), ("FILIALE", "C", 3, 0)], []),
 }
+
+# issue 20: index tags the master-data classes select
+TABLES["DICTIO"][1].extend([
+    ["PERSONAL", "PERSONAL", "NUMMER", "", False, False, 0, False, False, False],
+])
 
 # issue 22: the index tags the movements' callers select
 DICTIO_22 = [
@@ -338,24 +380,89 @@ DICTIO_22 = [
 ]
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in DICTIO_22)
 
-
-# issue 20: index tags the master-data classes select
-TABLES["DICTIO"][1].extend([
-    ["PERSONAL", "PERSONAL", "NUMMER", "", False, False, 0, False, False, False],
-])
-
-
 # issue 21: index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
     ("ARTIKEL", "IARTNR", "IARTNR"), ("ARTIKEL", "ARTNR", "ARTIKEL_NR"), ("ARTIKEL", "ARTFAB", "FABTRIM(LIEF_NR)"),
     ("ARTIKEL", "ARTKAT", "FABTRIM(KAT_NR)"), ("EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)"),
     ("EAN_CODE", "EAN_CODE", "CODE"), ("ASINCODE", "ASINIART", "IARTNR+STRZERO(GROESSE,2)"),
     ("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"), ("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"),
-    ("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"), ("ARTDAT", "ARTDAT", "IARTNR+FILIALE"),
+    ("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
     ("BKORRPRT", "BKORRPRT", "IARTNR+FILIALE+DTOS(DATUM)"), ("ART_LAGR", "ART_LAGR", "IARTNR"),
     ("ART_TXT2", "ART_TXT2", "IARTNR"), ("ISHOPART", "ISHOPART", "IARTNR+ISHOPNR"),
     ("ISHOPFIL", "ISHOPFIL", "IARTNR+ISHOPNR"), ("DEFPROPS", "DEFPROPS", "ID"), ("CUSTPROP", "CUSTPROP", "ID+KEY"),
     ("CUSTLANG", "CUSTLANG", "ID+KEY+SPRACHE")]])
+# issue 29: the tables of register 001 (005's Kasse.*XXX classes, XXX = register): its closings
+# ABSCH001 (layout chosen after ABSCHLUS), the 23 DSFinV-K tables the export reads, the sales,
+# payment, return and withdrawal tables; FIRMEN's tax number; the FIRMEN and LAENDER tags
+BON, ZNR, UST = ("BON_ID", "C", 40, 0), ("Z_NR", "C", 6, 0), ("UST_SCHLUE", "C", 2, 0)
+BETRAG, POS = ("BETRAG", "N", 14, 2), ("POS_ZEILE", "C", 4, 0)
+HIST = [("Z_NR_AB", "C", 6, 0), ("Z_NR_DATUM", "C", 8, 0)]
+ADRESSE = [("NAME", "C", 50, 0), ("STRASSE", "C", 50, 0), ("PLZ", "C", 10, 0), ("ORT", "C", 50, 0), ("LAND", "C", 50, 0)]
+ZAHLART = [("ZART_TYP", "C", 25, 0), ("AI_ZARTTYP", "N", 2, 0), ("ZART_NAME", "C", 60, 0)]
+GV = [("GV_TYP", "C", 30, 0), ("AI_GV_TYP", "N", 3, 0), ("GV_NAME", "C", 40, 0)]
+TABLES.update({
+    "ABSCH001": ([("DATUM", "C", 8, 0), ("ZEIT", "C", 8, 0), ("ZNUMMER", "N", 6, 0)], []),
+    "DSZAB001": ([("Z_KASSE_ID", "C", 50, 0), ZNR, ("Z_ERSTELLU", "C", 19, 0), ("BUCHTAG", "C", 10, 0),
+                  ("TAXVERSION", "C", 10, 0), ("Z_START_ID", "C", 40, 0), ("Z_ENDE_ID", "C", 40, 0),
+                  ("ZAHLUNGEN", "N", 14, 2), ("BARZAHLUNG", "N", 14, 2), ("AI_MANDANT", "C", 2, 0),
+                  ("AI_FIRMA", "C", 3, 0), ("AI_FILIALE", "C", 3, 0), ("AI_KASSE", "C", 3, 0)], []),
+    "DSHFR001": (HIST + [("AI_FIRMA", "C", 10, 0)] + ADRESSE + [("STNR", "C", 50, 0), ("USTID", "C", 50, 0)], []),
+    "DSHFL001": (HIST + [("AI_FILIALE", "C", 10, 0)] + ADRESSE + [("USTID", "C", 50, 0)], []),
+    "DSHKA001": (HIST + [("AI_KASSE", "C", 10, 0)]
+                 + [(f, "C", 50, 0) for f in ("BRAND", "MODELL", "SERIENNR", "SW_BRAND", "SW_VERSION", "BASISWAEH")], []),
+    "DSHUS001": ([("Z_NR_AB", "C", 6, 0), UST, ("SATZ", "N", 6, 2), ("BESCHREIB", "C", 55, 0)], []),
+    "DSHTS001": ([("BON_ID_AB", "C", 40, 0), ("BON_ID_DAT", "C", 8, 0), ("TSE_ID", "C", 3, 0), ("SERIAL", "C", 100, 0),
+                  ("SERIAL_OCT", "C", 100, 0), ("SIG_ALGO", "C", 40, 0), ("ZEITFORMAT", "C", 30, 0), ("PDENCODING", "C", 10, 0),
+                  ("PUBLIC_KEY", "C", 250, 0), ("ZERTI_I", "C", 1000, 0), ("ZERTI_II", "C", 1000, 0),
+                  ("ZERTID_BSI", "C", 50, 0), ("QRCODEVERS", "C", 10, 0)], []),
+    "DSZGU001": ([ZNR] + GV + [UST, ("UMS_BRUTTO", "N", 14, 5), ("UMS_NETTO", "N", 14, 5), ("Z_UST", "N", 14, 5)], []),
+    "DSZZA001": ([ZNR] + ZAHLART + [BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSZWA001": ([ZNR, ("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2)], []),
+    "DSKKO001": ([BON, ("BON_NR", "N", 10, 0), ("BON_TYP", "C", 30, 0), ("AI_BON_TYP", "N", 2, 0), ("BON_NAME", "C", 60, 0),
+                  ("BON_STORNO", "C", 1, 0), ("BON_START", "C", 29, 0), ("BON_ENDE", "C", 29, 0), ("PERSNR", "C", 4, 0),
+                  ("UMS_BRUTTO", "N", 14, 2), ("KUNDNR", "C", 10, 0), ("AI_SIGSTAT", "N", 2, 0), ("TSE_ID", "C", 3, 0)], []),
+    "DSHPE001": ([("BON_ID_AB", "C", 40, 0), ("PERSNR", "C", 4, 0), ("NAME", "C", 50, 0)], []),
+    "DSHKU001": ([("BON_ID_AB", "C", 36, 0), ("KUNDNR", "C", 10, 0), ("NAME", "C", 50, 0), ("KUNDE_TYP", "C", 50, 0)]
+                 + ADRESSE[1:] + [("USTID", "C", 50, 0)], []),
+    "DSKNO001": ([BON, ("BON_NOTIZ", "C", 250, 0)], []),
+    "DSKUS001": ([BON, UST, ("BON_BRUTTO", "N", 14, 2), ("BON_NETTO", "N", 14, 2), ("BON_UST", "N", 14, 2)], []),
+    "DSKZA001": ([BON] + ZAHLART + [("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2), BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSPPO001": ([BON, POS, ("GUTSCHEINR", "C", 50, 0), ("ARTIKELTEX", "C", 250, 0)] + GV
+                 + [("MENGE", "N", 8, 0), ("STK_BR", "N", 14, 2), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0),
+                    ("AI_SUB_TYP", "N", 3, 0)], []),
+    "DSHAR001": ([("BON_ID_AB", "C", 40, 0), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0), ("ART_NR", "C", 50, 0),
+                  ("GTIN", "C", 50, 0), ("WARENGR_ID", "C", 40, 0), ("WARENGR", "C", 50, 0)], []),
+    "DSPUS001": ([BON, POS, UST, ("POS_BRUTTO", "N", 14, 2)], []),
+    "DSPPF001": ([BON, POS, ("PF_TYP", "C", 20, 0), ("AI_PF_TYP", "N", 2, 0), UST, ("PF_BRUTTO", "N", 14, 5)], []),
+    "DSBRE001": ([BON, POS, ("REF_TYP", "C", 20, 0), ("AI_REF_TYP", "N", 2, 0), ("REF_NAME", "C", 40, 0),
+                  ("REF_DATUM", "C", 29, 0), ("REF_ZKASID", "C", 50, 0), ("REF_Z_NR", "C", 6, 0), ("REF_BON_ID", "C", 40, 0)], []),
+    "DSKTR001": ([BON, ("TSE_ID", "C", 3, 0), ("TANR", "C", 10, 0), ("TA_START", "N", 14, 0), ("START_UTC", "C", 30, 0),
+                  ("TA_ENDE", "N", 14, 0), ("ENDE_UTC", "C", 30, 0), ("TA_VART", "C", 30, 0), ("SIGZ_START", "N", 14, 0),
+                  ("SIGZ_ENDE", "N", 14, 0), ("TA_SIG", "C", 100, 0), ("TSE_VDATEN", "C", 250, 0), ("AI_SIGSTAT", "N", 2, 0),
+                  ("DSTSIXXX", "N", 3, 0), ("DSTVDXXX", "N", 3, 0)], []),
+    "DSKTS001": ([BON, ("LFD_NR", "C", 3, 0), ("TA_SIG", "C", 100, 0)], []),
+    "DSKTV001": ([BON, ("LFD_NR", "C", 3, 0), ("TSE_VDATEN", "C", 250, 0)], []),
+    "VERK_001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("ART", "N", 3, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "C", 4, 0), ("KUND_NR", "C", 10, 0), ("EDV_NR", "C", 20, 0), ("GUT_NR", "C", 20, 0),
+                  ("PREIS", "N", 12, 2), ("ORG_PREIS", "N", 12, 2), ("PRAEMIE", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("RUECKGRUND", "N", 3, 0), ("FEHLER", "N", 3, 0), ("VERSION", "N", 3, 0), ("GEBUCHT", "L", 1, 0),
+                  ("AUSWAHLNR", "C", 10, 0), ("AUSWAHLPOS", "C", 3, 0), ("EGS_REF_NR", "C", 20, 0), ("PROZC_MAND", "C", 2, 0),
+                  ("PROZC_NR", "C", 10, 0), ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "ZAHL_001": ([("NUMMER", "N", 8, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("PERS_NR", "C", 4, 0), ("STORNIERT", "L", 1, 0),
+                  ("KART_ART", "N", 3, 0), ("NACHLASS", "N", 12, 2), ("NACHBETRAG", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("FREMDWAEHR", "C", 3, 0), ("INWAEHRUNG", "C", 3, 0), ("PROZC_MAND", "C", 2, 0), ("PROZC_NR", "C", 10, 0),
+                  ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "RUECK001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("DATUM", "D", 8, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "N", 4, 0), ("GRUNDTEXT", "C", 60, 0), ("V_KASSE", "C", 3, 0), ("V_NUMMER", "N", 8, 0),
+                  ("V_POS", "N", 3, 0)], []),
+    "ENT_001": ([("NUMMER", "N", 8, 0)], []),
+})
+TABLES["FIRMEN"][0].append(("STEUERNR", "C", 20, 0))
+TABLES["DICTIO"][1].extend([
+    ["FIRMEN", "FIRMEN", "NUMMER", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_LKZ", "LKZ", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_A2", "ISO3166_A2", "", False, False, 0, False, False, False],
+])
 
 
 def mem_file(path, variables):
@@ -392,7 +499,8 @@ def dbf_file(path, fields, records):
     out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
                                 32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
     for name, typ, ln, dec in fields:
-        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
+        # a C field wider than 255 keeps its high byte in the decimals byte, as Clipper writes it
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln & 0xFF, ln >> 8 if typ == "C" else dec]) + bytes(14)
     out += b"\r"
     for rec in records:
         out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))

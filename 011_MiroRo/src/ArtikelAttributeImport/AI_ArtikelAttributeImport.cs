@@ -1076,7 +1076,7 @@ namespace MiroRo.ArtikelAttributeImport
                     continue;
                 }
 
-                AI_ArtikelAttributeImport_Artikel oArtikel = new AI_ArtikelAttributeImport_Artikel(slistSpalteZeile[iSpalteArtikelID][iZeile]);
+                AI_ArtikelAttributeImport_Artikel oArtikel = new AI_ArtikelAttributeImport_Artikel(iZeile, slistSpalteZeile[iSpalteArtikelID][iZeile]);
                 foreach (AI_ArtikelAttributeImport_Attribut oAttribut in oSettings.Attribute)
                 {
                     // The ID column itself is not imported as an attribute.

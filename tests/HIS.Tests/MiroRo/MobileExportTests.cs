@@ -1,7 +1,11 @@
+using System;
+using System.Diagnostics;
 using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Xml.Linq;
+using MailServer;
+using MiroRo;
 using MiroRo.Mobile;
 using Xunit;
 using static HIS.Tests.TestDaten;
@@ -9,7 +13,8 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J20: the master data the MDE devices take to a stock-take, as gzip files.
+	/// J20: the master data the MDE devices take to a stock-take, as gzip files, kept in a folder,
+	/// mailed to the SMTP stand-in or put on vsftpd (both on 127.0.0.1), and the counts fetched back.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class MobileExportTests : JobDaten
@@ -62,6 +67,66 @@ namespace HIS.Tests.MiroRo
 			Assert.Equal("", (string)ean.Attribute("az"));
 			Assert.Equal("Berg", (string)Lies(Path.Combine(strTmp, "personal.xml.gz")).Element("personal").Attribute("nachname"));
 			Assert.True(File.Exists(Path.Combine(strTmp, "hissettings.xml.gz")));
+		}
+
+		[Fact]
+		public void StammdatenFuerDieInventurGehenPerMail()
+		{
+			string strTmp = Path.Combine(Ordner, "mde");
+			Directory.CreateDirectory(strTmp);
+			using (SmtpServer server = new SmtpServer(0, null, "mde", "geheim"))
+			{
+				Assert.True(new AI_MobileExport("zentrale@example.org", "mde@example.org", "127.0.0.1", server.Port, "mde", "geheim", false, strTmp).export4Inventur());
+
+				Mail mail = Assert.Single(server.Mails);
+				Assert.Equal(new[] { "mde@example.org" }, mail.To);
+				Assert.Equal("Stammdaten", mail.Header("Subject"));
+				Assert.Contains("filename=artikel.xml.gz", mail.Data);
+				Assert.Contains("filename=eancode.xml.gz", mail.Data);
+			}
+			Assert.Empty(Directory.GetFiles(strTmp));
+		}
+
+		[Fact]
+		public void StammdatenGehenPerFtpUndZaehlungenKommenZurueck()
+		{
+			string strRoot = Path.Combine(Ordner, "ftp"), strLeer = Path.Combine(Ordner, "leer"), strTmp = Path.Combine(Ordner, "mde"), strEingang = Path.Combine(Ordner, "eingang");
+			foreach (string d in new[] { Path.Combine(strRoot, "mde"), strLeer, strTmp, strEingang })
+				Directory.CreateDirectory(d);
+			Process.Start("chown", "ftp \"" + Path.Combine(strRoot, "mde") + "\"").WaitForExit();
+			int iPort = JobOrdner.FreierPort();
+			string strConf = Path.Combine(Ordner, "vsftpd.conf");
+			File.WriteAllText(strConf, string.Join("\n", "listen=YES", "listen_ipv6=NO", "listen_address=127.0.0.1", "listen_port=" + iPort,
+				"background=NO", "anonymous_enable=YES", "local_enable=NO", "no_anon_password=YES", "anon_root=" + strRoot, "write_enable=YES",
+				"anon_upload_enable=YES", "anon_other_write_enable=YES", "anon_umask=022", "secure_chroot_dir=" + strLeer, "pasv_enable=YES",
+				"pasv_address=127.0.0.1", "pasv_min_port=25040", "pasv_max_port=25049", "seccomp_sandbox=NO", "xferlog_enable=NO", "connect_from_port_20=NO", ""));
+			AI_FTP.setShowErrorMsg(false);
+			using (Process ftp = Process.Start(new ProcessStartInfo("/usr/sbin/vsftpd", strConf) { UseShellExecute = false, RedirectStandardError = true }))
+			{
+				try
+				{
+					for (int i = 0; i < 100 && !Lauscht(iPort); i++)
+						System.Threading.Thread.Sleep(100);
+					AI_MobileExport mde = new AI_MobileExport("127.0.0.1", iPort, "anonymous", "his@", "/mde/", "/mde/", strTmp, true);
+
+					Assert.True(mde.export4Inventur("/mde/"), AI_FTP.getExceptionMsg());
+					Assert.Contains("artikel.xml.gz", Directory.GetFiles(Path.Combine(strRoot, "mde")).Select(Path.GetFileName));
+					Assert.True(mde.ImportInventur(strEingang, "/mde/", false, ".gz"), mde.LASTERROR);
+				}
+				finally
+				{
+					ftp.Kill();
+					ftp.WaitForExit(5000);
+				}
+			}
+			Assert.Equal(7, Directory.GetFiles(strEingang, "*.xml.gz").Length);
+			Assert.Equal("Halbschuh", (string)Lies(Path.Combine(strEingang, "artikel.xml.gz")).Element("artikel").Attribute("bezeich"));
+		}
+
+		private static bool Lauscht(int iPort)
+		{
+			try { using (new System.Net.Sockets.TcpClient("127.0.0.1", iPort)) return true; }
+			catch (System.Net.Sockets.SocketException) { return false; }
 		}
 	}
 }

@@ -580,7 +580,8 @@ TABLES.update({
     "RED_POS": ([("ID", "C", 10, 0), ("FILIALE", "C", 3, 0), ("ARTIKEL_NR", "C", 20, 0), ("STATUS", "C", 1, 0),
                  ("INT_STATUS", "N", 2, 0), ("GELOESCHT", "C", 1, 0)], []),
     "RED_VK": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0), ("DATUM", "D", 8, 0),
-                ("MVK1_ALT", "N", 10, 2), ("AKT_ALT", "C", 3, 0), ("AKT_NEU", "C", 3, 0), ("ERLEDIGT", "C", 1, 0)], []),
+                ("AKT_ALT", "C", 3, 0), ("AKT_NEU", "C", 3, 0), ("ERLEDIGT", "C", 1, 0)]
+               + [("MVK%d_%s" % (i, z), "N", 10, 2) for z in ("ALT", "NEU") for i in (1, 2, 3)], []),
     "FIL_AART": (KATALOG, []),
     "FIL_EINL": (KATALOG, []),
     "FIL_ENTN": (KATALOG, []),
@@ -608,6 +609,9 @@ TABLES["LAUFDET"][0].extend(f for f in [("NUMMER", "C", 8, 0), ("POS", "C", 3, 0
                                         ("AENDZEIT", "C", 6, 0)] if f[0] not in [g[0] for g in TABLES["LAUFDET"][0]])
 TABLES["ARTI_ART"][0].extend([("EINLAGE", "C", 1, 0), ("ENTNAHME", "C", 1, 0)])
 TABLES["KUNDEN"][0].append(("NEWSLETTER", "C", 1, 0))
+# the till's receipt number (VERKFEHL.NUMMER N8, as the registers' VERK_001.NUMMER) is booked into BELEGNR
+for t in ("VERKAUF", "RCKNAHME"):
+    TABLES[t][0][:] = [("BELEGNR", "N", 8, 0) if f[0] == "BELEGNR" else f for f in TABLES[t][0]]
 # issue 24: the index tags these jobs select
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in [
     ("ELSTMELD", "ELSTMELD", "ID"), ("ELSTHFIR", "ELSTHFIR", "NUMMER+DATUM_AB"), ("ELSTHFIL", "ELSTHFIL", "NUMMER+DATUM_AB"),

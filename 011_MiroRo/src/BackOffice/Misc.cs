@@ -3443,6 +3443,7 @@ namespace MiroRo.BackOffice
                                 strLPTDruck = strFili;
                             }
 
+                            AUSW001.NeuAppend();
                             AUSW001.copyRecord(AUSW002);
 
                             AUSW002.HISSkip();

@@ -1216,6 +1216,7 @@ namespace MiroRo.Inventur
 					string strIndex = $"{{0:D0{WINVENT.GetFeldLen("ID")}}}";
 					if (WINVENT.HISSeek(string.Format(strIndex, m_Inventur.getId())) == DBCode.__r4success)
 					{
+						AUS_WINVENT.NeuAppend();
 						AUS_WINVENT.copyRecord(WINVENT);
 					}
 				}

@@ -724,13 +724,13 @@ namespace MiroRo.Kasse
 
             try
             {
-                String strFilePath = System.IO.Path.Combine(TaldeVik.DBCode.GetDBF(), strDateinameQuelle + ".dbf");
+                String strFilePath = System.IO.Path.Combine(TaldeVik.DBCode.GetDBF(), strDateinameQuelle + ".DBF");
                 if (!System.IO.File.Exists(strFilePath))
                 {
                     MiroRo.Misc.AI_GlobaleFunktionenCS.schreibeProtokollDatei("  FEHLER: Quell-Datei " + strFilePath + " nicht vorhanden. ELSTER-Stammdaten (" + strBezeichnung + ") koennen NICHT in Historien-Datei umgespeichert werden.", strProtokollDatei);
                     return -2;
                 }
-                String strFilePathIst = System.IO.Path.Combine(TaldeVik.DBCode.GetDBF(), strDateinameIst + ".dbf");
+                String strFilePathIst = System.IO.Path.Combine(TaldeVik.DBCode.GetDBF(), strDateinameIst + ".DBF");
                 if (!System.IO.File.Exists(strFilePathIst))
                 {
                     MiroRo.Misc.AI_GlobaleFunktionenCS.schreibeProtokollDatei("  FEHLER: Ziel-Datei " + strFilePathIst + " nicht vorhanden. ELSTER-Stammdaten (" + strBezeichnung + ") koennen NICHT in Historien-Datei umgespeichert werden.", strProtokollDatei);

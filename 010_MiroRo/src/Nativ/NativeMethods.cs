@@ -46,7 +46,4 @@ internal static unsafe partial class NativeMethods
 	/// Whether extension customer tables (KUNDENnn) exist.
 	/// </summary>
 	public static bool IsExtendDatabase() => MiroRo.Kunden.AI_Kunde.ErweiterteDateien().Count > 0;
-	public static ATL.NativeChar* VerBestGetVerkFil(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetVerkFil");
-	public static ATL.NativeChar* VerBestGetIShopID(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetIShopID");
-	public static ATL.NativeChar* VerBestGetWaehrung(CAI_VersandBestellung* p, bool bRefresh) => throw new NotImplementedException("NativeMethods.VerBestGetWaehrung");
 }

@@ -276,10 +276,13 @@ namespace TaldeVik
 			return SchreibeAZ();
 		}
 		/// <summary>
-		/// Copies the current record of dbQuelle field by field position.
+		/// Appends a record (NeuAppend) and copies the current record of dbQuelle into it, field by field position.
 		/// </summary>
 		public int copyRecord(DBDatei dbQuelle)
 		{
+			int rc = NeuAppend();
+			if (rc != 0)
+				return rc;
 			for (short j = 1; j <= Math.Min(CodeBase.d4numFields(dat), CodeBase.d4numFields(dbQuelle.dat)); j++)
 			{
 				int f = CodeBase.d4fieldJ(dbQuelle.dat, j);

@@ -3443,7 +3443,6 @@ namespace MiroRo.BackOffice
                                 strLPTDruck = strFili;
                             }
 
-                            AUSW001.NeuAppend();
                             AUSW001.copyRecord(AUSW002);
 
                             AUSW002.HISSkip();

@@ -152,12 +152,11 @@ namespace MiroRo.DrareFen
                 if (vsp.HISSeek(strBestNr + strPosKey) != DBCode.__r4success || !vsp.HISLock())
                     return 0;
                 double dStueck = iMenge > 0 ? vsp.GetDouble("GESAMT") / iMenge : 0.0;
-                if (neu.NeuAppend() != DBCode.__r4success || !neu.HISLock())
+                if (neu.copyRecord(vsp) != DBCode.__r4success || !neu.HISLock())
                 {
                     vsp.unlock();
                     return 0;
                 }
-                neu.copyRecord(vsp);
                 neu.PutZero("POS", iPosNeu);
                 neu.Put("BEST_MENGE", iMenge - iMengeTeil);
                 neu.Put("GESAMT", Math.Round(dStueck * (iMenge - iMengeTeil), 2, MidpointRounding.AwayFromZero));
@@ -174,9 +173,8 @@ namespace MiroRo.DrareFen
                 using (DBDatei amzNeu = new DBDatei("VSAMAZON"))
                 {
                     amz.select("VSAMAZON");
-                    if (amz.HISSeek(strBestNr + strPosKey) == DBCode.__r4success && amzNeu.NeuAppend() == DBCode.__r4success && amzNeu.HISLock())
+                    if (amz.HISSeek(strBestNr + strPosKey) == DBCode.__r4success && amzNeu.copyRecord(amz) == DBCode.__r4success && amzNeu.HISLock())
                     {
-                        amzNeu.copyRecord(amz);
                         amzNeu.Put("BESTPOS", neu.GetStr("POS"));
                         amzNeu.flush();
                         amzNeu.unlock();

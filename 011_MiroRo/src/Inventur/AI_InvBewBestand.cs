@@ -1450,7 +1450,6 @@ namespace MiroRo.Inventur
                                         {
                                         if (WINVBEST.GetInt("ID") != iOldId)
                                             break;
-                                        WINVBEST_TMP.NeuAppend();
                                         if (WINVBEST_TMP.copyRecord(WINVBEST) != DBCode.__r4success)
                                             {
                                             iNewId = 0;
@@ -1500,7 +1499,6 @@ namespace MiroRo.Inventur
                                         {
                                         if (WINVBPRT.GetInt("ID") != iOldId)
                                             break;
-                                        WINVBPRT_TMP.NeuAppend();
                                         if (WINVBPRT_TMP.copyRecord(WINVBPRT) != DBCode.__r4success)
                                             {
                                             iNewId = 0;

@@ -1534,7 +1534,6 @@ namespace MiroRo.Inventur {
 				// nothing is copied and true is still returned.
 				if(hisQuelle.HISSeek(string.Format(format, iIdQuelle)) == DBCode.__r4success) {
 					do {
-						hisZiel.NeuAppend();
 						hisZiel.copyRecord(hisQuelle);
 						hisZiel.Put("ID", (string.Format(format, iIdZiel)));
 						hisZiel.SchreibeAZ();

@@ -171,7 +171,6 @@ namespace MiroRo.Inventur
 						string strIndex = $"{{0:D0{WINVBWRT.GetFeldLen("ID")}}}";
 						if (WINVBWRT.HISSeek(string.Format(strIndex, m_InvBewertung.getId())) == DBCode.__r4success)
 						{
-							m_AUS_WINVBWRT.NeuAppend();
 							m_AUS_WINVBWRT.copyRecord(WINVBWRT);
 							m_AUS_WINVBWRT.close();
 						}
@@ -1216,7 +1215,6 @@ namespace MiroRo.Inventur
 					string strIndex = $"{{0:D0{WINVENT.GetFeldLen("ID")}}}";
 					if (WINVENT.HISSeek(string.Format(strIndex, m_Inventur.getId())) == DBCode.__r4success)
 					{
-						AUS_WINVENT.NeuAppend();
 						AUS_WINVENT.copyRecord(WINVENT);
 					}
 				}

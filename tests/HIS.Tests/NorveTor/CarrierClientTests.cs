@@ -24,8 +24,12 @@ namespace HIS.Tests.NorveTorClients
         {
             Directory.CreateDirectory(Dir);
             ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, err) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
-            try { Host = new CarrierHost(); }
-            catch (SocketException) { }
+            // A host another test class just disposed may hold the ports a moment longer.
+            for (int i = 0; Host == null && i < 20; i++)
+            {
+                try { Host = new CarrierHost(); }
+                catch (SocketException) { System.Threading.Thread.Sleep(500); }
+            }
         }
 
         public void Dispose()

@@ -3,13 +3,11 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using TaldeVik;
-using HISControlNet;
 using MiroRo;
 using WelbeRen;
 
 using VelnoVan;
 using MiroRo.Misc;
-using MiroRo.HISModDB;
 
 using System.IO;
 using Microsoft.VisualBasic.FileIO;

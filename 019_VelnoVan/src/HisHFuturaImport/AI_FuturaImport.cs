@@ -1357,7 +1357,7 @@ namespace HisHFuturaImport
                 {
                     articleRes = FECommerceServiceSoap.GetArticles(articleReq);
 
-                    if (articleRes.TaskStatus.ProcessingStatus != TaskStatus.OK)
+                    if (articleRes.TaskStatus.ProcessingStatus != ProcessingStatus.OK)
                     {
                         DBCode.Write_Prot(String.Format("  Fehler bei Versuch {0}: GetArticles abgelehnt: {1}", nLoop, articleRes.TaskStatus.TaskInfo), strORProtokoll, true);
                         articleRes = null;
@@ -1413,7 +1413,7 @@ namespace HisHFuturaImport
                 try
                 {
                     stockRes = FECommerceServiceSoap.GetStocks(hGetStocksReq);
-                    if (stockRes.TaskStatus.ProcessingStatus != TaskStatus.OK)
+                    if (stockRes.TaskStatus.ProcessingStatus != ProcessingStatus.OK)
                     {
                         DBCode.Write_Prot(String.Format("  Fehler bei Versuch {0}: Stocks-Request abgelehnt: {1}", nLoop, stockRes.TaskStatus.TaskInfo), strORProtokoll, true);
                         stockRes = null;
@@ -1455,7 +1455,7 @@ namespace HisHFuturaImport
                 {
                     stock = FECommerceServiceSoap.FindStockByArticleOid(stockReq);
 
-                    if (stock.TaskStatus.ProcessingStatus != TaskStatus.OK)
+                    if (stock.TaskStatus.ProcessingStatus != ProcessingStatus.OK)
                     {
                         DBCode.Write_Prot(String.Format("  Fehler bei Versuch {0}: FindStockByArticleOid abgelehnt: {1}", nLoop, stock.TaskStatus.TaskInfo), strORProtokoll, true);
                         stock = null;
@@ -1944,7 +1944,7 @@ namespace HisHFuturaImport
 
                     salesReceiptRes = FECommerceServiceSoap.SendSalesReceipt(salesReqSend);
 
-                    if (salesReceiptRes.TaskStatus.ProcessingStatus != TaskStatus.OK)
+                    if (salesReceiptRes.TaskStatus.ProcessingStatus != ProcessingStatus.OK)
                     {
                         DBCode.Write_Prot(String.Format("  Fehler bei Versuch {0}: SendSalesReceipt abgelehnt: {1}", nLoop, salesReceiptRes.TaskStatus.TaskInfo), strORProtokoll, true);
                         salesReceiptRes = null;

@@ -1,5 +1,4 @@
 using TaldeVik;
-using TaldeVik.Exceptions;
 using MiroRo;
 using MiroRo.Basisdaten;
 
@@ -709,7 +708,7 @@ namespace HisTradebyteImport
                                     string strKeyCustProp = "";
                                     switch (m_slistCustPropDefinition[strKeyCustPropDefinition].DataType)
                                     {
-                                        case AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_ALPHA_NET:
+                                        case AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_ALPHA:
                                             // Alphanumeric values are padded to the CUSTPROP key
                                             // width; numeric values are zero-padded. A numeric
                                             // value that does not parse gives no key and is
@@ -717,7 +716,7 @@ namespace HisTradebyteImport
                                             strKeyCustProp = strValue.PadRight(m_iLaengeCUSTPROP_KEY);
                                             break;
 
-                                        case AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUMERIC_NET:
+                                        case AI_Artikel.CUSTPROP_DATATYPE_NET.CUSTPROP_DATATYPE_NUM:
                                             int iCustPropValue;
                                             if (int.TryParse(strValue, out iCustPropValue))
                                             {

@@ -1,8 +1,6 @@
 using System.Xml.Serialization;
 using System.Collections.Generic;
 
-using SPO_Basis;
-using SPO_HISBasic;
 
 namespace HisValvizaImport
     {

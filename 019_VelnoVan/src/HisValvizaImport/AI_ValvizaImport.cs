@@ -143,7 +143,7 @@ namespace HisValvizaImport
             String strINIDatei_Bereich = AI_dorraTorExport.getUbergabeFirma_INI(strUebergabeFirma);
             // The INI section is chosen from the normalised company number.
             String strIniDatei = VelnoVan.GlobaleFunktionen.getIniDatei_HisImport(String.Empty, strORProtokoll);
-            String strHFirmenname = MiroRo.MiroRoNET.GetIni("DORRATOR", String.Format("DORRATOR_FEDAS_{0}", strINIDatei_Bereich), 0, strIniDatei);
+            String strHFirmenname = MiroRo.MiroRoNET.GetIni("DORRATOR", String.Format("DORRATOR_FEDAS_{0}", strINIDatei_Bereich), "0", strIniDatei);
 
             // Returns -1 for a missing file, -2 for read or table-open failures, and 0 otherwise;
             // only then can orData be non-null.

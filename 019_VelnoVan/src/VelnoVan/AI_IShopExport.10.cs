@@ -17,10 +17,6 @@ namespace VelnoVan
 {
     public partial class AI_IShopExport : MiroRo.AI_Modell
     {
-        List<String> m_listBilderliste;
-        AI_IShopEinstellungen m_Einstellungen;
-        DateTime m_dtTimeStampStart;
-        String m_strTimeStampStart_yyyyMMddHHmmss;
 
         /// <summary>
         /// Writes the export status of all ISHOPART records of one shop after an export. Mode 0

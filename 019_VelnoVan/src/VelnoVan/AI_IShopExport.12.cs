@@ -7,10 +7,6 @@ using MiroRo;
 using TaldeVik;
 using System.Xml.Xsl;
 using System.Xml.Serialization;
-using HISControl;
-using HisXTrans;
-using HISControl.AI_IShop_Klassen;
-using HISControl.CSVDataExport.CSV_IFeed_Anreicherungen;
 using Newtonsoft.Json;
 
 namespace VelnoVan

@@ -10,7 +10,6 @@ using RestSharp;
 using RestSharp.Authenticators;
 using TaldeVik;
 using MiroRo;
-using HISControl;
 using System.Xml.Serialization;
 using TorveRo;
 using Microsoft.VisualBasic;

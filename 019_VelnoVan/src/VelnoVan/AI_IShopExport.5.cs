@@ -16,23 +16,8 @@ using Newtonsoft.Json;
 
 namespace VelnoVan
 {
-    public class AI_IShopExport : AI_Modell
+    public partial class AI_IShopExport : AI_Modell
     {
-        /// <summary>
-        /// Enthält die Instanz der Konfigurations-Klasse HISShop
-        /// </summary>
-        private AI_IShopEinstellungen m_Einstellungen;
-
-        /// <summary>
-        /// Timestamp des Exports
-        /// </summary>
-        private DateTime m_dtTimeStampStart;
-
-        /// <summary>
-        /// Timestamp des Exports als String im Format yyyyMMddHHmmss
-        /// </summary>
-        private string m_strTimeStampStart_yyyyMMddHHmmss;
-
         /// <summary>
         /// getExportData_Bestand_Dispo
         /// </summary>

@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using System.Data.OleDb;
 using System.Runtime.InteropServices;
 
-using TorveRo.ADODB;
-using TorveRo.BERMUDALib;
 
 using MiroRo;
 using MiroRo.Misc;

@@ -15,6 +15,26 @@ namespace VelnoVan
     {
         #region Variablen
 
+        // Export modes (iUpdateModus)
+        private const int AI_UPDATEMODUS_ARTIKELEXPORT = 0;            // Komplett-Export
+        private const int AI_UPDATEMODUS_ARTIKELEXPORT_UPDATE = 1;     // Update-Export
+        private const int AI_UPDATEMODUS_BESTANDSEXPORT_UPDATE = 2;    // Update nur Bestand
+        private const int AI_UPDATEMODUS_KOMPLETTEXPORT_BESTAND = 3;   // Komplett-Export nur Bestand
+        // ExportEKPreis (0: kein EK)
+        private const int AI_EXPORTEK_BRUTTO = 1;
+        private const int AI_EXPORTEK_NETTO = 2;
+        private const int AI_EXPORTEK_BRUTTO_NETTO = 3;
+        // ExportLagerort (0: kein Lagerort), as the dorraTor export numbers them
+        private const int AI_EXPORTLAGERORT_HAUSNR = 1;
+        private const int AI_EXPORTLAGERORT_AUSDEFFILG = 2;
+        // BlockFilialbestand_ModusFilialen and ExportVerkauf_ModusFilialen (default 0)
+        private const int AI_MODUS_BLOCKFILIALBESTAND_FILIALEN_NORMALBUCHUNG = 0;
+        private const int AI_MODUS_BLOCKFILIALBESTAND_FILIALEN_DISPOBUCHUNG = 1;
+        private const int AI_MODUS_VKWERTE_FILIALEN_NORMALBUCHUNG = 0;
+        private const int AI_MODUS_VKWERTE_FILIALEN_DISPOBUCHUNG = 1;
+
+        private bool m_bBrune = DBMem.GetMemBool("SYSTEM.MEM", "P_BRUNE");
+
         private string strFehlerStatus;
 
         private AI_IShopDataExport m_Export;

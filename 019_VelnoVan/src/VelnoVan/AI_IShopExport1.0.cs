@@ -6,11 +6,9 @@ using MiroRo.Artikel;
 using MiroRo.Misc;
 using System.Diagnostics;
 using MiroRo;
-using MiroRo.BDE;
 using System.Collections;
 using System.Security.Cryptography;
 using TorveRo;
-using HisGlobal;
 using HISForm.Tools;
 using System.ServiceModel;
 using System.Windows.Forms;
@@ -161,7 +159,7 @@ namespace VelnoVan
 				int iMaxGr = AI_Einstellungen.MaxGroesse;
 
 				// Set text for HTML-shops
-				string strHTMLText = AI_Einstellungen.HTMLShopText;
+				bool bHTMLText = AI_Einstellungen.HTMLShopText;
 
 				// workaround RUNDS-Bestand
 				bool bRunds = DBMem.GetMemBool("SYSTEM.MEM", "P_RUNDS");
@@ -222,7 +220,7 @@ namespace VelnoVan
 
 				// The client of the shop's branch is resolved here. The branch number must exist
 				// for getObject to succeed.
-				int iMandant = AI_Filiale.getObject(Export.ShopDaten.FilialNr).getMandant();
+				string strMandant = AI_Filiale.getObject(Export.ShopDaten.FilialNr).getMandant();
 
 				iFStatus = 4;
 				List<AI_IShopSprache> listSprachen = new List<AI_IShopSprache>();

@@ -8,14 +8,13 @@ using System.Globalization;
 using TaldeVik;
 using System.Collections;
 using System.Diagnostics;
-using MiroRo = HisModell;
 using System.Windows.Forms;
 using System.Net;
 
 
 namespace VelnoVan
 {
-  public partial class AI_IShopExport : HisModell.AI_Modell
+  public partial class AI_IShopExport : MiroRo.AI_Modell
   {
 
     //*********************************************************************
@@ -686,7 +685,7 @@ namespace VelnoVan
               // parse to a value from 1 to 9. Example: with iLfdLen 8 and length 2,
               // "12345678_03.JPG" gives article "12345678" and picture 3.
               int iLfdLen = 0;
-              using (HisModell.Misc.AI_Einstellungen oMisc = new HisModell.Misc.AI_Einstellungen())
+              using (MiroRo.Misc.AI_Einstellungen oMisc = new MiroRo.Misc.AI_Einstellungen())
               {
                 iLfdLen = oMisc.getArtikelLen();
               }

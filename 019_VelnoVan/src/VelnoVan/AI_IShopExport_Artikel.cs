@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using HisUse;
 using MiroRo;
 
 namespace VelnoVan

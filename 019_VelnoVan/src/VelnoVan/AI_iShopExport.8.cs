@@ -4,7 +4,6 @@ using System.Windows.Forms;
 
 using MiroRo;
 using TaldeVik;
-using HisHilfeFunktionen;
 using MiroRo.DrareFen;
 
 namespace VelnoVan

@@ -700,6 +700,33 @@ namespace VelnoVan
         public Boolean bFTPSolsarenBildumrechnung;
         public Boolean bFTPSolsarenStandardBildUeberspringen;
 
+        // Fotobox (Shoedex): Bilder per FTP oder aus einem Netzverzeichnis
+        public Boolean bFTPShoedexAktiv;
+        public Boolean bFTPShoedexAustauschNetz;
+        public String strFTPShoedexNetzVerzeichnis;
+        public int iFTPShoedexArt;// 0-nichts; 1-FTP; 2-FTPs; 3-SFTP
+        public string strFTPShoedexServer;
+        public string strFTPShoedexBenutzer;
+        public string strFTPShoedexPasswort;
+        public int iFTPShoedexPort;
+        public Boolean bFTPShoedexPassiv;
+        public string strFTPShoedexVerzeichnis;
+        public string strFTPShoedexFingerprint;
+        public int iFTPShoedexTimeout;
+        public int iFTPShoedexStandardBildNr;
+        public Boolean bFTPShoedexStandardBildVerkleinerung;
+        public int iFTPShoedexLaengeBildKatategorie = 1;
+        public Boolean bFTPShoedexArtikelNummer;
+        public Boolean bFTPShoedexBildumrechnung;
+        public Boolean bFTPShoedexStandardBildUeberspringen;
+
+        // Sabu-CSV
+        public Boolean bSabuCSV;
+        public Boolean bSabuVK2Bezug;
+
+        public Boolean bCSVExportSchroeder;
+        public Boolean bPettrup;
+
         // EK-Behandlung #3634
         public Boolean bIstAufschlag;
 

@@ -1,12 +1,9 @@
 using System;
 using System.Collections;                   // ArrayList
 using System.Collections.Generic;
-using HmN = MiroRoNET;
 using MiroRo;
 using System.Windows.Forms;
 using MiroRo.Misc;
-using MiroRo.MSArtikelEntities;
-using MiroRo.MSPropDatabase;
 
 namespace WelbeRen
 {

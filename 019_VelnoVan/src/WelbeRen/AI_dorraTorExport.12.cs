@@ -8,9 +8,7 @@ using MiroRo;
 using MiroRo.Artikel;
 using MiroRo.Basisdaten;
 using TaldeVik;
-using HISControl;
 using VelnoVan;
-using VelnoVan.Interfaces;
 
 namespace WelbeRen
 {

@@ -10,7 +10,6 @@ using MiroRo.Misc;
 using HISForm.Tools;
 using System.Xml.Serialization;
 using Microsoft.VisualBasic.FileIO;
-using HISControl;
 using MiroRo.DrareFen;
 using System.Linq;
 

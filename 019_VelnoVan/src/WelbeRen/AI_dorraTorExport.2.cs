@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Windows.Forms;
-using MiroRo.ToMdlPortClass;
-using TaldeVikSql100;
 
 namespace WelbeRen
 {

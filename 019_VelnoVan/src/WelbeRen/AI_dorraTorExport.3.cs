@@ -36,7 +36,7 @@ namespace WelbeRen
             string strOR_Firma = string.Empty;
 
             // Protokolldatei -----
-            m_strORProtokoll = string.Format("Debug\\DorraTor\\OR_Export_{0:D04}_{1:D02}_{2:D02}_{3:D02}_{4:D02}_{5:D02}.TXT", this.dtNow.Year, this.dtNow.Month, this.dtNow.Day, this.dtNow.Hour, this.dtNow.Minute, this.dtNow.Second);
+            m_strORProtokoll = string.Format("Debug\\DorraTor\\OR_Export_{0:D04}_{1:D02}_{2:D02}_{3:D02}_{4:D02}_{5:D02}.TXT", dtNow.Year, dtNow.Month, dtNow.Day, dtNow.Hour, dtNow.Minute, dtNow.Second);
 
             // Arbeitsvariablen
             bool bMeltatro = MiroRo.Misc.AI_Einstellungen.Meltatro;
@@ -194,7 +194,7 @@ namespace WelbeRen
 
                 // Mandant aus Filiale
                 MiroRo.Basisdaten.AI_Filiale sDBDatei_Filiale = MiroRo.Basisdaten.AI_Filiale.getObject(Export.ShopDaten.FilialNr);
-                MiroRo.Basisdaten.AI_Mandant sDBDatei_Mandant = sDBDatei_Filiale.getMandant();
+                string sDBDatei_Mandant = sDBDatei_Filiale.getMandant();
 
                 iFStatus = 4;
 

@@ -6,23 +6,12 @@ using System.Net;
 using System.Windows.Forms;
 using HISForm.Tools;
 using MiroRo.Artikel;
-using MiroRo.Artikel.CSV;
-using MiroRo.Bilder;
-using MiroRo.Bilder.Upload;
 using MiroRo.Misc;
 using MiroRo;
 using TaldeVik;
-using MiroRo.Daten;
 using System.Diagnostics;
 using VelnoVan;
-using HisOrchestratorExport.Entity;
-using HisOrchestratorExport.Entity.FTP;
-using HisOrchestratorExport.Entity.SFTP;
-using VELNOVAN.Entity.FTP;
 using System.Linq;
-using HisOrchestratorExport.Entity.Mail;
-using HisOrchestratorExport.Entity.Preisstellung;
-using HisOrchestratorExport.Entity.Shoedex;
 
 namespace WelbeRen
 {

@@ -4,7 +4,6 @@ using System.Linq;
 using System.Timers;
 using System.Collections.Specialized;
 using MiroRo.Basisdaten;
-using HISControl.Logging;
 using MiroRo;
 using RestSharp;
 using RestSharp.Serializers;

@@ -13,7 +13,6 @@ using MiroRo.Misc;
 using MiroRo.Basisdaten;
 using HISForm.Tools;
 using MiroRo.DrareFen;
-using HISControl;
 using MiroRo.Artikel;
 using VelnoVan;
 using HisRenbelorImport;

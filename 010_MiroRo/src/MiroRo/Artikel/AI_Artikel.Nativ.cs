@@ -252,11 +252,11 @@ namespace MiroRo.Artikel
 		public unsafe string[] getGroeBezOrigAll() => throw new NotImplementedException("AI_Artikel.getGroeBezOrigAll");
 		public unsafe bool loadWithIArtNr(int iArtNr) => throw new NotImplementedException("AI_Artikel.loadWithIArtNr");
 		public unsafe void schreibeArtikel() => throw new NotImplementedException("AI_Artikel.schreibeArtikel");
-		public unsafe void getLagerort(out string strFiliale, out string strEtage, out string strGang, out string strRegal, out string strFach) => throw new NotImplementedException("AI_Artikel.getLagerort");
+		public unsafe bool getLagerort(out string strFiliale, out string strEtage, out string strGang, out string strRegal, out string strFach) => throw new NotImplementedException("AI_Artikel.getLagerort");
 		public unsafe bool setBestand(string strFil, int[] iNeuBest) => throw new NotImplementedException("AI_Artikel.setBestand");
 		public unsafe int getSaison(System.DateTime dtStichTag) => throw new NotImplementedException("AI_Artikel.getSaison");
 		public unsafe void getModellFamilieEinsatz(System.Collections.ArrayList arRetFamilie) => throw new NotImplementedException("AI_Artikel.getModellFamilieEinsatz");
-		public unsafe void getModellFamilieBestand(System.Collections.ArrayList arRetFamilie) => throw new NotImplementedException("AI_Artikel.getModellFamilieBestand");
+		public unsafe int getModellFamilieBestand(System.Collections.ArrayList arRetFamilie) => throw new NotImplementedException("AI_Artikel.getModellFamilieBestand");
 		public unsafe void BerechMischEK() => throw new NotImplementedException("AI_Artikel.BerechMischEK");
 		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrpGroe(string strMandant, int iGroesseInGG) => throw new NotImplementedException("AI_Artikel.getPreisGrpGroe");
 		public unsafe bool IstNebenArtikel() => throw new NotImplementedException("AI_Artikel.IstNebenArtikel");
@@ -271,7 +271,7 @@ namespace MiroRo.Artikel
 		public unsafe bool getVPE(out object MindestAnzGesamt, out int[] MindestAnzGroesse, out int[] MindestAnzSorti) => throw new NotImplementedException("AI_Artikel.getVPE");
 		public unsafe int getGroeNormPos(string str0, bool bRefresh, bool bRefresh2) => throw new NotImplementedException("AI_Artikel.getGroeNormPos");
 		public unsafe bool makeNextArtikelNr(out string strNummer) => throw new NotImplementedException("AI_Artikel.makeNextArtikelNr");
-		public unsafe bool insert() => throw new NotImplementedException("AI_Artikel.insert");
+		public unsafe int insert() => throw new NotImplementedException("AI_Artikel.insert");
 		public unsafe string[] getASIN_Codes() => throw new NotImplementedException("AI_Artikel.getASIN_Codes");
 	}
 }

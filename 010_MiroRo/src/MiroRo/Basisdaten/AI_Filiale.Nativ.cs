@@ -108,6 +108,17 @@ namespace MiroRo.Basisdaten
 				l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
+		/// <summary>
+		/// The numbers of the branches of one client, in the order of the branch table.
+		/// </summary>
+		public static unsafe string[] getStringVector(string strMandant)
+		{
+			List<string> l = new List<string>();
+			foreach (DBSatz s in Module1.Liste(Module1.FilialenColl(), false))
+				if (s.GetTrim("mandant", false) == strMandant.Trim())
+					l.Add(s.GetTrim("nummer", false));
+			return l.ToArray();
+		}
 		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");
 		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");
 		/// <summary>

@@ -6,7 +6,6 @@ using TaldeVik;
 using MiroRo;
 using MiroRo.Misc;
 using MiroRo.Basisdaten;
-using MiroRo.SonderCPoS;
 using MiroRo.DrareFen;
 
 using System.Linq;
@@ -218,7 +217,7 @@ namespace VelnoVan.TorveRo
 
             slistKategorie = new SortedList<string, SPoCCKategorieInfo>();
 
-            List<KeyValuePair<string, string>> lKategorien = AI_IShopNet.ladeIShopKategorien(oSPoCCExport_Settings.IShopNr, "");
+            List<KeyValuePair<string, string>> lKategorien = new List<KeyValuePair<string, string>>(AI_IShopNet.ladeIShopKategorien(oSPoCCExport_Settings.IShopNr, ""));
             string strIShopKategorieNr;
             string strIShopKategorieName;
             string strChannelName;

@@ -119,7 +119,14 @@ namespace MiroRo.Basisdaten
 					l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
-		public unsafe static int getLenNummer() => throw new NotImplementedException("AI_Filiale.getLenNummer");
+		/// <summary>
+		/// The width of the branch number (NUMMER of the branch table).
+		/// </summary>
+		public unsafe static int getLenNummer()
+		{
+			using (TaldeVik.DBDatei db = DBSatz.Oeffne("filialen"))
+				return db.GetFeldLen("nummer");
+		}
 		public unsafe bool loadWithILN(string strBranch) => throw new NotImplementedException("AI_Filiale.loadWithILN");
 		/// <summary>
 		/// Points this wrapper at the branch with this number; false when there is none.

@@ -1,0 +1,67 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Net;
+using System.Text;
+using MiroRo.Collections;
+using static HIS.Tests.TestDaten;
+
+namespace HIS.Tests.VelnoVan
+{
+    /// <summary>
+    /// The data folder 019's jobs run in: netz.mem with every folder in DBF/, the log folders the
+    /// jobs write to, the working directory set to it and MiroRo's caches dropped before and after.
+    /// </summary>
+    public abstract class VelnoVanDaten : IDisposable
+    {
+        private readonly string m_strAlt = Environment.CurrentDirectory;
+        protected readonly string m_strOrdner;
+        protected readonly string m_strDbf;
+
+        protected VelnoVanDaten()
+        {
+            m_strOrdner = Path.Combine(Path.GetTempPath(), "velnovan-" + Guid.NewGuid().ToString("N"));
+            m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
+            Directory.CreateDirectory(m_strDbf);
+            Directory.CreateDirectory(Path.Combine(m_strOrdner, "Debug", "DorraTor"));
+            SchreibeNetzMem(Path.Combine(m_strOrdner, "netz.mem"), m_strDbf);
+            Environment.CurrentDirectory = m_strOrdner;
+            ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, err) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
+            AI_CollectionsBase.TerminateGlobalCollections();
+        }
+
+        public void Dispose()
+        {
+            AI_CollectionsBase.TerminateGlobalCollections();
+            Environment.CurrentDirectory = m_strAlt;
+            try { Directory.Delete(m_strOrdner, true); } catch { }
+        }
+
+        /// <summary>
+        /// Writes an INI file of sections and keys.
+        /// </summary>
+        protected static void Ini(string strDatei, Dictionary<string, Dictionary<string, string>> sektionen)
+        {
+            StringBuilder sb = new StringBuilder();
+            foreach (KeyValuePair<string, Dictionary<string, string>> s in sektionen)
+            {
+                sb.Append("[").Append(s.Key).Append("]\r\n");
+                foreach (KeyValuePair<string, string> kv in s.Value)
+                    sb.Append(kv.Key).Append("=").Append(kv.Value).Append("\r\n");
+            }
+            File.WriteAllText(strDatei, sb.ToString(), Encoding.Default);
+        }
+
+        /// <summary>
+        /// All lines the jobs logged (DorraTor logs and the user folder's protocol).
+        /// </summary>
+        protected string Protokoll()
+        {
+            StringBuilder sb = new StringBuilder();
+            foreach (string f in Directory.GetFiles(m_strOrdner, "*", SearchOption.AllDirectories))
+                if (f.EndsWith(".TXT", StringComparison.OrdinalIgnoreCase) || f.EndsWith(".txt"))
+                    sb.Append(File.ReadAllText(f));
+            return sb.ToString();
+        }
+    }
+}

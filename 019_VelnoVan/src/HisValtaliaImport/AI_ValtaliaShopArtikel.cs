@@ -360,13 +360,11 @@ namespace HisValtaliaImport
                                               string strFarbeLieferant_Nummer, string strFarbeLieferant_Name, string strFormnummer)
         {
             // Composes supplier, model and colour with underscores, e.g. "123", "M45", colour
-            // number "07", form "F2" give "123_M45_07_F2". The colour name stands in only when the
-            // colour number is exactly empty; a null colour number is not equal to string.Empty,
-            // so the null itself is used and concatenates as nothing, giving "123_M45_". The form
-            // part, with its underscore, is left out when the form is null or empty, e.g.
-            // "123_M45_07".
+            // number "07", form "F2" give "123_M45_07_F2". The colour name stands in when the
+            // colour number is null or empty. The form part, with its underscore, is left out
+            // when the form is null or empty, e.g. "123_M45_07".
             return strLieferantennummer + "_" + strModelleNr + "_" +
-                (strFarbeLieferant_Nummer != string.Empty ? strFarbeLieferant_Nummer : strFarbeLieferant_Name) +
+                (!string.IsNullOrEmpty(strFarbeLieferant_Nummer) ? strFarbeLieferant_Nummer : strFarbeLieferant_Name) +
                 ((strFormnummer != null && strFormnummer != string.Empty) ? "_" + strFormnummer : "");
         }
     }

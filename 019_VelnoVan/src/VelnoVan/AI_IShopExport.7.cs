@@ -34,10 +34,8 @@ namespace VelnoVan
                 string strEintrag = string.Format("Eintrag{0}", i);
                 string strIShopNr_Eintrag = MiroRo.MiroRoNET.GetIni(strEintrag, "IShopNr", "", strPfad);
                 // An entry with an empty IShopNr applies to every shop. Otherwise it is skipped
-                // unless strIShopNr matches one of its comma-separated numbers exactly. The
-                // numbers are trimmed only as a whole string, so a list like "1, 2" never matches
-                // "2".
-                if ((strIShopNr_Eintrag != string.Empty) && (System.Array.IndexOf(strIShopNr_Eintrag.Trim().Split(new char[] { ',' }, System.StringSplitOptions.RemoveEmptyEntries), strIShopNr) < 0))
+                // unless strIShopNr matches one of its comma-separated numbers.
+                if ((strIShopNr_Eintrag != string.Empty) && (System.Array.IndexOf(System.Array.ConvertAll(strIShopNr_Eintrag.Split(new char[] { ',' }, System.StringSplitOptions.RemoveEmptyEntries), x => x.Trim()), strIShopNr) < 0))
                 {
                     continue;
                 }

@@ -626,12 +626,11 @@ namespace VelnoVan
 
                                         String[] filePaths = Directory.GetFiles(
                                             Directory.GetCurrentDirectory(), "delta_?????????????_" + myYyyMmDdHhMm + ".csv");
-                                        // Each CSV file overwrites iStatus, so only the last
-                                        // copied file decides the result. With no matching file
-                                        // iStatus stays unchanged.
+                                        // A failed copy of any CSV file makes the result -1.
+                                        // With no matching file iStatus stays unchanged.
                                         foreach (String strFilePath in filePaths)
                                         {
-                                            iStatus = (SchreibeXMLDatei(Path.GetFileName(strFilePath), strIShopNr, strDebugDatei) > 0) ? 1 : -1;
+                                            iStatus = (SchreibeXMLDatei(Path.GetFileName(strFilePath), strIShopNr, strDebugDatei) > 0 && iStatus > 0) ? 1 : -1;
                                         }
 
                                     }
@@ -661,7 +660,7 @@ namespace VelnoVan
                                             Directory.GetCurrentDirectory(), "full_?????????????_" + myYyyMmDdHhMm + ".csv");
                                         foreach (String strFilePath in filePaths)
                                         {
-                                            iStatus = (SchreibeXMLDatei(Path.GetFileName(strFilePath), strIShopNr, strDebugDatei) > 0) ? 1 : -1;
+                                            iStatus = (SchreibeXMLDatei(Path.GetFileName(strFilePath), strIShopNr, strDebugDatei) > 0 && iStatus > 0) ? 1 : -1;
                                         }
                                     }
                                     else if (m_Einstellungen.ExportFormatIsJson())

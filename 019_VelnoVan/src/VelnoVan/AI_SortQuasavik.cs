@@ -15,9 +15,8 @@ namespace VelnoVan
 			VelnoVan.AI_IShopArtikel p1 = (VelnoVan.AI_IShopArtikel)x ;
 			VelnoVan.AI_IShopArtikel p2 = (VelnoVan.AI_IShopArtikel)y ;
 			int ergQuasavik,ergTime;
-			// The first six characters of ArtikelNr form the group key; an ArtikelNr shorter than
-			// six characters makes Substring throw ArgumentOutOfRangeException.
-			ergQuasavik = (new  CaseInsensitiveComparer()).Compare(p1.ArtikelNr.Substring(0,6), p2.ArtikelNr.Substring(0,6));
+			// The first six characters of ArtikelNr (all of a shorter one) form the group key.
+			ergQuasavik = (new  CaseInsensitiveComparer()).Compare(p1.ArtikelNr.Substring(0,Math.Min(6,p1.ArtikelNr.Length)), p2.ArtikelNr.Substring(0,Math.Min(6,p2.ArtikelNr.Length)));
 			ergTime = (new  CaseInsensitiveComparer()).Compare(p1.Erfassungsdatum, p2.Erfassungsdatum);
 			if (ergQuasavik != 0) {return ergQuasavik;}	// ArtikelNr nach Hülse unterschiedlich ( i.e. != 0)
 			if (ergTime == 0) {return 0;}	// ArtikelNr nach Hülse gleich und Erfassungsdatum gleich

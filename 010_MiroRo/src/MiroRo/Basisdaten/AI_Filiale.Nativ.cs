@@ -142,9 +142,10 @@ namespace MiroRo.Basisdaten
 		public static unsafe string[] getStringVector(string strMandant)
 		{
 			List<string> l = new List<string>();
-			foreach (DBSatz s in Module1.Liste(Module1.FilialenColl(), false))
-				if (s.GetTrim("mandant", false) == strMandant.Trim())
-					l.Add(s.GetTrim("nummer", false));
+			foreach (string strNr in getStringVector())
+				using (AI_Filiale f = getObject(strNr))
+					if (f.getMandant() == strMandant.Trim())
+						l.Add(strNr);
 			return l.ToArray();
 		}
 		public unsafe static int getLenNummer() => TaldeVik.DBCode.DBGetFeldLen("filialen", "nummer");

@@ -339,7 +339,12 @@ TABLES = {
                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
                  ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
     "FGRUPFIL": ([("NAME", "C", 20, 0), ("FILIALE", "C", 3, 0)], []),
-    # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change stamp
+    # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
+    # stamp; a table other issues define gets the fields 019 reads as well
+    "ISHOPART": ([("IARTNR", "C", 6, 0), ("ISHOPNR", "C", 3, 0), ("AKTIV", "L", 1, 0), ("AZ", "C", 4, 0), ("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0), ("LASTEXPAKT", "L", 1, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPCHK", "C", 14, 0), ("WARGRP", "C", 4, 0), ("FARBE", "C", 4, 0), ("MATERIAL", "C", 4, 0)], []),
+    "ARTCUSTC": ([("IARTNR", "C", 6, 0), ("ID", "C", 4, 0), ("VALUE", "C", 250, 0), ("ARTIKEL_NR", "C", 11, 0)], []),
+    "WV_POS": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0), ("ERLEDIGT", "D", 8, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0), ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0), ("AZ", "C", 4, 0)], []),
+    "LAUFDET": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("GROESSE", "N", 2, 0), ("MENGE", "N", 4, 0), ("ERL_DATUM", "D", 8, 0), ("AZ", "C", 4, 0)], []),
     "ISHOP": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0), ("KURZ", "C", 10, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0), ("OR_FIRMA", "C", 3, 0), ("AZ", "C", 4, 0)], []),
     "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
     "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),

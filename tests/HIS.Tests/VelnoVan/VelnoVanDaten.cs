@@ -28,11 +28,24 @@ namespace HIS.Tests.VelnoVan
             Environment.CurrentDirectory = m_strOrdner;
             ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, err) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
             AI_CollectionsBase.TerminateGlobalCollections();
+            LeereEinstellungen();
+        }
+
+        /// <summary>
+        /// AI_Einstellungen keeps the lengths and limits it read once (s_i..., process-wide, as in
+        /// the original); a test before this one may have read them from another data folder.
+        /// </summary>
+        private static void LeereEinstellungen()
+        {
+            foreach (System.Reflection.FieldInfo f in typeof(global::MiroRo.Misc.AI_Einstellungen).GetFields(System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Static))
+                if (f.Name.StartsWith("s_i") && f.FieldType == typeof(int))
+                    f.SetValue(null, 0);
         }
 
         public void Dispose()
         {
             AI_CollectionsBase.TerminateGlobalCollections();
+            LeereEinstellungen();
             Environment.CurrentDirectory = m_strAlt;
             try { Directory.Delete(m_strOrdner, true); } catch { }
         }

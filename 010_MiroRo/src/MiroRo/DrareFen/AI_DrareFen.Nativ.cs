@@ -84,11 +84,11 @@ namespace MiroRo.DrareFen
 		public unsafe bool getVSNoDZV(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getVSNoDZV");
 		public unsafe string getVSDTVKst(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getVSDTVKst");
 		public unsafe string getVSDTVKto(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getVSDTVKto");
-		public unsafe bool getSchuheDE(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getSchuheDE");
+		public unsafe bool getSchuheDE(bool bRefresh) => Satz.GetBool("SCHUHEDE", bRefresh);
 		public unsafe string getOR_Firma(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getOR_Firma");
 		public unsafe bool getDorraTor(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getDorraTor");
 		public unsafe bool getMaster24(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getMaster24");
-		public unsafe string getTradeXId(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getTradeXId");
+		public unsafe string getTradeXId(bool bRefresh) => Satz.GetTrim("TRADEXID", bRefresh);
 		public unsafe string getTXImpDVZ(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getTXImpDVZ");
 		public unsafe MiroRo.DrareFen.AI_DrareFen.TypFremdPapiere getVSTypFremdPapiere(bool bRefresh) => throw new NotImplementedException("AI_DrareFen.getVSTypFremdPapiere");
 		public unsafe bool setLagerFil(string strFil, bool bWrite) => throw new NotImplementedException("AI_DrareFen.setLagerFil");

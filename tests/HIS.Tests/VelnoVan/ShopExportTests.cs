@@ -1,0 +1,112 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Xml.Linq;
+using TaldeVik;
+using VelnoVan;
+using Xunit;
+using static HIS.Tests.VelnoVan.VelnoVanTabellen;
+
+namespace HIS.Tests.VelnoVan
+{
+    /// <summary>
+    /// The shop export (AI_IShopExport) on DBF data the test writes: the export file in the working
+    /// directory and on the network share the shop's settings name.
+    /// </summary>
+    [Collection("Arbeitsverzeichnis")]
+    public class ShopExportTests : VelnoVanDaten
+    {
+        private string m_strNetz;
+
+        private void Shop(Dictionary<string, string> einstellungen)
+        {
+            Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+            m_strNetz = Path.Combine(m_strOrdner, "netz");
+            Directory.CreateDirectory(m_strNetz);
+            Dictionary<string, string> shop = new Dictionary<string, string> { { "AktivExport", "1" }, { "AustauschNetz", "1" }, { "NetzPfad", m_strNetz } };
+            foreach (KeyValuePair<string, string> kv in einstellungen) shop[kv.Key] = kv.Value;
+            Ini(Path.Combine(m_strOrdner, "HisIShop.ini"), new Dictionary<string, Dictionary<string, string>> { { "HISSHOP_001", shop } });
+            Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> { { "ISMaxArtikel", "100" } } } });
+            DBMem.SetMemInt("SYSTEM.MEM", "P_ISWARGRP", 4);
+            Satz("MANDANT", "NUMMER", "01", "NAME", "Haupt", "WAEHRUNG", "EUR", "HAUPTMANDA", "J");
+            Satz("FIRMEN", "NUMMER", "001", "NAME1", "Schuh AG", "MANDANT", "01");
+            Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001", "ILN", "4000000000017");
+            Satz("ISHOP", "ISHOPNR", "001", "FILIALE", "001", "KURZ", "WEB", "NAME1", "Webshop");
+            Satz("ISHOPF2S", "ISHOPNR", "001", "FILIALE", "001");
+            Satz("ISHOPSPR", "ISHOPNR", "001", "SPRACHE", "00");
+            Satz("GROESSEN", "GG", 5, "TXT", "Damen", "GR1", "37", "GR2", "38", "GR3", "39");
+            Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
+            Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
+            foreach (string strNr in new[] { "1", "2" })
+            {
+                string strIArtNr = "00000" + strNr;
+                Satz("ARTIKEL", "IARTNR", strIArtNr, "ARTIKEL_NR", "1000000000" + strNr, "LIEFERANT", "12", "LIEF_NR", "PUMPS-" + strNr, "BEZEICH", "Pumps " + strNr,
+                    "WARGRP", "1000", "GROESS", 5);
+                Satz("PREISGRP", "IARTNR", strIArtNr, "GRUPPE", " 1", "GRANF", 1, "GREND", 3, "GRVON", 1, "GRBIS", 3, "VK1", 89.95, "EK_PREIS", 40.0, "MWST", 1);
+                Satz("ARTDAT", "IARTNR", strIArtNr, "FILIALE", "001", "BGR1", 2, "BGR2", 1);
+                Satz("ISHOPART", "IARTNR", strIArtNr, "ISHOPNR", "001", "AKTIV", true, "WARGRP", "10", "FARBE", "3", "MATERIAL", "2");
+            }
+        }
+
+        private int Export(int iModus)
+        {
+            int iArtikel = 0, iStatus = 0;
+            using (AI_IShopExport export = new AI_IShopExport(true))
+                return export.ExportIShop("001", ref iArtikel, ref iStatus, iModus, "", "", null, false);
+        }
+
+        [Fact]
+        public void KomplettUndUpdateExportSchreibenDieShopArtikel()
+        {
+            Shop(new Dictionary<string, string> { { "UpdateArtikel", "1" } });
+
+            Assert.Equal(1, Export(0));
+            string strKomplett = Path.Combine(m_strNetz, "HisExport_001.xml");
+            Assert.Equal(new[] { "10000000001:0010:2", "10000000002:0010:2" }, XDocument.Load(strKomplett).Descendants("Artikel").Select(a =>
+                (string)a.Element("ArtikelNr") + ":" + (string)a.Element("WarengruppenNr") + ":" + (string)a.Descendants("Bestand").First()).ToArray());
+
+            System.Threading.Thread.Sleep(1100);
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel())
+            {
+                Assert.True(a.loadWithIArtNr("000002"));
+                Assert.True(a.setBezeich("Pumps Lack", true));
+            }
+            Assert.Equal(1, Export(1));
+            string strUpdate = Directory.GetFiles(m_strNetz, "HisExport_001_*.xml").Single();
+            Assert.Equal(new[] { "10000000002:Pumps Lack" }, XDocument.Load(strUpdate).Descendants("Artikel").Select(a =>
+                (string)a.Element("ArtikelNr") + ":" + (string)a.Element("Fabrikbezeichnung")).ToArray());
+        }
+
+        [Fact]
+        public void SabuCSVJeFilialGLN()
+        {
+            Shop(new Dictionary<string, string> { { "SABU_CSV", "1" }, { "Filialbestaende", "1" } });
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 1, "CODE", "4012345678901");
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 2, "CODE", "4012345678902");
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 3, "CODE", "4012345678903");
+
+            Assert.Equal(1, Export(0));
+
+            string strSabu = Directory.GetFiles(m_strNetz, "full_4000000000017_*.csv").Single();
+            Assert.Equal(new[] { ";;;;;;;2;;;;;;;;;4012345678901;;;;89.95;;", ";;;;;;;1;;;;;;;;;4012345678902;;;;89.95;;" }, File.ReadAllLines(strSabu));
+        }
+
+        [Fact]
+        public void AllgemeinerCSVExportNachSpaltenkonfiguration()
+        {
+            Shop(new Dictionary<string, string> { { "CSV_Allgemein", "1" } });
+            Ini(Path.Combine(m_strOrdner, "HisIShopCSVAllgemein_001.ini"), new Dictionary<string, Dictionary<string, string>> {
+                { "Allgemein", new Dictionary<string, string> { { "Modus", "0" }, { "Anzahl", "4" } } },
+                { "Spalte1", new Dictionary<string, string> { { "Name", "Nr" }, { "Kennung", "artikelnr" } } },
+                { "Spalte2", new Dictionary<string, string> { { "Name", "Text" }, { "Kennung", "fabrikbezeichnung" }, { "ErsetzenAnzahl", "1" }, { "Ersetzen1_Alt", "Pumps" }, { "Ersetzen1_Neu", "Pumpe" } } },
+                { "Spalte3", new Dictionary<string, string> { { "Name", "VK" }, { "Kennung", "vkpreise_vkpreis_vk1" }, { "Parameter", "INDEX=1" } } },
+                { "Spalte4", new Dictionary<string, string> { { "Name", "Bestand" }, { "Kennung", "bestaende_bestand_1..n|" } } } });
+
+            Assert.Equal(1, Export(0));
+
+            Assert.Equal(new[] { "Nr;Text;VK;Bestand;", "10000000001;Pumpe 1;89.95;2|1|0;", "10000000002;Pumpe 2;89.95;2|1|0;" },
+                File.ReadAllLines(Path.Combine(m_strOrdner, "HisExport_001_Allgemein.csv")).Select(s => s.TrimEnd('\r')).ToArray());
+        }
+    }
+}

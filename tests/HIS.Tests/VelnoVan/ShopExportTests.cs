@@ -29,24 +29,12 @@ namespace HIS.Tests.VelnoVan
             Ini(Path.Combine(m_strOrdner, "HisIShop.ini"), new Dictionary<string, Dictionary<string, string>> { { "HISSHOP_001", shop } });
             Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> { { "ISMaxArtikel", "100" } } } });
             DBMem.SetMemInt("SYSTEM.MEM", "P_ISWARGRP", 4);
-            Satz("MANDANT", "NUMMER", "01", "NAME", "Haupt", "WAEHRUNG", "EUR", "HAUPTMANDA", "J");
-            Satz("FIRMEN", "NUMMER", "001", "NAME1", "Schuh AG", "MANDANT", "01");
-            Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001", "ILN", "4000000000017");
+            ZweiPumps();
             Satz("ISHOP", "ISHOPNR", "001", "FILIALE", "001", "KURZ", "WEB", "NAME1", "Webshop");
             Satz("ISHOPF2S", "ISHOPNR", "001", "FILIALE", "001");
             Satz("ISHOPSPR", "ISHOPNR", "001", "SPRACHE", "00");
-            Satz("GROESSEN", "GG", 5, "TXT", "Damen", "GR1", "37", "GR2", "38", "GR3", "39");
-            Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
-            Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
-            foreach (string strNr in new[] { "1", "2" })
-            {
-                string strIArtNr = "00000" + strNr;
-                Satz("ARTIKEL", "IARTNR", strIArtNr, "ARTIKEL_NR", "1000000000" + strNr, "LIEFERANT", "12", "LIEF_NR", "PUMPS-" + strNr, "BEZEICH", "Pumps " + strNr,
-                    "WARGRP", "1000", "GROESS", 5);
-                Satz("PREISGRP", "IARTNR", strIArtNr, "GRUPPE", " 1", "GRANF", 1, "GREND", 3, "GRVON", 1, "GRBIS", 3, "VK1", 89.95, "EK_PREIS", 40.0, "MWST", 1);
-                Satz("ARTDAT", "IARTNR", strIArtNr, "FILIALE", "001", "BGR1", 2, "BGR2", 1);
+            foreach (string strIArtNr in new[] { "000001", "000002" })
                 Satz("ISHOPART", "IARTNR", strIArtNr, "ISHOPNR", "001", "AKTIV", true, "WARGRP", "10", "FARBE", "3", "MATERIAL", "2");
-            }
         }
 
         private int Export(int iModus)

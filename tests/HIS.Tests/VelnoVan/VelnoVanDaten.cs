@@ -42,8 +42,43 @@ namespace HIS.Tests.VelnoVan
                     f.SetValue(null, 0);
         }
 
+        private readonly List<System.Diagnostics.Process> m_Server = new List<System.Diagnostics.Process>();
+
+        /// <summary>
+        /// Debian's vsftpd on a free port of 127.0.0.1 for anonymous users, root m_strOrdner/ftp,
+        /// uploads into /upload (passive ports 25040-25049, which no other test uses).
+        /// </summary>
+        protected int StarteFtp()
+        {
+            int iPort = global::HIS.Tests.MiroRo.JobOrdner.FreierPort();
+            string strRoot = Path.Combine(m_strOrdner, "ftp"), strLeer = Path.Combine(m_strOrdner, "leer");
+            Directory.CreateDirectory(Path.Combine(strRoot, "upload"));
+            Directory.CreateDirectory(strLeer);
+            System.Diagnostics.Process.Start("chown", "ftp \"" + Path.Combine(strRoot, "upload") + "\"").WaitForExit();
+            string strConf = Path.Combine(m_strOrdner, "vsftpd.conf");
+            File.WriteAllText(strConf, string.Join("\n", "listen=YES", "listen_ipv6=NO", "listen_address=127.0.0.1", "listen_port=" + iPort,
+                "background=NO", "anonymous_enable=YES", "local_enable=NO", "no_anon_password=YES", "anon_root=" + strRoot,
+                "write_enable=YES", "anon_upload_enable=YES", "anon_mkdir_write_enable=YES", "anon_other_write_enable=YES",
+                "anon_umask=022", "secure_chroot_dir=" + strLeer, "pasv_enable=YES", "pasv_address=127.0.0.1",
+                "pasv_min_port=25040", "pasv_max_port=25049", "seccomp_sandbox=NO", "xferlog_enable=NO", "connect_from_port_20=NO", ""));
+            System.Diagnostics.Process p = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("/usr/sbin/vsftpd", strConf)
+                { UseShellExecute = false, RedirectStandardError = true, RedirectStandardOutput = true });
+            m_Server.Add(p);
+            for (int i = 0; i < 100; i++)
+            {
+                try { using (new System.Net.Sockets.TcpClient("127.0.0.1", iPort)) return iPort; }
+                catch (System.Net.Sockets.SocketException) { System.Threading.Thread.Sleep(100); }
+            }
+            throw new InvalidOperationException("vsftpd does not listen: " + p.StandardError.ReadToEnd());
+        }
+
         public void Dispose()
         {
+            foreach (System.Diagnostics.Process p in m_Server)
+            {
+                try { p.Kill(); p.WaitForExit(5000); } catch (InvalidOperationException) { }
+                p.Dispose();
+            }
             AI_CollectionsBase.TerminateGlobalCollections();
             LeereEinstellungen();
             Environment.CurrentDirectory = m_strAlt;

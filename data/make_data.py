@@ -369,7 +369,7 @@ TABLES = {
     "VSP_BEST": ([("IARTNR", "C", 8, 0), ("AZ", "C", 4, 0)], []),
     "DEFCOLLS": ([("ID", "C", 4, 0), ("NAME", "C", 30, 0)], []),
     "WG2CUST": ([("NUMMER", "C", 4, 0), ("WARGRP", "C", 4, 0), ("ID", "C", 4, 0), ("KEY", "C", 20, 0)], []),
-    "SPOCCART": ([("IARTNR", "C", 8, 0), ("LASTEXPPRE", "C", 14, 0)], []),
+    "SPOCCART": ([("IARTNR", "C", 6, 0), ("LASTEXPART", "C", 14, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPPRE", "C", 14, 0)], []),
     "TXSTATUS": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("EXPORTID", "C", 20, 0), ("DATEINAME", "C", 60, 0), ("UPDATEDAT", "C", 14, 0), ("ARTIKELDAT", "C", 14, 0), ("ARTIKELANZ", "N", 6, 0), ("ARTIKELEXP", "N", 6, 0), ("PREISEANZ", "N", 6, 0), ("PREISEEXP", "N", 6, 0), ("BESTANDANZ", "N", 6, 0), ("BESTANDEXP", "N", 6, 0)], []),
     "OR_LIEF": ([("FIRMA", "C", 3, 0), ("H_LIEFNR", "C", 20, 0), ("H_LIEFNAME", "C", 40, 0), ("LIEFNR", "C", 4, 0)], []),
     "OR_WGRP": ([("FIRMA", "C", 3, 0), ("H_WGRPNR", "C", 20, 0), ("H_WGRPNAME", "C", 40, 0), ("WGRPNR", "C", 4, 0)], []),

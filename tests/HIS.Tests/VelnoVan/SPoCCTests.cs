@@ -56,6 +56,34 @@ namespace HIS.Tests.VelnoVan
         }
 
         [Fact]
+        public void ArtikelBestaendeUndPreiseGehenAnDenServer()
+        {
+            using (SPoCCServer server = new SPoCCServer())
+            {
+                server.Load(JObject.FromObject(new { users = new Dictionary<string, string> { { "his", "geheim" } } }));
+                Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> {
+                    { "SPoCCBaseURL", server.Url }, { "SPoCCUserToken", Token("his", "geheim") }, { "SPoCCRetailerID", "4711" } } } });
+                Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+                ZweiPumps(true);
+
+                using (AI_SPoCCExport export = new AI_SPoCCExport(true))
+                    Assert.Equal(0, export.Uebertragung_Artikeldaten(false, true, true, true, ""));
+
+                Assert.Equal(new[] { "1:10000000001:PUMPS-1:37,38,39", "2:10000000002:PUMPS-2:37,38,39" }, server.Daten("4711", "articleData").Select(a => (string)a["articleId"] + ":" + (string)a["artNumber"] + ":"
+                    + (string)a["artManufacturerArticleNo"] + ":" + string.Join(",", a["sizes"].Select(g => (string)g["displaySize"]))).ToArray());
+                Assert.Equal(new[] { "1", "2" }, server.Daten("4711", "priceData").Single()["pricedata"].Select(p => (string)p["customerArticleId"]).ToArray());
+                Assert.Contains(server.Requests, r => r.StartsWith("POST /globalStock") && r.Contains("/retailerStock/"));
+                using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei("SPOCCART"))
+                {
+                    List<string> l = new List<string>();
+                    for (t.HISTop(); !t.eof(); t.HISSkip())
+                        l.Add(t.GetTrim("IARTNR") + ":" + t.GetTrim("LASTEXPART").Length);
+                    Assert.Equal(new[] { "000001:14", "000002:14" }, l.OrderBy(x => x));
+                }
+            }
+        }
+
+        [Fact]
         public void AbgelehnterTokenUebertraegtNichts()
         {
             using (SPoCCServer server = Server("falsch"))

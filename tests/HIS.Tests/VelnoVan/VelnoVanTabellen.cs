@@ -101,7 +101,7 @@ namespace HIS.Tests.VelnoVan
             { "OR_LIKOR", "IARTNR:C8,FIRMA:C3,DATUM_ZEIT:C14,LIEFNR_ALT:C4,LIEFNR_NEU:C4,GLN_ALT:C13,GLN_NEU:C13,LIEF_KORR:C1" },
             { "OR_STAT", "FIRMA:C3,IMPORT_DAT:C14,IMP_UPDATE:L1,IMP_ANZGES:N8,IMP_ANZNEU:N8,IMP_ANZUPD:N8,IMP_ANZBES:N8" },
             { "WG2CUST", "NUMMER:C4,WARGRP:C4,ID:C4,KEY:C20" },
-            { "SPOCCART", "IARTNR:C8,LASTEXPPRE:C14" },
+            { "SPOCCART", "IARTNR:C6,LASTEXPART:C14,LASTEXPBES:C14,LASTEXPPRE:C14" },
             { "TXSTATUS", "ISHOPNR:C3,TRADEXID:C10,EXPORTID:C20,DATEINAME:C60,UPDATEDAT:C14,ARTIKELDAT:C14,ARTIKELANZ:N6,ARTIKELEXP:N6,PREISEANZ:N6,PREISEEXP:N6,BESTANDANZ:N6,BESTANDEXP:N6" },
         };
 
@@ -231,15 +231,15 @@ namespace HIS.Tests.VelnoVan
         /// <summary>
         /// Mandant 01 with firm and branch 001, supplier 12, product group 1000 and two pumps
         /// (000001 and 000002, article numbers 10000000001/2, sizes 37-39, VK 89.95, stock 2 and 1
-        /// in branch 001). The tables must exist (Lege).
+        /// in branch 001). The tables must exist (Lege). bSPoCC releases branch and supplier for ECC 2.0.
         /// </summary>
-        public static void ZweiPumps()
+        public static void ZweiPumps(bool bSPoCC = false)
         {
             Satz("MANDANT", "NUMMER", "01", "NAME", "Haupt", "WAEHRUNG", "EUR", "HAUPTMANDA", "J");
             Satz("FIRMEN", "NUMMER", "001", "NAME1", "Schuh AG", "MANDANT", "01");
-            Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001", "ILN", "4000000000017");
+            Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001", "ILN", "4000000000017", "WORTMANN", bSPoCC);
             Satz("GROESSEN", "GG", 5, "TXT", "Damen", "GR1", "37", "GR2", "38", "GR3", "39");
-            Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
+            Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024", "ECC_LIEFID", "777", "WORTMANN", bSPoCC);
             Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
             foreach (string strNr in new[] { "1", "2" })
             {

@@ -71,7 +71,11 @@ TABLES = {
                 ["GUTSTEMP", "GUTSTGUT", "GUT_NUMMER+GUT_KASSE", "", False, False, 0, False, False, False],
                 ["WE_TEMP", "WE_TEMP", "KASSE+WE_NUMMER", "", False, False, 0, False, False, False],
                 ["WV_TEMP", "WV_TEMP", "KASSE+VORGANGTYP+WV_NUMMER+VERSCHI_NR+IARTNR+GROESSE", "", False, False, 0, False, False, False],
-                ["FGRUPFIL", "FGRUPFIL", "NAME", "", False, False, 0, False, False, False]]),
+                ["WVIMPKAS", "WVIMPKAS", "FILIALE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKID", "ID", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKKN", "ART+IARTNR+KASSE+NUMMER", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKDZ", "KASSE+DATUM+ZEIT+ART", "", False, False, 0, False, False, False],
+                ["WVIMPKAS", "WVIMPKVN", "ART+KASSE+IARTNR+VERSCHI_NR", "", False, False, 0, False, False, False]]),
     "HISTEXT": ([("PROGNR", "N", 6, 0), ("DLGNR", "N", 4, 0), ("TXTNR", "N", 6, 0), ("TEXT", "C", 254, 0)], []),
     "DBUPDATE": (UPDATE_FIELDS, []),
     "DBUPCHEK": (UPDATE_FIELDS, []),
@@ -100,7 +104,8 @@ TABLES = {
                 ("NP_NACHNAM", "C", 30, 0), ("NP_ZUSATZ", "C", 30, 0), ("NP_GEBDAT", "D", 8, 0)], []),
     "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
                  ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
-                 ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)], []),
+                 ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)],
+                [["01", "Mandant 1", "EUR", "DE", "J", "", "", "", "", "", ""]]),
     "KASSEN": ([("NUMMER", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
                + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "PROG_VERS", "UPD_AUFTR",
                                             "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",
@@ -151,7 +156,7 @@ TABLES = {
                   ("KUNDENKART", "C", 1, 0), ("VERGESSEN", "C", 1, 0), ("ZUELDATVER", "C", 8, 0), ("GEBDATUM", "D", 8, 0),
                   ("DATUMKARTE", "D", 8, 0), ("RABATT", "N", 6, 2), ("RABATT_ART", "C", 1, 0), ("ABR_SUMME", "N", 12, 2),
                   ("BLZ", "N", 8, 0), ("KONTO", "N", 12, 0), ("FREITEXT", "M", 10, 0)]
-               + [("MERKMAL%d" % i, "N", 4, 0) for i in range(1, 6)], []),
+               + [("MERKMAL%d" % i, "N", 4, 0) for i in range(1, 10)] + [("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0)], []),
     "KUNDSGVO": ([("FIRMA", "C", 3, 0), ("MANDANT", "C", 2, 0), ("KUND_NR", "C", 6, 0)]
                  + [(f, "C", 1, 0) for f in ("ZUGESTIMMT", "EMAIL", "TELEFON", "POST", "SMS")]
                  + [("USERDEF%d" % i, "C", 20, 0) for i in range(1, 7)], []),
@@ -167,7 +172,7 @@ TABLES = {
     "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
     "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),
                   ("STARTDAT", "D", 8, 0), ("ENDDAT", "D", 8, 0)], []),
-    "PREISGUE": ([("MANDANT", "C", 2, 0), ("IARTNR", "C", 10, 0), ("GRUPPE", "C", 3, 0), ("DATUM_AB", "C", 8, 0),
+    "PREISGUE": ([("MANDANT", "C", 2, 0), ("IARTNR", "C", 6, 0), ("GRUPPE", "C", 3, 0), ("DATUM_AB", "C", 8, 0),
                   ("DATUM_BIS", "C", 8, 0), ("EKPREIS", "N", 12, 2), ("VKPREIS", "N", 12, 2)], []),
     "ILNIMPRT": ([("ILN", "C", 13, 0)], []),
     "HERKUNFT": ([("NUMMER", "N", 3, 0), ("LAND", "C", 30, 0), ("ISO", "C", 3, 0)], []),
@@ -191,7 +196,7 @@ TABLES = {
                ("WHG", "C", 2, 0), ("WHGTEXT", "C", 30, 0), ("WARGRP", "C", 1, 0), ("WARGRPTEXT", "C", 30, 0),
                ("EAS_WGRP", "C", 30, 0)], []),
     "ECKVK": ([("ART", "C", 2, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
-    "PROTOKOL": ([("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("IARTNR", "C", 10, 0), ("ARTIKELNR", "C", 20, 0),
+    "PROTOKOL": ([("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0),
                   ("FILIALE", "C", 3, 0), ("ART", "C", 20, 0)] + [("INFO%d" % i, "C", 60, 0) for i in range(1, 5)], []),
     # issue 22: the movements (dispositions ARTBEST, goods receipts ART_EING, transfers WV_KOPF/
     # WV_POS/WV_ANFOR, sales VERKAUF, returns RCKNAHME, labels ETIKETT), the stock they book
@@ -250,7 +255,7 @@ TABLES = {
                   ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0), ("ERFBENUTZ", "N", 4, 0), ("AZ", "C", 4, 0)], []),
     "PKT_POS": ([("ID", "C", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("GRIDX", "C", 2, 0),
                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
-    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 3, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
+    "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
                 ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # issue 21: the article master, prices, stock, storage places, custom property values,
     # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
@@ -317,7 +322,7 @@ TABLES = {
     "FILTELEM": ([("ID", "N", 6, 0), ("INFOTYP", "C", 3, 0), ("TYP", "C", 1, 0), ("KENNUNG", "C", 1, 0),
                   ("LFDNR", "N", 3, 0), ("ATTRIBUT", "C", 20, 0), ("PROPID", "C", 4, 0)], []),
     # issue 25: the tables of the cloud reports (J26), POSXChange (J32), the mobile app (J30) and the photo box (J31)
-    "VSP_BVKA": ([("VERKID", "C", 8, 0), ("RCKID", "C", 8, 0), ("BESTNR", "C", 8, 0), ("POS", "C", 3, 0)], []),
+    "VSP_BVKA": ([("VERKID", "C", 12, 0), ("RCKID", "C", 12, 0), ("BESTNR", "C", 10, 0), ("POS", "C", 3, 0)], []),
     "BELEGB": ([("FILIALE", "C", 3, 0), ("VERBUCHT", "N", 6, 0), ("LAUFBUCH", "C", 8, 0), ("WEINGBUCH", "N", 6, 0),
                 ("WV_BUCH", "N", 6, 0), ("KUMLDAT", "C", 8, 0), ("KUMLZEIT", "C", 6, 0)], []),
     "VERKTEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ART", "N", 2, 0), ("BELEGNR", "C", 6, 0), ("POS", "C", 3, 0),
@@ -338,14 +343,17 @@ TABLES = {
                  ("WV_NUMMER", "C", 6, 0), ("ART", "C", 1, 0), ("VERSCHI_NR", "C", 14, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0),
                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE", "N", 4, 0), ("PERSNR", "N", 4, 0), ("STORNIERT", "L", 1, 0),
                  ("IMP_DATUM", "C", 8, 0), ("IMP_ZEIT", "C", 6, 0), ("AZ", "C", 4, 0), ("AZDAT", "C", 8, 0)], []),
-    "FGRUPFIL": ([("NAME", "C", 20, 0), ("FILIALE", "C", 3, 0)], []),
+    # the transfers the mobile app books through the back office's till transfers (AI_KasseWV)
+    "WVIMPKAS": ([("ID", "C", 8, 0), ("KASSE", "C", 3, 0), ("VERSCHI_NR", "C", 12, 0), ("VERSNR_ORG", "C", 12, 0), ("NUMMER", "C", 10, 0),
+                  ("LAUFNR", "C", 3, 0), ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("FILIALE", "C", 3, 0), ("VONFILIALE", "C", 3, 0),
+                  ("ANFILIALE", "C", 3, 0), ("GROESSE", "C", 2, 0), ("GROESSETXT", "C", 5, 0), ("MENGE", "N", 5, 0), ("MENGE_ORG", "N", 5, 0),
+                  ("MENGE_SOLL", "N", 5, 0), ("MESOLL_ORG", "N", 5, 0), ("MENGE_GEBU", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("ART", "C", 2, 0), ("TRANS_ID", "C", 20, 0), ("PERSNR", "C", 4, 0), ("ALT_FIL1", "C", 3, 0), ("AF1_MENGE", "N", 5, 0),
+                  ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
+                  ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
+                  ("AZ", "C", 4, 0)], []),
     # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
-    # stamp; a table other issues define gets the fields 019 reads as well
-    "ISHOPART": ([("IARTNR", "C", 6, 0), ("ISHOPNR", "C", 3, 0), ("AKTIV", "L", 1, 0), ("AZ", "C", 4, 0), ("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0), ("LASTEXPAKT", "L", 1, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPCHK", "C", 14, 0), ("WARGRP", "C", 4, 0), ("FARBE", "C", 4, 0), ("MATERIAL", "C", 4, 0)], []),
-    "ARTCUSTC": ([("IARTNR", "C", 6, 0), ("ID", "C", 4, 0), ("VALUE", "C", 250, 0), ("ARTIKEL_NR", "C", 11, 0)], []),
-    "WV_POS": ([("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0), ("ERLEDIGT", "D", 8, 0), ("ERF_DAT", "D", 8, 0), ("ERF_ZEIT", "C", 4, 0), ("ERF_USER", "C", 4, 0), ("LASTUSER", "C", 4, 0), ("AZ", "C", 4, 0)], []),
-    "LAUFDET": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("GROESSE", "N", 2, 0), ("MENGE", "N", 4, 0), ("ERL_DATUM", "D", 8, 0), ("AZ", "C", 4, 0)], []),
-    "ISHOP": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0), ("KURZ", "C", 10, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0), ("OR_FIRMA", "C", 3, 0), ("AZ", "C", 4, 0)], []),
+    # stamp; the fields 019 reads in tables other issues define are added at the end of the tables
     "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
     "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),
     "ISHOPAKA": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
@@ -355,8 +363,6 @@ TABLES = {
     "ISHOPCS3": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
     "ISHOPSPE": ([("ISHOPNR", "C", 3, 0), ("LIEFERANT", "C", 4, 0)], []),
     "ISHOPFTP": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("LASTEXPORT", "C", 14, 0), ("TICK", "C", 20, 0)], []),
-    "ISHOPKAT": ([("NUMMER", "C", 6, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0), ("OBER_KATNR", "C", 6, 0)], []),
-    "ISHOPK2S": ([("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
     "ISHOPWRP": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
     "ISHOPFAB": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
     "ISHOPMAT": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
@@ -366,11 +372,9 @@ TABLES = {
     "BILDKAT": ([("TEXT", "C", 40, 0)], []),
     "SPRACHEN": ([("CODE", "C", 2, 0), ("TEXT", "C", 30, 0)], []),
     "BLOCKBST": ([("IARTNR", "C", 8, 0), ("FILIALE", "C", 3, 0), ("AZ", "C", 4, 0)], []),
-    "VSP_BEST": ([("IARTNR", "C", 8, 0), ("AZ", "C", 4, 0)], []),
     "DEFCOLLS": ([("ID", "C", 4, 0), ("NAME", "C", 30, 0)], []),
     "WG2CUST": ([("NUMMER", "C", 4, 0), ("WARGRP", "C", 4, 0), ("ID", "C", 4, 0), ("KEY", "C", 20, 0)], []),
     "SPOCCART": ([("IARTNR", "C", 6, 0), ("LASTEXPART", "C", 14, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPPRE", "C", 14, 0)], []),
-    "TXSTATUS": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("EXPORTID", "C", 20, 0), ("DATEINAME", "C", 60, 0), ("UPDATEDAT", "C", 14, 0), ("ARTIKELDAT", "C", 14, 0), ("ARTIKELANZ", "N", 6, 0), ("ARTIKELEXP", "N", 6, 0), ("PREISEANZ", "N", 6, 0), ("PREISEEXP", "N", 6, 0), ("BESTANDANZ", "N", 6, 0), ("BESTANDEXP", "N", 6, 0)], []),
     "OR_LIEF": ([("FIRMA", "C", 3, 0), ("H_LIEFNR", "C", 20, 0), ("H_LIEFNAME", "C", 40, 0), ("LIEFNR", "C", 4, 0)], []),
     "OR_WGRP": ([("FIRMA", "C", 3, 0), ("H_WGRPNR", "C", 20, 0), ("H_WGRPNAME", "C", 40, 0), ("WGRPNR", "C", 4, 0)], []),
     "OR_FARB": ([("FIRMA", "C", 3, 0), ("H_FARBNR", "C", 20, 0), ("H_FARBNAME", "C", 40, 0), ("FARBNR", "C", 3, 0)], []),
@@ -425,6 +429,8 @@ DICTIO_22 = [
     ("VKPROT", "VKPROT", "IARTNR+MANDANT+FILIALE+GRUPPE+VONDATUM"),
 ]
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in DICTIO_22)
+# issue 22: the client's prices in its own currency (MWAEHRUNG), as the price protocol reads them
+TABLES["MANPRGR"][0].extend(("MVK%d" % i, "N", 10, 2) for i in (1, 2, 3))
 
 # issue 21: index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
@@ -437,10 +443,284 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("ART_TXT2", "ART_TXT2", "IARTNR"), ("ISHOPART", "ISHOPART", "IARTNR+ISHOPNR"),
     ("ISHOPFIL", "ISHOPFIL", "IARTNR+ISHOPNR"), ("DEFPROPS", "DEFPROPS", "ID"), ("CUSTPROP", "CUSTPROP", "ID+KEY"),
     ("CUSTLANG", "CUSTLANG", "ID+KEY+SPRACHE")]])
+# issue 29: the tables of register 001 (005's Kasse.*XXX classes, XXX = register): its closings
+# ABSCH001 (layout chosen after ABSCHLUS), the 23 DSFinV-K tables the export reads, the sales,
+# payment, return and withdrawal tables; FIRMEN's tax number; the FIRMEN and LAENDER tags
+BON, ZNR, UST = ("BON_ID", "C", 40, 0), ("Z_NR", "C", 6, 0), ("UST_SCHLUE", "C", 2, 0)
+BETRAG, POS = ("BETRAG", "N", 14, 2), ("POS_ZEILE", "C", 4, 0)
+HIST = [("Z_NR_AB", "C", 6, 0), ("Z_NR_DATUM", "C", 8, 0)]
+ADRESSE = [("NAME", "C", 50, 0), ("STRASSE", "C", 50, 0), ("PLZ", "C", 10, 0), ("ORT", "C", 50, 0), ("LAND", "C", 50, 0)]
+ZAHLART = [("ZART_TYP", "C", 25, 0), ("AI_ZARTTYP", "N", 2, 0), ("ZART_NAME", "C", 60, 0)]
+GV = [("GV_TYP", "C", 30, 0), ("AI_GV_TYP", "N", 3, 0), ("GV_NAME", "C", 40, 0)]
+TABLES.update({
+    "ABSCH001": ([("DATUM", "C", 8, 0), ("ZEIT", "C", 8, 0), ("ZNUMMER", "N", 6, 0)], []),
+    "DSZAB001": ([("Z_KASSE_ID", "C", 50, 0), ZNR, ("Z_ERSTELLU", "C", 19, 0), ("BUCHTAG", "C", 10, 0),
+                  ("TAXVERSION", "C", 10, 0), ("Z_START_ID", "C", 40, 0), ("Z_ENDE_ID", "C", 40, 0),
+                  ("ZAHLUNGEN", "N", 14, 2), ("BARZAHLUNG", "N", 14, 2), ("AI_MANDANT", "C", 2, 0),
+                  ("AI_FIRMA", "C", 3, 0), ("AI_FILIALE", "C", 3, 0), ("AI_KASSE", "C", 3, 0)], []),
+    "DSHFR001": (HIST + [("AI_FIRMA", "C", 10, 0)] + ADRESSE + [("STNR", "C", 50, 0), ("USTID", "C", 50, 0)], []),
+    "DSHFL001": (HIST + [("AI_FILIALE", "C", 10, 0)] + ADRESSE + [("USTID", "C", 50, 0)], []),
+    "DSHKA001": (HIST + [("AI_KASSE", "C", 10, 0)]
+                 + [(f, "C", 50, 0) for f in ("BRAND", "MODELL", "SERIENNR", "SW_BRAND", "SW_VERSION", "BASISWAEH")], []),
+    "DSHUS001": ([("Z_NR_AB", "C", 6, 0), UST, ("SATZ", "N", 6, 2), ("BESCHREIB", "C", 55, 0)], []),
+    "DSHTS001": ([("BON_ID_AB", "C", 40, 0), ("BON_ID_DAT", "C", 8, 0), ("TSE_ID", "C", 3, 0), ("SERIAL", "C", 100, 0),
+                  ("SERIAL_OCT", "C", 100, 0), ("SIG_ALGO", "C", 40, 0), ("ZEITFORMAT", "C", 30, 0), ("PDENCODING", "C", 10, 0),
+                  ("PUBLIC_KEY", "C", 250, 0), ("ZERTI_I", "C", 1000, 0), ("ZERTI_II", "C", 1000, 0),
+                  ("ZERTID_BSI", "C", 50, 0), ("QRCODEVERS", "C", 10, 0)], []),
+    "DSZGU001": ([ZNR] + GV + [UST, ("UMS_BRUTTO", "N", 14, 5), ("UMS_NETTO", "N", 14, 5), ("Z_UST", "N", 14, 5)], []),
+    "DSZZA001": ([ZNR] + ZAHLART + [BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSZWA001": ([ZNR, ("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2)], []),
+    "DSKKO001": ([BON, ("BON_NR", "N", 10, 0), ("BON_TYP", "C", 30, 0), ("AI_BON_TYP", "N", 2, 0), ("BON_NAME", "C", 60, 0),
+                  ("BON_STORNO", "C", 1, 0), ("BON_START", "C", 29, 0), ("BON_ENDE", "C", 29, 0), ("PERSNR", "C", 4, 0),
+                  ("UMS_BRUTTO", "N", 14, 2), ("KUNDNR", "C", 10, 0), ("AI_SIGSTAT", "N", 2, 0), ("TSE_ID", "C", 3, 0)], []),
+    "DSHPE001": ([("BON_ID_AB", "C", 40, 0), ("PERSNR", "C", 4, 0), ("NAME", "C", 50, 0)], []),
+    "DSHKU001": ([("BON_ID_AB", "C", 36, 0), ("KUNDNR", "C", 10, 0), ("NAME", "C", 50, 0), ("KUNDE_TYP", "C", 50, 0)]
+                 + ADRESSE[1:] + [("USTID", "C", 50, 0)], []),
+    "DSKNO001": ([BON, ("BON_NOTIZ", "C", 250, 0)], []),
+    "DSKUS001": ([BON, UST, ("BON_BRUTTO", "N", 14, 2), ("BON_NETTO", "N", 14, 2), ("BON_UST", "N", 14, 2)], []),
+    "DSKZA001": ([BON] + ZAHLART + [("WAEHRUNG", "C", 3, 0), ("BETRAGWAEH", "N", 14, 2), BETRAG, ("KASSE_ZART", "N", 3, 0)], []),
+    "DSPPO001": ([BON, POS, ("GUTSCHEINR", "C", 50, 0), ("ARTIKELTEX", "C", 250, 0)] + GV
+                 + [("MENGE", "N", 8, 0), ("STK_BR", "N", 14, 2), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0),
+                    ("AI_SUB_TYP", "N", 3, 0)], []),
+    "DSHAR001": ([("BON_ID_AB", "C", 40, 0), ("AI_IARTNR", "C", 10, 0), ("AI_GROEPOS", "C", 2, 0), ("ART_NR", "C", 50, 0),
+                  ("GTIN", "C", 50, 0), ("WARENGR_ID", "C", 40, 0), ("WARENGR", "C", 50, 0)], []),
+    "DSPUS001": ([BON, POS, UST, ("POS_BRUTTO", "N", 14, 2)], []),
+    "DSPPF001": ([BON, POS, ("PF_TYP", "C", 20, 0), ("AI_PF_TYP", "N", 2, 0), UST, ("PF_BRUTTO", "N", 14, 5)], []),
+    "DSBRE001": ([BON, POS, ("REF_TYP", "C", 20, 0), ("AI_REF_TYP", "N", 2, 0), ("REF_NAME", "C", 40, 0),
+                  ("REF_DATUM", "C", 29, 0), ("REF_ZKASID", "C", 50, 0), ("REF_Z_NR", "C", 6, 0), ("REF_BON_ID", "C", 40, 0)], []),
+    "DSKTR001": ([BON, ("TSE_ID", "C", 3, 0), ("TANR", "C", 10, 0), ("TA_START", "N", 14, 0), ("START_UTC", "C", 30, 0),
+                  ("TA_ENDE", "N", 14, 0), ("ENDE_UTC", "C", 30, 0), ("TA_VART", "C", 30, 0), ("SIGZ_START", "N", 14, 0),
+                  ("SIGZ_ENDE", "N", 14, 0), ("TA_SIG", "C", 100, 0), ("TSE_VDATEN", "C", 250, 0), ("AI_SIGSTAT", "N", 2, 0),
+                  ("DSTSIXXX", "N", 3, 0), ("DSTVDXXX", "N", 3, 0)], []),
+    "DSKTS001": ([BON, ("LFD_NR", "C", 3, 0), ("TA_SIG", "C", 100, 0)], []),
+    "DSKTV001": ([BON, ("LFD_NR", "C", 3, 0), ("TSE_VDATEN", "C", 250, 0)], []),
+    "VERK_001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("ART", "N", 3, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "C", 4, 0), ("KUND_NR", "C", 10, 0), ("EDV_NR", "C", 20, 0), ("GUT_NR", "C", 20, 0),
+                  ("PREIS", "N", 12, 2), ("ORG_PREIS", "N", 12, 2), ("PRAEMIE", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("RUECKGRUND", "N", 3, 0), ("FEHLER", "N", 3, 0), ("VERSION", "N", 3, 0), ("GEBUCHT", "L", 1, 0),
+                  ("AUSWAHLNR", "C", 10, 0), ("AUSWAHLPOS", "C", 3, 0), ("EGS_REF_NR", "C", 20, 0), ("PROZC_MAND", "C", 2, 0),
+                  ("PROZC_NR", "C", 10, 0), ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "ZAHL_001": ([("NUMMER", "N", 8, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("PERS_NR", "C", 4, 0), ("STORNIERT", "L", 1, 0),
+                  ("KART_ART", "N", 3, 0), ("NACHLASS", "N", 12, 2), ("NACHBETRAG", "N", 12, 2), ("REDGRUND", "N", 3, 0),
+                  ("FREMDWAEHR", "C", 3, 0), ("INWAEHRUNG", "C", 3, 0), ("PROZC_MAND", "C", 2, 0), ("PROZC_NR", "C", 10, 0),
+                  ("PROZC_POS", "C", 3, 0), ("PROZC_REDG", "N", 3, 0), ("PROZC_WERT", "N", 12, 2)], []),
+    "RUECK001": ([("NUMMER", "N", 8, 0), ("POS", "N", 3, 0), ("DATUM", "D", 8, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("VERKAUFER", "N", 4, 0), ("GRUNDTEXT", "C", 60, 0), ("V_KASSE", "C", 3, 0), ("V_NUMMER", "N", 8, 0),
+                  ("V_POS", "N", 3, 0)], []),
+    "ENT_001": ([("NUMMER", "N", 8, 0)], []),
+})
+TABLES["FIRMEN"][0].append(("STEUERNR", "C", 20, 0))
+TABLES["DICTIO"][1].extend([
+    ["FIRMEN", "FIRMEN", "NUMMER", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_LKZ", "LKZ", "", False, False, 0, False, False, False],
+    ["LAENDER", "LAEN_A2", "ISO3166_A2", "", False, False, 0, False, False, False],
+])
+    # issue 26: 012 (MiroRoVB): vouchers and their history, the customers, markers, staff and
+    # clients they name, the branch groups and evaluation parameters the evaluation manager reads
+TABLES.update({
+    "GUTSCHN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0),
+                 ("FILIALE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ART", "N", 3, 0), ("BETRAG", "N", 10, 2),
+                 ("EINGAM", "D", 8, 0), ("EINGBETRAG", "N", 10, 2), ("EINGFIL", "C", 3, 0), ("KUNDE", "C", 6, 0),
+                 ("PERSNR", "C", 6, 0), ("FREMDWAEHR", "C", 3, 0), ("SPERRE", "N", 1, 0), ("SPERR_TXT", "C", 40, 0),
+                 ("USER", "C", 4, 0), ("BARAUS", "C", 1, 0), ("TEILEINLOE", "C", 1, 0), ("AUFLADBAR", "C", 1, 0),
+                 ("GUELT_AB", "D", 8, 0), ("GUELT_BIS", "D", 8, 0), ("AUFLAD_DAT", "D", 8, 0),
+                 ("AUFLBETRAG", "N", 10, 2), ("MWSTCODE", "N", 1, 0), ("MWST", "N", 5, 2), ("GECKOCODE", "C", 20, 0)], []),
+    "GUTSCHNH": ([("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0), ("BEW_ART", "N", 1, 0),
+                  ("BETRAG", "N", 10, 2), ("BEW_KASSE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 6, 0),
+                  ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AEND_ART", "C", 2, 0),
+                  ("WERT_ALT", "C", 40, 0), ("WERT_NEU", "C", 40, 0), ("ERFBENUTZ", "C", 4, 0)], []),
+    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0)], []),
+    "KMERKELE": ([("ID", "C", 4, 0), ("NUMMER", "C", 6, 0)], []),
+    "FGRUPFIL": ([("NAME", "C", 4, 0), ("FILIALE", "C", 3, 0)], []),
+    "WPARAM": ([("LIST_NR", "C", 4, 0), ("PAR_NR", "C", 3, 0), ("PAR_NAME", "C", 30, 0), ("PAR_TYP", "C", 1, 0),
+                ("PAR_UTYP", "C", 1, 0), ("PAR_WERT", "C", 40, 0), ("PAR_MIN", "C", 20, 0), ("PAR_MAX", "C", 20, 0),
+                ("FEDAS_EAS", "C", 1, 0), ("PAR_LAENGE", "N", 3, 0)], []),
+})
+
+# issue 26: the index tags 012 selects on these tables (KDMANR<client>: one per client)
+TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, False, False, False] for datei, name, expression, filt in [
+    ("GUTSCHN", "GUTSCHN", "NUMMER+KASSE", ""), ("GUTSCHN", "GUTSCHNR", "KASSE+NUMMER", ""),
+    ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
+    ("GUTSCHNH", "GUTSCHNH", "NUMMER+KASSE+DTOS(DATUM)+ZEIT", ""),
+    ("KUNDEN", "KUNDEN", "NUMMER", ""), ("KUNDEN", "KUNDNR", "NUMMER", ""),
+    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
+    ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
+TABLES.update({
+    # issue 23: mail order (orders, invoices, delivery notes, credit notes, texts, marketplace ids,
+    # shop customers, labels, sales of order lines, shops and their branches). Numbers are text
+    # padded with zeros (BESTNR = shop number in three digits + running number, POS three digits).
+    "VSK_BEST": ([("BESTNR", "C", 10, 0), ("REFSHOP", "C", 13, 0), ("ISHOPNR", "N", 3, 0), ("BESTDAT", "D", 8, 0),
+                  ("ERFDAT", "C", 8, 0), ("MANDANT", "C", 3, 0), ("KUND_NR", "C", 8, 0), ("VERKFIL", "C", 3, 0),
+                  ("WAEHRUNG", "C", 3, 0), ("LIEFERADR", "C", 1, 0), ("ISTNACHLIE", "C", 1, 0), ("NACHLIEREF", "C", 10, 0),
+                  ("ZAHLART", "N", 3, 0), ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0), ("PROZENT", "L", 1, 0),
+                  ("VS_KOSTEN", "N", 3, 0), ("VS_BETRAG", "N", 10, 2), ("VS_MWST", "N", 5, 2), ("VS_ARTTEXT", "C", 40, 0),
+                  ("STATUS", "N", 2, 0), ("HERKUNFT", "N", 2, 0), ("NETTORECH", "L", 1, 0), ("STATUSEXPO", "L", 1, 0),
+                  ("PLATTFORM", "C", 20, 0), ("PLATSTATUS", "C", 20, 0), ("ORIGINLABS", "C", 20, 0), ("ORIGINDOCS", "C", 20, 0),
+                  ("ORIGININVS", "C", 20, 0), ("ONLYONESHP", "L", 1, 0), ("PERS_NR", "C", 6, 0), ("IDENTCODE", "C", 35, 0),
+                  ("PAY_PAID", "N", 1, 0), ("PAY_TRANS", "C", 40, 0), ("PAY_AMOUNT", "N", 10, 2), ("ANZAHLUNG", "N", 10, 2),
+                  ("BENUTZ1", "C", 40, 0), ("BENUTZ2", "C", 40, 0), ("BENUTZ3", "C", 40, 0), ("BENUTZ4", "C", 40, 0)], []),
+    "VSP_BEST": ([("BESTNR", "C", 10, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0), ("ARTIKEL_NR", "C", 20, 0),
+                  ("GROESSE", "C", 5, 0), ("GROEPOS", "N", 3, 0), ("BEST_MENGE", "N", 5, 0), ("STATUS", "N", 2, 0),
+                  ("PREIS", "N", 10, 2), ("RED_PREIS", "N", 10, 2), ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0),
+                  ("PROZENT", "L", 1, 0), ("GESAMT", "N", 10, 2), ("GESNACHLAS", "N", 10, 2), ("MWST", "N", 5, 2),
+                  ("PERS_NR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("LIEFNR", "C", 10, 0), ("LIEFDAT", "D", 8, 0),
+                  ("RECHNR", "C", 10, 0), ("RECHDAT", "D", 8, 0), ("GEBUCHTANZ", "N", 5, 0), ("RETOUR_ANZ", "N", 5, 0),
+                  ("VKDATUM", "D", 8, 0), ("VKHAUSWAER", "N", 10, 2), ("GUTSNR", "C", 3, 0), ("VERSCHI_NR", "C", 20, 0),
+                  ("WE_DEKADE", "C", 1, 0), ("WE_MONAT", "C", 2, 0), ("WE_JAHR", "C", 4, 0), ("AUFNR_INT", "C", 10, 0)], []),
+    "VST_BEST": ([("BESTNR", "C", 10, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VST_BEPO": ([("BESTNR", "C", 10, 0), ("POS", "C", 3, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VSK_RECH": ([("RECHNR", "C", 10, 0), ("RECHDAT", "D", 8, 0), ("BESTNR", "C", 10, 0), ("MANDANT", "C", 3, 0),
+                  ("KUND_NR", "C", 8, 0), ("LIEFERADR", "C", 1, 0), ("ISTNACHLIE", "C", 1, 0), ("NACHLIEREF", "C", 10, 0),
+                  ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0), ("PROZENT", "L", 1, 0), ("ZAHLART", "N", 3, 0),
+                  ("VS_KOSTEN", "N", 3, 0), ("VS_MWST", "N", 5, 2), ("VS_BETRAG", "N", 10, 2), ("VS_ARTTEXT", "C", 40, 0),
+                  ("STATUS", "N", 2, 0), ("HERKUNFT", "N", 2, 0), ("NETTORECH", "L", 1, 0), ("RUESTATUS", "N", 2, 0),
+                  ("DZV_STATUS", "N", 2, 0), ("DZV_DATUM", "D", 8, 0), ("DZV_ZEIT", "C", 6, 0), ("ANZAHLUNG", "N", 10, 2),
+                  ("LAUFZDAT", "D", 8, 0), ("DRUCKDAT", "D", 8, 0), ("FIBUDAT", "D", 8, 0), ("STORNOGRND", "C", 40, 0)], []),
+    "VSP_RECH": ([("RECHNR", "C", 10, 0), ("RECHDAT", "D", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0),
+                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 5, 0), ("GROEPOS", "N", 3, 0), ("RECH_MENGE", "N", 5, 0),
+                  ("PERS_NR", "C", 6, 0), ("STATUS", "N", 2, 0), ("PREIS", "N", 10, 2), ("RED_PREIS", "N", 10, 2),
+                  ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0), ("PROZENT", "L", 1, 0), ("GESAMT", "N", 10, 2),
+                  ("MWST", "N", 5, 2)], []),
+    "VST_RECH": ([("RECHNR", "C", 10, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VST_REPO": ([("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VSK_LIEF": ([("LIEFNR", "C", 10, 0), ("LIEFDAT", "D", 8, 0), ("BESTNR", "C", 10, 0), ("MANDANT", "C", 3, 0),
+                  ("KUND_NR", "C", 8, 0), ("LIEFERADR", "C", 1, 0), ("ISTNACHLIE", "C", 1, 0), ("NACHLIEREF", "C", 10, 0),
+                  ("ZAHLART", "N", 3, 0), ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0), ("PROZENT", "L", 1, 0),
+                  ("VS_KOSTEN", "N", 3, 0), ("VS_MWST", "N", 5, 2), ("VS_BETRAG", "N", 10, 2), ("VS_ARTTEXT", "C", 40, 0),
+                  ("STATUS", "N", 2, 0), ("NETTORECH", "L", 1, 0), ("HERKUNFT", "N", 2, 0), ("DRUCKDAT", "D", 8, 0)], []),
+    "VSP_LIEF": ([("LIEFNR", "C", 10, 0), ("LIEFDAT", "D", 8, 0), ("POS", "C", 3, 0), ("IARTNR", "C", 6, 0),
+                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 5, 0), ("GROEPOS", "N", 3, 0), ("LIEF_MENGE", "N", 5, 0),
+                  ("PERS_NR", "C", 6, 0), ("STATUS", "N", 2, 0), ("PREIS", "N", 10, 2), ("RED_PREIS", "N", 10, 2),
+                  ("NACHLASS", "N", 10, 2), ("NACHGRUND", "N", 3, 0), ("PROZENT", "L", 1, 0), ("GESAMT", "N", 10, 2),
+                  ("MWST", "N", 5, 2)], []),
+    "VST_LIEF": ([("LIEFNR", "C", 10, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VST_LIPO": ([("LIEFNR", "C", 10, 0), ("POS", "C", 3, 0), ("TYP", "C", 1, 0), ("TEXT", "C", 254, 0)], []),
+    "VSK_GUTS": ([("BESTNR", "C", 10, 0), ("GUTSNR", "C", 3, 0), ("GUTSDAT", "D", 8, 0), ("TYP", "N", 2, 0),
+                  ("STATUS", "N", 2, 0), ("VS_BETRAG", "N", 10, 2), ("FIBUDAT", "D", 8, 0)], []),
+    "VSP_GUTS": ([("BESTNR", "C", 10, 0), ("GUTSNR", "C", 3, 0), ("POS", "C", 3, 0), ("RECHNR", "C", 10, 0),
+                  ("GUTS_MENGE", "N", 5, 0), ("STATUS", "N", 2, 0), ("GESAMT", "N", 10, 2)], []),
+    "VSAMAZON": ([("BESTNR", "C", 10, 0), ("BESTPOS", "C", 3, 0), ("AMAZONPOS", "C", 20, 0), ("FREMDIDTYP", "C", 2, 0),
+                  ("FREMDID", "C", 40, 0), ("FREMDID2", "C", 40, 0), ("FREMDID3", "C", 40, 0), ("FREMDIDPOS", "C", 40, 0),
+                  ("FREMDID2PS", "C", 40, 0), ("FREMDID3PS", "C", 40, 0), ("QB_LINEID", "C", 20, 0), ("SHIPPINGID", "C", 20, 0),
+                  ("LABELADDID", "C", 40, 0), ("STATBSTDAT", "D", 8, 0), ("STATBSTTME", "C", 6, 0), ("STATSHPDAT", "D", 8, 0),
+                  ("STATRETDAT", "D", 8, 0), ("STATRETTME", "C", 6, 0)], []),
+    "VSKUNDEN": ([(f, "C", 40, 0) for f in ("BESTNR", "REFSHOP", "ANREDE", "FIRMA", "NAME1", "NAME2", "ZUSATZ", "STRASSE", "PLZ", "ORT",
+                  "LAND", "GESCHLECHT", "TELEFON1", "MOBILTEL", "EMAIL", "TELEFAX", "USTID", "ANREDEL", "LFIRMA", "NAME1L",
+                  "NAME2L", "ZUSATZL", "STRASSEL", "PLZL", "ORTL", "LANDL", "TELEFONL", "MOBILTELL", "EMAILL", "BEMERK1",
+                  "BEMERK2", "BEMERK3", "BEMERK4", "BEMERK5", "KNT_INHAB", "KRED_INST", "BLZ", "KONTO", "IBAN", "SWIFT_BIC",
+                  "VERGESSEN", "ZUELDATVER", "DSGVO_FON", "DSGVO_POST", "DSGVO_MAIL", "DSGVO_SMS", "DSGVO_USR1", "DSGVO_USR2",
+                  "DSGVO_USR3", "DSGVO_USR4", "DSGVO_USR5", "DSGVO_USR6")] + [("GEBDATUM", "D", 8, 0), ("MERKMAL2", "N", 2, 0),
+                  ("MERKMAL3", "N", 2, 0)], []),
+    "VSP_BRAB": ([("BESTNR", "C", 10, 0), ("LFDNR", "N", 3, 0), ("ID", "C", 10, 0), ("RECHNR", "C", 10, 0),
+                  ("WERT", "N", 10, 2), ("PROZENT", "L", 1, 0), ("AUFSCHLAG", "L", 1, 0), ("REDUZIERVK", "L", 1, 0),
+                  ("BEMERKUNG", "C", 60, 0), ("FIBU_SOLL", "C", 10, 0), ("IMPORTIERT", "L", 1, 0)], []),
+    "VSP_BDZV": ([("BESTNR", "C", 10, 0), ("POS", "C", 3, 0), ("FILIALE", "C", 3, 0), ("FIL_MODUS", "N", 2, 0),
+                  ("MENGE", "N", 5, 0), ("NR_ANFRAGE", "N", 3, 0), ("STATUS", "N", 2, 0), ("DATUM", "D", 8, 0),
+                  ("ZEIT", "C", 6, 0), ("EXP_DATUM", "D", 8, 0), ("EXP_ZEIT", "C", 6, 0)], []),
+    "VS_IDENT": ([("REF_TYP", "C", 1, 0), ("REFERENZNR", "C", 10, 0), ("BESTNR", "C", 10, 0), ("IDENTCODE", "C", 35, 0),
+                  ("IDENTRET", "C", 35, 0), ("VERSENDER", "N", 2, 0), ("STATUS", "N", 1, 0), ("DHLRETOURE", "L", 1, 0),
+                  ("EKP", "C", 10, 0), ("PLZ", "C", 10, 0), ("SHIPPER", "C", 20, 0), ("SHIP_SERV", "C", 20, 0),
+                  ("SYSTEM_ID", "C", 20, 0), ("CLOSEDATE", "D", 8, 0)], []),
+    "VS_F2S": ([("ISHOPNR", "C", 3, 0), ("POS", "C", 3, 0), ("FILIALE", "C", 3, 0), ("FIRMA", "C", 3, 0)], []),
+    "VS_ARTEN": ([("ID", "C", 6, 0), ("TEXT", "C", 40, 0), ("LKZ", "C", 3, 0), ("LEITCODE", "L", 1, 0), ("BETRAG", "N", 10, 2),
+                  ("MWSTPROZ", "N", 5, 2), ("AKTIV", "L", 1, 0), ("PACKDIENST", "C", 2, 0), ("VERSENDER", "C", 20, 0),
+                  ("VERSANDART", "C", 20, 0), ("DPD", "C", 20, 0), ("DPD_NN", "C", 20, 0), ("DPD_MAIL", "N", 1, 0),
+                  ("DPDDATUMAD", "N", 2, 0), ("DPDFORMAT", "N", 2, 0), ("DPDLBLPOS", "N", 2, 0), ("DHLGEWICHT", "N", 8, 3),
+                  ("DPDPKTINH", "C", 40, 0), ("DHLPRODUKT", "C", 20, 0), ("DHLTEILNAH", "C", 20, 0), ("DHLVERFAHR", "C", 20, 0),
+                  ("DHLNACHNAH", "C", 20, 0), ("DHLSERVICE", "C", 20, 0), ("DHLSENDER", "C", 20, 0), ("UPSSERVICE", "C", 20, 0),
+                  ("UPSFRANK", "C", 20, 0), ("UPSPAKET", "C", 20, 0), ("UPSSENDER", "C", 20, 0), ("INTRAFIRMA", "C", 40, 0),
+                  ("INTRAANSPR", "C", 40, 0), ("INTRAMAIL", "C", 60, 0), ("INTRANN", "L", 1, 0), ("INTRASEND", "L", 1, 0),
+                  ("INTRACC", "L", 1, 0), ("INTRACCADR", "C", 60, 0), ("INTRAGEW", "N", 8, 3), ("INTRAPKART", "C", 20, 0),
+                  ("INTRAKDNR", "C", 20, 0), ("INTRAPCODE", "C", 20, 0), ("GKPMAPPING", "C", 60, 0), ("GKPRESTAPI", "L", 1, 0),
+                  ("GKPRETNODR", "L", 1, 0), ("GKPRETPDF", "L", 1, 0), ("NO_DHL_INI", "L", 1, 0), ("GEW_BERECH", "L", 1, 0),
+                  ("PKT_LAENGE", "N", 4, 0), ("PKT_BREITE", "N", 4, 0), ("PKT_HOEHE", "N", 4, 0), ("BENUTZER", "C", 40, 0),
+                  ("BENUPWD", "C", 40, 0), ("MAILEXPORT", "L", 1, 0), ("TELEFONEXP", "L", 1, 0), ("VSARTZOLL", "C", 6, 0),
+                  ("HAUSNR", "C", 10, 0), ("S24TYP", "N", 2, 0)] + [("FREI%d" % i, "C", 40, 0) for i in range(1, 11)], []),
+    "VS_ARTSH": ([("ID_VS_ART", "C", 6, 0), ("ISHOPNR", "N", 3, 0)], []),
+    "VS_MAIL": ([("ID", "N", 4, 0), ("MENUPOS", "N", 4, 0), ("MENUTEXT", "C", 40, 0), ("BETREFF", "C", 80, 0),
+                 ("TEXT", "C", 254, 0), ("MAILAPP", "N", 1, 0), ("TRIGGER", "N", 2, 0), ("ADRESSAT", "C", 60, 0),
+                 ("CC", "C", 60, 0), ("BCC", "C", 60, 0), ("ANHANGRECH", "L", 1, 0), ("ANHANGLAUF", "L", 1, 0),
+                 ("ANHANGLIEF", "L", 1, 0), ("ANHANGGUTS", "L", 1, 0), ("ANHANGLBL", "L", 1, 0), ("ANHANGFRMD", "L", 1, 0),
+                 ("ANHANG", "C", 120, 0), ("FILIALINFO", "L", 1, 0), ("ARTIK_INFO", "N", 1, 0)], []),
+    "VS_MAILC": ([("MENUPOS", "C", 4, 0), ("KENNUNG", "N", 2, 0), ("ID", "N", 4, 0)], []),
+    "VSP_TRBY": ([("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("TB_ID", "C", 20, 0), ("TB_POSID", "C", 20, 0),
+                  ("MESACKDATE", "D", 8, 0), ("MESACKTIME", "C", 6, 0), ("MESSHPDATE", "D", 8, 0), ("MESSHPTIME", "C", 6, 0),
+                  ("MESSTODATE", "D", 8, 0), ("MESSTOTIME", "C", 6, 0), ("MESRETDATE", "D", 8, 0), ("MESRETTIME", "C", 6, 0)], []),
+    "VSP_KONF": ([("ISHOPNR", "N", 3, 0), ("TRIGGER", "N", 2, 0), ("AKTION", "N", 1, 0)], []),
+    "ISHOP": ([("ISHOPNR", "N", 3, 0), ("NAME1", "C", 40, 0), ("NAME2", "C", 40, 0), ("KURZ", "C", 10, 0),
+               ("FILIALE", "C", 3, 0), ("LAGERFIL", "C", 3, 0), ("RETOURFIL", "C", 3, 0), ("OR_FIRMA", "C", 3, 0),
+               ("ANZ_POS", "N", 3, 0), ("FROMEMAIL", "C", 60, 0), ("BCCEMAIL", "C", 60, 0), ("MAILSERVER", "C", 60, 0),
+               ("MAILUSER", "C", 40, 0), ("MAILPW", "C", 40, 0), ("MAILPORT", "N", 5, 0), ("MAILSSL", "L", 1, 0),
+               ("VS_PLATTF", "C", 20, 0), ("VS_LASTRNR", "C", 10, 0), ("VS_IMPART", "N", 1, 0), ("VS_DTVKST", "C", 10, 0),
+               ("VS_DTVKTO", "C", 10, 0), ("TRADEXID", "C", 20, 0), ("VS_FREMDPA", "N", 1, 0)], []),
+    # shipping parameters: the payment kinds (fixed, their texts edited), discount kinds, VAT per
+    # client and EU country, the countries and shops of a shipping method
+    "VSZALART": ([("ID", "C", 3, 0), ("POS", "C", 3, 0), ("TEXT", "C", 40, 0), ("HISBEZEICH", "C", 20, 0),
+                  ("NICHTAKTIV", "L", 1, 0), ("BEZAHLT", "L", 1, 0), ("FIBUNOEXPO", "L", 1, 0), ("FIBUDEBIT", "C", 10, 0),
+                  ("FIBUERLOES", "C", 10, 0), ("FIBUKOST", "C", 10, 0)],
+                 [["%03d" % i, "%03d" % i, t] + [None] * 7 for i, t in ((0, "Kasse"), (1, "Nachnahme"), (2, "Rechnung"),
+                  (3, "Kreditkarte"), (4, "Lastschrift"), (5, "Amazon PAY"), (6, "PayPal"), (7, "Vorkasse"), (8, "Gutschein"),
+                  (9, "Giropay"), (10, "Sofortüberweisung"), (11, "Bar"), (12, "Paymorrow"), (13, "ShopGate"), (14, "Billsafe"),
+                  (15, "AMAZON PAYMENTS"), (16, "SCHUHE.DE"), (99, "Überweisung"))]),
+    "VSRABATT": ([("ID", "C", 10, 0), ("NAME", "C", 40, 0), ("BEMERKUNG", "C", 60, 0), ("AUFSCHLAG", "L", 1, 0),
+                  ("PROZENT", "L", 1, 0), ("REDUZIERVK", "L", 1, 0), ("FIBUEXPORT", "L", 1, 0)], []),
+    "LAENMWST": ([("FIRMA", "C", 3, 0), ("LAND_ISO", "C", 2, 0), ("SATZNR", "C", 1, 0), ("PROZENT", "N", 5, 2)], []),
+    "VS_ARTLD": ([("ID_VS_ART", "C", 6, 0), ("ISO3166", "C", 3, 0), ("ISHOPNR", "C", 6, 0)], []),
+    # shipping picking: a run per station (ID = station), its positions, the carts of multi-order picking
+    "VSK_RUST": ([("ID", "C", 6, 0), ("LAGER", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ETAGE", "C", 2, 0), ("STATION", "C", 6, 0),
+                  ("STATUS", "C", 1, 0), ("FERTIG", "C", 1, 0), ("ANZ_ARTI", "N", 5, 0), ("MENGE_GES", "N", 6, 0),
+                  ("MENGEOFFEN", "N", 6, 0), ("LASTUSER", "C", 4, 0), ("ERFDAT", "D", 8, 0), ("ERFZEIT", "C", 6, 0),
+                  ("WAGEN", "C", 10, 0)], []),
+    "VSP_RUST": ([("ID", "C", 6, 0), ("RECHNR", "C", 10, 0), ("POS", "C", 3, 0), ("LAGR_FIL", "C", 3, 0),
+                  ("LAGR_ETAGE", "C", 2, 0), ("LAGR_GANG", "C", 2, 0), ("LAGR_REGAL", "C", 2, 0), ("LAGR_FACH", "C", 2, 0),
+                  ("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("MENGE_SOLL", "N", 5, 0), ("MENGE_IST", "N", 5, 0),
+                  ("ARTIKEL_NR", "C", 20, 0), ("GROESS_BEZ", "C", 6, 0), ("STATUS", "C", 1, 0), ("CONTAINER", "N", 3, 0)], []),
+    "VSK_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("STATION", "C", 6, 0), ("GEDRUCKT", "N", 1, 0)], []),
+    "VSP_RWGN": ([("WAGEN", "C", 10, 0), ("TIMESTAMP", "C", 17, 0), ("CONTAINER", "N", 3, 0), ("RECHNR", "C", 10, 0),
+                  ("GEDRUCKT", "N", 1, 0)], []),
+    # Amazon feeds (TradeX): the seller data per shop and TradeX id, the state of each export (an
+    # export's status is sought by shop, id and export id joined, so an id fills its 10 characters)
+    "TXUSRDAT": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("SELLERID", "C", 20, 0), ("MULTCHANNR", "C", 20, 0),
+                  ("AMZTOKEN", "C", 60, 0), ("EXPMODARTI", "C", 1, 0)], []),
+    "TXSTATUS": ([("ISHOPNR", "C", 3, 0), ("TRADEXID", "C", 10, 0), ("EXPORTID", "C", 14, 0), ("DATEINAME", "C", 60, 0),
+                  ("UPDATEDAT", "C", 14, 0)] + [(k + f, t, l, 0) for k in ("ARTIKEL", "PREISE", "BESTAND")
+                  for f, t, l in (("EXP", "C", 1), ("ANZ", "N", 6), ("DAT", "C", 14), ("SID", "C", 20), ("STA", "N", 1))]
+                 + [("ERLEDIGT", "C", 14, 0)], []),
+    # shop categories and the categories of a shop
+    "ISHOPKAT": ([("NUMMER", "C", 6, 0), ("OBER_KATNR", "C", 6, 0), ("TEXT", "C", 60, 0), ("SPRACHE", "C", 2, 0)], []),
+    "ISHOPK2S": ([("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+})
+
+# issue 23: the index tags of the mail-order tables.
+TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in (
+    ("VSK_BEST", "VSK_BN", "BESTNR"), ("VSK_BEST", "VSK_BEST", "BESTNR"), ("VSK_BEST", "VSK_BREF", "REFSHOP"),
+    ("VSK_BEST", "VSK_BDDA", "DTOS(BESTDAT)+BESTNR"), ("VSP_BEST", "VSP_BNP", "BESTNR+POS"),
+    ("VSP_BEST", "VSP_BEST", "BESTNR+POS"), ("VSP_BEST", "VSP_BAID", "IARTNR+BESTNR+POS"),
+    ("VST_BEST", "VST_BEST", "BESTNR+TYP"), ("VST_BEPO", "VST_BEPO", "BESTNR+POS+TYP"),
+    ("VSK_RECH", "VSK_RN", "RECHNR"), ("VSK_RECH", "VSK_RDDA", "DTOS(RECHDAT)+RECHNR"),
+    ("VSK_RECH", "VSK_RRST", "STR(RUESTATUS,1)+RECHNR"), ("VSP_RECH", "VSP_RNP", "RECHNR+POS"),
+    ("VST_RECH", "VST_RECH", "RECHNR+TYP"), ("VST_REPO", "VST_REPO", "RECHNR+POS+TYP"),
+    ("VSK_LIEF", "VSK_LN", "LIEFNR"), ("VSP_LIEF", "VSP_LNP", "LIEFNR+POS"), ("VST_LIEF", "VST_LIEF", "LIEFNR+TYP"),
+    ("VST_LIPO", "VST_LIPO", "LIEFNR+POS+TYP"), ("VSK_GUTS", "VSK_GNP", "BESTNR+GUTSNR"),
+    ("VSK_GUTS", "VSK_GDDA", "DTOS(GUTSDAT)+BESTNR+GUTSNR"), ("VSP_GUTS", "VSP_GNP", "BESTNR+GUTSNR+POS"),
+    ("VSAMAZON", "VSAMAZON", "BESTNR+BESTPOS"), ("VSAMAZON", "VSAMZFID", "FREMDIDTYP+FREMDID"),
+    ("VSKUNDEN", "VSKUNBNR", "BESTNR"), ("VSP_BVKA", "VSP_BVKA", "BESTNR+POS"),
+    ("VSP_BRAB", "VSP_BRAB", "BESTNR+STR(LFDNR,3)"),
+    ("VSP_BDZV", "VSP_BDZV", "BESTNR+POS"), ("VS_IDENT", "VS_IDREF", "REF_TYP+REFERENZNR"),
+    ("VS_IDENT", "VS_IDIDN", "IDENTCODE"), ("VS_F2S", "VS_F2S", "ISHOPNR+POS"), ("ISHOP", "ISHOP", "STR(ISHOPNR,3)"),
+    ("VS_ARTEN", "VS_ARTEN", "ID"), ("VS_ARTSH", "VS_ARTSH", "ID_VS_ART"), ("VS_MAIL", "VS_MLPOS", "STR(MENUPOS,4)"),
+    ("VS_MAIL", "VS_MAIL", "STR(ID,4)"), ("VS_MAILC", "VS_MAILC", "MENUPOS"),
+    ("VSP_TRBY", "VSP_TRBY", "RECHNR+POS"), ("VSZALART", "VSZALART", "ID"), ("VSRABATT", "VSRABATT", "ID"),
+    ("LAENMWST", "LAENMWST", "FIRMA+LAND_ISO+SATZNR"), ("VS_ARTLD", "VS_ARTLD", "ID_VS_ART+ISO3166"),
+    ("VS_ARTLD", "VS_ARTLL", "ISO3166+ISHOPNR"), ("VSK_RUST", "VSK_RUST", "ID"), ("VSP_RUST", "VSP_RUST", "ID+RECHNR+POS"),
+    ("VSP_RUST", "VSP_RURP", "RECHNR+POS"), ("VSP_RUST", "VSP_RULO", "IARTNR+GROESSE"),
+    ("VSK_RWGN", "VSK_RWGN", "STR(GEDRUCKT,1)+WAGEN"), ("VSP_RWGN", "VSP_RWGN", "RECHNR"),
+    ("VSP_RWGN", "VSP_RWTC", "WAGEN+TIMESTAMP+STR(CONTAINER,3)"), ("TXUSRDAT", "TXUSRDAT", "ISHOPNR+TRADEXID"),
+    ("TXSTATUS", "TXSTATUS", "ISHOPNR+TRADEXID+EXPORTID"), ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
+    ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
 # issue 28: index tags 019 VelnoVan selects (OR_* mappings by company, feed number and name)
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
-    ("ISHOP", "ISHOP", "ISHOPNR"),
     ("ISHOPSPR", "ISHOPSPR", "ISHOPNR+SPRACHE"),
     ("ISHOPF2S", "ISHOPF2S", "ISHOPNR+FILIALE"),
     ("ISHOPART", "ISHOPAR2", "ISHOPNR+IARTNR"),
@@ -451,8 +731,6 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("ISHOPCS3", "ISHOPCS3", "IARTNR+ISHOPNR"),
     ("ISHOPSPE", "ISHOPSPE", "ISHOPNR+LIEFERANT"),
     ("ISHOPFTP", "ISHOPFTP", "IARTNR+ISHOPNR"),
-    ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
-    ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"),
     ("ISHOPWRP", "ISHOPWRP", "NUMMER+SPRACHE"),
     ("ISHOPFAB", "ISHOPFAB", "NUMMER+SPRACHE"),
     ("ISHOPMAT", "ISHOPMAT", "NUMMER+SPRACHE"),
@@ -465,7 +743,6 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("WE_TEMP", "WE_TIART", "IARTNR+FILIALE"),
     ("WV_TEMP", "WV_TIART", "IARTNR"),
     ("LAUFDET", "LAUFDINT", "IARTNR+FILIALE"),
-    ("VSP_BEST", "VSP_BAID", "IARTNR"),
     ("PREISAKT", "PREISAKT", "AKTION"),
     ("DEFCOLLS", "DEFCOLLS", "ID"),
     ("WG2CUST", "WG2CUST", "NUMMER+WARGRP"),
@@ -489,6 +766,24 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("OR_STAT", "OR_STAT", "FIRMA+IMPORT_DAT")
 ]])
 
+
+
+# issue 28: the fields 019 VelnoVan reads in tables other issues define, added to their layouts
+for _t, _f in {
+    "ISHOP": [("AZ", "C", 4, 0)],
+    "ISHOPART": [("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0),
+                 ("LASTEXPAKT", "L", 1, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPCHK", "C", 14, 0), ("WARGRP", "C", 4, 0),
+                 ("FARBE", "C", 4, 0), ("MATERIAL", "C", 4, 0)],
+    "ARTCUSTC": [("ARTIKEL_NR", "C", 11, 0)],
+    "WV_POS": [("AZ", "C", 4, 0)],
+    "LAUFDET": [("AZ", "C", 4, 0)],
+    "VSP_BEST": [("AZ", "C", 4, 0)],
+}.items():
+    TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
+# 019 is the one program that selects tag ISHOP; it seeks the zero-filled shop number ("001")
+for _d in TABLES["DICTIO"][1]:
+    if _d[0] == "ISHOP" and _d[1] == "ISHOP":
+        _d[2] = "STRZERO(ISHOPNR,3)"
 
 def mem_file(path, variables):
     out = bytearray()
@@ -524,7 +819,8 @@ def dbf_file(path, fields, records):
     out = bytearray(struct.pack("<BBBBIHH20x", 0x83 if memo else 0x03, today.year - 1900, today.month, today.day, len(records),
                                 32 + 32 * len(fields) + 1, 1 + sum(f[2] for f in fields)))
     for name, typ, ln, dec in fields:
-        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln, dec]) + bytes(14)
+        # a C field wider than 255 keeps its high byte in the decimals byte, as Clipper writes it
+        out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln & 0xFF, ln >> 8 if typ == "C" else dec]) + bytes(14)
     out += b"\r"
     for rec in records:
         out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))

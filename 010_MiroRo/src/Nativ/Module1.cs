@@ -24,12 +24,6 @@ internal static unsafe partial class Module1
 	public static int bcc => -2;
 	public static int bcd => -1;
 	public static int bce => 0;
-	public static int bcy => throw new NotImplementedException("Module1.bcy (MailTrigger_TrackImport)");
-	public static int bcz => throw new NotImplementedException("Module1.bcz (MailTrigger_Import)");
-	public static int bda => throw new NotImplementedException("Module1.bda (MailTrigger_Retoure)");
-	public static int bdb => throw new NotImplementedException("Module1.bdb (MailTrigger_LiefDruck)");
-	public static int bdc => throw new NotImplementedException("Module1.bdc (MailTrigger_RechErzeug)");
-	public static int bdd => throw new NotImplementedException("Module1.bdd (MailTrigger_RechDruck)");
 
 	// Copy and teardown routines of the native value types (TransferBlockA-I, SFilialPreise,
 	// SFilialEti, std helpers): these structs hold no managed state, so there is nothing to copy.
@@ -138,5 +132,4 @@ internal static unsafe partial class Module1
 
 	// Number lengths: the width of the number field of the table.
 	public static int eng() => TaldeVik.DBCode.DBGetFeldLen("personal", "nummer");
-	public static int cxg() => throw new NotImplementedException("Module1.cxg (AI_DrareFen.LenShopNummer)");
 }

@@ -49,7 +49,7 @@ namespace HIS.Tests.VelnoVan
         {
             Shop(new Dictionary<string, string> { { "UpdateArtikel", "1" } });
 
-            Assert.Equal(1, Export(0));
+            Assert.True(Export(0) == 1, Protokoll());
             string strKomplett = Path.Combine(m_strNetz, "HisExport_001.xml");
             Assert.Equal(new[] { "10000000001:0010:2", "10000000002:0010:2" }, XDocument.Load(strKomplett).Descendants("Artikel").Select(a =>
                 (string)a.Element("ArtikelNr") + ":" + (string)a.Element("WarengruppenNr") + ":" + (string)a.Descendants("Bestand").First()).ToArray());

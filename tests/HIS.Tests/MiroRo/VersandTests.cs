@@ -1,0 +1,553 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using MiroRo.Collections;
+using MiroRo.DrareFen;
+using MiroRo.Kunden;
+using TaldeVik;
+using Xunit;
+using static HIS.Tests.TestDaten;
+
+namespace HIS.Tests.MiroRo
+{
+	/// <summary>
+	/// The tests that make a data folder the working directory run one after another, and not
+	/// beside other collections: the working directory, MiroRo's caches, the carrier ports and
+	/// the certificate callback the mail order sets are process-wide.
+	/// </summary>
+	[CollectionDefinition("Arbeitsverzeichnis", DisableParallelization = true)]
+	public class Arbeitsverzeichnis { }
+
+	/// <summary>
+	/// The mail order (issue 23) on the data set of data/make_data.py, made in temp and made the
+	/// working directory, with a shop, a branch, a customer and a sale table added.
+	/// </summary>
+	[Collection("Arbeitsverzeichnis")]
+	public class VersandTests : IDisposable
+	{
+		private readonly string m_strAlt = Environment.CurrentDirectory;
+		private readonly string m_strOrdner = Path.Combine(Path.GetTempPath(), "versand-" + Guid.NewGuid().ToString("N"));
+		private readonly string m_strDbf;
+		private readonly string m_strSkript;
+		private readonly System.Net.Security.RemoteCertificateValidationCallback m_Zertifikate = System.Net.ServicePointManager.ServerCertificateValidationCallback;
+
+		public VersandTests()
+		{
+			string strSkript = AppDomain.CurrentDomain.BaseDirectory;
+			while (!File.Exists(Path.Combine(strSkript, "data", "make_data.py")))
+				strSkript = Path.GetDirectoryName(strSkript.TrimEnd('/'));
+			m_strSkript = strSkript;
+			using (Process p = Process.Start(new ProcessStartInfo("python3", "\"" + Path.Combine(strSkript, "data", "make_data.py") + "\" \"" + m_strOrdner + "\"") { UseShellExecute = false }))
+				p.WaitForExit();
+			m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
+			Environment.CurrentDirectory = m_strOrdner;
+			AI_CollectionsBase.TerminateGlobalCollections();
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("TYP", 'N', 1) },
+				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Versand GmbH"); t.Put("STRASSE", "Hafenstr. 3"); t.Put("PLZ", "20457"); t.Put("ORT", "Hamburg"); t.Put("LAND", "D"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); });
+			Tabelle(m_strDbf + "KUNDEN", new[] { F("MANDANT", 'C', 3), F("NUMMER", 'C', 8), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("EMAIL", 'C', 60) },
+				t => { t.Put("MANDANT", "001"); t.Put("NUMMER", "00004711"); t.Put("NAME1", "Anna Meier"); t.Put("STRASSE", "Lindenweg 7"); t.Put("PLZ", "50667"); t.Put("ORT", "Köln"); t.Put("LAND", "D"); t.Put("EMAIL", "anna@example.org"); });
+			using (DBDatei shop = new DBDatei("ISHOP"))
+			{
+				shop.appendBlank();
+				shop.Put("ISHOPNR", 1);
+				shop.Put("NAME1", "Webshop");
+				shop.Put("FILIALE", "001");
+				shop.Put("LAGERFIL", "001");
+				shop.flush();
+			}
+			using (DBDatei land = new DBDatei("LAENDER"))
+			{
+				land.appendBlank();
+				land.Put("LKZ", "D");
+				land.Put("ISO3166_A2", "DE");
+				land.Put("ISO3166_A3", "DEU");
+				land.Put("LAND", "Deutschland");
+				land.flush();
+			}
+			using (DBDatei art = new DBDatei("VS_ARTEN"))
+			{
+				art.appendBlank();
+				art.Put("ID", "000000");
+				art.Put("TEXT", "frei Haus");
+				art.Put("AKTIV", true);
+				art.Put("PACKDIENST", "0");
+				art.flush();
+			}
+		}
+
+		public void Dispose()
+		{
+			AI_CollectionsBase.TerminateGlobalCollections();
+			System.Net.ServicePointManager.ServerCertificateValidationCallback = m_Zertifikate;
+			Environment.CurrentDirectory = m_strAlt;
+			if (Environment.GetEnvironmentVariable("VERSAND_BEHALTEN") == null) try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
+		}
+
+		private static long Bestelle(int iMenge, Action<AI_VersandBestellung.STRUC_DOKUMENT, AI_VersandBestellung.STRUC_DOKUMENT_POS> anpassen = null)
+		{
+			AI_VersandBestellung.STRUC_DOKUMENT kopf = new AI_VersandBestellung.STRUC_DOKUMENT();
+			kopf.strNummer = "812345";
+			kopf.dtDatum = new DateTime(2024, 3, 5);
+			kopf.iZahlungsArt = AI_VersandBestellung.ZAHLART_RECHNUNG;
+			kopf.strBemerkung = "Bitte beim Nachbarn abgeben";
+			AI_VersandBestellung.STRUC_DOKUMENT_POS pos = new AI_VersandBestellung.STRUC_DOKUMENT_POS();
+			pos.strIartNr = "1234";
+			pos.strArtikelNr = "4711-01-00042";
+			pos.strGroesse = "38";
+			pos.iGroePos = 3;
+			pos.iMenge = iMenge;
+			pos.dPreis = 59.95;
+			pos.dMwStProz = 19.0;
+			pos.iStatus = AI_VersandBestellung.STATUS_BESTPOS_LIEFERBAR;
+			pos.strBezeichnung = "Pumps schwarz";
+			anpassen?.Invoke(kopf, pos);
+			using (AI_Kunde kunde = new AI_Kunde("001", "4711"))
+				return AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, new[] { pos }, null);
+		}
+
+		[Fact]
+		public void BestellungWirdAngelegtUeberDieRechnungGeladenVerbuchtUndImStatusNachgefuehrt()
+		{
+			long lBestNr = Bestelle(2);
+			Assert.Equal(10000001L, lBestNr);
+
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			Assert.Equal("0000000001", strRechNr);
+
+			using (AI_VersandBestellung best = new AI_VersandBestellung())
+			{
+				Assert.True(best.loadWithRechNr(strRechNr));
+				Assert.Equal("0010000001", best.getBestNr());
+				Assert.Equal("00004711", best.getKundNr());
+				Assert.Equal("Pumps schwarz", best.getBezeich("1"));
+				// The invoice booked the sale of both pieces and put the position in processing.
+				Assert.Equal(AI_VersandBestellung.STATUS_BEST_VOLLSTAENDIG_INBEARBEITUNG, best.getStatus(true));
+				AI_VersandBestellung.STRUC_RECH rech = best.getRechnung(strRechNr);
+				Assert.Equal(AI_VersandBestellung.STATUS_RECH_ERZEUGT, rech.m_iStatus);
+
+				Assert.True(best.erledigePos(true, 1));
+				Assert.Equal(AI_VersandBestellung.STATUS_BEST_VOLLSTAENDIG_VERSANDT, best.aktualisiereBestStatus());
+				Assert.Equal(2, best.getAnzPosVersandt("1"));
+			}
+			using (DBDatei vk = new DBDatei("VERKAUF"))
+			{
+				int n = 0;
+				for (vk.HISTop(); !vk.eof(); vk.HISSkip())
+				{
+					Assert.Equal("1234", vk.GetTrim("IARTNR").TrimStart('0'));
+					Assert.Equal(59.95, vk.GetDouble("PREIS"), 2);
+					n++;
+				}
+				Assert.Equal(2, n);
+			}
+		}
+
+		[Fact]
+		public void RechnungWirdMitDenPositionenDerBestellungGedruckt()
+		{
+			string strDrucker = Path.Combine(m_strOrdner, "drucker");
+			Directory.CreateDirectory(Path.Combine(strDrucker, "Versand"));
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[WINDRUCK]\r\nDrucker=" + strDrucker + "\r\nStandarddrucker=Versand\r\n");
+			long lBestNr = Bestelle(2);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+			Assert.True(AI_VersandBestellung.druckeRechnung(strRechNr, string.Empty, true));
+
+			string strText = global::MiroRo.BrisaTia.AI_PDF.getText(Assert.Single(Directory.GetFiles(Path.Combine(strDrucker, "Versand"), "*.pdf")));
+			foreach (string s in new[] { "Rechnung " + strRechNr, "Anna Meier", "Lindenweg 7", "50667 Köln", "4711-01-00042", "38", "59.95" })
+				Assert.Contains(s, strText);
+		}
+
+		[Fact]
+		public void RechnungGehtPerMailAnDenKunden()
+		{
+			using (MailServer.SmtpServer smtp = new MailServer.SmtpServer(0, null))
+			{
+				using (DBDatei shop = new DBDatei("ISHOP"))
+				{
+					shop.HISTop();
+					shop.Put("MAILSERVER", "127.0.0.1");
+					shop.Put("MAILPORT", smtp.Port);
+					shop.Put("FROMEMAIL", "shop@example.org");
+					shop.flush();
+				}
+				using (DBDatei mail = new DBDatei("VS_MAIL"))
+				{
+					mail.appendBlank();
+					mail.Put("ID", 1);
+					mail.Put("MENUPOS", 1);
+					mail.Put("TRIGGER", AI_VersandBestellung.MailTrigger_RechErzeug);
+					mail.Put("BETREFF", "Ihre Rechnung %RECHNR%");
+					mail.Put("TEXT", "Ihre Bestellung %BESTNR% ist unterwegs.");
+					mail.flush();
+				}
+				long lBestNr = Bestelle(1);
+				string strRechNr;
+				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+				MailServer.Mail m = Assert.Single(smtp.Mails);
+				Assert.Equal("shop@example.org", m.From);
+				Assert.Equal(new[] { "anna@example.org" }, m.To);
+				Assert.Contains("Ihre Rechnung " + strRechNr, m.Data);
+				Assert.Contains("Ihre Bestellung 0010000001 ist unterwegs.", m.Data);
+			}
+		}
+
+		private static int FreierPort()
+		{
+			System.Net.Sockets.TcpListener l = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+			l.Start();
+			int iPort = ((System.Net.IPEndPoint)l.LocalEndpoint).Port;
+			l.Stop();
+			return iPort;
+		}
+
+		[Fact]
+		public void GarreRelBestellungenWerdenGeholtUndEinePositionAlsVersandtGemeldet()
+		{
+			using (MarketplaceServer.MarketplaceApiServer server = new MarketplaceServer.MarketplaceApiServer(FreierPort()))
+			{
+				server.Load(Newtonsoft.Json.Linq.JObject.Parse(@"{ ""api_keys"": [ ""his-test-key"" ], ""orders"": [
+					{ ""order_id"": 7001, ""booking_id"": 8001, ""status"": ""processed"", ""items"": [ { ""lines"": [ { ""id"": 70011 } ] } ] },
+					{ ""order_id"": 7002, ""booking_id"": 8002, ""status"": ""opened"", ""items"": [ { ""lines"": [ { ""id"": 70021 } ] } ] } ] }"));
+				server.Start();
+				File.WriteAllText(m_strDbf + "USER/ValdeZa.ini", "[garreRelAPI]\r\nURL=" + server.BaseUrl.TrimEnd('/') + "\r\nAPIKey=his-test-key\r\n");
+
+				System.Collections.Generic.SortedList<long, global::PelbeZo.Model.Order> offen, geoeffnet;
+				string strFehler;
+				Assert.True(AI_VersandBestellungCS.garreRelAPI_getOrders(1, out offen, out geoeffnet, out strFehler), strFehler);
+				Assert.Equal(new[] { 7001L }, offen.Keys);
+				Assert.Equal(new[] { 7002L }, geoeffnet.Keys);
+
+				long lBestNr = Bestelle(1, (kopf, pos) =>
+				{
+					kopf.iFremdIDTyp = (int)AI_VersandBestellung.FREMDIDTYP.GARREREL;
+					kopf.strFremdID = "7001";
+					kopf.strPlattform = "garreRel";
+					pos.strQBLineID = "70011";
+					pos.strFiliale = "001";
+				});
+				Assert.True(AI_VersandBestellung.sendeStatusMeldungShipped(lBestNr.ToString("D10"), false));
+				Assert.Equal("shipped", (string)server.Order(7001)["items"][0]["lines"][0]["status"]);
+				using (DBDatei amz = new DBDatei("VSAMAZON"))
+				{
+					amz.HISTop();
+					Assert.NotEqual("", amz.GetTrim("SHIPPINGID"));
+				}
+
+				// The marketplace does not know the order: 404.
+				global::PelbeZo.Model.OrderStatusData status;
+				string strJson;
+				Assert.False(AI_VersandBestellungCS.garreRelAPI_getOrderIdStatus(1, 9999L, out status, out strJson, out strFehler));
+				Assert.Contains("404", strFehler);
+			}
+		}
+
+		// The application INI (<N_USER><program>.ini) of this test process.
+		private string AppIni => m_strDbf + "USER/" + Path.GetFileName(System.Windows.Forms.Application.ExecutablePath).Split('.')[0] + ".ini";
+
+		[Fact]
+		public void RechnungGehtInDenDatevExport()
+		{
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDatevKonto=8400\r\nVersandDatevPraefixKunde=1\r\nVersandDatevKst=200\r\n");
+			long lBestNr = Bestelle(2);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+			string strZiel = Path.Combine(m_strOrdner, "fibu");
+			Assert.True(AI_VersandBestellung.exportiereRechnungsdaten(DateTime.Today.AddDays(-1), DateTime.Today, false, false, strZiel, string.Empty));
+			string[] zeilen = File.ReadAllLines(Path.Combine(strZiel, "DATEV_VERSAND_" + DateTime.Now.ToString("yyyyMMdd") + ".CSV"));
+			Assert.Equal(2, zeilen.Length);
+			Assert.Equal("119,90;S;8400;1004711;" + DateTime.Today.ToString("ddMM") + ";" + strRechNr + ";200;Rechnung " + strRechNr, zeilen[1]);
+			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+				Assert.Equal(DateTime.Today, best.getRechnung(strRechNr).m_dtFibuDatum);
+
+			// Exported invoices are not taken again with "only new".
+			Assert.True(AI_VersandBestellung.exportiereRechnungsdaten(DateTime.Today.AddDays(-1), DateTime.Today, true, false, strZiel, string.Empty));
+			Assert.Single(File.ReadAllLines(Path.Combine(strZiel, "DATEV_VERSAND_" + DateTime.Now.ToString("yyyyMMdd") + ".CSV")));
+		}
+
+		[Fact]
+		public void TradeByteNachrichtenWerdenGeholtVerbuchtUndBestaetigt()
+		{
+			long lBestNr = Bestelle(1);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			using (TradeByteServer.TradeByteHost tb = new TradeByteServer.TradeByteHost(FreierPort(), "4711", "12", "his", "geheim"))
+			{
+				File.WriteAllText(m_strDbf + "USER/HisImport.ini", "[TRADEBYTE]\r\nTRADEBYTE_SERVER=" + tb.BaseUrl + "\r\nTRADEBYTE_USERNAME=his\r\nTRADEBYTE_PASSWORD=geheim\r\nTRADEBYTE_ACCOUNTNR=4711\r\nTRADEBYTE_CHANNELID=12\r\n");
+				string strId = tb.Melde(new System.Collections.Generic.Dictionary<string, string> {
+					{ "MESSAGE_TYPE", "ORDER_ACKNOWLEDGE" }, { "TB_ORDER_ID", "TB900" }, { "TB_ORDER_ITEM_ID", "TB900-1" },
+					{ "CHANNEL_ORDER_ID", strRechNr }, { "CHANNEL_ORDER_ITEM_ID", strRechNr + "001" }, { "QUANTITY", "1" } });
+
+				AI_VersandBestellungCS.TBMarketGetMessages("7");
+
+				Assert.True(tb.IstVerarbeitet(strId));
+				using (DBDatei trby = new DBDatei("VSP_TRBY"))
+				{
+					trby.select("VSP_TRBY");
+					Assert.Equal(0, trby.HISSeek(strRechNr + "001"));
+					Assert.Equal("TB900", trby.GetTrim("TB_ID"));
+					Assert.Equal(DateTime.Today, trby.GetDatum("MESACKDATE"));
+				}
+			}
+		}
+
+		/// <summary>
+		/// The carrier stand-ins on the ports of NorveTor's endpoint configuration (this collection
+		/// runs alone, after the carrier client tests; while a finishing run still holds the
+		/// ports, this waits for them).
+		/// </summary>
+		private static CarrierServers.CarrierHost StarteCarrier()
+		{
+			System.Net.ServicePointManager.ServerCertificateValidationCallback = (o, cert, chain, err) => o is System.Net.HttpWebRequest r && r.RequestUri.IsLoopback;
+			for (int i = 0; ; i++)
+			{
+				try { return new CarrierServers.CarrierHost(); }
+				catch (System.Net.Sockets.SocketException) when (i < 120) { System.Threading.Thread.Sleep(500); }
+			}
+		}
+
+		private void Versandart(string strId, string strDienst, string strZiel)
+		{
+			using (DBDatei art = new DBDatei("VS_ARTEN"))
+			{
+				art.appendBlank();
+				art.Put("ID", strId);
+				art.Put("TEXT", "Paket " + strDienst);
+				art.Put("AKTIV", true);
+				art.Put("PACKDIENST", strDienst);
+				art.Put("GKPMAPPING", strZiel);
+				art.Put("DHLGEWICHT", 2.0);
+				if (strDienst == "6")
+				{
+					art.Put("NO_DHL_INI", true);
+					art.Put("DHLPRODUKT", "V01PAK");
+					art.Put("DHLTEILNAH", "01");
+					art.Put("INTRAKDNR", "2222222222");
+				}
+				else
+					art.Put("DPD", "CL");
+				art.flush();
+			}
+		}
+
+		[Fact]
+		public void LabelsVonDhlUndDpdWerdenErstelltGespeichertUndStorniert()
+		{
+			string strZiel = Path.Combine(m_strOrdner, "labels");
+			Versandart("000010", "6", strZiel);
+			Versandart("000011", "7", strZiel);
+			Tabelle(m_strDbf + "ARTI_ART", new[] { F("NUMMER", 'N', 2), F("TEXT", 'C', 30) });
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\nVersandDPDCloud_Benutzer=4711\r\nVersandDPDCloud_Pwd=pw\r\n");
+			using (StarteCarrier())
+			{
+				foreach (int iArt in new[] { 10, 11 })
+				{
+					long lBestNr = Bestelle(1, (kopf, pos) => { kopf.iVersandkosten = iArt; kopf.strNummer = "8123" + iArt; });
+					string strRechNr;
+					Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+					Assert.True(AI_VersandBestellung.erstelleLabelFuerRechnung(strRechNr, AI_VersandParam.getVersandart(iArt), true));
+
+					string strPdf = Path.Combine(strZiel, AI_VersandBestellung.getPDFFileNameLabel(strRechNr));
+					Assert.StartsWith("%PDF-", File.ReadAllText(strPdf));
+					Assert.Contains("50667", File.ReadAllText(strPdf));
+					using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+						Assert.Single(best.getRechnung(strRechNr).m_slVersandLabelIDs);
+					if (iArt == 10)
+					{
+						Assert.Equal(1, AI_VersandLabel.storniereAlleLabels(strRechNr));
+						using (DBDatei id = new DBDatei("VS_IDENT"))
+						{
+							id.HISTop();
+							Assert.Equal(2, id.GetInt("STATUS"));
+						}
+					}
+				}
+			}
+		}
+
+		[Fact]
+		public void LabelFuerEineAdresseOhnePostleitzahlWeistDerPaketdienstAb()
+		{
+			Versandart("000010", "6", Path.Combine(m_strOrdner, "labels"));
+			using (DBDatei kunde = new DBDatei("KUNDEN"))
+			{
+				kunde.HISTop();
+				kunde.Put("PLZ", "");
+				kunde.flush();
+			}
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\n");
+			using (StarteCarrier())
+			{
+				long lBestNr = Bestelle(1, (kopf, pos) => kopf.iVersandkosten = 10);
+				string strRechNr;
+				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+				ApplicationException e = Assert.Throws<ApplicationException>(() => AI_VersandBestellung.erstelleLabelFuerRechnung(strRechNr, AI_VersandParam.getVersandart(10), true));
+				Assert.Contains("postcode or city", e.Message);
+			}
+			using (DBDatei id = new DBDatei("VS_IDENT"))
+				Assert.True(id.HISTop() != 0 || id.eof());
+		}
+
+		private static string Env(string strName, string strStandard) => Environment.GetEnvironmentVariable(strName) ?? strStandard;
+
+		private static void Sql(HisSqlLib.HisConnection con, string strSql)
+		{
+			using (HisSqlLib.HisCommand cmd = new HisSqlLib.HisCommand(ref con, strSql))
+				cmd.ExecuteNonQuery();
+		}
+
+		/// <summary>
+		/// The central DZV database on the MariaDB of this machine (HIS_MARIADB_* as the HisSqlLib
+		/// tests), made from data/dzv/CreateTables.sql, reached as the program does (netz.ini,
+		/// server MariaDB1).
+		/// </summary>
+		private HisSqlLib.HisConnection DzvDatenbank()
+		{
+			string strHost = Env("HIS_MARIADB_HOST", "127.0.0.1"), strPort = Env("HIS_MARIADB_PORT", "3306"), strUser = Env("HIS_MARIADB_USER", "hissql"), strPwd = Env("HIS_MARIADB_PASSWORD", "hissql");
+			File.WriteAllText(Path.Combine(m_strOrdner, "netz.ini"), "[ini]\r\nglobal=" + Path.Combine(m_strOrdner, "hissql.ini") + "\r\n");
+			File.WriteAllText(Path.Combine(m_strOrdner, "hissql.ini"), "[SQLServer]\r\nServerHis=MariaDB1\r\nServerList=MariaDB1\r\n[MariaDB1]\r\nDBTyp=2\r\nServer=" + strHost +
+				"\r\nPort=" + strPort + "\r\nDatabase=hisdzv\r\nLogin=1\r\nUser=" + strUser + "\r\nPassword=" + HisSqlLib.QuaneNex.Verschluesselung(strPwd) + "\r\n");
+			HisSqlLib.HisConnection root = new HisSqlLib.HisConnection(HisSqlLib.HisConnection.DBType.MariaDB, strHost, "mysql", int.Parse(strPort), strUser, strPwd, true);
+			Sql(root, "CREATE DATABASE IF NOT EXISTS hisdzv");
+			root.close();
+			HisSqlLib.HisConnection con = new HisSqlLib.HisConnection(HisSqlLib.HisConnection.DBType.MariaDB, strHost, "hisdzv", int.Parse(strPort), strUser, strPwd, true);
+			foreach (string strBefehl in File.ReadAllText(Path.Combine(m_strSkript, "data", "dzv", "CreateTables.sql")).Split(';'))
+				if (strBefehl.Replace("\r", "").Split('\n').Where(z => !z.TrimStart().StartsWith("--")).Any(z => z.Trim().Length > 0))
+					Sql(con, strBefehl);
+			return con;
+		}
+
+		[Fact]
+		public void DzvFilialeNimmtEinePositionAn()
+		{
+			// Two lines: the branch accepts the first, the second waits, so no papers are made yet.
+			long lBestNr = Bestelle(1, (kopf, pos) => pos.strFiliale = "001");
+			Tabelle(m_strDbf + "VSP_BDZV", new[] { F("BESTNR", 'C', 10), F("POS", 'C', 3), F("FILIALE", 'C', 3), F("FIL_MODUS", 'N', 2), F("MENGE", 'N', 5), F("NR_ANFRAGE", 'N', 3),
+				F("STATUS", 'N', 2), F("DATUM", 'D', 8), F("ZEIT", 'C', 6), F("EXP_DATUM", 'D', 8), F("EXP_ZEIT", 'C', 6) },
+				t => { t.Put("BESTNR", lBestNr.ToString("D10")); t.Put("POS", "001"); t.Put("FILIALE", "001"); t.Put("STATUS", (int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale); },
+				t => { t.Put("BESTNR", lBestNr.ToString("D10")); t.Put("POS", "002"); t.Put("FILIALE", "001"); t.Put("STATUS", (int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale); });
+			HisSqlLib.HisConnection con = DzvDatenbank();
+			Sql(con, "INSERT INTO bestellungen (masterfiliale, bestellnummer) VALUES ('001', '" + lBestNr.ToString("D10") + "')");
+			Sql(con, "INSERT INTO bestellpositionen (bestellung, position, mengesoll) VALUES (last_insert_id(), '001', 1)");
+			Sql(con, "INSERT INTO bestellpositionen (bestellung, position, mengesoll) SELECT bestellung, '002', 1 FROM bestellpositionen");
+			int iModus = AI_VersandParam.DZV.Modus;
+			AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypBestellungDezentral;
+			try
+			{
+				Assert.Equal(global::HisCloudLib.Basis.Errorcode.ALL_OK, AI_VersandBestellungCS.DZVannehmenPos(lBestNr.ToString(), new System.Collections.Generic.SortedList<int, int> { { 1, 1 } }));
+			}
+			finally
+			{
+				AI_VersandParam.DZV.Modus = iModus;
+			}
+			using (HisSqlLib.HisCommand cmd = new HisSqlLib.HisCommand(ref con, "SELECT COUNT(*) FROM bestellpositionen WHERE pos_angenommen IS NOT NULL AND mengeist = 1"))
+				Assert.Equal(1L, Convert.ToInt64(cmd.ExecuteScalar()));
+			con.close();
+			using (DBDatei bdzv = new DBDatei("VSP_BDZV"))
+			{
+				bdzv.HISTop();
+				Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.filialseitig_angenommen, bdzv.GetInt("STATUS"));
+				Assert.Equal(global::MiroRo.Basisdaten.AI_Filiale.DZV_Modus_DZV, bdzv.GetInt("FIL_MODUS"));
+				bdzv.HISSkip();
+				Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.Anfragen_an_die_filiale, bdzv.GetInt("STATUS"));
+			}
+		}
+
+		[Fact]
+		public void Sm24BelegeTragenDieSendungsnummerEin()
+		{
+			long lBestNr = Bestelle(1);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+			string strImport = Path.Combine(m_strOrdner, "sm24");
+			Directory.CreateDirectory(strImport);
+			File.WriteAllText(AppIni, "[cyvimex]\r\nSportMarkenImport=" + strImport + "\r\n");
+			File.WriteAllText(Path.Combine(strImport, "Belege1.xml"), "<?xml version=\"1.0\"?><docdata><doc><head><orderheadid>" + int.Parse(strRechNr) +
+				"</orderheadid><doctype>Bestellung</doctype><docsource>cyvimex</docsource><doctrackingids><item><trackingid>00340434161094042557</trackingid>" +
+				"<shipper>DHL</shipper></item></doctrackingids></head><positions><position><webshoporderposid>1</webshoporderposid><sizes><size>" +
+				"<count_delivered>1</count_delivered><count_returned>0</count_returned></size><count>1</count></sizes></position></positions></doc></docdata>");
+
+			AI_VersandBestellungCS.SM24ImportXMLBelege("7");
+
+			Assert.Single(Directory.GetFiles(Path.Combine(strImport, "verarbeitet"), "*Belege1.xml"));
+			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+				Assert.Equal(new[] { "00340434161094042557" }, best.getRechnung(strRechNr).m_slVersandLabelIDs.Keys);
+		}
+
+		[Fact]
+		public void MeldezaExportSchreibtDieBestellungAlsXml()
+		{
+			using (DBDatei art = new DBDatei("ARTIKEL"))
+			{
+				art.appendBlank();
+				art.Put("IARTNR", "001234");
+				art.Put("ARTIKEL_NR", "4711-01");
+				art.Put("GROESS", 5);
+				art.Put("LIEFERANT", "00042");
+				art.flush();
+			}
+			using (DBDatei gr = new DBDatei("GROESSEN"))
+			{
+				gr.appendBlank();
+				gr.Put("GG", 5);
+				gr.Put("GR3", "38");
+				gr.flush();
+			}
+			using (DBDatei lief = new DBDatei("LIEFERER"))
+			{
+				lief.appendBlank();
+				lief.Put("NUMMER", 42);
+				lief.Put("NAME1", "Schuhfabrik Pirmasens");
+				lief.flush();
+			}
+			using (DBDatei ean = new DBDatei("EAN_CODE"))
+			{
+				ean.appendBlank();
+				ean.Put("IARTNR", "001234");
+				ean.Put("GROESSE", 3);
+				ean.Put("CODE", "4006381333931");
+				ean.flush();
+			}
+			// Without an article text the supplier's name names the line.
+			long lBestNr = Bestelle(2, (kopf, pos) => { pos.strBezeichnung = ""; pos.dRed_Preis = 59.95; });
+			string strZiel = Path.Combine(m_strOrdner, "meldeza");
+			File.WriteAllText(AppIni, "[HIS::ERP_ExportBestellXML]\r\nPfad=" + strZiel + "\r\nMappingZahlarten=" + AI_VersandBestellung.ZAHLART_RECHNUNG + ":7\r\n");
+
+			int iBest = 0, iPos = 0;
+			AI_VersandBestellungCS.MELDEZAExportXMLBestellung(null, ref iBest, ref iPos);
+
+			Assert.Equal(1, iBest);
+			Assert.Equal(1, iPos);
+			System.Xml.XmlDocument xml = new System.Xml.XmlDocument();
+			xml.Load(Path.Combine(strZiel, "order_" + lBestNr.ToString("D10") + ".xml"));
+			Assert.Equal(lBestNr.ToString(), xml.SelectSingleNode("//orderhead/orders_id").InnerText);
+			Assert.Equal("7", xml.SelectSingleNode("//orderhead/zahlart").InnerText);
+			Assert.Equal("Köln", xml.SelectSingleNode("//orderhead/customers_city").InnerText);
+			Assert.Equal("Bemerkung: Bitte beim Nachbarn abgeben", xml.SelectSingleNode("//orderhead/comments").InnerText);
+			System.Xml.XmlNode pos1 = xml.SelectSingleNode("//orderpositions/*");
+			Assert.Equal("4006381333931", pos1.SelectSingleNode("ean").InnerText);
+			Assert.Equal("38", pos1.SelectSingleNode("sizename").InnerText);
+			Assert.Equal("Schuhfabrik Pirmasens / Gr 38", pos1.SelectSingleNode("name").InnerText);
+			Assert.Equal("2", pos1.SelectSingleNode("count").InnerText);
+			Assert.Equal("119.9", pos1.SelectSingleNode("final_price").InnerText);
+		}
+
+		[Fact]
+		public void UnbekannteBestellnummerLaedtNichts()
+		{
+			Bestelle(1);
+			using (AI_VersandBestellung best = new AI_VersandBestellung("0019999999"))
+			{
+				Assert.False(best.IstPersistent());
+				Assert.False(best.loadWithRechNr("0000000042"));
+				Assert.Equal("", best.getBestNr());
+			}
+			Assert.False(AI_VersandBestellung.sendeStatusMeldungShipped("0019999999", false));
+		}
+	}
+}

@@ -284,7 +284,7 @@ namespace WelbeRen
                         }
                         strSicherungVerzeichnis = strImportVerzeichnis + "Pricat";
                         strImportVZ = strImportVerzeichnis + "Bilder";
-                        strImportVZZip = strSicherungVerzeichnis + @"\Unzip";
+                        strImportVZZip = strSicherungVerzeichnis + @"\UNZIP";
                         strProtokollMailPfad = Path.GetDirectoryName(Path.GetDirectoryName(strImportVerzeichnis)) + @"\Protokolle";
                         if (!Directory.Exists(strProtokollMailPfad))
                         {
@@ -664,9 +664,8 @@ namespace WelbeRen
                                 // nur beim Start der Datei
                                 iMdlStep++;
 
-                                // The file is only read here when the OR_ARTIK-based delete option
-                                // is 1. Otherwise ORData stays null unless a reimport supplies it.
-                                if (m_iBestandLoeschen_Komplett_OR_ARTIK == 1)
+                                // The file is read and converted for every import (both stock
+                                // deletion modes); a reimport brings its data along instead.
                                 {
                                     try
                                     {

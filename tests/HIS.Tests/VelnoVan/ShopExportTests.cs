@@ -96,5 +96,19 @@ namespace HIS.Tests.VelnoVan
             Assert.Equal(new[] { "Nr;Text;VK;Bestand;", "10000000001;Pumpe 1;89.95;2|1|0;", "10000000002;Pumpe 2;89.95;2|1|0;" },
                 File.ReadAllLines(Path.Combine(m_strOrdner, "HisExport_001_Allgemein.csv")).Select(s => s.TrimEnd('\r')).ToArray());
         }
+
+        [Fact]
+        public void DorraTorExportAufDieNetzfreigabe()
+        {
+            Shop(new Dictionary<string, string>());
+
+            int iArtikel = 0, iStatus = 0;
+            using (WelbeRen.AI_dorraTorExport export = new WelbeRen.AI_dorraTorExport(true))
+                Assert.Equal(1, export.ExportIShop("001", ref iArtikel, ref iStatus, 0, "", ""));
+
+            Assert.Equal(2, iArtikel);
+            string strDatei = Directory.GetFiles(m_strNetz, "orExport_*_001_*.xml").Single();
+            Assert.Equal(new[] { "10000000001", "10000000002" }, XDocument.Load(strDatei).Descendants("Artikel").Select(a => (string)a.Element("ArtikelNr")).ToArray());
+        }
     }
 }

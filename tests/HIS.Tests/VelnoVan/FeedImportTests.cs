@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Text;
+using Newtonsoft.Json.Linq;
 using HisFeeImport;
 using WelbeRen;
 using Xunit;
@@ -75,11 +76,14 @@ namespace HIS.Tests.VelnoVan
             return l.OrderBy(x => x).ToArray();
         }
 
-        [Fact]
-        public void FeeFeedLegtUeberImportXMLArtikelAn()
+        /// <summary>
+        /// The marketplace's data: company 1 runs it, company 7 is the dealer whose branch 1 is our
+        /// branch 701; supplier 12, product group 1000, sizes 37-39, the catalogues the feed names
+        /// and the mappings of the dealer's master data.
+        /// </summary>
+        private void Marktplatz()
         {
             Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
-            // Company 1 runs the marketplace, company 7 is the dealer whose branch 1 is our branch 701.
             Satz("FIRMEN", "NUMMER", "001", "NAME1", "Schuh AG", "MANDANT", "01");
             Satz("FIRMEN", "NUMMER", "007", "NAME1", "Händler", "MANDANT", "01");
             Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001");
@@ -87,9 +91,10 @@ namespace HIS.Tests.VelnoVan
             Satz("GROESSEN", "GG", 5, "TXT", "Damen", "GR1", "37", "GR2", "38", "GR3", "39", "GGU1", "370", "GGU2", "380", "GGU3", "390");
             Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
             Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
-            // The importer looks colours and materials up as number + 1 (AI_Farbe.getObject(3 + 1)).
+            // The importer looks colours, materials and widths up as number + 1 (AI_Farbe.getObject(3 + 1)).
             Satz("FARBEN", "NUMMER", 4, "TEXT", "schwarz");
             Satz("MATERIAL", "NUMMER", 1, "TEXT", "Leder");
+            Satz("WEITEN", "NUMMER", 1, "TEXT", "normal");
             Satz("SAISON", "NUMMER", 5, "TEXT", "Sommer");
             Satz("OR_LIEF", "FIRMA", "007", "H_LIEFNR", "L1", "H_LIEFNAME", "Pumpen", "LIEFNR", "12");
             Satz("OR_WGRP", "FIRMA", "007", "H_WGRPNR", "10", "H_WGRPNAME", "PU / Pumps", "WGRPNR", "1000");
@@ -98,6 +103,12 @@ namespace HIS.Tests.VelnoVan
             // New article numbers: product group (4) and a running number, 11 digits.
             global::TaldeVik.DBMem.SetMemInt("ARTIKNR.MEM", "A_GESLEN", 11);
             global::TaldeVik.DBMem.SetMemInt("ARTIKNR.MEM", "A_LEN1", 4);
+        }
+
+        [Fact]
+        public void FeeFeedLegtUeberImportXMLArtikelAn()
+        {
+            Marktplatz();
             string strPricat = Importordner(3, new Dictionary<string, string> { { "DORRATOR_FELDERMAPPING_07", "FARBBEZEICHNUNG:INFO1" } });
             File.WriteAllLines(Path.Combine(strPricat, "cyvimex_1.CSV"), new[]
             {
@@ -112,6 +123,96 @@ namespace HIS.Tests.VelnoVan
             Assert.Equal(new[] { "10000000001:A-100:12:1000" }, NeueArtikel());
             using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
                 Assert.Equal(new[] { 0, 2, 1 }, a.getBestAll("701").Take(3));
+        }
+
+        [Fact]
+        public void DorraTorXMLLegtUeberImportXMLArtikelAn()
+        {
+            Marktplatz();
+            string strPricat = Importordner(0);
+            File.WriteAllText(Path.Combine(strPricat, "orExport_0100_007_20260101120000.xml"), string.Join("\n",
+                "<?xml version=\"1.0\"?>",
+                "<HISEXPORT>",
+                "<dorraTor>0100</dorraTor><Datum>01.01.2026</Datum><Zeit>12:00:00</Zeit><Update>0</Update>",
+                "<Shopdaten><OR_Firma>7</OR_Firma><ShopNr>001</ShopNr><ShopFiliale>001</ShopFiliale></Shopdaten>",
+                "<GeloeschteArtikel />",
+                "<Artikeldaten><Artikel Aktiv=\"1\">",
+                "<ArtikelNr>D-200</ArtikelNr><FabrikartikelNr>B-200</FabrikartikelNr><Fabrikbezeichnung>Ballerina</Fabrikbezeichnung>",
+                "<EASWarengruppenNr>1000</EASWarengruppenNr><EASFarbeNr>3</EASFarbeNr><EASMaterial>0</EASMaterial><STDWeite>0</STDWeite><STDSaison>5</STDSaison>",
+                "<HerstellerNr>12</HerstellerNr><HerstellerGLN>4000000000024</HerstellerGLN><Mehrwertsteuersatz>19.00</Mehrwertsteuersatz>",
+                "<VKPreise>",
+                "<VKPreis GrIndex=\"1\" Groesse=\"37\" EAN=\"4012345678911\" Waehrung=\"EUR\" VK1=\"59.95\" VK2=\"0\" VK3=\"0\">59.95</VKPreis>",
+                "<VKPreis GrIndex=\"2\" Groesse=\"38\" EAN=\"4012345678912\" Waehrung=\"EUR\" VK1=\"59.95\" VK2=\"0\" VK3=\"0\">59.95</VKPreis>",
+                "</VKPreise>",
+                "<BestaendeDetails><BestaendeDetail Filiale=\"001\"><Bestand GrIndex=\"1\" EAN=\"4012345678911\">3</Bestand><Bestand GrIndex=\"2\" EAN=\"4012345678912\">1</Bestand></BestaendeDetail></BestaendeDetails>",
+                "</Artikel></Artikeldaten>",
+                "</HISEXPORT>"));
+
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                Assert.True(export.ImportXML("7", false, false) >= 0, Protokoll());
+
+            Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:B-200:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Assert.Equal(new[] { 3, 1, 0 }, a.getBestAll("701").Take(3));
+        }
+
+        [Fact]
+        public void FuturaLegtUeberImportXMLArtikelAn()
+        {
+            Marktplatz();
+            // Futura names the season only by its text.
+            Satz("OR_SAIS", "FIRMA", "007", "H_SAISNAME", "24", "SAISNR", "5");
+            using (global::ShopServers.FuturaServer futura = new global::ShopServers.FuturaServer())
+            {
+                futura.Load(JObject.Parse(@"{ articles: [ { Oid: 'oid-A100', ID: 'A100', Description: 'Pumps',
+                    Manufacturer: { ID: 'L1', Description: 'Pumpen' }, ProductGroup: { ID: '10', Description: 'PU / Pumps' }, Season: '24', BasePrice: 89.95,
+                    ColorEanPrices: [ { ManufacturerId: '3', ManufacturerDescription: 'schwarz', EanPrices: [
+                        { EAN: '4012345678901', Size: '38', BranchPrices: [ { BranchId: '1', Price: 89.95 } ] },
+                        { EAN: '4012345678902', Size: '39', BranchPrices: [ { BranchId: '1', Price: 89.95 } ] } ] } ] } ],
+                    stocks: [ { ArticleId: 'A100', EAN: '4012345678901', BranchId: '1', Stock: 2, Changed: '" + System.DateTime.Now.ToString("s") + @"' },
+                              { ArticleId: 'A100', EAN: '4012345678902', BranchId: '1', Stock: 1, Changed: '" + System.DateTime.Now.ToString("s") + @"' } ] }"));
+                Importordner(5, new Dictionary<string, string> { { "DORRATOR_WEBSERVICEURL_07", futura.Url } });
+
+                using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                    Assert.True(export.ImportXML("7", false, true) >= 0, Protokoll());
+            }
+
+            Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:A100:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Assert.Equal(new[] { 0, 2, 1 }, a.getBestAll("701").Take(3));
+        }
+
+        [Fact]
+        public void TradebyteKatalogLegtUeberImportXMLArtikelAn()
+        {
+            Marktplatz();
+            string strPricat = Importordner(7);
+            Ini(m_strDbf + "HisImport.ini", new Dictionary<string, Dictionary<string, string>> {
+                { "DORRATOR", new Dictionary<string, string> { { "DORRATOR_IMPORTVERZEICHNIS_FIRMA_07", Path.Combine(m_strOrdner, "imp") + "/" }, { "DORRATOR_IMPORTTYP_07", "7" } } },
+                { "TRADEBYTE", new Dictionary<string, string> { { "TRADEBYTE_SUBCHANNEL_XMLCHANNEL", "55" }, { "TRADEBYTE_SUBCHANNEL_XMLLANG", "de" } } } });
+            System.Func<string, string, string, string> artikel = (strId, strEan, strGroesse) =>
+                "<ARTICLE><A_ARTICLE_ID>" + strId + "</A_ARTICLE_ID><A_EAN>" + strEan + "</A_EAN>" +
+                "<A_COMPONENTDATA><A_COMPONENT key=\"Fab.Art.Nr.\"><VALUE xml:lang=\"de\">T-300</VALUE></A_COMPONENT></A_COMPONENTDATA>" +
+                "<A_TAGS><A_TAG identifier=\"name\" key=\"Farbe\"><VALUE key=\"3\"/></A_TAG><A_TAG identifier=\"name\" key=\"Schuhgrößen\"><VALUE key=\"" + strGroesse + "\"/></A_TAG></A_TAGS>" +
+                "<A_PRICEDATA><A_PRICE channel=\"55\"><A_UVP>79.95</A_UVP></A_PRICE></A_PRICEDATA></ARTICLE>";
+            File.WriteAllText(Path.Combine(strPricat, "TBCAT_20260101120000_FULL.xml"),
+                "<TBCATALOG><PRODUCTDATA type=\"full\"><PRODUCT><P_NR>300</P_NR><P_NR_EXTERNAL>TB-300</P_NR_EXTERNAL>" +
+                "<P_NAME><VALUE xml:lang=\"de\">Slipper</VALUE></P_NAME><P_BRAND identifier=\"key\" key=\"12\">Pumpen GmbH</P_BRAND>" +
+                "<P_ACTIVEDATA><P_ACTIVE channel=\"55\">1</P_ACTIVE></P_ACTIVEDATA>" +
+                "<P_CATEGORIES><P_CATEGORY type=\"cyvimex_structure\">0:1000</P_CATEGORY></P_CATEGORIES>" +
+                "<P_TAGS><P_TAG key=\"Saisons\"><VALUE key=\"5\"/></P_TAG></P_TAGS>" +
+                "<P_VARIANTFIELDS><P_VARIANTFIELD identifier=\"key\" key=\"Größe\">Größe</P_VARIANTFIELD></P_VARIANTFIELDS>" +
+                "<ARTICLEDATA>" + artikel("300-38", "4012345678921", "38") + artikel("300-39", "4012345678922", "39") + "</ARTICLEDATA>" +
+                "</PRODUCT></PRODUCTDATA></TBCATALOG>");
+            File.WriteAllText(Path.Combine(strPricat, "TBSTOCK_20260101120000_FULL.xml"),
+                "<TBSTOCK><ARTICLE><A_NR>300-38</A_NR><A_STOCK>4</A_STOCK></ARTICLE><ARTICLE><A_NR>300-39</A_NR><A_STOCK>2</A_STOCK></ARTICLE></TBSTOCK>");
+
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                Assert.True(export.ImportXML("7", false, false) >= 0, Protokoll());
+
+            Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:T-300:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Assert.Equal(new[] { 0, 4, 2 }, a.getBestAll("701").Take(3));
         }
     }
 }

@@ -799,7 +799,7 @@ namespace VelnoVan
             Process p1 = new Process();
             // Each article runs WINSHOW32 synchronously, one after another. WINSHOW32 must be on
             // the search path, otherwise Start throws and the rest of the block is skipped.
-            p1.StartInfo = new ProcessStartInfo() { FileName = "WINSHOW32", Arguments = "/SHOEDEX " + (string)s.Key };
+            p1.StartInfo = new ProcessStartInfo() { FileName = GlobaleFunktionen.WinShow32, Arguments = "/SHOEDEX " + (string)s.Key };
             p1.Start();
             p1.WaitForExit();
           }
@@ -814,7 +814,7 @@ namespace VelnoVan
           {
             oWarte.stepIt();
             Process p1 = new Process();
-            p1.StartInfo = new ProcessStartInfo() { FileName = "WINSHOW32", Arguments = "/STANDARDBILD " + (string)s.Key };
+            p1.StartInfo = new ProcessStartInfo() { FileName = GlobaleFunktionen.WinShow32, Arguments = "/STANDARDBILD " + (string)s.Key };
             p1.Start();
             p1.WaitForExit();
           }

@@ -56,6 +56,12 @@ namespace VelnoVan
         }
 
         /// <summary>
+        /// The picture converter the picture jobs start as a process: WINSHOW32 on the search path,
+        /// or the program [Einstellungen] WinShow32 of the global INI names.
+        /// </summary>
+        public static string WinShow32 => MiroRo.MiroRoNET.GetIniGlobal("Einstellungen", "WinShow32", "WINSHOW32");
+
+        /// <summary>
         /// The shop settings: the given file, or HisIShop.ini in the working directory.
         /// </summary>
         public static string getIniDatei_HisIShop(string strIniDatei, string strDebugDatei = "")

@@ -708,7 +708,7 @@ namespace WelbeRen
                 foreach (DictionaryEntry strArtNr in listBilder)
                 {
                     Process myProcess = new Process();
-                    myProcess.StartInfo.FileName = "WINSHOW32";
+                    myProcess.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                     myProcess.StartInfo.Arguments = "/SHOEDEX " + (string) strArtNr.Key;
                     myProcess.Start();
                     myProcess.WaitForExit();
@@ -721,7 +721,7 @@ namespace WelbeRen
                 foreach (DictionaryEntry strArtNr in StandardBilder)
                 {
                     Process myProcess = new Process();
-                    myProcess.StartInfo.FileName = "WINSHOW32";
+                    myProcess.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                     myProcess.StartInfo.Arguments = "/STANDARDBILD " + (string) strArtNr.Key;
                     myProcess.Start();
                     myProcess.WaitForExit();

@@ -666,13 +666,13 @@ namespace WelbeRen
                 GlobaleFunktionen.WaitStepIt(ref wait, iStep, ref iCounter);
 
                 Process standardVerkleinerung = new Process();
-                standardVerkleinerung.StartInfo.FileName = "WINSHOW32";
+                standardVerkleinerung.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                 standardVerkleinerung.StartInfo.Arguments = "/STANDARDBILD " + strIArtNr;
                 standardVerkleinerung.Start();
                 standardVerkleinerung.WaitForExit();
 
                 Process zusatzVerkleinerung = new Process();
-                zusatzVerkleinerung.StartInfo.FileName = "WINSHOW32";
+                zusatzVerkleinerung.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                 zusatzVerkleinerung.StartInfo.Arguments = "/ZUSATZBILDER " + strIArtNr;
                 zusatzVerkleinerung.Start();
                 zusatzVerkleinerung.WaitForExit();

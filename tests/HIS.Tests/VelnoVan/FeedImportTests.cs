@@ -67,6 +67,17 @@ namespace HIS.Tests.VelnoVan
             return strImport + "Pricat";
         }
 
+        /// <summary>
+        /// stubs/WINSHOW32 of the repository the test runs from.
+        /// </summary>
+        private static string WinShow32Ordner()
+        {
+            string d = System.AppDomain.CurrentDomain.BaseDirectory;
+            while (d != null && !Directory.Exists(Path.Combine(d, "stubs", "WINSHOW32")))
+                d = Path.GetDirectoryName(d.TrimEnd('/'));
+            return Path.Combine(d, "stubs", "WINSHOW32");
+        }
+
         private static string[] NeueArtikel()
         {
             List<string> l = new List<string>();
@@ -129,7 +140,13 @@ namespace HIS.Tests.VelnoVan
         public void DorraTorXMLLegtUeberImportXMLArtikelAn()
         {
             Marktplatz();
-            string strPricat = Importordner(0);
+            string strPricat = Importordner(0, new Dictionary<string, string> { { "DORRATOR_BILDNUMMER_GLEICH_ARTIKELNUMMER_07", "1" } });
+            // The dealer's picture of article D-200 (named without separators) goes to the article;
+            // the picture converter is the stand-in the global INI names.
+            Directory.CreateDirectory(Path.Combine(m_strOrdner, "imp", "Bilder"));
+            File.WriteAllBytes(Path.Combine(m_strOrdner, "imp", "Bilder", "D200_1.JPG"), new byte[] { 0xFF, 0xD8, 0xFF, 0xD9 });
+            Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> {
+                { "WinShow32", Path.Combine(WinShow32Ordner(), "WINSHOW32") } } } });
             File.WriteAllText(Path.Combine(strPricat, "orExport_0100_007_20260101120000.xml"), string.Join("\n",
                 "<?xml version=\"1.0\"?>",
                 "<HISEXPORT>",
@@ -153,7 +170,12 @@ namespace HIS.Tests.VelnoVan
 
             Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:B-200:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
             using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+            {
                 Assert.Equal(new[] { 3, 1, 0 }, a.getBestAll("701").Take(3));
+                Assert.True(a.getBild());
+                Assert.True(File.Exists(Path.Combine(m_strDbf, a.getIArtNr().Substring(0, 3), a.getIArtNr() + ".JPG")));
+                Assert.Equal(new[] { "/STANDARDBILD " + a.getIArtNr(), "/ZUSATZBILDER " + a.getIArtNr() }, File.ReadAllLines(Path.Combine(m_strOrdner, "winshow32.log")));
+            }
         }
 
         [Fact]

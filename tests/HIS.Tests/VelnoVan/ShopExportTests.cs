@@ -98,17 +98,21 @@ namespace HIS.Tests.VelnoVan
         }
 
         [Fact]
-        public void DorraTorExportAufDieNetzfreigabe()
+        public void DorraTorExportAufDieNetzfreigabeRuftDenShopAuf()
         {
-            Shop(new Dictionary<string, string>());
+            using (global::ShopServers.ShopTriggerServer shop = new global::ShopServers.ShopTriggerServer())
+            {
+                Shop(new Dictionary<string, string> { { "URLTriggerAktiv", "1" }, { "URLTrigger", shop.Url + "import?shop=001" } });
 
-            int iArtikel = 0, iStatus = 0;
-            using (WelbeRen.AI_dorraTorExport export = new WelbeRen.AI_dorraTorExport(true))
-                Assert.Equal(1, export.ExportIShop("001", ref iArtikel, ref iStatus, 0, "", ""));
+                int iArtikel = 0, iStatus = 0;
+                using (WelbeRen.AI_dorraTorExport export = new WelbeRen.AI_dorraTorExport(true))
+                    Assert.Equal(1, export.ExportIShop("001", ref iArtikel, ref iStatus, 0, "", ""));
 
-            Assert.Equal(2, iArtikel);
-            string strDatei = Directory.GetFiles(m_strNetz, "orExport_*_001_*.xml").Single();
-            Assert.Equal(new[] { "10000000001", "10000000002" }, XDocument.Load(strDatei).Descendants("Artikel").Select(a => (string)a.Element("ArtikelNr")).ToArray());
+                Assert.Equal(2, iArtikel);
+                string strDatei = Directory.GetFiles(m_strNetz, "orExport_*_001_*.xml").Single();
+                Assert.Equal(new[] { "10000000001", "10000000002" }, XDocument.Load(strDatei).Descendants("Artikel").Select(a => (string)a.Element("ArtikelNr")).ToArray());
+                Assert.Equal(new[] { "/import?shop=001" }, shop.Aufrufe);
+            }
         }
     }
 }

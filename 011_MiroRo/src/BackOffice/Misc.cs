@@ -396,7 +396,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                         strFiliale = "";
                         strMandant = "";
                         sys_Landessprache = "";
@@ -575,7 +575,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                     
                         iPos++;
 
@@ -1603,7 +1603,7 @@ namespace MiroRo.BackOffice
                         foreach (string strDatei in strDateien)
                         {
                             strProtokoll = "";
-                            strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                            strDateiname = Path.GetFileName(strDatei);
 
                             iPos++;
 
@@ -3443,6 +3443,7 @@ namespace MiroRo.BackOffice
                                 strLPTDruck = strFili;
                             }
 
+                            AUSW001.NeuAppend();
                             AUSW001.copyRecord(AUSW002);
 
                             AUSW002.HISSkip();

@@ -87,9 +87,9 @@ namespace HIS.Tests.MiroRo
 			Tabelle(m_strDbf + "FIRMEN", new[] { F("NUMMER", 'C', 3), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "001"); t.Put("MANDANT", "01"); });
 			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("KURZ", 'C', 10), F("FIRMA", 'C', 3) },
 				t => { t.Put("NUMMER", "001"); t.Put("KURZ", "Linz"); t.Put("FIRMA", "001"); }, t => { t.Put("NUMMER", "002"); t.Put("KURZ", "Wels"); t.Put("FIRMA", "001"); });
-			foreach (string strKatalog in new[] { "LIEFERER", "SAISON", "FARBEN" })
+			foreach (string strKatalog in new[] { "LIEFERER", "SAISONS", "FARBEN" })
 				Tabelle(m_strDbf + strKatalog, new[] { F("NUMMER", 'N', 5), F("NAME1", 'C', 30), F("TEXT", 'C', 30) });
-			Tabelle(m_strDbf + "KASSEN", new[] { F("NUMMER", 'C', 3), F("ALT_FIL1", 'C', 3), F("ALT_FIL2", 'C', 3) });
+			Tabelle(m_strDbf + "FILSTAT", new[] { F("KASSE", 'C', 3), F("ALT_FIL1", 'C', 3), F("ALT_FIL2", 'C', 3) });
 			Tabelle(m_strDbf + "ART_TXT2", new[] { F("IARTNR", 'C', 6), F("ART", 'N', 2), F("POS", 'N', 2), F("TEXT", 'C', 60) });
 			Tabelle(m_strDbf + "GROESSEN", new[] { F("GG", 'N', 4), F("GR1", 'C', 5), F("GR2", 'C', 5), F("GR3", 'C', 5), F("GR4", 'C', 5) },
 				t => { t.Put("GG", 1); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });

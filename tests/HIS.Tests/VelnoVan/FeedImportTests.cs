@@ -106,7 +106,7 @@ namespace HIS.Tests.VelnoVan
             Satz("FARBEN", "NUMMER", 4, "TEXT", "schwarz");
             Satz("MATERIAL", "NUMMER", 1, "TEXT", "Leder");
             Satz("WEITEN", "NUMMER", 1, "TEXT", "normal");
-            Satz("SAISON", "NUMMER", 5, "TEXT", "Sommer");
+            Satz("SAISONS", "NUMMER", 5, "TEXT", "Sommer");
             Satz("OR_LIEF", "FIRMA", "007", "H_LIEFNR", "L1", "H_LIEFNAME", "Pumpen", "LIEFNR", "12");
             Satz("OR_WGRP", "FIRMA", "007", "H_WGRPNR", "10", "H_WGRPNAME", "PU / Pumps", "WGRPNR", "1000");
             Satz("OR_FARB", "FIRMA", "007", "H_FARBNAME", "schwarz", "FARBNR", "3");

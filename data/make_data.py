@@ -352,6 +352,42 @@ TABLES = {
                   ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
                   ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
                   ("AZ", "C", 4, 0)], []),
+    # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
+    # stamp; the fields 019 reads in tables other issues define are added at the end of the tables
+    "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
+    "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),
+    "ISHOPAKA": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "ISHOPATX": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0), ("KURZTEXT", "C", 60, 0), ("LANGTEXT", "C", 250, 0), ("AZ", "C", 4, 0)], []),
+    "ISHOPCS": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPCS2": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPCS3": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPSPE": ([("ISHOPNR", "C", 3, 0), ("LIEFERANT", "C", 4, 0)], []),
+    "ISHOPFTP": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("LASTEXPORT", "C", 14, 0), ("TICK", "C", 20, 0)], []),
+    "ISHOPWRP": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPFAB": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPMAT": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPGRO": ([("ISHOPNR", "C", 3, 0), ("GGNR", "C", 4, 0), ("LIEFNR", "C", 4, 0)], []),
+    "ISHOPW2K": ([("NUMMER", "C", 4, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "LIEF2KAT": ([("NUMMER", "C", 4, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "BILDKAT": ([("TEXT", "C", 40, 0)], []),
+    "BLOCKBST": ([("IARTNR", "C", 8, 0), ("FILIALE", "C", 3, 0), ("AZ", "C", 4, 0)], []),
+    "DEFCOLLS": ([("ID", "C", 4, 0), ("NAME", "C", 30, 0)], []),
+    "WG2CUST": ([("NUMMER", "C", 4, 0), ("WARGRP", "C", 4, 0), ("ID", "C", 4, 0), ("KEY", "C", 20, 0)], []),
+    "SPOCCART": ([("IARTNR", "C", 6, 0), ("LASTEXPART", "C", 14, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPPRE", "C", 14, 0)], []),
+    "OR_LIEF": ([("FIRMA", "C", 3, 0), ("H_LIEFNR", "C", 20, 0), ("H_LIEFNAME", "C", 40, 0), ("LIEFNR", "C", 4, 0)], []),
+    "OR_WGRP": ([("FIRMA", "C", 3, 0), ("H_WGRPNR", "C", 20, 0), ("H_WGRPNAME", "C", 40, 0), ("WGRPNR", "C", 4, 0)], []),
+    "OR_FARB": ([("FIRMA", "C", 3, 0), ("H_FARBNR", "C", 20, 0), ("H_FARBNAME", "C", 40, 0), ("FARBNR", "C", 3, 0)], []),
+    "OR_SAIS": ([("FIRMA", "C", 3, 0), ("H_SAISNR", "C", 20, 0), ("H_SAISNAME", "C", 40, 0), ("SAISNR", "C", 3, 0)], []),
+    "OR_MAT": ([("FIRMA", "C", 3, 0), ("H_MATNR", "C", 20, 0), ("H_MATNAME", "C", 40, 0), ("MATNR", "C", 3, 0)], []),
+    "OR_MAPFE": ([("FIRMA", "C", 3, 0), ("H_ARTID", "C", 20, 0), ("DATUM_ZEIT", "C", 14, 0), ("LIEFERANT", "C", 1, 0), ("WG", "C", 1, 0), ("MATERIAL", "C", 1, 0), ("SAISON", "C", 1, 0), ("FARBE", "C", 1, 0)], []),
+    "OR_ARTIK": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("H_IARTNR", "C", 20, 0), ("H_ARTNR", "C", 40, 0), ("H_ARTNRANZ", "C", 20, 0), ("DEAKTIV", "C", 1, 0)], []),
+    "OR_ARTPR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("VK1", "N", 10, 2), ("IMPORT_DAT", "C", 14, 0)], []),
+    "OR_ARSKU": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "N", 2, 0), ("H_ARTNR_GR", "C", 30, 0)], []),
+    "OR_ARTGR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "N", 2, 0), ("H_EAN", "C", 13, 0), ("H_GROETXT", "C", 10, 0)], []),
+    "OR_CUSTP": ([("FIRMA", "C", 3, 0), ("CST_ARTNR", "C", 4, 0), ("CST_IARTNR", "C", 4, 0)], []),
+    "OR_DATUP": ([("FIRMA", "C", 3, 0), ("ISHOPNR", "C", 3, 0), ("LIEFNR", "C", 4, 0), ("PREIS", "C", 1, 0), ("BILDER", "C", 1, 0), ("ISHOPFARBE", "C", 1, 0), ("ISHOPKTEXT", "C", 1, 0), ("ISHOPLTEXT", "C", 1, 0)], []),
+    "OR_LIKOR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("DATUM_ZEIT", "C", 14, 0), ("LIEFNR_ALT", "C", 4, 0), ("LIEFNR_NEU", "C", 4, 0), ("GLN_ALT", "C", 13, 0), ("GLN_NEU", "C", 13, 0), ("LIEF_KORR", "C", 1, 0)], []),
+    "OR_STAT": ([("FIRMA", "C", 3, 0), ("IMPORT_DAT", "C", 14, 0), ("IMP_UPDATE", "L", 1, 0), ("IMP_ANZGES", "N", 8, 0), ("IMP_ANZNEU", "N", 8, 0), ("IMP_ANZUPD", "N", 8, 0), ("IMP_ANZBES", "N", 8, 0)], []),
 }
 
 # issue 20: index tags the master-data classes select
@@ -855,6 +891,71 @@ TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] f
     ("LAUFDET", "LAUFDETM", "MANDANT"), ("CUSTPROP", "CUSTVALU", "ID+VALUE"),
     ("CUSTPROP", "CUSTVAL2", "ID+VALUE2"),
 ])
+
+# issue 28: index tags 019 VelnoVan selects (OR_* mappings by company, feed number and name)
+TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
+    ("ISHOPSPR", "ISHOPSPR", "ISHOPNR+SPRACHE"),
+    ("ISHOPF2S", "ISHOPF2S", "ISHOPNR+FILIALE"),
+    ("ISHOPART", "ISHOPAR2", "ISHOPNR+IARTNR"),
+    ("ISHOPAKA", "ISHOPAKA", "IARTNR+ISHOPNR+KATEGORIE"),
+    ("ISHOPATX", "ISHOPATX", "IARTNR+ISHOPNR+SPRACHE"),
+    ("ISHOPCS", "ISHOPCS", "IARTNR+ISHOPNR"),
+    ("ISHOPCS2", "ISHOPCS2", "IARTNR+ISHOPNR"),
+    ("ISHOPCS3", "ISHOPCS3", "IARTNR+ISHOPNR"),
+    ("ISHOPSPE", "ISHOPSPE", "ISHOPNR+LIEFERANT"),
+    ("ISHOPFTP", "ISHOPFTP", "IARTNR+ISHOPNR"),
+    ("ISHOPWRP", "ISHOPWRP", "NUMMER+SPRACHE"),
+    ("ISHOPFAB", "ISHOPFAB", "NUMMER+SPRACHE"),
+    ("ISHOPMAT", "ISHOPMAT", "NUMMER+SPRACHE"),
+    ("ISHOPGRO", "ISHOPGRO", "ISHOPNR+GGNR+LIEFNR"),
+    ("ISHOPW2K", "ISHOPW2K", "NUMMER+ISHOPNR"),
+    ("LIEF2KAT", "LIEF2KAT", "NUMMER+ISHOPNR"),
+    ("ARTCUSTC", "ARTCUSTC", "ARTIKEL_NR+ID"),
+    ("BLOCKBST", "BLOCKBST", "IARTNR+FILIALE"),
+    ("VERKTEMP", "VERKTART", "IARTNR+FILIALE"),
+    ("WE_TEMP", "WE_TIART", "IARTNR+FILIALE"),
+    ("WV_TEMP", "WV_TIART", "IARTNR"),
+    ("LAUFDET", "LAUFDINT", "IARTNR+FILIALE"),
+    ("PREISAKT", "PREISAKT", "AKTION"),
+    ("DEFCOLLS", "DEFCOLLS", "ID"),
+    ("WG2CUST", "WG2CUST", "NUMMER+WARGRP"),
+    ("SPOCCART", "SPOCCART", "IARTNR"),
+    ("OR_LIEF", "OR_LIEF", "FIRMA+H_LIEFNR+H_LIEFNAME"),
+    ("OR_WGRP", "OR_WGRP", "FIRMA+H_WGRPNR+H_WGRPNAME"),
+    ("OR_FARB", "OR_FARB", "FIRMA+H_FARBNR+H_FARBNAME"),
+    ("OR_SAIS", "OR_SAIS", "FIRMA+H_SAISNR+H_SAISNAME"),
+    ("OR_MAT", "OR_MAT", "FIRMA+H_MATNR+H_MATNAME"),
+    ("OR_MAPFE", "OR_MAPFE", "FIRMA+H_ARTID"),
+    ("OR_ARTIK", "OR_ARTIK", "IARTNR+FIRMA"),
+    ("OR_ARTIK", "OR_ARTNR", "FIRMA+H_ARTNR"),
+    ("OR_ARTPR", "OR_ARTPR", "IARTNR+FIRMA+GROESSE"),
+    ("OR_ARSKU", "OR_ARSKU", "IARTNR+FIRMA+STR(GROESSE,2)"),
+    ("OR_ARSKU", "OR_ARSK3", "FIRMA+H_ARTNR_GR"),
+    ("OR_ARTGR", "OR_ARTGR", "IARTNR+FIRMA+STR(GROESSE,2)"),
+    ("OR_ARTGR", "OR_ARTG3", "FIRMA+H_EAN"),
+    ("OR_CUSTP", "OR_CUSTP", "FIRMA"),
+    ("OR_DATUP", "OR_DATUP", "FIRMA+ISHOPNR"),
+    ("OR_LIKOR", "OR_LIKOR", "IARTNR+FIRMA"),
+    ("OR_STAT", "OR_STAT", "FIRMA+IMPORT_DAT")
+]])
+
+# issue 28: the fields 019 VelnoVan reads in tables other issues define, added to their layouts
+for _t, _f in {
+    "ISHOP": [("AZ", "C", 4, 0)],
+    "ISHOPART": [("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0),
+                 ("LASTEXPAKT", "L", 1, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPCHK", "C", 14, 0), ("WARGRP", "C", 4, 0),
+                 ("FARBE", "C", 4, 0), ("MATERIAL", "C", 4, 0)],
+    "ARTCUSTC": [("ARTIKEL_NR", "C", 11, 0)],
+    "WV_POS": [("AZ", "C", 4, 0)],
+    "LAUFDET": [("AZ", "C", 4, 0)],
+    "VSP_BEST": [("AZ", "C", 4, 0)],
+    "SPRACHEN": [("CODE", "C", 2, 0), ("TEXT", "C", 30, 0)],
+}.items():
+    TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
+# 019 is the one program that selects tag ISHOP; it seeks the zero-filled shop number ("001")
+for _d in TABLES["DICTIO"][1]:
+    if _d[0] == "ISHOP" and _d[1] == "ISHOP":
+        _d[2] = "STRZERO(ISHOPNR,3)"
 
 def mem_file(path, variables):
     out = bytearray()

@@ -6,23 +6,12 @@ using System.Net;
 using System.Windows.Forms;
 using HISForm.Tools;
 using MiroRo.Artikel;
-using MiroRo.Artikel.CSV;
-using MiroRo.Bilder;
-using MiroRo.Bilder.Upload;
 using MiroRo.Misc;
 using MiroRo;
 using TaldeVik;
-using MiroRo.Daten;
 using System.Diagnostics;
 using VelnoVan;
-using HisOrchestratorExport.Entity;
-using HisOrchestratorExport.Entity.FTP;
-using HisOrchestratorExport.Entity.SFTP;
-using VELNOVAN.Entity.FTP;
 using System.Linq;
-using HisOrchestratorExport.Entity.Mail;
-using HisOrchestratorExport.Entity.Preisstellung;
-using HisOrchestratorExport.Entity.Shoedex;
 
 namespace WelbeRen
 {
@@ -719,7 +708,7 @@ namespace WelbeRen
                 foreach (DictionaryEntry strArtNr in listBilder)
                 {
                     Process myProcess = new Process();
-                    myProcess.StartInfo.FileName = "WINSHOW32";
+                    myProcess.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                     myProcess.StartInfo.Arguments = "/SHOEDEX " + (string) strArtNr.Key;
                     myProcess.Start();
                     myProcess.WaitForExit();
@@ -732,7 +721,7 @@ namespace WelbeRen
                 foreach (DictionaryEntry strArtNr in StandardBilder)
                 {
                     Process myProcess = new Process();
-                    myProcess.StartInfo.FileName = "WINSHOW32";
+                    myProcess.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                     myProcess.StartInfo.Arguments = "/STANDARDBILD " + (string) strArtNr.Key;
                     myProcess.Start();
                     myProcess.WaitForExit();

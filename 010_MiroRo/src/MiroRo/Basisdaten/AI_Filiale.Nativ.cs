@@ -136,6 +136,18 @@ namespace MiroRo.Basisdaten
 				l.Add(s.GetTrim("nummer", false));
 			return l.ToArray();
 		}
+		/// <summary>
+		/// The numbers of the branches of one client, in the order of the branch table.
+		/// </summary>
+		public static unsafe string[] getStringVector(string strMandant)
+		{
+			List<string> l = new List<string>();
+			foreach (string strNr in getStringVector())
+				using (AI_Filiale f = getObject(strNr))
+					if (f.getMandant() == strMandant.Trim())
+						l.Add(strNr);
+			return l.ToArray();
+		}
 		public unsafe static int getLenNummer() => TaldeVik.DBCode.DBGetFeldLen("filialen", "nummer");
 		/// <summary>
 		/// Points this wrapper at the branch with this ILN; false when there is none.

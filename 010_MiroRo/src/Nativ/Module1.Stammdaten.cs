@@ -50,18 +50,29 @@ internal static unsafe partial class Module1
 		return l;
 	}
 
+	/// <summary>
+	/// The lNo-th record (from 1) of a catalogue in ascending order of NUMMER: colours, forms,
+	/// materials and widths are fetched by position, one above the number an article stores, and
+	/// the callers keep the record's own getNr().
+	/// </summary>
+	public static DBSatz Position(void* pColl, int lNo, bool bRefresh)
+	{
+		List<DBSatz> l = NachNummer(Nativ.Objekt<DBSatzListe>(pColl), "nummer", bRefresh);
+		return lNo >= 1 && lNo <= l.Count ? l[lNo - 1] : null;
+	}
+
 	public static void* SaisonsColl() => Nativ.Zeiger<jj>(Saisons);
 	public static CAI_Saison* esk(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Saison>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
 	public static void* MaterialColl() => Nativ.Zeiger<jj>(Materialien);
-	public static CAI_Material* eki(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Material>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
+	public static CAI_Material* eki(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Material>(Position(pColl, lNo, bRefresh));
 	public static void* PreisklassenColl() => Nativ.Zeiger<jj>(Preisklassen);
 	public static CAI_Preisklasse* eno(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Preisklasse>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
 	public static void* WeitenColl() => Nativ.Zeiger<jj>(Weiten);
-	public static CAI_Weite* ewe(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Weite>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
+	public static CAI_Weite* ewe(void* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Weite>(Position(pColl, lNo, bRefresh));
 	public static void* FarbenColl() => Nativ.Zeiger<jj>(Farben);
-	public static CAI_Farbe* dxw(jj* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Farbe>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
+	public static CAI_Farbe* dxw(jj* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Farbe>(Position(pColl, lNo, bRefresh));
 	public static void* FormenColl() => Nativ.Zeiger<FormCollection>(Formen);
-	public static CAI_Form* ebf(FormCollection* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Form>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
+	public static CAI_Form* ebf(FormCollection* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_Form>(Position(pColl, lNo, bRefresh));
 	public static void* EtikettArtColl() => Nativ.Zeiger<jw>(EtikettArten);
 	public static CAI_EtikettArt* dvd(jw* pColl, int lNo, bool bRefresh) => Nativ.Zeiger<CAI_EtikettArt>(Nativ.Objekt<DBSatzListe>(pColl).SucheNr("nummer", lNo, bRefresh));
 	public static void* LiefColl() => Nativ.Zeiger<jj>(Lieferanten);

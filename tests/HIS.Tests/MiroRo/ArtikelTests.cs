@@ -123,7 +123,7 @@ namespace HIS.Tests.MiroRo
 
 			using (AI_Artikel a = new AI_Artikel("000008"))
 			{
-				using (AI_PreisGrp g = a.getPreisGrp(1))
+				using (AI_PreisGrp g = a.getPreisGrp(0))
 				{
 					Assert.True(g.IstPersistent);
 					Assert.True(g.setVK2(69.95));

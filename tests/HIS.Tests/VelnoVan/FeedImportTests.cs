@@ -102,10 +102,12 @@ namespace HIS.Tests.VelnoVan
             Satz("GROESSEN", "GG", 5, "TXT", "Damen", "GR1", "37", "GR2", "38", "GR3", "39", "GGU1", "370", "GGU2", "380", "GGU3", "390");
             Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
             Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
-            // The importer looks colours, materials and widths up as number + 1 (AI_Farbe.getObject(3 + 1)).
-            Satz("FARBEN", "NUMMER", 4, "TEXT", "schwarz");
-            Satz("MATERIAL", "NUMMER", 1, "TEXT", "Leder");
-            Satz("WEITEN", "NUMMER", 1, "TEXT", "normal");
+            // The importer fetches colours, materials and widths by position, number + 1 (AI_Farbe.getObject(3 + 1)).
+            string[] farben = { "weiss", "rot", "blau", "schwarz" };
+            for (int i = 0; i < farben.Length; i++)
+                Satz("FARBEN", "NUMMER", i, "TEXT", farben[i]);
+            Satz("MATERIAL", "NUMMER", 0, "TEXT", "Leder");
+            Satz("WEITEN", "NUMMER", 0, "TEXT", "normal");
             Satz("SAISONS", "NUMMER", 5, "TEXT", "Sommer");
             Satz("OR_LIEF", "FIRMA", "007", "H_LIEFNR", "L1", "H_LIEFNAME", "Pumpen", "LIEFNR", "12");
             Satz("OR_WGRP", "FIRMA", "007", "H_WGRPNR", "10", "H_WGRPNAME", "PU / Pumps", "WGRPNR", "1000");

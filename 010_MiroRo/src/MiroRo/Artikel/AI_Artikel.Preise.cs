@@ -42,12 +42,13 @@ namespace MiroRo.Artikel
 			return m_vPreisGrp;
 		}
 		/// <summary>
-		/// The group with this number; an invalid group when there is none.
+		/// The group at this position (0 to getAnzPreisGrp() - 1), as the callers loop over them; an
+		/// invalid group when there is none.
 		/// </summary>
 		public unsafe MiroRo.Artikel.AI_PreisGrp getPreisGrp(int iNr, bool bRefresh)
 		{
-			DBSatz s = PreisGruppenSaetze(bRefresh).Find(p => p.GetInt("gruppe", false) == iNr);
-			return s != null ? new AI_PreisGrp(s) : new AI_PreisGrp();
+			List<DBSatz> l = PreisGruppenSaetze(bRefresh);
+			return iNr >= 0 && iNr < l.Count ? new AI_PreisGrp(l[iNr]) : new AI_PreisGrp();
 		}
 		private static DBSatz GruppeDerGroesse(List<DBSatz> l, int iGroesseInGG)
 		{

@@ -168,7 +168,7 @@ TABLES = {
     "ARTI_ART": ([("TEXT", "C", 30, 0), ("BUCHEN", "C", 1, 0), ("MWST", "N", 1, 0), ("ETART", "N", 3, 0),
                   ("AUFSCHLAG", "N", 8, 2)], []),
     "GROESSEN": ([("GG", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
-                 + [(p + str(i), t, l, 0) for i in range(1, 31) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
+                 + [(p + str(i), t, l, 0) for i in range(1, 41) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
     "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
     "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),
                   ("STARTDAT", "D", 8, 0), ("ENDDAT", "D", 8, 0)], []),

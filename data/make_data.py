@@ -106,8 +106,8 @@ TABLES = {
                  ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
                  ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)],
                 [["01", "Mandant 1", "EUR", "DE", "J", "", "", "", "", "", ""]]),
-    "KASSEN": ([("NUMMER", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
-               + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "PROG_VERS", "UPD_AUFTR",
+    "FILSTAT": ([("KASSE", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
+               + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "VERS_KASSE", "UPD_AUFTR",
                                             "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",
                                             "FF_FUNKT", "FF_LAGER", "FF_BACKOFF", "FF_ZEIT", "KUNDNR_VON", "KUNDNR_BIS",
                                             "LIEF_ZEIG", "PW_KASSE", "PW_STATIST", "PW_SCHUBL", "PW_STORNO", "PW_ABSCHL",
@@ -168,7 +168,7 @@ TABLES = {
     "ARTI_ART": ([("TEXT", "C", 30, 0), ("BUCHEN", "C", 1, 0), ("MWST", "N", 1, 0), ("ETART", "N", 3, 0),
                   ("AUFSCHLAG", "N", 8, 2)], []),
     "GROESSEN": ([("GG", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
-                 + [(p + str(i), t, l, 0) for i in range(1, 31) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
+                 + [(p + str(i), t, l, 0) for i in range(1, 41) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
     "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
     "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),
                   ("STARTDAT", "D", 8, 0), ("ENDDAT", "D", 8, 0)], []),
@@ -183,7 +183,7 @@ TABLES = {
     "WARGRP": ([("NUMMER", "C", 4, 0), ("TEXT", "C", 30, 0), ("ETART", "N", 3, 0), ("ARTIART", "N", 3, 0),
                 ("EAS_WGRP", "C", 30, 0)], []),
     "ZIELGRP": ([("NUMMER", "C", 2, 0), ("TEXT", "C", 30, 0)], []),
-    "SAISON": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("VON", "D", 8, 0), ("BIS", "D", 8, 0),
+    "SAISONS": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("VON", "D", 8, 0), ("BIS", "D", 8, 0),
                 ("STD_SAISON", "C", 30, 0)], []),
     "FARBEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0), ("EAS_FARBE", "C", 30, 0)], []),
     "FORMEN": ([("NUMMER", "N", 3, 0), ("TEXT", "C", 30, 0)], []),
@@ -352,6 +352,42 @@ TABLES = {
                   ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
                   ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
                   ("AZ", "C", 4, 0)], []),
+    # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
+    # stamp; the fields 019 reads in tables other issues define are added at the end of the tables
+    "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
+    "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),
+    "ISHOPAKA": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "ISHOPATX": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0), ("KURZTEXT", "C", 60, 0), ("LANGTEXT", "C", 250, 0), ("AZ", "C", 4, 0)], []),
+    "ISHOPCS": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPCS2": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPCS3": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
+    "ISHOPSPE": ([("ISHOPNR", "C", 3, 0), ("LIEFERANT", "C", 4, 0)], []),
+    "ISHOPFTP": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("LASTEXPORT", "C", 14, 0), ("TICK", "C", 20, 0)], []),
+    "ISHOPWRP": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPFAB": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPMAT": ([("NUMMER", "C", 4, 0), ("SPRACHE", "C", 2, 0), ("TEXT", "C", 40, 0)], []),
+    "ISHOPGRO": ([("ISHOPNR", "C", 3, 0), ("GGNR", "C", 4, 0), ("LIEFNR", "C", 4, 0)], []),
+    "ISHOPW2K": ([("NUMMER", "C", 4, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "LIEF2KAT": ([("NUMMER", "C", 4, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
+    "BILDKAT": ([("TEXT", "C", 40, 0)], []),
+    "BLOCKBST": ([("IARTNR", "C", 8, 0), ("FILIALE", "C", 3, 0), ("AZ", "C", 4, 0)], []),
+    "DEFCOLLS": ([("ID", "C", 4, 0), ("NAME", "C", 30, 0)], []),
+    "WG2CUST": ([("NUMMER", "C", 4, 0), ("WARGRP", "C", 4, 0), ("ID", "C", 4, 0), ("KEY", "C", 20, 0)], []),
+    "SPOCCART": ([("IARTNR", "C", 6, 0), ("LASTEXPART", "C", 14, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPPRE", "C", 14, 0)], []),
+    "OR_LIEF": ([("FIRMA", "C", 3, 0), ("H_LIEFNR", "C", 20, 0), ("H_LIEFNAME", "C", 40, 0), ("LIEFNR", "C", 4, 0)], []),
+    "OR_WGRP": ([("FIRMA", "C", 3, 0), ("H_WGRPNR", "C", 20, 0), ("H_WGRPNAME", "C", 40, 0), ("WGRPNR", "C", 4, 0)], []),
+    "OR_FARB": ([("FIRMA", "C", 3, 0), ("H_FARBNR", "C", 20, 0), ("H_FARBNAME", "C", 40, 0), ("FARBNR", "C", 3, 0)], []),
+    "OR_SAIS": ([("FIRMA", "C", 3, 0), ("H_SAISNR", "C", 20, 0), ("H_SAISNAME", "C", 40, 0), ("SAISNR", "C", 3, 0)], []),
+    "OR_MAT": ([("FIRMA", "C", 3, 0), ("H_MATNR", "C", 20, 0), ("H_MATNAME", "C", 40, 0), ("MATNR", "C", 3, 0)], []),
+    "OR_MAPFE": ([("FIRMA", "C", 3, 0), ("H_ARTID", "C", 20, 0), ("DATUM_ZEIT", "C", 14, 0), ("LIEFERANT", "C", 1, 0), ("WG", "C", 1, 0), ("MATERIAL", "C", 1, 0), ("SAISON", "C", 1, 0), ("FARBE", "C", 1, 0)], []),
+    "OR_ARTIK": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("H_IARTNR", "C", 20, 0), ("H_ARTNR", "C", 40, 0), ("H_ARTNRANZ", "C", 20, 0), ("DEAKTIV", "C", 1, 0)], []),
+    "OR_ARTPR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("VK1", "N", 10, 2), ("IMPORT_DAT", "C", 14, 0)], []),
+    "OR_ARSKU": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "N", 2, 0), ("H_ARTNR_GR", "C", 30, 0)], []),
+    "OR_ARTGR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "N", 2, 0), ("H_EAN", "C", 13, 0), ("H_GROETXT", "C", 10, 0)], []),
+    "OR_CUSTP": ([("FIRMA", "C", 3, 0), ("CST_ARTNR", "C", 4, 0), ("CST_IARTNR", "C", 4, 0)], []),
+    "OR_DATUP": ([("FIRMA", "C", 3, 0), ("ISHOPNR", "C", 3, 0), ("LIEFNR", "C", 4, 0), ("PREIS", "C", 1, 0), ("BILDER", "C", 1, 0), ("ISHOPFARBE", "C", 1, 0), ("ISHOPKTEXT", "C", 1, 0), ("ISHOPLTEXT", "C", 1, 0)], []),
+    "OR_LIKOR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("DATUM_ZEIT", "C", 14, 0), ("LIEFNR_ALT", "C", 4, 0), ("LIEFNR_NEU", "C", 4, 0), ("GLN_ALT", "C", 13, 0), ("GLN_NEU", "C", 13, 0), ("LIEF_KORR", "C", 1, 0)], []),
+    "OR_STAT": ([("FIRMA", "C", 3, 0), ("IMPORT_DAT", "C", 14, 0), ("IMP_UPDATE", "L", 1, 0), ("IMP_ANZGES", "N", 8, 0), ("IMP_ANZNEU", "N", 8, 0), ("IMP_ANZUPD", "N", 8, 0), ("IMP_ANZBES", "N", 8, 0)], []),
 }
 
 # issue 20: index tags the master-data classes select
@@ -682,6 +718,244 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("TXSTATUS", "TXSTATUS", "ISHOPNR+TRADEXID+EXPORTID"), ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
     ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
+# issue 24: the tables of 011's ELSTER, Kasse, Inventur, Mobile, BackOffice, ArtikelAttributeImport,
+# ProzNachlass and KundAuswahl jobs and AI_dorraTor: ELSTER exports (ELSTMELD) and the dated copies of
+# companies, branches and tills (ELSTH*: the source's fields, DATUM_AB, PRUEFDAT); the tills' DSFinV-K
+# history collected from their reply files (DSH*SAM: register 001's layout and KASSE), TSE receipts
+# (TSE_SAMM), closings (ABSCHLUS: Z number, day, receipt range); the stock-take (WINVENT, WINVFIL,
+# counts and frozen stock per size WINVAUFN/WINVSICH/WINVBUCH), its valuation (stock, price and
+# parameter lists WINVBLST/WINVPLST/WINVPRLT, WINVBEST, WINVPREI, WINVABWE, WINVBWRT, WINVARTI,
+# WINVBPRT), the MDE scans (PPCINV, MDEKONTR); the till imports (VERKFEHL, VERKFRAB, VTXTSAMM, RV_KASSE,
+# WEIMPKAS, WV_TRANS), the Logware mirror (SALAARTI/SALAGRPR/SALAKUND, 40 sizes), reductions
+# (RED_*), the till's catalogues (FIL_*, KREDKART), complaints (RV_REKLA, RV_FIL), transfers read by
+# the stock-take (UMBAR, UMBARLIS, UMLAGER, UM_LIST), percentage coupons (PROZGUT*), customer
+# selections (LAUFTRAG), languages (SPRACHEN); MANPRGR's client purchase prices with M in front as
+# 011 reads them
+BGR40 = [("BGR%d" % i, "N", 4, 0) for i in range(1, 41)]
+ELSTH = [("DATUM_AB", "C", 8, 0), ("PRUEFDAT", "C", 14, 0)]
+INV = [("ID", "C", 5, 0), ("NAME", "C", 30, 0), ("TEXT", "C", 60, 0)]
+GR40 = [("GROESSE%d" % i, "C", 8, 0) for i in range(1, 41)]
+PR40 = [("PREIS%d" % i, "N", 10, 2) for i in range(1, 41)]
+KATALOG = [("KASSE", "C", 3, 0), ("ART", "C", 2, 0), ("TEXT", "C", 30, 0)]
+TABLES.update({
+    "ELSTMELD": ([("ID", "C", 20, 0), ("ID_BASIS", "C", 20, 0), ("ENV_USER", "C", 30, 0), ("ENV_DOMAIN", "C", 30, 0),
+                  ("ENV_MACHIN", "C", 30, 0), ("CLIENTNAME", "C", 30, 0), ("EXPORTPFAD", "C", 250, 0), ("ANZAHL_XML", "N", 5, 0),
+                  ("ERFBENUTZ", "N", 6, 0), ("ERFDAT", "C", 8, 0), ("ERFZEIT", "C", 6, 0), ("STORN_BENU", "N", 6, 0),
+                  ("STORN_DAT", "C", 8, 0), ("STORN_ZEIT", "C", 6, 0)], []),
+    "ELSTHFIR": (TABLES["FIRMEN"][0] + ELSTH, []),
+    "ELSTHFIL": (TABLES["FILIALEN"][0] + ELSTH, []),
+    "ELSTHKAS": (TABLES["FILSTAT"][0] + ELSTH, []),
+    "DSHFLSAM": ([("KASSE", "C", 3, 0)] + TABLES["DSHFL001"][0], []),
+    "DSHFRSAM": ([("KASSE", "C", 3, 0)] + TABLES["DSHFR001"][0], []),
+    "DSHKASAM": ([("KASSE", "C", 3, 0)] + TABLES["DSHKA001"][0], []),
+    "DSHTSSAM": ([("KASSE", "C", 3, 0)] + TABLES["DSHTS001"][0], []),
+    "TSE_SAMM": ([("KASSE", "C", 3, 0), ("NUMMER", "N", 6, 0), ("DATUM", "D", 8, 0), ("GEDRUCKT", "C", 14, 0)], []),
+    "ABSCHLUS": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("Z_NR", "C", 6, 0), ("DATUM", "C", 8, 0), ("VON", "N", 8, 0),
+                  ("BIS", "N", 8, 0)], []),
+    "WINVENT": (INV + [("STICHTAG", "D", 8, 0), ("BESTDATUM", "D", 8, 0), ("FILTERID", "C", 6, 0), ("LASTUSER", "C", 4, 0),
+                       ("VERSION", "N", 5, 1)], []),
+    "WINVFIL": ([("ID", "C", 5, 0), ("FILIALE", "C", 3, 0), ("ANGELEGT", "D", 8, 0), ("ABGLEICH", "D", 8, 0), ("STORNO", "D", 8, 0),
+                 ("DIFFDRUCK", "D", 8, 0), ("ANZSOLL", "N", 8, 0), ("ANZIST", "N", 8, 0)], []),
+    "WINVSICH": ([("ID", "C", 5, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("MANUELL", "N", 1, 0)] + BGR40, []),
+    "WINVAUFN": ([("ID", "C", 5, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("MANUELL", "N", 1, 0)] + BGR40, []),
+    "WINVBUCH": ([("INV_ID", "C", 5, 0), ("FILIALE", "C", 3, 0), ("IARTNR", "C", 6, 0), ("TIMESTAMP", "C", 12, 0),
+                  ("SATZTYP", "C", 1, 0), ("AZDAT", "C", 8, 0)] + BGR40, []),
+    "WINVBLST": (INV + [("BESTDATUM", "D", 8, 0), ("STICHTAG", "D", 8, 0), ("LASTUSER", "C", 4, 0)], []),
+    "WINVPLST": (INV + [("PREISDATUM", "D", 8, 0), ("STICHTAG", "D", 8, 0), ("LASTUSER", "C", 4, 0)], []),
+    "WINVPRLT": (INV + [("PARAMDATUM", "D", 8, 0), ("STICHTAG", "D", 8, 0), ("LASTUSER", "C", 4, 0)], []),
+    "WINVBEST": ([("ID", "C", 5, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0)] + BGR40, []),
+    "WINVBPRT": ([("ID", "C", 5, 0), ("LFDNR", "N", 6, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("DATUM", "D", 8, 0),
+                  ("ZEIT", "C", 8, 0), ("VORGANG", "C", 2, 0), ("REFERENZ", "C", 20, 0)] + BGR40, []),
+    "WINVPREI": ([("ID", "C", 5, 0), ("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("MANDANT", "C", 2, 0), ("GRUPPE", "C", 2, 0),
+                  ("GRVON", "N", 2, 0), ("GRBIS", "N", 2, 0), ("WAEHRUNG", "C", 3, 0)]
+                 + [(f, "N", 10, 2) for f in ("EKBRUTTO", "EKNETTO", "MEKB", "MEKN", "VK", "VK1")], []),
+    "WINVABWE": ([("ID", "C", 5, 0), ("INFOTYP", "C", 3, 0), ("KENNUNG", "N", 6, 0), ("ATTRIBUT", "N", 6, 0),
+                  ("ABWERTUNG", "N", 8, 2), ("MAXIMUM", "N", 8, 2)], []),
+    "WINVBWRT": (INV + [("BWRTDATUM", "D", 8, 0), ("STICHTAG", "D", 8, 0), ("FILTERID", "C", 6, 0), ("BEST_ID", "C", 5, 0),
+                        ("PREIS_ID", "C", 5, 0), ("PARAM_ID", "C", 5, 0), ("ARTI_EINZL", "L", 1, 0), ("LASTUSER", "C", 4, 0)], []),
+    "WINVARTI": ([("ID", "C", 5, 0), ("IARTNR", "C", 6, 0), ("ABWERTUNG", "N", 8, 2)], []),
+    "PPCINV": ([("ID", "C", 5, 0), ("FILIALE", "C", 3, 0), ("BUCHDAT", "D", 8, 0)], []),
+    "MDEKONTR": ([("FILIALE", "C", 3, 0), ("KONTROLLNR", "C", 12, 0), ("TYP", "C", 2, 0), ("REF_ID", "C", 10, 0),
+                  ("DATUM", "C", 8, 0)], []),
+    "RV_REKLA": ([("REKLAM_NR", "C", 10, 0), ("IARTNR", "C", 6, 0), ("UML_FIL", "C", 3, 0), ("STATUS", "N", 2, 0),
+                  ("ERFDAT", "D", 8, 0), ("ERLED_DAT", "D", 8, 0), ("BESTANDMIN", "L", 1, 0)], []),
+    "RV_FIL": ([("REKLAM_NR", "C", 10, 0), ("FILIALE", "C", 3, 0)] + [("GR%d" % i, "N", 3, 0) for i in range(1, 41)], []),
+    "RV_KASSE": ([("ID", "C", 10, 0), ("REKLAM_NR", "C", 10, 0), ("KASSE", "C", 3, 0), ("BELEGNR", "N", 8, 0),
+                  ("DATUM", "D", 8, 0)], []),
+    "UMBAR": ([("KONTROLLNR", "C", 12, 0), ("VONFIL", "C", 3, 0), ("ANFIL", "C", 3, 0)], []),
+    "UMBARLIS": ([("KONTROLLNR", "C", 12, 0), ("IARTNR", "C", 6, 0), ("GROESSEIND", "N", 2, 0), ("VONFIL", "C", 3, 0),
+                  ("ANFIL", "C", 3, 0), ("STATUS", "N", 2, 0), ("VERSCHOBEN", "L", 1, 0), ("GESTRICHEN", "L", 1, 0),
+                  ("BESTAETIGT", "D", 8, 0)], []),
+    "UMLAGER": ([("IARTNR", "C", 6, 0), ("VONFIL", "C", 3, 0), ("NACHFIL", "C", 3, 0), ("DATUM", "D", 8, 0), ("EINGANG", "L", 1, 0),
+                 ("W_EINGANG", "N", 1, 0)] + BGR40, []),
+    "UM_LIST": ([("IARTNR", "C", 6, 0), ("GROESSE", "N", 2, 0), ("ANZAHL", "N", 4, 0), ("VONFIL", "C", 3, 0), ("NACHFIL", "C", 3, 0),
+                 ("DATUM", "D", 8, 0), ("ANZ_ZW", "N", 4, 0), ("BESTAETIGT", "L", 1, 0), ("GELOESCHT", "L", 1, 0)], []),
+    "VERKFEHL": ([("ID", "C", 8, 0), ("NUMMER", "N", 8, 0), ("BELEGNR", "N", 8, 0), ("POS", "N", 4, 0), ("IARTNR", "C", 6, 0),
+                  ("ARTIKELNR", "C", 20, 0), ("VERKAUFER", "C", 6, 0), ("FILIALE", "C", 3, 0), ("KASSE", "C", 3, 0),
+                  ("PERS_NR", "C", 6, 0), ("KUND_NR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("O_GROESSE", "C", 2, 0),
+                  ("GROESSETXT", "C", 8, 0), ("O_GROESSET", "C", 8, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
+                  ("TAG", "C", 2, 0), ("ZEIT", "C", 5, 0), ("DATUM", "D", 8, 0), ("KRED_KARTE", "N", 2, 0), ("FEHLER", "N", 4, 0),
+                  ("ANZ_BUCH", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("UMTAUSCH", "L", 1, 0), ("ALT_FIL1", "C", 3, 0),
+                  ("ALT_FIL2", "C", 3, 0), ("REDGPOS", "N", 3, 0), ("REDGVORG", "N", 3, 0), ("RUECKNAHME", "L", 1, 0),
+                  ("RUECKGRUND", "N", 3, 0), ("RUECKGTEXT", "C", 40, 0), ("REKLA_KZ", "N", 1, 0), ("REKLAM_NR", "C", 10, 0),
+                  ("V_DATUM", "D", 8, 0), ("V_KASSE", "C", 3, 0), ("V_NUMMER", "N", 8, 0), ("V_POS", "N", 4, 0),
+                  ("V_FILIALE", "C", 3, 0), ("V_VERKAUFE", "C", 6, 0), ("VKSTORNO", "N", 1, 0), ("VERSION", "N", 2, 0),
+                  ("WAEHRUNG", "C", 3, 0), ("MWAEHRUNG", "C", 3, 0)]
+                 + [(f, "N", 10, 2) for f in ("PREIS", "MPREIS", "ORG_PREIS", "MORG_PREIS", "EKN", "MEKN", "EKB", "MEKB",
+                                              "VKAKTIV", "MVKAKTIV")]
+                 + [("PRAEMIE", "N", 8, 2), ("MPRAEMIE", "N", 8, 2), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
+                    ("ID_BUCH", "C", 10, 0)], []),
+    "VERKFRAB": ([("ID", "C", 8, 0), ("ART", "N", 2, 0), ("GRUND", "N", 3, 0), ("BETRAG", "N", 10, 2)], []),
+    "VTXTSAMM": ([("KASSE", "C", 3, 0), ("NUMMER", "N", 8, 0), ("POS_NR", "N", 4, 0), ("TEXT", "C", 60, 0)], []),
+    "WEIMPKAS": ([("ID", "C", 10, 0), ("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("NUMMER", "C", 12, 0), ("LAUFNR", "C", 6, 0),
+                  ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("GROESSE", "N", 2, 0), ("GROESSETXT", "C", 8, 0),
+                  ("MENGE", "N", 5, 0), ("MENGE_SOLL", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0), ("BARCODE", "C", 20, 0),
+                  ("LSCHEIN", "C", 20, 0), ("PAKETCODE", "C", 30, 0), ("AUFTRAGNR", "C", 15, 0), ("AUFTRAGNRK", "C", 15, 0),
+                  ("IMPORT_ID", "C", 20, 0), ("PERSNR", "C", 6, 0), ("ANZ_BUCH", "N", 3, 0), ("GEBUCHT", "L", 1, 0),
+                  ("FEHLER", "N", 4, 0), ("FEHLER_DET", "N", 4, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0)], []),
+    "WV_TRANS": ([("ID", "C", 20, 0), ("IARTNR", "C", 6, 0), ("VERSCHI_NR", "C", 12, 0), ("ERFDAT", "C", 8, 0),
+                  ("ERFZEIT", "C", 6, 0)], []),
+    "SALAARTI": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("ARTIKELNR", "C", 20, 0), ("SAISON", "C", 4, 0), ("WG", "C", 16, 0),
+                  ("BEZEICHNUN", "C", 20, 0), ("WAEHRUNG", "C", 3, 0), ("LIEFNR", "C", 6, 0), ("LIEFNAME", "C", 20, 0),
+                  ("FABARTNR", "C", 20, 0), ("ZOLLTARIF", "C", 6, 0), ("MWSTINDEX", "C", 2, 0), ("MMISCHEK", "N", 10, 2),
+                  ("VSS", "C", 8, 0), ("ANZAHL", "N", 2, 0), ("GRANF", "N", 2, 0), ("PRUEFDAT", "C", 14, 0)] + GR40, []),
+    "SALAGRPR": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("AKTIDATUM", "C", 12, 0),
+                  ("WAEHRUNG", "C", 3, 0), ("ANZAHL", "N", 2, 0), ("PRUEFDAT", "C", 14, 0)] + GR40 + PR40, []),
+    "SALAKUND": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("PRUEFDAT", "C", 14, 0)], []),
+    "RED_KOPF": ([("ID", "C", 10, 0), ("NAME", "C", 30, 0), ("RED_TEXT", "C", 30, 0), ("STARTDATUM", "D", 8, 0),
+                  ("ENDDATUM", "D", 8, 0), ("NACHLASS", "N", 6, 2), ("INT_STATUS", "N", 2, 0), ("GELOESCHT", "C", 1, 0)], []),
+    "RED_POS": ([("ID", "C", 10, 0), ("FILIALE", "C", 3, 0), ("ARTIKEL_NR", "C", 20, 0), ("STATUS", "C", 1, 0),
+                 ("INT_STATUS", "N", 2, 0), ("GELOESCHT", "C", 1, 0)], []),
+    "RED_VK": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0), ("DATUM", "D", 8, 0),
+                ("AKT_ALT", "C", 3, 0), ("AKT_NEU", "C", 3, 0), ("ERLEDIGT", "C", 1, 0)]
+               + [("MVK%d_%s" % (i, z), "N", 10, 2) for z in ("ALT", "NEU") for i in (1, 2, 3)], []),
+    "FIL_AART": (KATALOG, []),
+    "FIL_EINL": (KATALOG, []),
+    "FIL_ENTN": (KATALOG, []),
+    "FIL_KART": (KATALOG, []),
+    "KREDKART": ([("BEZEICH", "C", 30, 0)], []),
+    "PROZGUTK": ([("MANDANT", "C", 2, 0), ("REF_NR", "C", 10, 0), ("POS", "C", 3, 0), ("STATUS", "C", 1, 0), ("ID_AKTION", "C", 10, 0),
+                  ("AKTIONTXT", "C", 40, 0), ("KUNDNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AUSSTDATUM", "D", 8, 0),
+                  ("DRUCKDAT", "D", 8, 0), ("PROZENT", "N", 6, 2), ("MEHRFACH", "C", 1, 0), ("ZAEHLER", "N", 5, 0),
+                  ("GUELTIGVON", "D", 8, 0), ("GUELTIGBIS", "D", 8, 0), ("EINZEL_BON", "C", 1, 0), ("HISREDUZ", "C", 1, 0),
+                  ("KASSEREDU", "C", 1, 0), ("RAB_VKART", "N", 2, 0), ("RED_GRUND", "C", 3, 0), ("MIN_VK", "N", 10, 2),
+                  ("MAX_VK", "N", 10, 2), ("GESPERRT", "N", 1, 0), ("SPERRGRUND", "C", 40, 0), ("AENDDAT", "C", 8, 0),
+                  ("AENDZEIT", "C", 6, 0)], []),
+    "PROZGUTP": ([("MANDANT", "C", 2, 0), ("REF_NR", "C", 10, 0), ("POS", "C", 3, 0), ("EINLDATUM", "D", 8, 0), ("EINLZEIT", "C", 5, 0),
+                  ("EINLGUTNR", "C", 13, 0), ("EINGLFILNR", "C", 3, 0), ("EINLKASSNR", "C", 2, 0), ("BELEGNR", "N", 8, 0),
+                  ("BELEGPOS", "N", 4, 0), ("EINLBETRAG", "N", 10, 2), ("EINLPERSNR", "C", 6, 0), ("EINLREDGRU", "C", 3, 0),
+                  ("EINLKUNDNR", "C", 6, 0), ("AZ", "C", 20, 0)], []),
+    "LAUFTRAG": ([("NUMMER", "C", 8, 0), ("MANDANT", "C", 2, 0), ("KUND_NR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("DATUM", "D", 8, 0),
+                  ("STATUS", "N", 2, 0), ("BESTNR", "N", 10, 0)], []),
+    "SPRACHEN": ([("NUMMER", "C", 3, 0), ("LANGUAGE", "C", 3, 0)], [["049", "049"]]),
+})
+TABLES["MANPRGR"][0].extend([(f, "N", 10, 2) for f in ("MEK_PREIS", "MRED_SKONT", "MMISCHEKB", "MMISCHEKN")])
+TABLES["LAUFDET"][0].extend(f for f in [("NUMMER", "C", 8, 0), ("POS", "C", 3, 0), ("MANDANT", "C", 2, 0), ("ART", "N", 2, 0),
+                                        ("STATUS", "N", 2, 0), ("BESTNR", "N", 10, 0), ("BESTPOS", "N", 3, 0), ("PERS_NR", "C", 6, 0),
+                                        ("PREIS_SOLL", "N", 10, 2), ("PREIS_IST", "N", 10, 2), ("AENDDAT", "C", 8, 0),
+                                        ("AENDZEIT", "C", 6, 0)] if f[0] not in [g[0] for g in TABLES["LAUFDET"][0]])
+TABLES["ARTI_ART"][0].extend([("EINLAGE", "C", 1, 0), ("ENTNAHME", "C", 1, 0)])
+TABLES["KUNDEN"][0].append(("NEWSLETTER", "C", 1, 0))
+# the till's receipt number (VERKFEHL.NUMMER N8, as the registers' VERK_001.NUMMER) is booked into BELEGNR
+for t in ("VERKAUF", "RCKNAHME"):
+    TABLES[t][0][:] = [("BELEGNR", "N", 8, 0) if f[0] == "BELEGNR" else f for f in TABLES[t][0]]
+# issue 24: the index tags these jobs select
+TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in [
+    ("ELSTMELD", "ELSTMELD", "ID"), ("ELSTHFIR", "ELSTHFIR", "NUMMER+DATUM_AB"), ("ELSTHFIL", "ELSTHFIL", "NUMMER+DATUM_AB"),
+    ("ELSTHKAS", "ELSTHKAS", "KASSE+DATUM_AB"), ("FILSTAT", "FILSTAT", "KASSE"),
+    ("DSHFLSAM", "DSHFLSAM", "KASSE+Z_NR_AB"), ("DSHFRSAM", "DSHFRSAM", "KASSE+Z_NR_AB"), ("DSHKASAM", "DSHKASAM", "KASSE+Z_NR_AB"),
+    ("DSHKASAM", "DSHKASAD", "KASSE+Z_NR_DATUM"), ("DSHTSSAM", "DSHTSSAM", "KASSE+BON_ID_AB"), ("DSHTSSAM", "DSHTSSAD", "KASSE+BON_ID_DAT"),
+    ("TSE_SAMM", "TSE_SAMM", "KASSE+STRZERO(NUMMER,6)"), ("ABSCHLUS", "ABSCHNR", "KASSE+DATUM"), ("ABSCHLUS", "ABSCHZNR", "KASSE+Z_NR"),
+    ("WINVENT", "WINVENT", "ID"), ("WINVFIL", "WINVFIL", "ID+FILIALE"), ("WINVSICH", "WINVSICH", "ID+IARTNR+FILIALE"),
+    ("WINVSICH", "WINVSFIL", "ID+FILIALE+IARTNR"), ("WINVAUFN", "WINVAUFN", "ID+IARTNR+FILIALE"),
+    ("WINVAUFN", "WINVAUFL", "ID+FILIALE+IARTNR"), ("WINVBUCH", "WINVBUCH", "FILIALE+IARTNR+TIMESTAMP+SATZTYP"),
+    ("WINVBUCH", "WINVBUID", "INV_ID+FILIALE+IARTNR+TIMESTAMP+SATZTYP"), ("WINVBLST", "WINVBLST", "ID"),
+    ("WINVPLST", "WINVPLST", "ID"), ("WINVPRLT", "WINVPRLT", "ID"), ("WINVBEST", "WINVBEST", "ID+IARTNR+FILIALE"),
+    ("WINVBPRT", "WINVBPRT", "ID+STR(LFDNR,6)"), ("WINVPREI", "WINVPREI", "ID+IARTNR+FILIALE"),
+    ("WINVABWE", "WINVABWE", "ID+INFOTYP+STR(KENNUNG,6)"), ("WINVBWRT", "WINVBWRT", "ID"), ("WINVARTI", "WINVARTI", "ID+IARTNR"),
+    ("PPCINV", "PPCINVID", "ID+FILIALE"), ("MDEKONTR", "MDEKONTR", "FILIALE+KONTROLLNR+TYP"),
+    ("RV_REKLA", "RV_DATUM", "DTOS(ERFDAT)"), ("RV_REKLA", "RV_ARTIK", "IARTNR"), ("RV_FIL", "RV_FIL", "REKLAM_NR+FILIALE"),
+    ("RV_KASSE", "RV_KASSE", "REKLAM_NR"), ("UMBAR", "UMBARKNR", "KONTROLLNR"), ("UMBARLIS", "UMBARIAB", "IARTNR+VONFIL"),
+    ("UMBARLIS", "UMBARIAN", "IARTNR+ANFIL"), ("UMLAGER", "UMLAGER", "IARTNR+DTOS(DATUM)"), ("UM_LIST", "UM_LIST", "IARTNR"),
+    ("VERKFEHL", "VERKFEHL", "JAHR+MONAT+TAG+FILIALE"), ("VERKFEHL", "VERKFEID", "ID"),
+    ("VERKFEHL", "VERKFKBP", "KASSE+STRZERO(NUMMER,8)+STRZERO(POS,4)"),
+    ("VERKFRAB", "VERKFRAB", "ID"), ("VTXTSAMM", "VTXTSAMM", "KASSE+STRZERO(NUMMER,8)+STRZERO(POS_NR,4)"),
+    ("WEIMPKAS", "WEIMPKAS", "FILIALE+NUMMER"), ("WEIMPKAS", "WEIMPKID", "ID"), ("WEIMPKAS", "WEIMPKDZ", "KASSE+DATUM+ZEIT+IARTNR"),
+    ("WV_TRANS", "WV_TRANS", "ID"),
+    ("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), ("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"),
+    ("SALAKUND", "SALAKUND", "MANDANT+NUMMER"), ("RED_KOPF", "RED_KOPF", "ID"), ("RED_POS", "RED_POS", "ID+FILIALE"),
+    ("RED_VK", "RED_VKDT", "DTOS(DATUM)"), ("FIL_AART", "FIL_AART", "KASSE+ART"), ("FIL_EINL", "FIL_EINL", "KASSE+ART"),
+    ("FIL_ENTN", "FIL_ENTN", "KASSE+ART"), ("FIL_KART", "FIL_KART", "KASSE+ART"),
+    ("PROZGUTK", "PROZGUTK", "MANDANT+REF_NR+POS"), ("PROZGUTK", "PROZGUID", "MANDANT+ID_AKTION"),
+    ("PROZGUTP", "PROZGUTP", "MANDANT+REF_NR+POS"), ("LAUFTRAG", "LAUFTRAG", "NUMMER"), ("LAUFDET", "LAUFDET", "NUMMER+POS"),
+    ("LAUFDET", "LAUFDETM", "MANDANT"), ("CUSTPROP", "CUSTVALU", "ID+VALUE"),
+    ("CUSTPROP", "CUSTVAL2", "ID+VALUE2"),
+])
+
+# issue 28: index tags 019 VelnoVan selects (OR_* mappings by company, feed number and name)
+TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
+    ("ISHOPSPR", "ISHOPSPR", "ISHOPNR+SPRACHE"),
+    ("ISHOPF2S", "ISHOPF2S", "ISHOPNR+FILIALE"),
+    ("ISHOPART", "ISHOPAR2", "ISHOPNR+IARTNR"),
+    ("ISHOPAKA", "ISHOPAKA", "IARTNR+ISHOPNR+KATEGORIE"),
+    ("ISHOPATX", "ISHOPATX", "IARTNR+ISHOPNR+SPRACHE"),
+    ("ISHOPCS", "ISHOPCS", "IARTNR+ISHOPNR"),
+    ("ISHOPCS2", "ISHOPCS2", "IARTNR+ISHOPNR"),
+    ("ISHOPCS3", "ISHOPCS3", "IARTNR+ISHOPNR"),
+    ("ISHOPSPE", "ISHOPSPE", "ISHOPNR+LIEFERANT"),
+    ("ISHOPFTP", "ISHOPFTP", "IARTNR+ISHOPNR"),
+    ("ISHOPWRP", "ISHOPWRP", "NUMMER+SPRACHE"),
+    ("ISHOPFAB", "ISHOPFAB", "NUMMER+SPRACHE"),
+    ("ISHOPMAT", "ISHOPMAT", "NUMMER+SPRACHE"),
+    ("ISHOPGRO", "ISHOPGRO", "ISHOPNR+GGNR+LIEFNR"),
+    ("ISHOPW2K", "ISHOPW2K", "NUMMER+ISHOPNR"),
+    ("LIEF2KAT", "LIEF2KAT", "NUMMER+ISHOPNR"),
+    ("ARTCUSTC", "ARTCUSTC", "ARTIKEL_NR+ID"),
+    ("BLOCKBST", "BLOCKBST", "IARTNR+FILIALE"),
+    ("VERKTEMP", "VERKTART", "IARTNR+FILIALE"),
+    ("WE_TEMP", "WE_TIART", "IARTNR+FILIALE"),
+    ("WV_TEMP", "WV_TIART", "IARTNR"),
+    ("LAUFDET", "LAUFDINT", "IARTNR+FILIALE"),
+    ("PREISAKT", "PREISAKT", "AKTION"),
+    ("DEFCOLLS", "DEFCOLLS", "ID"),
+    ("WG2CUST", "WG2CUST", "NUMMER+WARGRP"),
+    ("SPOCCART", "SPOCCART", "IARTNR"),
+    ("OR_LIEF", "OR_LIEF", "FIRMA+H_LIEFNR+H_LIEFNAME"),
+    ("OR_WGRP", "OR_WGRP", "FIRMA+H_WGRPNR+H_WGRPNAME"),
+    ("OR_FARB", "OR_FARB", "FIRMA+H_FARBNR+H_FARBNAME"),
+    ("OR_SAIS", "OR_SAIS", "FIRMA+H_SAISNR+H_SAISNAME"),
+    ("OR_MAT", "OR_MAT", "FIRMA+H_MATNR+H_MATNAME"),
+    ("OR_MAPFE", "OR_MAPFE", "FIRMA+H_ARTID"),
+    ("OR_ARTIK", "OR_ARTIK", "IARTNR+FIRMA"),
+    ("OR_ARTIK", "OR_ARTNR", "FIRMA+H_ARTNR"),
+    ("OR_ARTPR", "OR_ARTPR", "IARTNR+FIRMA+GROESSE"),
+    ("OR_ARSKU", "OR_ARSKU", "IARTNR+FIRMA+STR(GROESSE,2)"),
+    ("OR_ARSKU", "OR_ARSK3", "FIRMA+H_ARTNR_GR"),
+    ("OR_ARTGR", "OR_ARTGR", "IARTNR+FIRMA+STR(GROESSE,2)"),
+    ("OR_ARTGR", "OR_ARTG3", "FIRMA+H_EAN"),
+    ("OR_CUSTP", "OR_CUSTP", "FIRMA"),
+    ("OR_DATUP", "OR_DATUP", "FIRMA+ISHOPNR"),
+    ("OR_LIKOR", "OR_LIKOR", "IARTNR+FIRMA"),
+    ("OR_STAT", "OR_STAT", "FIRMA+IMPORT_DAT")
+]])
+
+# issue 28: the fields 019 VelnoVan reads in tables other issues define, added to their layouts
+for _t, _f in {
+    "ISHOP": [("AZ", "C", 4, 0)],
+    "ISHOPART": [("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0),
+                 ("LASTEXPAKT", "L", 1, 0), ("LASTEXPBES", "C", 14, 0), ("LASTEXPCHK", "C", 14, 0), ("WARGRP", "C", 4, 0),
+                 ("FARBE", "C", 4, 0), ("MATERIAL", "C", 4, 0)],
+    "ARTCUSTC": [("ARTIKEL_NR", "C", 11, 0)],
+    "WV_POS": [("AZ", "C", 4, 0)],
+    "LAUFDET": [("AZ", "C", 4, 0)],
+    "VSP_BEST": [("AZ", "C", 4, 0)],
+    "SPRACHEN": [("CODE", "C", 2, 0), ("TEXT", "C", 30, 0)],
+}.items():
+    TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
+# 019 is the one program that selects tag ISHOP; it seeks the zero-filled shop number ("001")
+for _d in TABLES["DICTIO"][1]:
+    if _d[0] == "ISHOP" and _d[1] == "ISHOP":
+        _d[2] = "STRZERO(ISHOPNR,3)"
 
 # issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017), a
 # client's branches (001 comes from make_update_data.py) and company to choose from, the texts the

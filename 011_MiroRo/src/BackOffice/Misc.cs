@@ -411,7 +411,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                         strFiliale = "";
                         strMandant = "";
                         sys_Landessprache = "";
@@ -590,7 +590,7 @@ namespace MiroRo.BackOffice
                     foreach (string strDatei in strDateien)
                     {
                         strProtokoll = "";
-                        strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                        strDateiname = Path.GetFileName(strDatei);
                     
                         iPos++;
 
@@ -1618,7 +1618,7 @@ namespace MiroRo.BackOffice
                         foreach (string strDatei in strDateien)
                         {
                             strProtokoll = "";
-                            strDateiname = strDatei.Substring(strDatei.LastIndexOf("\\") + 1);
+                            strDateiname = Path.GetFileName(strDatei);
 
                             iPos++;
 

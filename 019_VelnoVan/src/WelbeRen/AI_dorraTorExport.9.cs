@@ -3,14 +3,12 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Linq;
 using MiroRo;
-using MiroRo.Service;
 using System.IO;
 using HISForm.Tools;
 using TaldeVik;
 using System.Windows.Forms;
 using MiroRo.Artikel;
 using MiroRo.Basisdaten;
-using HisSchnittstelle;
 using Newtonsoft.Json;
 using VelnoVan;
 using RestSharp.Authenticators;
@@ -668,13 +666,13 @@ namespace WelbeRen
                 GlobaleFunktionen.WaitStepIt(ref wait, iStep, ref iCounter);
 
                 Process standardVerkleinerung = new Process();
-                standardVerkleinerung.StartInfo.FileName = "WINSHOW32";
+                standardVerkleinerung.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                 standardVerkleinerung.StartInfo.Arguments = "/STANDARDBILD " + strIArtNr;
                 standardVerkleinerung.Start();
                 standardVerkleinerung.WaitForExit();
 
                 Process zusatzVerkleinerung = new Process();
-                zusatzVerkleinerung.StartInfo.FileName = "WINSHOW32";
+                zusatzVerkleinerung.StartInfo.FileName = GlobaleFunktionen.WinShow32;
                 zusatzVerkleinerung.StartInfo.Arguments = "/ZUSATZBILDER " + strIArtNr;
                 zusatzVerkleinerung.Start();
                 zusatzVerkleinerung.WaitForExit();

@@ -15,8 +15,6 @@ namespace HIS.Tests.HisGui
 	[Collection("Arbeitsverzeichnis")]
 	public class BatchModusTests : HisGuiOrdner
 	{
-		private static readonly FIELD4INFONet[] s_Kasse = { F("NUMMER", 'C', 3), F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("UEB_ART", 'C', 1) };
-
 		public BatchModusTests()
 		{
 			Dictio("VERKFEHL", "VERKFEHL", "JAHR+MONAT+TAG+FILIALE", "VERKFEHL", "VERKFEID", "ID", "VERKFRAB", "VERKFRAB", "ID",
@@ -31,9 +29,8 @@ namespace HIS.Tests.HisGui
 			SchreibeMem(m_strDbf + "SYSTEM.MEM", new System.Collections.Generic.Dictionary<string, string> { { "P_WAEHR", "EUR" } });
 			Tabelle(m_strDbf + "WAEHRUNG", new[] { F("KURZ", 'C', 3), F("BEZEICH", 'C', 30), F("FAKTOR", 'N', 12, 6), F("DATUM", 'D', 8) });
 			Tabelle(m_strDbf + "SPRACHEN", new[] { F("NUMMER", 'C', 3), F("LANGUAGE", 'C', 3) }, t => { t.Put("NUMMER", "049"); t.Put("LANGUAGE", "049"); });
-			// the tills, in both the table the till class reads and the one of the back office
-			foreach (string strKassen in new[] { "KASSEN", "FILSTAT" })
-				Tabelle(m_strDbf + strKassen, s_Kasse, t => { t.Put("NUMMER", "001"); t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("UEB_ART", "I"); });
+			Tabelle(m_strDbf + "FILSTAT", new[] { F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("UEB_ART", 'C', 1) },
+				t => { t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("UEB_ART", "I"); });
 			Tabelle(m_strDbf + "PERSONAL", new[] { F("NUMMER", 'C', 6), F("NACHNAME", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "000012"); t.Put("NACHNAME", "Berg"); t.Put("MANDANT", "01"); });
 			Tabelle(m_strDbf + "KUNDEN", new[] { F("NUMMER", 'C', 6), F("NAME1", 'C', 30) });
 			Tabelle(m_strDbf + "GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GGD1", 'C', 4), F("GGD2", 'C', 4) },

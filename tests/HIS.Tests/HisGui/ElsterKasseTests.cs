@@ -21,12 +21,10 @@ namespace HIS.Tests.HisGui
 			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 3) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "001"); });
 			Tabelle(m_strDbf + "FIRMEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "001"); t.Put("MANDANT", "01"); });
 			Tabelle(m_strDbf + "RECHTSFO", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 60) });
-			// the till in both the table the till class reads and the one of the back office
-			FIELD4INFONet[] kasse = { F("NUMMER", 'C', 3), F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("ANSCHAFFDT", 'C', 8), F("INBETR_DAT", 'C', 8),
+			FIELD4INFONet[] kasse = { F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("NAME", 'C', 30), F("ANSCHAFFDT", 'C', 8), F("INBETR_DAT", 'C', 8),
 				F("AUSSERBDAT", 'C', 8), F("AUSSERBGRD", 'C', 60), F("EINLAG_FIL", 'C', 3), F("EINLAG_DAT", 'C', 8), F("HW_MANUELL", 'C', 60),
 				F("ELST_ABWFA", 'C', 60), F("ELST_BEMER", 'C', 60) };
-			foreach (string strKassen in new[] { "KASSEN", "FILSTAT" })
-				Tabelle(m_strDbf + strKassen, kasse, t => { t.Put("NUMMER", "001"); t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse Zentrale"); });
+			Tabelle(m_strDbf + "FILSTAT", kasse, t => { t.Put("KASSE", "001"); t.Put("FILIALE", "001"); t.Put("NAME", "Kasse Zentrale"); });
 
 			using (frmELSTER_Kasse frm = new frmELSTER_Kasse("001", ""))
 			{

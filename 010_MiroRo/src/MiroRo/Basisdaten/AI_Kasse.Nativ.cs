@@ -9,7 +9,7 @@ namespace MiroRo.Basisdaten
 		private unsafe DBSatz Satz => Nativ.Objekt<DBSatz>(this.m_pKasse);
 		public unsafe AI_Kasse()
 		{
-			this.m_pKasse = Nativ.Zeiger<CAI_Kasse>(new DBSatz("kassen"));
+			this.m_pKasse = Nativ.Zeiger<CAI_Kasse>(new DBSatz("filstat"));
 		}
 		public unsafe void jwm()
 		{
@@ -17,14 +17,14 @@ namespace MiroRo.Basisdaten
 			this.m_pKasse = null;
 		}
 		/// <summary>
-		/// The tills of the till table (KASSEN), by number (sort_nr) or display position (sort_anzeige,
+		/// The tills of the till table (FILSTAT, as 009 and the ELSTER export read it), by number (sort_nr) or display position (sort_anzeige,
 		/// ANZ_POS). The third flag, false at every caller, changes nothing here.
 		/// </summary>
 		public unsafe static MiroRo.Basisdaten.AI_Kasse[] getObjList(MiroRo.Basisdaten.AI_Kasse.SortModus modus, bool bRefresh, bool bRefresh2)
 		{
 			List<DBSatz> l = new List<DBSatz>(Module1.Kassen.Saetze(bRefresh));
 			if (modus == SortModus.sort_nr)
-				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "nummer"));
+				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "kasse"));
 			else if (modus == SortModus.sort_anzeige)
 				l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "anz_pos"));
 			MiroRo.Basisdaten.AI_Kasse[] a = new MiroRo.Basisdaten.AI_Kasse[l.Count];
@@ -34,10 +34,10 @@ namespace MiroRo.Basisdaten
 		}
 		public unsafe static MiroRo.Basisdaten.AI_Kasse getObject(string strNr, bool bRefresh)
 		{
-			DBSatz satz = Module1.Kassen.SucheNrText("nummer", strNr, bRefresh);
+			DBSatz satz = Module1.Kassen.SucheNrText("kasse", strNr, bRefresh);
 			return satz != null ? new MiroRo.Basisdaten.AI_Kasse(Nativ.Zeiger<CAI_Kasse>(satz)) : new MiroRo.Basisdaten.AI_Kasse();
 		}
-		public unsafe string getNummer(bool bRefresh) => Satz.GetTrim("nummer", bRefresh);
+		public unsafe string getNummer(bool bRefresh) => Satz.GetTrim("kasse", bRefresh);
 		public unsafe string getName(bool bRefresh) => Satz.GetTrim("name", bRefresh);
 		public unsafe string getFiliale(bool bRefresh) => Satz.GetTrim("filiale", bRefresh);
 		public unsafe string getFehlerFiliale(bool bRefresh) => Satz.GetTrim("fehler_fil", bRefresh);
@@ -45,7 +45,7 @@ namespace MiroRo.Basisdaten
 		public unsafe string getUebertragungsArt(bool bRefresh) => Satz.GetTrim("ueb_art", bRefresh);
 		public unsafe int getSonstigeKasseArt(bool bRefresh) => Satz.GetInt("sonst_art", bRefresh);
 		public unsafe int getStatus(bool bRefresh) => Satz.GetInt("status", bRefresh);
-		public unsafe string getProgrammversionKasse(bool bRefresh) => Satz.GetTrim("prog_vers", bRefresh);
+		public unsafe string getProgrammversionKasse(bool bRefresh) => Satz.GetTrim("vers_kasse", bRefresh);
 		public unsafe string getUpdateAuftrag(bool bRefresh) => Satz.GetTrim("upd_auftr", bRefresh);
 		public unsafe string getAlternativFiliale1(bool bRefresh) => Satz.GetTrim("alt_fil1", bRefresh);
 		public unsafe string getAlternativFiliale1VonDatum(bool bRefresh) => Satz.GetTrim("alt_fil1vo", bRefresh);
@@ -115,7 +115,7 @@ namespace MiroRo.Basisdaten
 		public unsafe string getHardwareHerstellerModellManuell(bool bRefresh) => Satz.GetTrim("hw_manuell", bRefresh);
 		public unsafe int getTSEID(bool bRefresh) => Satz.GetInt("tseid", bRefresh);
 		public unsafe string getTSESerienNr(bool bRefresh) => Satz.GetTrim("tse_sernr", bRefresh);
-		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => Stammdaten.SetzeNummer(Satz, "nummer", bDupKey, strNummer, bWrite);
+		public unsafe bool setNummer(bool bDupKey, string strNummer, bool bWrite) => Stammdaten.SetzeNummer(Satz, "kasse", bDupKey, strNummer, bWrite);
 		public unsafe bool setName(string strName, bool bWrite) => Satz.Set("name", strName, bWrite);
 		public unsafe bool setFiliale(string strFiliale, bool bWrite) => Satz.Set("filiale", strFiliale, bWrite);
 		public unsafe bool setFehlerFiliale(string strFehlerFiliale, bool bWrite) => Satz.Set("fehler_fil", strFehlerFiliale, bWrite);
@@ -123,7 +123,7 @@ namespace MiroRo.Basisdaten
 		public unsafe bool setUebertragungsArt(string strUebertragungsArt, bool bWrite) => Satz.Set("ueb_art", strUebertragungsArt, bWrite);
 		public unsafe bool setSonstigeKasseArt(int iSonstigeKasseArt, bool bWrite) => Satz.Set("sonst_art", iSonstigeKasseArt, bWrite);
 		public unsafe bool setStatus(int iStatus, bool bWrite) => Satz.Set("status", iStatus, bWrite);
-		public unsafe bool setProgrammversionKasse(string strProgrammversionKasse, bool bWrite) => Satz.Set("prog_vers", strProgrammversionKasse, bWrite);
+		public unsafe bool setProgrammversionKasse(string strProgrammversionKasse, bool bWrite) => Satz.Set("vers_kasse", strProgrammversionKasse, bWrite);
 		public unsafe bool setUpdateAuftrag(string strUpdateAuftrag, bool bWrite) => Satz.Set("upd_auftr", strUpdateAuftrag, bWrite);
 		public unsafe bool setAlternativFiliale1(string strAlternativFiliale1, bool bWrite) => Satz.Set("alt_fil1", strAlternativFiliale1, bWrite);
 		public unsafe bool setAlternativFiliale1VonDatum(string strAlternativFiliale1VonDatum, bool bWrite) => Satz.Set("alt_fil1vo", strAlternativFiliale1VonDatum, bWrite);

@@ -970,9 +970,9 @@ TABLES.update({
 TABLES["HISTEXT"][1].extend([[2, 24, 19 + i, t] for i, t in enumerate((
     "00 - OhneDispo", "01 - AeltesteDispo", "02 - NeuesteDispo", "03 - GenaueDispomenge",
     "10 - AeltesteDispoOderOhneDispo", "20 - NeuesteDispoOderOhneDispo"))])
-TABLES["FIRMEN"][1].extend([["001", "Schuhhaus Muster GmbH"] + [None] * 25])
-TABLES["FILIALEN"][1].extend([[nr, kurz, name] + [None] * 10 + ["001"] + [None] * 14 for nr, kurz, name in (
-    ("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
+TABLES["FIRMEN"][1].append([{"NUMMER": "001", "NAME1": "Schuhhaus Muster GmbH"}.get(f[0]) for f in TABLES["FIRMEN"][0]])
+TABLES["FILIALEN"][1].extend([[{"NUMMER": nr, "KURZ": kurz, "NAME1": name, "FIRMA": "001"}.get(f[0]) for f in TABLES["FILIALEN"][0]]
+                              for nr, kurz, name in (("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 
 
 def mem_file(path, variables):

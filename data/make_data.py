@@ -1013,7 +1013,7 @@ def dbf_file(path, fields, records):
         out += name.encode("ascii").ljust(11, b"\0") + typ.encode("ascii") + bytes(4) + bytes([ln & 0xFF, ln >> 8 if typ == "C" else dec]) + bytes(14)
     out += b"\r"
     for rec in records:
-        out += b" " + b"".join(cell(v, *f[1:]) for v, f in zip(rec, fields))
+        out += b" " + b"".join(cell(rec[i] if i < len(rec) else None, *f[1:]) for i, f in enumerate(fields))
     out += b"\x1a"
     with open(path, "wb") as f:
         f.write(out)

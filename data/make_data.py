@@ -975,6 +975,88 @@ TABLES["FILIALEN"][1].extend([[{"NUMMER": nr, "KURZ": kurz, "NAME1": name, "FIRM
                               for nr, kurz, name in (("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 
 
+# issue 30: what 009's maintenance programs (HISMaintenance) open: the month and season totals MonBuch
+# rebuilds (ART_MON, WG_MONAT, WG_SAIS) and the branch shares of WUMSVERT, the closings
+# loescheAbschlussdaten offers (MONABSCH) and the month tables it clears, the tables the reference
+# cleanups check against each other, the shop's HIS mappings (ISHOP?2H, OR_ISHOP), DEFPR2WG; the fields
+# and tags they read in tables other issues define are added to those below
+SUMMEN = ([(f, "N", 8, 0) for f in ("EINGANG", "VERKAUF")]
+          + [(f, "N", 12, 2) for f in ("UMSATZ", "VERK_EKB", "VERK_EKN", "EING_VK", "EING_EKB", "EING_EKN")])
+WG_SUMMEN = SUMMEN + [("REGVERK", "N", 8, 0), ("SOLL_UMS", "N", 12, 2)]
+WG_MERKMALE = [("PREISLAGE", "C", 2, 0), ("LIEFERANT", "C", 5, 0), ("FARBE", "C", 2, 0), ("FUERSAIS", "C", 2, 0)]
+DISPO = [("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0), ("DEKADE", "C", 1, 0)]
+EK = [("AUF_NRINT", "C", 8, 0), ("IARTNR", "C", 6, 0), ("GRUPPE", "C", 2, 0), ("EK_PREIS", "N", 10, 2), ("RED_SKONTO", "N", 10, 2)]
+MONAT = [("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0)]
+SAMM = [("C_KASSE", "C", 3, 0), ("NUMMER", "N", 8, 0)]
+HISNR = [("NUMMER", "C", 4, 0), ("HISNUMMER", "C", 4, 0)]
+TABLES.update({
+    "ART_MON": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0)] + MONAT + SUMMEN
+                + [("REG_VERK", "N", 8, 0), ("VERK_VK", "N", 12, 2)], []),
+    "WG_MONAT": ([("NUMMER", "C", 4, 0), ("FILIALE", "C", 3, 0)] + MONAT + WG_MERKMALE + WG_SUMMEN, []),
+    "WG_SAIS": ([("NUMMER", "C", 4, 0), ("FILIALE", "C", 3, 0), ("SAISON", "C", 2, 0)] + WG_MERKMALE + WG_SUMMEN, []),
+    "WUMSVERT": ([("WARGRP", "C", 6, 0), ("HERSTELLER", "C", 6, 0), ("FILIALE", "C", 3, 0), ("UMSPAAR", "N", 8, 0),
+                  ("PROZIST", "N", 7, 2), ("PROZSOLL", "N", 7, 2)], []),
+    "MONABSCH": ([("TYP", "C", 1, 0), ("JAHR", "C", 4, 0), ("MONAT_SAIS", "C", 2, 0), ("START_DAT", "D", 8, 0),
+                  ("START_ZEIT", "C", 6, 0)], []),
+    "ARTMBEST": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0)] + MONAT + [("BESTAND", "N", 6, 0)], []),
+    "ARTMBESM": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0)] + MONAT + [("BESTAND", "N", 6, 0)], []),
+    "ARTMDISP": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0)] + MONAT + [("DISPO", "N", 6, 0)], []),
+    "ARTMDISM": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0)] + MONAT + [("DISPO", "N", 6, 0)], []),
+    "ARTBESTP": (EK + [("ART", "C", 2, 0), ("VORMERK", "C", 3, 0), ("REF_PREIS", "C", 10, 0)], []),
+    "DISPPREP": (EK + [("REF_PREIS", "C", 10, 0)], []),
+    "ART_EINP": (EK, []),
+    "FIL_VORM": ([("IARTNR", "C", 6, 0), ("VOR_FIL", "C", 3, 0)] + DISPO[2:] + [("FILIALE", "C", 3, 0), ("AUF_NRINT", "C", 8, 0)], []),
+    "BESTFEST": (DISPO, []),
+    "BESTELL": (DISPO, []),
+    "TERMAEND": (DISPO, []),
+    "BESTRESR": ([("BESTNR", "C", 10, 0), ("POS", "C", 3, 0)] + DISPO, []),
+    "SAUFTRAG": ([("NR", "C", 10, 0)], []),
+    "SAUF_COM": ([("NR", "C", 10, 0)], []),
+    "RV_PREIS": ([("REKLAM_NR", "C", 10, 0)], []),
+    "FGRUPPEN": ([("NAME", "C", 4, 0)], []),
+    "VERK_RAB": ([("VERK_ID", "C", 10, 0)], []),
+    "RCK_RAB": ([("RCK_ID", "C", 10, 0)], []),
+    "ZAHLSAMM": (SAMM + [("DATUM", "D", 8, 0), ("STORNIERT", "L", 1, 0)], []),
+    "VERKSAMM": (SAMM + [("KUND_NR", "C", 6, 0)], []),
+    "RUCKSAMM": (SAMM, []),
+    "ABSCHDET": ([("KASSE", "C", 3, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 8, 0)], []),
+    "ISHOPF2H": (HISNR, []),
+    "ISHOPM2H": (HISNR, []),
+    "ISHOPW2H": (HISNR, []),
+    "OR_ISHOP": ([("ISHOP", "C", 3, 0), ("FIRMA", "C", 3, 0), ("H_FILIALE", "C", 3, 0), ("RCKFIL", "C", 3, 0)], []),
+    "DEFPR2WG": ([("ID", "C", 4, 0), ("WARGRP", "C", 4, 0)], []),
+    "UA_UMS": ([("WARGRP", "C", 4, 0)], []),
+})
+TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
+    ("ART_MON", "ART_MON", "IARTNR+FILIALE+JAHR+MONAT"),
+    ("WG_MONAT", "WG_MONAT", "NUMMER+FILIALE+MONAT+JAHR+PREISLAGE+LIEFERANT+FARBE+FUERSAIS"),
+    ("WG_SAIS", "WG_SAIS", "NUMMER+FILIALE+SAISON+PREISLAGE+LIEFERANT+FARBE+FUERSAIS"),
+    ("WUMSVERT", "WUMSVERT", "FILIALE+WARGRP+HERSTELLER"), ("WUMSVERT", "WUMSV2", "WARGRP+HERSTELLER+FILIALE"),
+    ("ARTBESTP", "ARTBEPID", "AUF_NRINT"), ("FIL_VORM", "FIL_VORM", "IARTNR+VOR_FIL+JAHR+MONAT+DEKADE+FILIALE"),
+    ("BESTRESR", "BESTKUND", "BESTNR+POS"), ("SAUFTRAG", "SAUFTRAG", "NR"), ("RV_REKLA", "RV_REKLA", "REKLAM_NR"),
+    ("ZAHLSAMM", "ZAHLSAMM", "C_KASSE+STRZERO(NUMMER,6)"), ("FILIALEN", "FILIALEN", "NUMMER"), ("MANDANT", "MANDANT", "NUMMER"),
+    ("ISHOPF2H", "ISHOPF2H", "HISNUMMER"), ("ISHOPM2H", "ISHOPM2H", "HISNUMMER"), ("ISHOPW2H", "ISHOPW2H", "HISNUMMER"),
+    ("OR_ISHOP", "OR_ISHOP", "ISHOP+FIRMA"), ("OR_ARTGR", "OR_ARTG2", "FIRMA+IARTNR+STR(GROESSE,2)"),
+    ("DEFPR2WG", "DEFPR2WG", "ID+WARGRP"),
+]])
+for _t, _f in {
+    "ARTBEST": [("BEGR%d" % i, "N", 5, 0) for i in range(21, 41)],
+    # the sales totals UmsatzfelderArtdatNeuBerechnen rebuilds per month, season, year and in all
+    "ARTDAT": ([(f, "N", 6, 0) for f in ("MREG", "VER_MON", "SREG", "VER_SAIS", "JREG", "VER_JAHR", "REG_VERK")]
+               + [(f, "N", 12, 2) for f in ("MONUMSATZ", "MSOLL", "MVERK_EK", "SUMSATZ", "SSOLL", "SVERK_EK", "JUMSATZ",
+                                            "JSOLL", "JVERK_EK", "UMSATZ")]),
+    "ART_EING": ([("BGR%d" % i, "N", 5, 0) for i in range(21, 41)] + EK[:1] + EK[3:]
+                 + [("GRVON", "N", 2, 0), ("GRBIS", "N", 2, 0)]),
+    "BENUTZER": [("AUS%d" % i, "C", 10, 0) for i in range(1, 6)] + [("WIN_SP", "C", 10, 0)],
+    "KUNDEN": [("AENDDAT", "C", 8, 0)],
+    "WV_POS": [("ABDATUM", "D", 8, 0)],
+    "WV_ANFOR": [("AZDAT", "C", 8, 0)],
+    "DEFCOLLS": [("PLURAL", "C", 30, 0), ("DATATYPE", "C", 1, 0), ("LAENGE", "N", 4, 0)],
+    "DEFPROPS": [("POS", "C", 4, 0), ("DEFPR2WG", "C", 1, 0)],
+}.items():
+    TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
+
+
 def mem_file(path, variables):
     out = bytearray()
     for name, value in variables.items():

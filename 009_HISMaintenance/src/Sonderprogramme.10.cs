@@ -49,16 +49,12 @@ namespace HISMaintenance
                 // The scan relies on ARTDAT being ordered by IARTNR after HISSeek. It stops at the
                 // first record with a different article number or at end of file.
                 while (ARTDAT.GetTrim("IARTNR") == strIArtNr && !ARTDAT.eof()) {
-                    // iAnzahl is raised once per visited record and again after a successful lock,
-                    // so the logged count can be up to twice the number of records actually
-                    // changed.
-                    iAnzahl++;
+                    // iAnzahl counts the records changed, each once after a successful lock.
                     if (ARTDAT.HISLock()) {
                         iAnzahl++;
-                        // Size positions 1 to 39 are zeroed unless listed in listGroePos_OK. The
-                        // bound is a fixed 40, not AI_Einstellungen.MaxGroesse as in the branch
-                        // stock routine, so higher positions stay as they are.
-                        for (int i = 1; i < 40; i++) {
+                        // Size positions 1 to MaxGroesse are zeroed unless listed in
+                        // listGroePos_OK, as in the branch stock routine.
+                        for (int i = 1; i <= AI_Einstellungen.MaxGroesse; i++) {
                             if (!listGroePos_OK.Contains(i)) {
                                 ARTDAT.PutGr("BGR" + i.ToString(), 0);
                             }

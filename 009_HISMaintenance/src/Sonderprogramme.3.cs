@@ -2,7 +2,6 @@ using TaldeVik;
 using Microsoft.VisualBasic.CompilerServices;
 using System;
 using System.Collections.Generic;
-using System.Data.SQLite;
 using System.IO;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;

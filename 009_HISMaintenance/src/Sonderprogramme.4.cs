@@ -1,6 +1,4 @@
-using HIS_Shared_CS;
 using MiroRo;
-using MiroRo.HIS;
 using MiroRo.DrareFen;
 using MiroRo.Misc;
 using System;

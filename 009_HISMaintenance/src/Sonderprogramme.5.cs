@@ -461,7 +461,7 @@ namespace HISMaintenance {
 							while(!hd.eof()) {
 								wait.stepIt();
 								sKey = hd.GetStr("AUF_NRINT");
-								preisKey = hd.GetStr("REF_PREIS");
+								preisKey = hd.GetTrim("REF_PREIS");
 								// Blank keys are never added to the cache.
 								if(sKey.Trim() != String.Empty && !preis.ContainsKey(sKey)) {
 									preis.Add(sKey, new List<string>());

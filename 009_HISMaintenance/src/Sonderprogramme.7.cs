@@ -13,7 +13,7 @@ using HISForm.Tools;
 
 namespace HISMaintenance
 {
-    public static class Sonderprogramme
+    public static partial class Sonderprogramme
     {
         public static int setzeArtikelart()
         {

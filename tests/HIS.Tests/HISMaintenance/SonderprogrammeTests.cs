@@ -1,0 +1,183 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using HIS.Tests.HisGui;
+using HISMaintenance;
+using TaldeVik;
+using Xunit;
+using static HIS.Tests.TestDaten;
+
+namespace HIS.Tests.HISMaintenance
+{
+	/// <summary>
+	/// 009's maintenance programs on a data folder in temp: M1 the head office's totals rebuilt from
+	/// the branches, M3 a branch renumbered in every table, M4 the customers anonymised from
+	/// Messedaten.txt, M5 the GTIN list as CSV; the start with an unknown program. Runs under Xvfb.
+	/// </summary>
+	[Collection("Arbeitsverzeichnis")]
+	public class SonderprogrammeTests : global::HIS.Tests.MiroRo.JobOrdner
+	{
+		public SonderprogrammeTests()
+		{
+			Dictio("ARTDAT", "ARTDAT", "IARTNR+FILIALE", "ARTBEST", "ARTBEST", "IARTNR+FILIALE", "ARTIKEL", "ARTIKEL", "IARTNR",
+				"FILIALEN", "FILIALEN", "NUMMER", "EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)", "ARTIKEL", "IARTNR", "IARTNR",
+				"PREISGRP", "PREISGRP", "IARTNR+GRUPPE", "MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE");
+			// the head office's totals are the branch "000"; two sizes
+			File.WriteAllText(m_strDbf + "global.ini", "[Einstellungen]\r\nSumZeiFIL=000\r\n");
+			Tabelle(m_strDbf + "GROESSEN", new[] { F("GG", 'N', 4), F("GR1", 'C', 4), F("GR2", 'C', 4) });
+			using (global::MiroRo.Misc.AI_Einstellungen e = new global::MiroRo.Misc.AI_Einstellungen())
+				e.getMaxGroesse(true);
+		}
+
+		/// <summary>
+		/// The number of sizes stays in AI_Einstellungen's process-wide value; read again without
+		/// GROESSEN it is 0, so the next test counts its own sizes.
+		/// </summary>
+		public override void Dispose()
+		{
+			foreach (string strDatei in Directory.GetFiles(m_strDbf, "GROESSEN.*"))
+				File.Delete(strDatei);
+			using (global::MiroRo.Misc.AI_Einstellungen e = new global::MiroRo.Misc.AI_Einstellungen())
+				e.getMaxGroesse(true);
+			base.Dispose();
+		}
+
+		private static List<string> Zeilen(string strTabelle, params string[] vstrFelder)
+		{
+			List<string> list = new List<string>();
+			using (DBDatei d = new DBDatei(strTabelle))
+			{
+				d.select();
+				for (d.HISTop(); !d.eof(); d.HISSkip())
+					list.Add(string.Join("|", vstrFelder.Select(f => d.GetTrim(f))));
+				d.close();
+			}
+			return list;
+		}
+
+		[Fact]
+		public void SummensaetzeNeuBerechnenSummiertDieFilialenInDieZentrale()
+		{
+			FIELD4INFONet[] artdat = { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4), F("BGR2", 'N', 4), F("VGR1", 'N', 4), F("VGR2", 'N', 4), F("AZ", 'C', 4) };
+			Tabelle(m_strDbf + "ARTDAT", artdat,
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "000"); t.Put("BGR1", 9); t.Put("VGR2", 9); },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("BGR1", 2); t.Put("BGR2", 1); t.Put("VGR1", 1); },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "002"); t.Put("BGR1", 3); t.Put("VGR1", 4); t.Put("VGR2", 2); });
+			Tabelle(m_strDbf + "ARTBEST", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("JAHR", 'C', 4), F("MONAT", 'C', 2), F("DEKADE", 'C', 1),
+				F("BEGR1", 'N', 5), F("BEGR2", 'N', 5), F("AZ", 'C', 4) },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("JAHR", "2025"); t.Put("MONAT", "03"); t.Put("DEKADE", "2"); t.Put("BEGR1", 6); },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "002"); t.Put("JAHR", "2025"); t.Put("MONAT", "02"); t.Put("DEKADE", "3"); t.Put("BEGR2", 4); });
+			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ANZ_BEST", 'N', 6) }, t => { t.Put("IARTNR", "000101"); t.Put("ANZ_BEST", 7); });
+
+			Sonderprogramme.SummensaetzeNeuBerechnen(true, true, true);
+
+			Assert.Equal(new[] { "000101|000|5|1|5|2", "000101|001|2|1|1|0", "000101|002|3|0|4|2" },
+				Zeilen("ARTDAT", "IARTNR", "FILIALE", "BGR1", "BGR2", "VGR1", "VGR2").OrderBy(s => s));
+			// the head office's order: the sizes summed, dated as the earliest branch order
+			Assert.Contains("000101|000|2025|02|3|6|4", Zeilen("ARTBEST", "IARTNR", "FILIALE", "JAHR", "MONAT", "DEKADE", "BEGR1", "BEGR2"));
+			Assert.Equal(new[] { "2" }, Zeilen("ARTIKEL", "ANZ_BEST"));
+		}
+
+		[Fact]
+		public void AendereFilialNrNummeriertDieFilialeInJederTabelleUm()
+		{
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30) },
+				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); }, t => { t.Put("NUMMER", "002"); t.Put("NAME1", "Nord"); });
+			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4) },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "002"); t.Put("BGR1", 3); },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("BGR1", 1); });
+			Tabelle(m_strDbf + "WV_KOPF", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("VONFIL", 'C', 3), F("ANFIL", 'C', 3) },
+				t => { t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "1"); t.Put("VONFIL", "001"); t.Put("ANFIL", "002"); });
+			Tabelle(m_strDbf + "KUNDEN", new[] { F("NUMMER", 'C', 6), F("NAME1", 'C', 30) }, t => { t.Put("NUMMER", "000002"); });
+			Bediener.Bediene(f => f.GetType().Name == "MessageBoxForm", f => f.Close());
+
+			Assert.Equal(0, Sonderprogramme.aendereFilialNr("002", "004", true, true));
+
+			Assert.Equal(new[] { "001", "004" }, Zeilen("FILIALEN", "NUMMER"));
+			Assert.Equal(new[] { "004|3", "001|1" }, Zeilen("ARTDAT", "FILIALE", "BGR1"));
+			Assert.Equal(new[] { "001|004" }, Zeilen("WV_KOPF", "VONFIL", "ANFIL"));
+			// a field that holds no branch keeps its value
+			Assert.Equal(new[] { "000002" }, Zeilen("KUNDEN", "NUMMER"));
+		}
+
+		[Fact]
+		public void MessedatenAnonymisiertDieKunden()
+		{
+			Tabelle(m_strDbf + "KUNDEN", new[] { F("NUMMER", 'C', 6), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("UMSATZ", 'N', 10, 2) },
+				t => { t.Put("NUMMER", "000001"); t.Put("NAME1", "Meier"); t.Put("STRASSE", "Lindenweg 3"); t.Put("UMSATZ", 300.0); },
+				t => { t.Put("NUMMER", "000002"); t.Put("NAME1", "Schulze"); t.Put("STRASSE", "Am Markt 12"); t.Put("UMSATZ", 50.0); });
+			// the program looks for the table as the data set spells it
+			File.Move(m_strDbf + "KUNDEN.dbf", m_strDbf + "KUNDEN.DBF");
+			File.WriteAllText(Path.Combine(m_strOrdner, "Messedaten.txt"),
+				"# Kunden fuer die Messe\r\nKUNDEN.DBF;NAME1;CONSTSTR(Mustermann)\r\nKUNDEN.DBF;STRASSE;REPLSTR([0-9]+|1)\r\nKUNDEN.DBF;UMSATZ;DIV(10)\r\n");
+
+			Sonderprogramme.Messedaten();
+
+			Assert.Equal(new[] { "000001|Mustermann|Lindenweg 1|30.00", "000002|Mustermann|Am Markt 1|5.00" },
+				Zeilen("KUNDEN", "NUMMER", "NAME1", "STRASSE", "UMSATZ"));
+		}
+
+		[Fact]
+		public void GTINTabelleSchreibtDieEAN13MitBestandUndPreis()
+		{
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) },
+				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 1); t.Put("CODE", "4006381333931"); },
+				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 2); t.Put("CODE", "400638133394"); },
+				t => { t.Put("IARTNR", "000102"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333948"); });
+			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4), F("BGR2", 'N', 4) },
+				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "000"); t.Put("BGR1", 5); t.Put("BGR2", 2); });
+			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("GROESS", 'N', 3) },
+				t => { t.Put("IARTNR", "000101"); t.Put("ARTIKEL_NR", "01190000042"); });
+			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2), F("VK1", 'N', 9, 2), F("PR_AKTIV", 'C', 3) },
+				t => { t.Put("IARTNR", "000101"); t.Put("GRUPPE", "01"); t.Put("GRVON", 1); t.Put("GRBIS", 2); t.Put("VK1", 89.95); t.Put("PR_AKTIV", "1"); });
+			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2), F("VK1", 'N', 9, 2), F("PR_AKTIV", 'C', 3) },
+				t => { t.Put("MANDANT", "01"); t.Put("IARTNR", "000101"); t.Put("GRUPPE", "01"); t.Put("GRVON", 1); t.Put("GRBIS", 2); t.Put("VK1", 79.95); t.Put("PR_AKTIV", "1"); });
+			string strCsv = Path.Combine(m_strOrdner, "gtin.csv");
+			Bediener.Bediene(f => f.GetType().Name == "DialogForm", f =>
+			{
+				ComboBox cbName = Alle<ComboBox>(f).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+				cbName.Text = strCsv;
+				Alle<Button>(f).First(b => b.Text.Replace("&", "") == "Save").PerformClick();
+			});
+
+			Sonderprogramme.GTIN_Tabelle_Ausspielen(true);
+
+			// the 12-digit code is left out; the head office's stock and the client's active price of
+			// the size, 0 for an article without records
+			Assert.Equal(new[] { "4006381333931;5;79.95", "4006381333948;0;0.00" }, File.ReadAllLines(strCsv));
+		}
+
+		private static IEnumerable<T> Alle<T>(Control c) where T : Control
+		{
+			foreach (Control k in c.Controls)
+			{
+				if (k is T t)
+					yield return t;
+				foreach (T u in Alle<T>(k))
+					yield return u;
+			}
+		}
+
+		[Fact]
+		public void UnbekanntesProgrammWirdOhneDialogGemeldet()
+		{
+			StringWriter swFehler = new StringWriter();
+			TextWriter twAlt = Console.Error;
+			Console.SetError(swFehler);
+			int iErgebnis;
+			try
+			{
+				iErgebnis = (int)typeof(Sonderprogramme).Assembly.EntryPoint.Invoke(null, new object[] { new[] { "Summensaetze", "true" } });
+			}
+			finally
+			{
+				Console.SetError(twAlt);
+			}
+
+			Assert.Equal(-2, iErgebnis);
+			Assert.Contains("Unbekanntes Programm: Summensaetze", swFehler.ToString());
+		}
+	}
+}

@@ -130,6 +130,10 @@ namespace HIS
 						if (frm.ShowDialog() == DialogResult.OK)
 							Console.WriteLine(frm.m_strVonFil + " -> " + frm.m_strAnFil);
 					return 0;
+				case "AUSWAHL":
+					using (HisAuswahlNet.frmFilter frm = new HisAuswahlNet.frmFilter(strMandant, int.Parse(Arg(a, 0, "1"))))
+						Console.WriteLine(frm.ShowDialog());
+					return 0;
 				case "DRUCKOPTIONEN":
 					Application.Run(new HisGui.Drucken.frmDruckOptionen(Arg(a, 0, DBCode.GetSCHUH() + "LISTEN")));
 					return 0;

@@ -909,7 +909,7 @@ namespace HisAuswahlNet
 				arrstrSelf = strAuswahl.Trim().Split(arrcTrennChar);
 			}
 
-			arrobjFiliale = AI_Filiale.getObjList(AI_Filiale.SortModus.bySortierung);
+			arrobjFiliale = AI_Filiale.getObjList(AI_Filiale.SortModus.sort_anzeige);
 			if (arrobjFiliale != null)
 			{
 				int iAnz = arrobjFiliale.Length;
@@ -1109,7 +1109,7 @@ namespace HisAuswahlNet
 			if (strKundNr.Trim().Length > 0)
 			{
 				objKunde = AI_Kunde.getObject(strKundNr, m_strMandant);
-				if (objKunde != null)
+				if (objKunde.istGueltig())
 				{
 					if (strKundNr.Trim().Length > 0)
 					{

@@ -38,7 +38,7 @@ namespace HisGui
 			{
 				DataGridViewTextBoxColumn col = new DataGridViewTextBoxColumn();
 				col.Name = "Spalte" + s;
-				col.HeaderText = vstrHeader != null && s - iVerdeckt < vstrHeader.Length ? vstrHeader[s - iVerdeckt] ?? "" : "";
+				col.HeaderText = vstrHeader != null && s >= iVerdeckt && s - iVerdeckt < vstrHeader.Length ? vstrHeader[s - iVerdeckt] ?? "" : "";
 				col.Visible = s >= iVerdeckt;
 				col.AutoSizeMode = DataGridViewAutoSizeColumnMode.AllCells;
 				dgvAuswahl.Columns.Add(col);

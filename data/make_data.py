@@ -974,6 +974,41 @@ TABLES["FIRMEN"][1].append([{"NUMMER": "001", "NAME1": "Schuhhaus Muster GmbH"}.
 TABLES["FILIALEN"][1].extend([[{"NUMMER": nr, "KURZ": kurz, "NAME1": name, "FIRMA": "001"}.get(f[0]) for f in TABLES["FILIALEN"][0]]
                               for nr, kurz, name in (("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 
+# issue 30 (004 LanlaZo): the handheld's records in PPCINV, stock-take counts (ID the stock-take, REGAL the
+# shelf) and transfers (ANFIL the receiving branch), with article, size position and designation, quantity,
+# capture date and time, the counting staff member and the booking date BUCHDAT
+TABLES["PPCINV"][0].extend(f for f in [("ANFIL", "C", 3, 0), ("REGAL", "C", 6, 0), ("IARTNR", "C", 6, 0),
+                                       ("ARTIKELNR", "C", 20, 0), ("GROESSE", "N", 2, 0), ("GROESS_BEZ", "C", 5, 0),
+                                       ("MENGE", "N", 5, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0),
+                                       ("PERSONAL", "C", 6, 0)] if f[0] not in [g[0] for g in TABLES["PPCINV"][0]])
+# the texts its screens and messages read: the transfer screen (101/8, captions as its designer holds them,
+# columns as its data set names them), branch and shelf (101/3, 101/4), OK/Abbrechen (32/1), a count refused
+# (101/5), quantity and article (101/10, 101/11), an unknown branch (57)
+TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
+    (101, 8, 0, "Importierte Warenverschiebungen"), (101, 8, 1, "Daten &importieren"), (101, 8, 2, "&Schließen"),
+    (101, 8, 3, "&Verschiebungen anzeigen"), (101, 8, 4, "&Umlagern"), (101, 8, 5, "&Anfordern"), (101, 8, 6, "&Löschen"),
+    (101, 8, 7, "&Prüfen"), (101, 8, 8, "Bereit"), (101, 8, 9, "alle aus&wählen"), (101, 8, 10, "&nichts auswählen"),
+    (101, 8, 12, "Sollen die Daten nach dem Import auf dem Handheld gelöscht werden?"),
+    (101, 8, 13, "Verzeichnis der Warenverschiebungen"),
+    (101, 8, 14, "Im gewählten Verzeichnis liegen keine Warenverschiebungen (UMLAGER.TXT)."),
+    (101, 8, 15, "Auf dem Handheld liegen keine Warenverschiebungen (UMLAGER.TXT)."),
+    (101, 8, 17, "Die Warenverschiebungen können nicht gespeichert werden (PPCINV)."),
+    (101, 8, 18, "Die Datei des Handhelds enthält einen fehlerhaften Satz, es wurde nichts importiert."),
+    (101, 8, 19, "{0} Warenverschiebungen importiert."), (101, 8, 20, "Eine Warenverschiebung importiert."),
+    (101, 8, 21, "Es wurden keine Warenverschiebungen importiert."),
+    (101, 8, 22, "Sollen die markierten Warenverschiebungen gelöscht werden?"),
+    (101, 8, 31, "Auswahl"), (101, 8, 32, "Von Filiale"), (101, 8, 33, "An Filiale"), (101, 8, 34, "Menge"),
+    (101, 8, 35, "Gebucht"), (101, 8, 36, "Artikel"), (101, 8, 37, "Größe"), (101, 8, 38, "Aufnahmedatum"),
+    (101, 8, 39, "Aufnahmezeit"),
+    (101, 3, 0, "Filiale und Regal vorgeben"), (101, 3, 1, "&Filiale"), (101, 3, 2, "&Regal"),
+    (101, 4, 0, "Regal vorgeben"), (101, 4, 1, "&Regal"), (101, 4, 2, "Das Regal ist ungültig."),
+    (32, 1, 100035, "&OK"), (32, 1, 100036, "&Abbrechen"),
+    (101, 5, 76, "Es ist keine Inventur gewählt."), (101, 5, 77, "Filiale {0} gehört nicht zur Inventur."),
+    (101, 5, 78, "Artikel {0} gehört nicht zur Inventur."), (101, 5, 79, "Filiale {0} ist bereits abgeglichen."),
+    (101, 10, 15, "Bitte eine Menge größer als 0 eingeben."), (101, 10, 22, "Artikel auswählen"),
+    (101, 11, 9, "Der Artikel wurde nicht gefunden."), (101, 11, 10, "Die Artikelnummer wurde nicht gefunden."),
+    (0, 0, 57, "Die Filiale ist unbekannt."))])
+
 
 def mem_file(path, variables):
     out = bytearray()

@@ -52,9 +52,7 @@ namespace LanlaZo {
 
     /// <summary>
     /// Copies each source file into rfStrDir under a fixed device name, overwriting existing files.
-    /// Returns false without touching the UI when any of the fifteen tested paths is null. A null
-    /// among the remaining paths surfaces instead as an exception from File.Copy, which is reported
-    /// and returns false.
+    /// Returns false without touching the UI when any of the copied paths is null.
     /// </summary>
     [return: MarshalAs (UnmanagedType.U1)]
     public bool kopiereDateien(object rfPPCMain, string rfStrDir)
@@ -74,6 +72,9 @@ namespace LanlaZo {
         && (m_refstrGroessenDAT != null)
         && (m_refstrGroess1NTX != null)
         && (m_refstrGroess2NTX != null)
+        && (m_refstrPreisgrpDAT != null) && (m_refstrPreisg1IDX != null) && (m_refstrPreisg2IDX != null)
+        && (m_refstrFilialenDAT != null) && (m_refstrEan_codeDAT != null)
+        && (m_refstrBestandDAT != null) && (m_refstrBestand1IDX != null) && (m_refstrBestand2IDX != null)
          )
       {
         string strFileName = null;
@@ -357,7 +358,7 @@ namespace LanlaZo.Inventur
   using TaldeVik;
   using MiroRo.Inventur;
 
-  public class PPCInventur
+  public partial class PPCInventur
   : IDisposable
   {
     public bool m_bWInv = false;

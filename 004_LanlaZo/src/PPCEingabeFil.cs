@@ -12,7 +12,7 @@ namespace LanlaZo
   /// <summary>
   /// Zusammenfassung für PPCEingabeFil.
   /// </summary>
-  public class PPCEingabeFil : AI_Form
+  public class PPCEingabeFil : HISForm.AI_Form
   {
     private System.Windows.Forms.Label LblFiliale;
     private System.Windows.Forms.Label LblRegal;

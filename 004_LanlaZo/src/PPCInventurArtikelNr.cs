@@ -396,8 +396,9 @@ namespace LanlaZo {
                 string[,] strSelect         = null;
                 AI_Artikel Artikel          = null;
                 // A new search always starts without an article, so a failed search cannot leave
-                // the previous one behind.
-                m_Artikel                   = null;
+                // the previous one behind; Return in the size box keeps the article it is for.
+                if(!m_CBGroesse.Focused)
+                    m_Artikel               = null;
 
                 try {
                     if(m_MaskArtikelnummer.Focused) {

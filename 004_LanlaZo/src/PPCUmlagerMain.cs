@@ -400,7 +400,7 @@ namespace LanlaZo
 				this.m_bFirstInitAuswahl = false;
 				ultraGridColumn.DataType = typeof(bool);
 				ultraGridColumn.Header.VisiblePosition = 0;
-				ultraGridColumn.Style = ColumnStyle.TriStateCheckBox;
+				ultraGridColumn.Style = Infragistics.Win.UltraWinGrid.ColumnStyle.TriStateCheckBox;
 				ultraGridColumn.Header.Caption = TaldeVik.DBCode.DBGetText(101,8,31);
 				Color lightYellow = Color.LightYellow;
 				ultraGridBand.Override.CellAppearance.BackColor = lightYellow;

@@ -3,7 +3,7 @@ using System.Data;
 
 using System.Windows.Forms;
 
-using TaldeVik.xxxDb;
+using TaldeVik;
 
 using Infragistics.Win.UltraWinGrid;
 using MiroRo.Misc;
@@ -14,7 +14,7 @@ namespace LanlaZo.Umlagern
     /// Holds the two-level data set of stock moves, with each Von/An branch pair above its single
     /// records, and removes selected records from both the grid and the record file.
     /// </summary>
-    public class PPCUmlager:IDisposable
+    public partial class PPCUmlager:IDisposable
     {
         public string m_rfBandKeyFilialen;
         public string m_rfBandKeyAufnahmen;
@@ -74,7 +74,7 @@ namespace LanlaZo.Umlagern
         
         //..............................................................................
         //..............................................................................
-        unsafe private bool loescheDaten(object rfUmlagerMain, CDateiObject *PPCINV_DATEI,
+        unsafe private bool loescheDaten(object rfUmlagerMain, DBDatei PPCINV_DATEI,
             int *lAnzChecked, int *lAnzAktion,
             UltraGridRow rfRow)
         {
@@ -273,7 +273,7 @@ namespace LanlaZo.Umlagern
                                     bRet = true;
                                     (*lAnzAktion)++;
                                 }
-                                Module1.d4unlock(PPCINV_DATEI->Data);
+                                Module1.d4unlock(PPCINV_DATEI);
                             }
                         }
                     }// die Änderungen an den Tabellen vornehmen

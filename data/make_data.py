@@ -970,7 +970,7 @@ TABLES.update({
 TABLES["HISTEXT"][1].extend([[2, 24, 19 + i, t] for i, t in enumerate((
     "00 - OhneDispo", "01 - AeltesteDispo", "02 - NeuesteDispo", "03 - GenaueDispomenge",
     "10 - AeltesteDispoOderOhneDispo", "20 - NeuesteDispoOderOhneDispo"))])
-TABLES["FIRMEN"][1].append([{"NUMMER": "001", "NAME1": "Schuhhaus Muster GmbH"}.get(f[0]) for f in TABLES["FIRMEN"][0]])
+TABLES["FIRMEN"][1].append([{"NUMMER": "001", "NAME1": "Schuhhaus Muster GmbH", "MANDANT": "01"}.get(f[0]) for f in TABLES["FIRMEN"][0]])
 TABLES["FILIALEN"][1].extend([[{"NUMMER": nr, "KURZ": kurz, "NAME1": name, "FIRMA": "001"}.get(f[0]) for f in TABLES["FILIALEN"][0]]
                               for nr, kurz, name in (("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 

@@ -1,9 +1,7 @@
 using System;
 using System.Collections;
-using System.IO;
 using System.Linq;
 using MiroRo.Artikel;
-using MiroRo.Collections;
 using MiroRo.Filter;
 using MiroRo.Merker;
 using TaldeVik;
@@ -17,29 +15,8 @@ namespace HIS.Tests.MiroRo
 	/// and EAN codes, prices, stock corrections, the article filter and marker lists.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
-	public class ArtikelTests : IDisposable
+	public class ArtikelTests : JobOrdner
 	{
-		private readonly string m_strAlt = Environment.CurrentDirectory;
-		private readonly string m_strOrdner;
-		private readonly string m_strDbf;
-
-		public ArtikelTests()
-		{
-			string d = m_strOrdner = Path.Combine(Path.GetTempPath(), "artikel-" + Guid.NewGuid().ToString("N"));
-			m_strDbf = Path.Combine(d, "DBF") + "/";
-			Directory.CreateDirectory(m_strDbf);
-			SchreibeNetzMem(Path.Combine(d, "netz.mem"), m_strDbf);
-			Environment.CurrentDirectory = d;
-			AI_CollectionsBase.TerminateGlobalCollections();
-		}
-
-		public void Dispose()
-		{
-			AI_CollectionsBase.TerminateGlobalCollections();
-			Environment.CurrentDirectory = m_strAlt;
-			Directory.Delete(m_strOrdner, true);
-		}
-
 		private void Artikel(params Action<DBDatei>[] saetze)
 		{
 			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("WARGRP", 'C', 4), F("FARBE", 'N', 3), F("GROESS", 'N', 3),

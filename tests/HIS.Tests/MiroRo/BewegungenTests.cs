@@ -5,7 +5,6 @@ using System.IO;
 using MiroRo.Artikel;
 using MiroRo.Basisdaten;
 using MiroRo.BrisaTia;
-using MiroRo.Collections;
 using MiroRo.Disposition;
 using MiroRo.Drucken;
 using MiroRo.Umlagern;
@@ -23,12 +22,8 @@ namespace HIS.Tests.MiroRo
 	/// 000200, 5 pieces of 000100 size 2 in branch 001 (ARTDAT).
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
-	public class BewegungenTests : IDisposable
+	public class BewegungenTests : JobOrdner
 	{
-		private readonly string m_strAlt = Environment.CurrentDirectory;
-		private readonly string m_strOrdner;
-		private readonly string m_strDbf;
-
 		private static FIELD4INFONet[] Felder(string strFelder, int iGroessen = 0, string strGroesse = "BGR")
 		{
 			List<FIELD4INFONet> l = new List<FIELD4INFONet>();
@@ -46,23 +41,10 @@ namespace HIS.Tests.MiroRo
 
 		public BewegungenTests()
 		{
-			string d = m_strOrdner = Path.Combine(Path.GetTempPath(), "bewegungen-" + Guid.NewGuid().ToString("N"));
-			m_strDbf = Path.Combine(d, "DBF") + "/";
-			Directory.CreateDirectory(m_strDbf);
-			SchreibeNetzMem(Path.Combine(d, "netz.mem"), m_strDbf);
-			Environment.CurrentDirectory = d;
-			AI_CollectionsBase.TerminateGlobalCollections();
 			Tabelle(m_strDbf + "FILIALEN", Felder("NUMMER:C3 NAME1:C30 TYP:N1"), t => t.Put("NUMMER", "001"), t => t.Put("NUMMER", "002"));
 			Tabelle(m_strDbf + "ARTIKEL", Felder("IARTNR:C6 ARTIKEL_NR:C20"), t => { t.Put("IARTNR", "000100"); t.Put("ARTIKEL_NR", "SCHUH-100"); },
 				t => { t.Put("IARTNR", "000200"); t.Put("ARTIKEL_NR", "STIEFEL-200"); });
 			Tabelle(m_strDbf + "ARTDAT", Felder("IARTNR:C6 FILIALE:C3", 5), t => { t.Put("IARTNR", "000100"); t.Put("FILIALE", "001"); t.Put("BGR2", 5); });
-		}
-
-		public void Dispose()
-		{
-			AI_CollectionsBase.TerminateGlobalCollections();
-			Environment.CurrentDirectory = m_strAlt;
-			Directory.Delete(m_strOrdner, true);
 		}
 
 		private int Bestand(string strFiliale, int iGroesse)

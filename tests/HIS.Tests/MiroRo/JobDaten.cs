@@ -1,40 +1,23 @@
 using System;
-using System.IO;
-using MiroRo.Collections;
+using System.Linq;
 using TaldeVik;
 using static HIS.Tests.TestDaten;
 
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// The data folder a MiroRo job test runs on: netz.mem in temp made the working directory, the
-	/// index tags of DICTIO, tables written through 003, the cached collections dropped before and
-	/// after.
+	/// A MiroRo job test's data folder (JobOrdner) with the index tags of DICTIO given at the start
+	/// and helpers for the tables of the DBF folder.
 	/// </summary>
-	public abstract class JobDaten : IDisposable
+	public abstract class JobDaten : JobOrdner
 	{
-		private readonly string m_strAlt = Environment.CurrentDirectory;
-		protected readonly string Ordner;
-		protected readonly string Dbf;
+		protected string Ordner => m_strOrdner;
+		protected string Dbf => m_strDbf;
 
 		/// <param name="tags">table, tag, key expression</param>
 		protected JobDaten(params string[][] tags)
 		{
-			Ordner = Path.Combine(Path.GetTempPath(), "miroro-" + Guid.NewGuid().ToString("N"));
-			Dbf = Path.Combine(Ordner, "DBF") + "/";
-			Directory.CreateDirectory(Dbf);
-			SchreibeNetzMem(Path.Combine(Ordner, "netz.mem"), Dbf);
-			Environment.CurrentDirectory = Ordner;
-			Tabelle(Dbf + "DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 12), F("EXPRESSION", 'C', 200), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) },
-				Array.ConvertAll(tags, t => (Action<DBDatei>)(d => { d.Put("DATEI", t[0]); d.Put("NAME", t[1]); d.Put("EXPRESSION", t[2]); })));
-			AI_CollectionsBase.TerminateGlobalCollections();
-		}
-
-		public virtual void Dispose()
-		{
-			AI_CollectionsBase.TerminateGlobalCollections();
-			Environment.CurrentDirectory = m_strAlt;
-			Directory.Delete(Ordner, true);
+			Dictio(tags.SelectMany(t => t).ToArray());
 		}
 
 		protected static string[] Tag(string strTabelle, string strTag, string strAusdruck) => new[] { strTabelle, strTag, strAusdruck };

@@ -49,7 +49,7 @@ namespace HIS.Tests.MiroRo
 				string datei = tags[i], name = tags[i + 1], ausdruck = tags[i + 2];
 				saetze.Add(t => { t.Put("DATEI", datei); t.Put("NAME", name); t.Put("EXPRESSION", ausdruck); });
 			}
-			Tabelle(m_strDbf + "DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 10), F("EXPRESSION", 'C', 100), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) }, saetze.ToArray());
+			Tabelle(m_strDbf + "DICTIO", new[] { F("DATEI", 'C', 10), F("NAME", 'C', 12), F("EXPRESSION", 'C', 200), F("FILTER", 'C', 100), F("UNIQUE", 'L', 1), F("DESCENDING", 'L', 1) }, saetze.ToArray());
 		}
 
 		public static int FreierPort()

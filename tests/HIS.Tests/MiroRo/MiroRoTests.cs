@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using MiroRo;
 using MiroRo.Basisdaten;
-using MiroRo.Collections;
 using MiroRo.Misc;
 using Xunit;
 using static HIS.Tests.TestDaten;
@@ -14,29 +13,8 @@ namespace HIS.Tests.MiroRo
 	/// tables written through 003, the global INI), the cached collections dropped before and after.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
-	public class MiroRoTests : IDisposable
+	public class MiroRoTests : JobOrdner
 	{
-		private readonly string m_strAlt = Environment.CurrentDirectory;
-		private readonly string m_strOrdner;
-		private readonly string m_strDbf;
-
-		public MiroRoTests()
-		{
-			string d = m_strOrdner = Path.Combine(Path.GetTempPath(), "miroro-" + Guid.NewGuid().ToString("N"));
-			m_strDbf = Path.Combine(d, "DBF") + "/";
-			Directory.CreateDirectory(m_strDbf);
-			SchreibeNetzMem(Path.Combine(d, "netz.mem"), m_strDbf);
-			Environment.CurrentDirectory = d;
-			AI_CollectionsBase.TerminateGlobalCollections();
-		}
-
-		public void Dispose()
-		{
-			AI_CollectionsBase.TerminateGlobalCollections();
-			Environment.CurrentDirectory = m_strAlt;
-			Directory.Delete(m_strOrdner, true);
-		}
-
 		[Fact]
 		public void FilialeWirdAusDerFilialtabelleGelesen()
 		{

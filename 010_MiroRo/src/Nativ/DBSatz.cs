@@ -91,10 +91,13 @@ internal sealed class DBSatz : NativObjekt
 		return string.CompareOrdinal(x.GetTrim(strFeld, false), y.GetTrim(strFeld, false));
 	}
 
-	public static DBDatei Oeffne(string strTabelle)
+	/// <summary>
+	/// The table, shared, with its index tags or (bIndex false) without them.
+	/// </summary>
+	public static DBDatei Oeffne(string strTabelle, bool bIndex = true)
 	{
 		DBDatei db = new DBDatei();
-		if (db.OpenDatei(strTabelle) != DBCode.__r4success)
+		if (db.OpenDatei(strTabelle, DBDatei.SHARED, bIndex) != DBCode.__r4success)
 		{
 			db.Dispose();
 			throw new ApplicationException("Datei \"" + strTabelle + "\" kann nicht geöffnet werden !");

@@ -16,16 +16,7 @@ namespace MiroRo.Artikel
 		/// <summary>
 		/// The table without its index tags (the reads here go in record order).
 		/// </summary>
-		public static DBDatei Oeffne(string strTabelle)
-		{
-			DBDatei db = new DBDatei();
-			if (db.OpenDatei(strTabelle, DBDatei.SHARED, false) != DBCode.__r4success)
-			{
-				db.Dispose();
-				throw new ApplicationException("Datei \"" + strTabelle + "\" kann nicht geöffnet werden !");
-			}
-			return db;
-		}
+		public static DBDatei Oeffne(string strTabelle) => DBSatz.Oeffne(strTabelle, false);
 
 		/// <summary>
 		/// The records (not deleted) of the table for which the test on the open table holds, in

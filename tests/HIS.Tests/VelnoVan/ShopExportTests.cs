@@ -93,7 +93,7 @@ namespace HIS.Tests.VelnoVan
 
             Assert.Equal(1, Export(0));
 
-            Assert.Equal(new[] { "Nr;Text;VK;Bestand;", "10000000001;Pumpe 1;89.95;2|1|0;", "10000000002;Pumpe 2;89.95;2|1|0;" },
+            Assert.Equal(new[] { "Nr;Text;VK;Bestand;", "10000000001;Pumpe 1;89,95;2|1|0;", "10000000002;Pumpe 2;89,95;2|1|0;" },
                 File.ReadAllLines(Path.Combine(m_strOrdner, "HisExport_001_Allgemein.csv")).Select(s => s.TrimEnd('\r')).ToArray());
         }
 

@@ -161,11 +161,13 @@ namespace TaldeVik
 		}
 
 		/// <summary>
-		/// Program numbers of the text table; which number TLADA has is not known.
+		/// Program numbers of the text table. TLADA is 26, the program of the library's own texts:
+		/// its texts 1/23-24 and 2/9 (stock-take prints) sit beside the 1/25-26 and 2/1-8 the
+		/// other callers ask of program 26.
 		/// </summary>
 		public static class DBTypes
 		{
-			public static int __TLADA => throw new NotImplementedException();
+			public static int __TLADA => 26;
 		}
 	}
 }

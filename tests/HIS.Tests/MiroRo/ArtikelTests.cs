@@ -152,8 +152,8 @@ namespace HIS.Tests.MiroRo
 
 				SortedList best, verk;
 				Assert.True(a.getAllFilBestVerk(out best, out verk));
-				Assert.Equal(new[] { "001", "002" }, best.Keys.Cast<string>());
-				Assert.Equal(new[] { 0, 1, 0, 0 }, (int[])verk["002"]);
+				Assert.Equal(new[] { 1, 2 }, best.Keys.Cast<int>());
+				Assert.Equal(new[] { 0, 1, 0, 0 }, (int[])verk[2]);
 			}
 			using (DBDatei prot = new DBDatei("BKORRPRT"))
 			{

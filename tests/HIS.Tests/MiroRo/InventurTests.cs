@@ -145,6 +145,75 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void BestandZweierFilialenWirdOhneAuswahlmengeGesichert()
+		{
+			using (DBDatei d = new DBDatei("FILIALEN"))
+			{
+				d.appendBlank();
+				d.Put("NUMMER", "002");
+				d.Put("FIRMA", "01");
+			}
+			using (DBDatei d = new DBDatei("ARTDAT"))
+			{
+				d.appendBlank();
+				d.Put("IARTNR", "000101");
+				d.Put("FILIALE", "002");
+				d.Put("BGR3", 4);
+			}
+			using (DBDatei d = new DBDatei("LAUFDET"))
+			{
+				d.appendBlank();
+				d.Put("IARTNR", "000101");
+				d.Put("FILIALE", "001");
+				d.Put("GROESSE", 2);
+				d.Put("MENGE", 1);
+			}
+			using (AI_Inventur inv = new AI_Inventur())
+			{
+				inv.setName("Zwei Filialen", false);
+				inv.setStichtag(new DateTime(2024, 12, 31), false);
+				inv.setFilterId(1, false);
+				Assert.Equal(1, inv.insert());
+				Assert.Equal(new[] { "001", "002" }, inv.getOffeneFilialen());
+
+				AI_Filter.FILTER artikel = new AI_Filter.FILTER { m_rfStrIArtNr = "000101", m_rfStrArtikNr = "12345678901" };
+				Assert.True(inv.sichereBestand(new[] { "001", "002" }, new[] { artikel }, new DateTime(2024, 12, 31), null));
+				SortedList bestand = inv.getBestand("000101");
+				Assert.Equal(new[] { 2, 2, 0, 1 }, (int[])bestand["001"]);
+				Assert.Equal(new[] { 0, 0, 4, 0 }, (int[])bestand["002"]);
+			}
+		}
+
+		[Fact]
+		public void DifferenzlisteAbgleichvorschauUndProtokollWerdenGedruckt()
+		{
+			BewertungsTabellen();
+			int iId;
+			using (AI_Inventur inv = new AI_Inventur())
+			{
+				inv.setName("Jahresinventur", false);
+				inv.setStichtag(new DateTime(2024, 12, 31), false);
+				inv.setFilterId(1, false);
+				iId = inv.insert();
+				AI_Filter.FILTER artikel = new AI_Filter.FILTER { m_rfStrIArtNr = "000101", m_rfStrArtikNr = "12345678901" };
+				Assert.True(inv.sichereBestand(new[] { "001" }, new[] { artikel }, new DateTime(2024, 12, 31), null));
+				Assert.True(inv.setAufnahmen("000101", new SortedList { { "001", new[] { 2, 1, 0, 2 } } }, true));
+			}
+			using (AI_Inventur inv = new AI_Inventur(iId))
+			using (AI_DruckInventur druck = new AI_DruckInventur())
+			{
+				druck.Inventur = inv;
+				Assert.True(druck.druckeDifferenzliste(new[] { "001" }, null));
+				Assert.True(druck.druckeAbgleichVorschau(new[] { "001" }, null));
+				Assert.Equal(1, inv.macheSollIstAbgleich(new[] { "001" }, null));
+				Assert.True(druck.druckeAbgleichProtokoll(new[] { "001" }, null));
+			}
+			string strText = AI_PDF.getText(AI_DruckBasis.getTmpDir() + "InventurAbglProtokoll.pdf");
+			foreach (string s in new[] { "000101", "12345678901" })
+				Assert.Contains(s, strText);
+		}
+
+		[Fact]
 		public void InventurWirdAngelegtGezaehltUndAbgeglichen()
 		{
 			int iId;

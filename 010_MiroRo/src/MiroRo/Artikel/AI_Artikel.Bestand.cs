@@ -154,7 +154,8 @@ namespace MiroRo.Artikel
 		}
 
 		/// <summary>
-		/// Stock (BGR) and sales (VGR) of every branch with a record, by branch number.
+		/// Stock (BGR) and sales (VGR) of every branch with a record, keyed by the branch number as
+		/// an int (011's stock-take reads them so).
 		/// </summary>
 		public unsafe bool getAllFilBestVerk(out System.Collections.SortedList rfFilBest, out System.Collections.SortedList rfFilVerk, bool bRefresh)
 		{
@@ -165,16 +166,16 @@ namespace MiroRo.Artikel
 			int iBest = AnzahlBestandsGroessen, iVerk = ArtikelTabellen.AnzahlFelder("artdat", "vgr");
 			foreach (DBSatz d in ArtikelTabellen.DesArtikels("artdat", IArtNr))
 			{
-				string strFil = d.GetTrim("filiale", false);
-				rfFilBest[strFil] = ArtikelTabellen.Groessen(d, "bgr", iBest);
-				rfFilVerk[strFil] = ArtikelTabellen.Groessen(d, "vgr", iVerk);
+				int iFil = Convert.ToInt32(d.GetTrim("filiale", false));
+				rfFilBest[iFil] = ArtikelTabellen.Groessen(d, "bgr", iBest);
+				rfFilVerk[iFil] = ArtikelTabellen.Groessen(d, "vgr", iVerk);
 			}
 			return rfFilBest.Count > 0;
 		}
 
 		/// <summary>
 		/// The quantities of open customer selections (LAUFDET: MENGE of GROESSE, no ERL_DATUM) per
-		/// branch and size position.
+		/// branch (the number as an int, as 011's stock-take reads them) and size position.
 		/// </summary>
 		public unsafe void getAuswahlmenge(out System.Collections.SortedList rfFilMenge, bool bRefresh)
 		{
@@ -187,10 +188,10 @@ namespace MiroRo.Artikel
 				int iPos = l.GetInt("groesse", false);
 				if (l.GetDatum("erl_datum", false) != DateTime.MinValue || iPos < 1 || iPos > iGr)
 					continue;
-				string strFil = l.GetTrim("filiale", false);
-				if (!rfFilMenge.ContainsKey(strFil))
-					rfFilMenge[strFil] = new int[iGr];
-				((int[])rfFilMenge[strFil])[iPos - 1] += l.GetInt("menge", false);
+				int iFil = Convert.ToInt32(l.GetTrim("filiale", false));
+				if (!rfFilMenge.ContainsKey(iFil))
+					rfFilMenge[iFil] = new int[iGr];
+				((int[])rfFilMenge[iFil])[iPos - 1] += l.GetInt("menge", false);
 			}
 		}
 
@@ -210,7 +211,7 @@ namespace MiroRo.Artikel
 				SortedList ausw;
 				getAuswahlmenge(out ausw, false);
 				foreach (DictionaryEntry e in ausw)
-					if (DBSatz.GleicheNr((string)e.Key, rfStrFil))
+					if (DBSatz.GleicheNr(e.Key.ToString(), rfStrFil))
 						for (int i = 0; i < vi.Length; i++)
 							vi[i] -= ((int[])e.Value)[i];
 			}

@@ -238,10 +238,14 @@ namespace TaldeVik
 		{
 			return Module1.d4goEof(this.m_pDateiObject->dat);
 		}
+		/// <summary>
+		/// False also once the object is released (a finalizer of the owning class may ask after
+		/// this one's has run).
+		/// </summary>
 		[return: MarshalAs(UnmanagedType.U1)]
 		public unsafe bool isValid()
 		{
-			return this.m_pDateiObject->dat != 0;
+			return this.m_pDateiObject != (CDateiObject*)0 && this.m_pDateiObject->dat != 0;
 		}
 		public unsafe int @lock(int recNum)
 		{

@@ -539,6 +539,11 @@ namespace MiroRo.Misc
                             if (m_strTrackingcode != null) { m_PKT_KOPF.Put("TRACKING", m_strTrackingcode); }
                             if (m_strVersender != null) { m_PKT_KOPF.Put("VERSENDER", m_strVersender); }
                             if (m_strFiliale != null) { m_PKT_KOPF.Put("FILIALE", m_strFiliale); }
+                            // The capture stamp that load reads back: date, time as HHMMSS and user.
+                            DateTime jetzt = DateTime.Now;
+                            m_PKT_KOPF.PutDatum("ERFDAT", jetzt);
+                            m_PKT_KOPF.Put("ERFZEIT", jetzt.ToString("HHmmss"));
+                            m_PKT_KOPF.Put("ERFBENUTZ", ((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetId());
                             m_PKT_KOPF.SchreibeAZ();
                             m_PKT_KOPF.unlock();
                             m_PKT_KOPF.flush();

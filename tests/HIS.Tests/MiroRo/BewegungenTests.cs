@@ -215,6 +215,7 @@ namespace HIS.Tests.MiroRo
 			string strDrucker = Path.Combine(m_strOrdner, "drucker");
 			Directory.CreateDirectory(Path.Combine(strDrucker, "Buero"));
 			File.WriteAllText(m_strDbf + "global.ini", "[WINDRUCK]\r\nDrucker=" + strDrucker + "\r\n");
+			Tabelle(AI_DruckBasis.getTmpDir(false) + "AUSW201", Felder("ALT:C20"), t => t.Put("ALT", "FRUEHERER-DRUCK"));
 			string strTmp = AI_DruckBasis.getTmpDir();
 			Tabelle(strTmp + "AUSW001", Felder("FILIALE:C3 UMSATZ:N10.2"), t => { t.Put("FILIALE", "001"); t.Put("UMSATZ", 1234.5); }, t => { t.Put("FILIALE", "002"); t.Put("UMSATZ", 99.9); });
 
@@ -226,6 +227,7 @@ namespace HIS.Tests.MiroRo
 			string strText = AI_PDF.getText(gedruckt[0]);
 			foreach (string s in new[] { "Umsatz je Filiale", "März 2025", "FILIALE", "UMSATZ", "001", "1234.50", "002", "99.90" })
 				Assert.Contains(s, strText);
+			Assert.DoesNotContain("FRUEHERER-DRUCK", strText);
 			Assert.False(AI_DruckBasis.druckeListe("Umsatz", "Tagesumsatz", "Keller", "H", strTmp, false));
 		}
 

@@ -47,15 +47,25 @@ namespace MiroRo.Drucken
 
 		/// <summary>
 		/// The workstation's temp folder for print data (TEMP in the workstation folder, made when
-		/// missing), with its closing separator. It is read anew on every call, so bRefresh changes
-		/// nothing.
+		/// missing), with its closing separator. bRefresh (getTmpDir() too) hands it out for a new
+		/// print: the AUSW* tables an earlier print left there are removed, since the engine
+		/// prints every AUSW table of the folder.
 		/// </summary>
 		public unsafe static string getTmpDir(bool bRefresh)
 		{
 			string strTmpDir = DBCode.GetARBEITSPLATZ() + "TEMP" + Path.DirectorySeparatorChar;
 			Directory.CreateDirectory(strTmpDir);
+			if (bRefresh)
+				foreach (string strAlt in Directory.GetFiles(strTmpDir, "*"))
+					if (Path.GetFileName(strAlt).StartsWith("AUSW", StringComparison.OrdinalIgnoreCase))
+						File.Delete(strAlt);
 			return strTmpDir;
 		}
+
+		/// <summary>
+		/// The change stamp AZ (4 bytes, the seconds since 1 Jan 1992) as the time it holds.
+		/// </summary>
+		private static string AZText(DBDatei db) => db.GetTrim("AZ") == "" ? "" : new DateTime(1992, 1, 1).AddSeconds(db.GetAZ()).ToString("dd.MM.yyyy HH:mm:ss", CultureInfo.InvariantCulture);
 
 		/// <summary>
 		/// The tables AUSW*.DBF of the temp folder, in name order, as the engine's data.
@@ -89,7 +99,7 @@ namespace MiroRo.Drucken
 						{
 							string strTyp;
 							db.GetFeldName(j, out strTyp);
-							z[j - 1] = strTyp == "D" ? db.GetDatum4(j) : db.GetTrim(j);
+							z[j - 1] = strTyp == "D" ? db.GetDatum4(j) : t.Spalten[j - 1] == "AZ" ? AZText(db) : db.GetTrim(j);
 						}
 						t.Zeilen.Add(z);
 					}

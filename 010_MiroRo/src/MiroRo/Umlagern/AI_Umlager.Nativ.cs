@@ -693,7 +693,8 @@ namespace MiroRo.Umlagern
 		/// <summary>
 		/// Writes the delivery-note (or invoice) lines of the transfers (keys IARTNR + VERSCHI_NR)
 		/// into AUSW001 of the emptied temp folder, with the quantities per size: the given ones,
-		/// else the positions' (requested for a request, else sent).
+		/// else the positions' (requested for a request, else sent). False when a key names no
+		/// transfer.
 		/// </summary>
 		private static bool SchreibeListe(IDictionary vMengen, bool bLieferschein, bool bErstdruck, out string strTmp)
 		{
@@ -713,7 +714,7 @@ namespace MiroRo.Umlagern
 				{
 					DBSatz kopf = Kopf((string)e.Key);
 					if (kopf == null)
-						continue;
+						return false;
 					string strFeldNr = bLieferschein ? "lief_nr" : "rech_nr", strFeldDat = bLieferschein ? "lief_dat" : "rech_dat";
 					if (kopf.GetTrim(strFeldNr, false) == "" || bErstdruck)
 					{

@@ -28,7 +28,7 @@ namespace MiroRo.IPC
 
             oArtikel = new Artikel.AI_Artikel();
             oArtikel.loadWithIArtNr(iartnr);
-            return oArtikel.getBestAll(filiale)[groesse];
+            return oArtikel.getBestAll(filiale)[groesse - 1];
         }
 
         /// <summary>

@@ -106,6 +106,11 @@ namespace HIS.Tests.MiroRo
 			Assert.Equal("001", b.Kasse);
 			Assert.Equal(-25, b.Betrag);
 			Assert.Equal("14.03.2025", b.Datum);
+
+			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11) }, t => t.Put("IARTNR", "000100"));
+			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 5), F("BGR2", 'N', 5), F("BGR3", 'N', 5), F("BGR4", 'N', 5) },
+				t => { t.Put("IARTNR", "000100"); t.Put("FILIALE", "001"); t.Put("BGR3", 3); t.Put("BGR4", 4); });
+			Assert.Equal(3, client.getBestand("001", "000100", 3));
 		}
 	}
 }

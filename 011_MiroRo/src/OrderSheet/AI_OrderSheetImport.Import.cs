@@ -220,12 +220,20 @@ namespace MiroRo.OrderSheet
         /// One price group per entry of the block Preisgruppen, numbered 1, 2 ... per client in
         /// the order of the sheet. A group reaches from the size after the client's previous
         /// group (the sheet's GroesseVon for the first) to its "Groesse Bis", a size text of the
-        /// article's size grid; the article spans GroesseVon to GroesseBis.
+        /// article's size grid; the article spans GroesseVon to GroesseBis, where the sheet gives
+        /// none the range its groups hold (GRANF/GREND, the same in each of them).
         /// </summary>
         private static void legePreiseAn(string strIArtNr, Dictionary<string, string> daten, Dictionary<string, List<Dictionary<string, string>>> bloecke, AI_Artikel artikel, int iSaison)
         {
             int iGrAnf = Zahl(daten, m_strDataKey_GroesseVon);
             int iGrEnd = Zahl(daten, m_strDataKey_GroesseBis);
+            if ((iGrAnf == 0 || iGrEnd == 0) && Block(bloecke, m_strDataKey_Preisgruppen).Count > 0)
+                using (AI_PreisGrp alt = new AI_PreisGrp(Wert(Block(bloecke, m_strDataKey_Preisgruppen)[0], m_strDataKey_Preisgruppen_HisID_Mandant), strIArtNr, 1))
+                    if (alt.IstPersistent)
+                    {
+                        iGrAnf = iGrAnf == 0 ? alt.getGrAnf() : iGrAnf;
+                        iGrEnd = iGrEnd == 0 ? alt.getGrEnd() : iGrEnd;
+                    }
             int iMwSt = 0;
             if (Zahl(daten, m_strDataKey_HisID_ArtikelArt) > 0)
                 using (AI_ArtikelArt art = AI_ArtikelArt.getObject(Zahl(daten, m_strDataKey_HisID_ArtikelArt)))

@@ -36,7 +36,8 @@ namespace HIS.Tests.MiroRo
 					F("PRAEMIE", 'N', 10, 2), F("MISCHEKB", 'N', 10, 2), F("MISCHEKN", 'N', 10, 2), F("KAT_NR", 'C', 20), F("PR_AKTIV", 'C', 3), F("WAEHRUNG", 'C', 3),
 					F("WAEHRKURS", 'N', 12, 6), F("WAEHRBET", 'N', 10, 2), F("WAEHRDAT", 'D', 8), F("MWST", 'N', 1), F("IST_EURO", 'C', 1) }).ToArray();
 			Tab("PREISGRP", preis);
-			Tab("MANPRGR", new[] { F("MANDANT", 'C', 2), F("MWAEHRUNG", 'C', 3) }.Concat(preis).ToArray());
+			Tab("MANPRGR", new[] { F("MANDANT", 'C', 2), F("MWAEHRUNG", 'C', 3) }.Concat(preis)
+				.Concat(new[] { "MVK1", "MVK2", "MVK3", "MEK_PREIS", "MRED_SKONT", "MMISCHEKB", "MMISCHEKN" }.Select(f => F(f, 'N', 10, 2))).ToArray());
 			Tab("WAEHRUNG", new[] { F("KURZ", 'C', 3), F("BEZEICH", 'C', 30), F("FAKTOR", 'N', 12, 6), F("DATUM", 'D', 8) });
 			Tab("MANDANT", new[] { F("NUMMER", 'C', 2), F("NAME", 'C', 30), F("WAEHRUNG", 'C', 3), F("HAUPTMANDA", 'C', 1) },
 				t => { t.Put("NUMMER", "01"); t.Put("WAEHRUNG", "EUR"); t.Put("HAUPTMANDA", "J"); });
@@ -62,8 +63,17 @@ namespace HIS.Tests.MiroRo
 			Assert.Equal(1, Zaehle("ARTIKEL", d => d.GetTrim("IARTNR") == strIArtNr && d.GetTrim("ARTIKEL_NR") == "12345678909" && d.GetTrim("LIEF_NR") == "F-77"
 				&& d.GetTrim("WARGRP") == "1210"));
 			Assert.Equal(1, Zaehle("MANPRGR", d => d.GetTrim("IARTNR") == strIArtNr && d.GetInt("GRVON") == 1 && d.GetInt("GRBIS") == 2 && d.GetDouble("VK1") == 119.95));
-			Assert.Equal(1, Zaehle("MANPRGR", d => d.GetTrim("IARTNR") == strIArtNr && d.GetInt("GRVON") == 3 && d.GetInt("GRBIS") == 4 && d.GetDouble("EK_PREIS") == 48.0));
+			Assert.Equal(1, Zaehle("MANPRGR", d => d.GetTrim("IARTNR") == strIArtNr && d.GetInt("GRVON") == 3 && d.GetInt("GRBIS") == 4 && d.GetDouble("EK_PREIS") == 48.0
+				&& d.GetDouble("MEK_PREIS") == 48.0 && d.GetDouble("MVK1") == 129.95));
 			Assert.NotEqual("", status[1].Fehler);
+
+			// a sheet without GroesseVon/GroesseBis updates the article's first group within its size range
+			File.WriteAllText(strDatei, "ArtikelNr=12345678909\r\n<Preisgruppen Start>\r\nHisID_Mandant=01\tGroesse Bis=37\tEK_Waehrung=EUR\tEK_BetragWaehrung=46,00\tVK_MandantWaehrung=119,95\r\n"
+				+ "<Preisgruppen Ende>\r\n", Encoding.GetEncoding(1252));
+			AI_OrderSheetImport.importOrderSheet(strDatei, ref status, ref wait);
+			Assert.Equal("", status[2].Fehler ?? "");
+			Assert.Equal(1, Zaehle("MANPRGR", d => d.GetTrim("IARTNR") == strIArtNr && d.GetInt("GRANF") == 1 && d.GetInt("GREND") == 4 && d.GetInt("GRVON") == 1
+				&& d.GetInt("GRBIS") == 2 && d.GetDouble("MEK_PREIS") == 46.0));
 		}
 	}
 }

@@ -2,6 +2,7 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Globalization;
+using System.Linq;
 using TaldeVik;
 using MiroRo.Basisdaten;
 using MiroRo.Misc;
@@ -138,12 +139,23 @@ namespace MiroRo.Artikel
 		public unsafe bool setWaehrBet(double dWaehrBet, bool bWrite) => Satz.Set("waehrbet", dWaehrBet, bWrite);
 		public unsafe bool setWaehrDat(System.DateTime dtDatum, bool bWrite) => Satz.Set("waehrdat", dtDatum, bWrite);
 		public unsafe bool setMwSt(int iMwStSatz, bool bWrite) => Satz.Set("mwst", iMwStSatz, bWrite);
-		public unsafe bool setEKPreis(double dEKPreis, bool bWrite) => Satz.Set("ek_preis", dEKPreis, bWrite);
-		public unsafe bool setRedSkonto(double dRedSkonto, bool bWrite) => Satz.Set("red_skonto", dRedSkonto, bWrite);
+		public unsafe bool setEKPreis(double dEKPreis, bool bWrite) => SetzePreis("ek_preis", "mek_preis", dEKPreis, bWrite);
+		public unsafe bool setRedSkonto(double dRedSkonto, bool bWrite) => SetzePreis("red_skonto", "mred_skont", dRedSkonto, bWrite);
 		public unsafe bool setRabatt(double dRabatt, bool bWrite) => Satz.Set("rabatt", dRabatt, bWrite);
-		public unsafe bool setVK1(double dVK1, bool bWrite) => Satz.Set("vk1", dVK1, bWrite);
-		public unsafe bool setVK2(double dVK2, bool bWrite) => Satz.Set("vk2", dVK2, bWrite);
-		public unsafe bool setVK3(double dVK3, bool bWrite) => Satz.Set("vk3", dVK3, bWrite);
+		public unsafe bool setVK1(double dVK1, bool bWrite) => SetzePreis("vk1", "mvk1", dVK1, bWrite);
+		public unsafe bool setVK2(double dVK2, bool bWrite) => SetzePreis("vk2", "mvk2", dVK2, bWrite);
+		public unsafe bool setVK3(double dVK3, bool bWrite) => SetzePreis("vk3", "mvk3", dVK3, bWrite);
+		/// <summary>
+		/// A client's group (MANPRGR) holds its prices in the client's currency in the M fields beside
+		/// the plain ones, and the valuation and the price protocol read those: a price set there is
+		/// kept in its M field too, where the table has one.
+		/// </summary>
+		private unsafe bool SetzePreis(string strFeld, string strMFeld, double d, bool bWrite)
+		{
+			if (Satz.Tabelle == "manprgr" && Satz.Felder.Contains(strMFeld, StringComparer.OrdinalIgnoreCase))
+				Satz.Set(strMFeld, d, false);
+			return Satz.Set(strFeld, d, bWrite);
+		}
 		public unsafe bool setPraemie(double p, bool bWrite) => Satz.Set("praemie", p, bWrite);
 		public unsafe bool setPrAktiv(string rfPrAktiv, bool bWrite) => Satz.Set("pr_aktiv", rfPrAktiv ?? "", bWrite);
 		public unsafe bool setRabTxt1(string strTxt, bool bWrite) => Satz.Set("rabtxt1", strTxt ?? "", bWrite);

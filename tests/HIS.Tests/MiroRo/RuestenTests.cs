@@ -31,9 +31,10 @@ namespace HIS.Tests.MiroRo
 			Tab("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("GROESS", 'N', 3), F("LAGERORT", 'C', 20) },
 				t => { t.Put("IARTNR", "000100"); t.Put("ARTIKEL_NR", "12345678901"); t.Put("GROESS", 7); },
 				t => { t.Put("IARTNR", "000200"); t.Put("ARTIKEL_NR", "12345678902"); t.Put("GROESS", 7); });
-			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4) },
-				t => { t.Put("GG", 7); t.Put("GR1", "38"); t.Put("GR2", "39"); t.Put("GR3", "40"); });
-			Tab("ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 5), F("BGR2", 'N', 5), F("BGR3", 'N', 5) },
+			// four sizes, as the other job tests have them (the size count is read once per process)
+			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4) },
+				t => { t.Put("GG", 7); t.Put("GR1", "38"); t.Put("GR2", "39"); t.Put("GR3", "40"); t.Put("GR4", "41"); });
+			Tab("ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 5), F("BGR2", 'N', 5), F("BGR3", 'N', 5), F("BGR4", 'N', 5) },
 				t => { t.Put("IARTNR", "000100"); t.Put("FILIALE", "001"); t.Put("BGR2", 5); t.Put("BGR3", 5); },
 				t => { t.Put("IARTNR", "000200"); t.Put("FILIALE", "001"); t.Put("BGR3", 4); });
 			Tab("ART_LAGR", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("ETAGE", 'C', 2), F("GANG", 'C', 2), F("REGAL", 'C', 2), F("FACH", 'C', 2),

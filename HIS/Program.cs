@@ -135,7 +135,7 @@ namespace HIS
 						Console.WriteLine(frm.ShowDialog());
 					return 0;
 				case "DRUCKOPTIONEN":
-					Application.Run(new HisGui.Drucken.frmDruckOptionen(Arg(a, 0, DBCode.GetSCHUH() + "LISTEN")));
+					Application.Run(new HisGui.Drucken.frmDruckOptionen(Arg(a, 0, "ProzentCoupon")));
 					return 0;
 				case "FTPEINSTELLUNGEN":
 					using (HisGui.FTP.frmFTPEinstellungen frm = new HisGui.FTP.frmFTPEinstellungen())

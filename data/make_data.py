@@ -1091,6 +1091,11 @@ for _t, _f in {
 }.items():
     TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
 
+# issue 38: the print stand-in's lists and printers (README, stubs/WinDruck), so the print options have a
+# layout and a printer to choose: <N_SCHUH>LISTEN/<list>/<list>.lst (empty: not interpreted), <N_USER>DRUCKER/<printer>/
+LISTS = ["ProzentCoupon", "FehlerprotokollUmsatz"]
+PRINTERS = ["Buero"]
+
 
 def mem_file(path, variables):
     out = bytearray()
@@ -1144,6 +1149,11 @@ def main(target):
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
     for name, (fields, records) in TABLES.items():
         dbf_file(os.path.join(target, FOLDERS["N_DBF"], name + ".DBF"), fields, records)
+    for name in LISTS:
+        os.makedirs(os.path.join(target, FOLDERS["N_SCHUH"], "LISTEN", name), exist_ok=True)
+        open(os.path.join(target, FOLDERS["N_SCHUH"], "LISTEN", name, name + ".lst"), "w").close()
+    for name in PRINTERS:
+        os.makedirs(os.path.join(target, FOLDERS["N_USER"], "DRUCKER", name), exist_ok=True)
 
 
 if __name__ == "__main__":

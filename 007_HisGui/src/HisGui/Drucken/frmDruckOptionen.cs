@@ -333,9 +333,8 @@ namespace HisGui.Drucken
 			iIndex = 0;
 			iIndex1 = -1;
 			lbDrucker.Items.Clear();
-			// Printer names are copied into an array so they can be sorted before listing.
-			String[] sPrinters = new String[PrinterSettings.InstalledPrinters.Count];
-			PrinterSettings.InstalledPrinters.CopyTo(sPrinters, 0);
+			// The printers the print engine prints on, sorted before listing.
+			String[] sPrinters = MiroRo.Drucken.AI_DruckBasis.getDrucker();
 			Array.Sort(sPrinters);
 			foreach (String dmy in sPrinters)
 			{

@@ -183,6 +183,14 @@ namespace MiroRo.Drucken
 		}
 
 		/// <summary>
+		/// The printers the engine prints on (the folders of the printers' folder), in name order.
+		/// </summary>
+		public static string[] getDrucker()
+		{
+			return WinDruck.Druckdienst.Drucker(DruckerOrdner);
+		}
+
+		/// <summary>
 		/// Prints the PDF on the printer (empty: the default printer), or with bVorschau shows it.
 		/// </summary>
 		public unsafe static bool druckePDF(string strPDF, string strDrucker, bool bVorschau)

@@ -34,7 +34,7 @@ namespace HIS
 			foreach (string strArg in args)
 			{
 				if (strArg.ToUpper().StartsWith("/USER="))
-					int.TryParse(strArg.Substring(6), out iBenutzer);
+					iBenutzer = int.TryParse(strArg.Substring(6), out int i) ? i : -1;
 				else
 					listArgumente.Add(strArg);
 			}
@@ -111,8 +111,14 @@ namespace HIS
 				case "KUNDENFILTER":
 					{
 						MiroRo.Gutschein_KundenFilter oFilter = new MiroRo.Gutschein_KundenFilter(strMandant, DBCode.GetUSER() + "HISGUT.INI");
+						oFilter.leseINI("Kundenfilter" + strMandant);
 						using (HisGui.Gutschein.frmKundenfilter frm = new HisGui.Gutschein.frmKundenfilter(ref oFilter))
-							Console.WriteLine(frm.ShowDialog());
+						{
+							DialogResult dr = frm.ShowDialog();
+							if (dr == DialogResult.OK)
+								oFilter.schreibeINI("Kundenfilter" + strMandant);
+							Console.WriteLine(dr);
+						}
 						return 0;
 					}
 				case "MOBILEAPP":

@@ -132,16 +132,22 @@ namespace LanlaZo
       zeigeGeraet();
     }
 
+    /// <summary>
+    /// The master data to the device's folder, or with FTP chosen for them (PPCFolderOrFTP) from
+    /// the folder PPC/Stammdaten of the workstation folder to that FTP server.
+    /// </summary>
     private void BtnStammdaten_Click(object sender, EventArgs e)
     {
-      if (Geraet.Length == 0 && !Module1.MyFolderBrowserDialog(this, "Verzeichnis des Handhelds", true, PPCInventurMain.s_rfStrKey_PPC_DVZ_PPC))
+      PPCFTP ftp = PPCFTP.istGewaehlt(false) ? new PPCFTP(false) : null;
+      if (ftp == null && Geraet.Length == 0 && !Module1.MyFolderBrowserDialog(this, "Verzeichnis des Handhelds", true, PPCInventurMain.s_rfStrKey_PPC_DVZ_PPC))
         return;
       zeigeGeraet();
+      string strZiel = ftp == null ? Geraet : Directory.CreateDirectory(Path.Combine(DBCode.GetARBEITSPLATZ() + "PPC", "Stammdaten")).FullName;
       using (DatenExport export = new DatenExport())
       {
         m_LblStatus.Text = "Stammdaten werden erzeugt ...";
-        if (export.erzeugeUpdates(this) && export.kopiereDateien(this, Geraet))
-          m_LblStatus.Text = "Stammdaten übertragen nach " + Geraet;
+        if (export.erzeugeUpdates(this) && export.kopiereDateien(this, strZiel) && (ftp == null || ftp.sende(Directory.GetFiles(strZiel))))
+          m_LblStatus.Text = "Stammdaten übertragen nach " + (ftp == null ? Geraet : ftp.Server);
         else
           m_LblStatus.Text = "Stammdaten nicht übertragen";
       }

@@ -27,10 +27,24 @@ namespace LanlaZo.Umlagern
 
     /// <summary>
     /// Imports the transfers of the device folder ([LanlaZo] DVZ_PPC of the workstation's global
-    /// INI); with bLoeschen the device's file is deleted once they are imported.
+    /// INI); with bLoeschen the device's file is deleted once they are imported. With FTP chosen
+    /// for the device's data (PPCFolderOrFTP) the file is fetched from that FTP server into the
+    /// folder PPC/Handheld of the workstation folder and imported from there (-1 as well when the
+    /// server is not reached); with bLoeschen the server's file is deleted.
     /// </summary>
     public int importUmlagerdaten(object rfUmlagerMain, bool bLoeschen)
     {
+      if (PPCFTP.istGewaehlt(true))
+      {
+        PPCFTP ftp = new PPCFTP(true);
+        string strFTPOrdner = Directory.CreateDirectory(Path.Combine(DBCode.GetARBEITSPLATZ() + "PPC", "Handheld")).FullName;
+        foreach (string strDatei in Directory.GetFiles(strFTPOrdner))
+          File.Delete(strDatei);
+        int iRet = ftp.hole(s_rfStrDateiPPC, strFTPOrdner) ? importUmlagerdaten(rfUmlagerMain, strFTPOrdner, false) : -1;
+        if (iRet >= 0 && bLoeschen)
+          ftp.loesche(s_rfStrDateiPPC);
+        return iRet;
+      }
       string strOrdner = MiroRo.MiroRoNET.GetIniArbGlobal(PPCInventurMain.s_rfStrSectionPPC, PPCInventurMain.s_rfStrKey_PPC_DVZ_PPC, "");
       return importUmlagerdaten(rfUmlagerMain, strOrdner, bLoeschen);
     }

@@ -1,17 +1,22 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Windows.Forms;
+using global::HisGui.FTP;
 using global::LanlaZo;
 using global::LanlaZo.Inventur;
 using global::LanlaZo.Umlagern;
 using global::MiroRo.Filter;
 using global::MiroRo.Inventur;
+using global::MiroRo;
 using global::MiroRo.Misc;
 using Infragistics.Win.UltraWinGrid;
 using TaldeVik;
 using Xunit;
+using HIS.Tests.HisGui;
 using static HIS.Tests.TestDaten;
 
 namespace HIS.Tests.LanlaZo
@@ -82,13 +87,18 @@ namespace HIS.Tests.LanlaZo
 		private static void Klicke(object o, string strHandler) =>
 			o.GetType().GetMethod(strHandler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(o, new object[] { null, EventArgs.Empty });
 
-		[Fact]
-		public void StammdatenWerdenInsVerzeichnisDesHandheldsKopiert()
+		private void Stammdaten()
 		{
 			Tabelle(m_strDbf + "LIEFERER", new[] { F("NUMMER", 'N', 5), F("NAME1", 'C', 30) }, t => { t.Put("NUMMER", 123); t.Put("NAME1", "Schuhfabrik"); });
 			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("VK1", 'N', 10, 2) },
 				t => { t.Put("IARTNR", "000100"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("VK1", 89.95); });
 			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333931"); });
+		}
+
+		[Fact]
+		public void StammdatenWerdenInsVerzeichnisDesHandheldsKopiert()
+		{
+			Stammdaten();
 			using (LanlaZoMainForm form = new LanlaZoMainForm())
 			using (DatenExport export = new DatenExport())
 			{
@@ -216,6 +226,93 @@ namespace HIS.Tests.LanlaZo
 			Assert.Equal(3, Bestand("002", 2));
 			Assert.Equal(new List<string> { "UM" }, Werte(m_strDbf + "WV_KOPF", "ART"));
 			Assert.Equal(new List<string> { DateTime.Today.ToString("yyyyMMdd") }, Werte(m_strDbf + "PPCINV", "BUCHDAT"));
+		}
+
+		/// <summary>
+		/// The main form's folder-or-FTP dialog (L4, the button strKnopf): FTP chosen and its access
+		/// entered in the FTP settings: anonymous on 127.0.0.1, passive, remote folder /handheld/.
+		/// </summary>
+		private static void WaehleFtp(LanlaZoMainForm form, string strKnopf, int iPort)
+		{
+			Bediener.Bediene(f => f is PPCFolderOrFTP, f =>
+			{
+				Bediener.Control<RadioButton>(f, "m_radioButtonFTP").Checked = true;
+				Bediener.Bediene(g => g is frmFTPEinstellungen, g =>
+				{
+					Bediener.Control<TextBox>(g, "txtServer").Text = "127.0.0.1";
+					Bediener.Control<TextBox>(g, "txtAnmeldename").Text = "anonymous";
+					Bediener.Control<TextBox>(g, "txtPasswort").Text = "his@";
+					Bediener.Control<TextBox>(g, "txtPort").Text = iPort.ToString();
+					Bediener.Control<TextBox>(g, "txtVerzeichnis1").Text = "/handheld/";
+					Bediener.Control<CheckBox>(g, "chkPassiv").Checked = true;
+					Bediener.Control<Button>(g, "btnOK").PerformClick();
+				});
+				Bediener.Control<Button>(f, "m_BtnFTP").PerformClick();
+				Bediener.Control<Button>(f, "m_BtnOK").PerformClick();
+			});
+			Klicke(form, strKnopf);
+		}
+
+		[Fact]
+		public void MitFtpGehenStammdatenAufDenServerUndUmlagerungenKommenVonIhm()
+		{
+			Stammdaten();
+			Transfertabellen();
+			// Debian's vsftpd on 127.0.0.1 as the handheld's FTP server: anonymous, writing into /handheld
+			string strRoot = Path.Combine(m_strOrdner, "ftp"), strLeer = Path.Combine(m_strOrdner, "leer"), strServer = Path.Combine(strRoot, "handheld");
+			Directory.CreateDirectory(strServer);
+			Directory.CreateDirectory(strLeer);
+			Process.Start("chown", "ftp \"" + strServer + "\"").WaitForExit();
+			int iPort = FreierPort();
+			string strConf = Path.Combine(m_strOrdner, "vsftpd.conf");
+			File.WriteAllText(strConf, string.Join("\n", "listen=YES", "listen_ipv6=NO", "listen_address=127.0.0.1", "listen_port=" + iPort,
+				"background=NO", "anonymous_enable=YES", "local_enable=NO", "no_anon_password=YES", "anon_root=" + strRoot, "write_enable=YES",
+				"anon_upload_enable=YES", "anon_other_write_enable=YES", "anon_umask=022", "secure_chroot_dir=" + strLeer, "pasv_enable=YES",
+				"pasv_address=127.0.0.1", "pasv_min_port=25050", "pasv_max_port=25059", "seccomp_sandbox=NO", "xferlog_enable=NO", "connect_from_port_20=NO", ""));
+			AI_FTP.setShowErrorMsg(false);
+			using (Process ftp = Process.Start(new ProcessStartInfo("/usr/sbin/vsftpd", strConf) { UseShellExecute = false, RedirectStandardError = true }))
+			{
+				try
+				{
+					for (int i = 0; i < 100 && !Lauscht(iPort); i++)
+						System.Threading.Thread.Sleep(100);
+					using (LanlaZoMainForm form = new LanlaZoMainForm())
+					{
+						form.Show();
+						WaehleFtp(form, "BtnImportStammdaten_Click", iPort);
+						Klicke(form, "BtnStammdaten_Click");
+						WaehleFtp(form, "BtnExportAufnahmen_Click", iPort);
+					}
+					string[] vstrAufDemServer = Directory.GetFiles(strServer).Select(Path.GetFileName).ToArray();
+					Assert.Equal(23, vstrAufDemServer.Length);
+					Assert.Contains("artikel.dat", vstrAufDemServer);
+					Assert.Equal(new List<string> { "000100", "000200" }, Werte(Path.Combine(strServer, "artikel.dat"), "IARTNR"));
+					Assert.Empty(Directory.GetFiles(m_strGeraet));
+
+					File.WriteAllLines(Path.Combine(strServer, "UMLAGER.TXT"), new[] { "001;002;100;2;3;20250310;091500" });
+					using (PPCUmlagerMain form = new PPCUmlagerMain())
+					{
+						form.Show();
+						PPCUmlager umlager = Feld<PPCUmlager>(form, "m_rfUmlager");
+						umlager.refreshDataSetTables();
+						Assert.Equal(1, umlager.importUmlagerdaten(form, true));
+					}
+					Assert.False(File.Exists(Path.Combine(strServer, "UMLAGER.TXT")));
+					Assert.Equal(new List<string> { "002" }, Werte(m_strDbf + "PPCINV", "ANFIL"));
+				}
+				finally
+				{
+					AI_FTP.setShowErrorMsg(true);
+					ftp.Kill();
+					ftp.WaitForExit(5000);
+				}
+			}
+		}
+
+		private static bool Lauscht(int iPort)
+		{
+			try { using (new System.Net.Sockets.TcpClient("127.0.0.1", iPort)) return true; }
+			catch (System.Net.Sockets.SocketException) { return false; }
 		}
 
 		[Fact]

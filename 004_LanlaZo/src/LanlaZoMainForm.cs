@@ -44,7 +44,7 @@ namespace LanlaZo
       foreach (string strArg in args)
       {
         if (strArg.ToUpper().StartsWith("/USER="))
-          int.TryParse(strArg.Substring(6), out iBenutzer);
+          iBenutzer = int.TryParse(strArg.Substring(6), out int i) ? i : -1;
       }
       if (!USR_HisMandant.Exemplar().Init(iBenutzer))
       {

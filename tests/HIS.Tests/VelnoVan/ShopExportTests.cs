@@ -27,7 +27,6 @@ namespace HIS.Tests.VelnoVan
             Dictionary<string, string> shop = new Dictionary<string, string> { { "AktivExport", "1" }, { "AustauschNetz", "1" }, { "NetzPfad", m_strNetz } };
             foreach (KeyValuePair<string, string> kv in einstellungen) shop[kv.Key] = kv.Value;
             Ini(Path.Combine(m_strOrdner, "HisIShop.ini"), new Dictionary<string, Dictionary<string, string>> { { "HISSHOP_001", shop } });
-            Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> { { "ISMaxArtikel", "100" } } } });
             DBMem.SetMemInt("SYSTEM.MEM", "P_ISWARGRP", 4);
             ZweiPumps();
             Satz("ISHOP", "ISHOPNR", "001", "FILIALE", "001", "KURZ", "WEB", "NAME1", "Webshop");
@@ -64,6 +63,22 @@ namespace HIS.Tests.VelnoVan
             string strUpdate = Directory.GetFiles(m_strNetz, "HisExport_001_*.xml").Single();
             Assert.Equal(new[] { "10000000002:Pumps Lack" }, XDocument.Load(strUpdate).Descendants("Artikel").Select(a =>
                 (string)a.Element("ArtikelNr") + ":" + (string)a.Element("Fabrikbezeichnung")).ToArray());
+        }
+
+        /// <summary>
+        /// The Renmebex CSV export is guarded by the licensed number of articles; none is licensed
+        /// and a key in the global INI does not raise it.
+        /// </summary>
+        [Fact]
+        public void RenmebexCSVExportEndetAnDerLizenz()
+        {
+            Shop(new Dictionary<string, string> { { "CSV_Renmebex", "1" } });
+            Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> { { "ISMaxArtikel", "100" } } } });
+
+            Assert.Equal(0, Export(0));
+
+            Assert.Contains("Die maximale Anzahl ( Lizenz: 0 ) wurde um 2 Artikel überschritten!", Protokoll());
+            Assert.Empty(Directory.GetFiles(m_strOrdner, "HisExport_001*", SearchOption.AllDirectories));
         }
 
         [Fact]

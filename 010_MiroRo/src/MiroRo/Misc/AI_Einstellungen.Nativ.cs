@@ -228,7 +228,11 @@ namespace MiroRo.Misc
 		public unsafe int AI_Einstellungen_getISWargrpLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => DBMem.GetMemInt("SYSTEM.MEM", "P_ISWARGRP");
 		public unsafe int AI_Einstellungen_getISFarbeLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => IniInt("ISFarbeLen");
 		public unsafe int AI_Einstellungen_getISMaterialLen(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => IniInt("ISMaterialLen");
-		public unsafe int AI_Einstellungen_getISMaxArtikel(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => IniInt("ISMaxArtikel");
+		/// <summary>
+		/// The shop exports' licensed number of articles. Nothing shows where the licence keeps it,
+		/// so none is licensed and no setting raises it: the licence check refuses.
+		/// </summary>
+		public unsafe int AI_Einstellungen_getISMaxArtikel(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => 0;
 		public unsafe bool AI_Einstellungen_getDispoDatum(CAI_Einstellungen* m_pEinstellungen, bool bRefresh) => IniBool("DispoDatum");
 		/// <summary>
 		/// The standard VAT rate: K_SVER of KALK.MEM (0 when it is missing).

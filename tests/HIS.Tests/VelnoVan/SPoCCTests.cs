@@ -83,13 +83,41 @@ namespace HIS.Tests.VelnoVan
             }
         }
 
+        /// <summary>
+        /// A refused article transfer is reported and nothing is marked as sent, so the next update
+        /// run sends the articles again.
+        /// </summary>
+        [Fact]
+        public void AbgelehnteArtikelBleibenUngesendet()
+        {
+            using (SPoCCServer server = new SPoCCServer())
+            {
+                server.Load(JObject.FromObject(new { users = new Dictionary<string, string> { { "his", "geheim" } } }));
+                Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> {
+                    { "SPoCCBaseURL", server.Url }, { "SPoCCUserToken", Token("his", "falsch") }, { "SPoCCRetailerID", "4711" } } } });
+                Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+                ZweiPumps(true);
+
+                using (AI_SPoCCExport export = new AI_SPoCCExport(true))
+                    Assert.Equal(-1, export.Uebertragung_Artikeldaten(false, true, true, true, ""));
+
+                Assert.Null(server.Daten("4711", "articleData"));
+                Assert.Contains("Uebertragung 2 Artikel-Stammdaten: FEHLER", Protokoll());
+                using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei("SPOCCART"))
+                {
+                    t.HISTop();
+                    Assert.True(t.eof());
+                }
+            }
+        }
+
         [Fact]
         public void AbgelehnterTokenUebertraegtNichts()
         {
             using (SPoCCServer server = Server("falsch"))
             {
                 using (AI_SPoCCExport export = new AI_SPoCCExport(true))
-                    export.UebertragungStammdaten("");
+                    Assert.Equal(-1, export.UebertragungStammdaten(""));
 
                 Assert.Null(server.Daten("4711", "storeData"));
                 Assert.Contains("Uebertragung 2 Filialen: FEHLER", Protokoll());

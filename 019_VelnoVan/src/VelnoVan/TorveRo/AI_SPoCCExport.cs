@@ -343,17 +343,17 @@ namespace VelnoVan.TorveRo
                     return -1;
                 }
 
-                if (bFilialen)
-                    UebertragungStammdaten_Filialen(strDebugDatei);
+                if (bFilialen && UebertragungStammdaten_Filialen(strDebugDatei) < 0)
+                    iAnzahl = -1;
 
-                if (bHersteller)
-                    UebertragungStammdaten_Hersteller(strDebugDatei);
+                if (bHersteller && UebertragungStammdaten_Hersteller(strDebugDatei) < 0)
+                    iAnzahl = -1;
 
-                if (bMitarbeiter)
-                    UebertragungStammdaten_Mitarbeiter(strDebugDatei);
+                if (bMitarbeiter && UebertragungStammdaten_Mitarbeiter(strDebugDatei) < 0)
+                    iAnzahl = -1;
 
-                if (bWarengruppen)
-                    UebertragungStammdaten_Warengruppen(strDebugDatei);
+                if (bWarengruppen && UebertragungStammdaten_Warengruppen(strDebugDatei) < 0)
+                    iAnzahl = -1;
 
                 DBCode.Write_Prot(String.Format("ENDE - Uebertragung Stammdaten"), strDebugDatei, true);
 
@@ -498,6 +498,7 @@ namespace VelnoVan.TorveRo
                 }
                 else
                 {
+                    iAnzahl = -1;
                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Filialen: FEHLER\r\n{1}"
                             , listStoreCreateUpdate.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -588,6 +589,7 @@ namespace VelnoVan.TorveRo
                 }
                 else
                 {
+                    iAnzahl = -1;
                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Hersteller: FEHLER\r\n{1}",
                             listSupplierCreateUpdate.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -669,6 +671,7 @@ namespace VelnoVan.TorveRo
                 }
                 else
                 {
+                    iAnzahl = -1;
                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Mitarbeiter: FEHLER\r\n{1}",
                             oAssistantPostReqRetailer.assistants.Length, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -800,6 +803,7 @@ namespace VelnoVan.TorveRo
                 }
                 else
                 {
+                    iAnzahl = -1;
                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Warengruppen: FEHLER\r\n{1}",
                             listProductGroup.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1220,14 +1224,14 @@ namespace VelnoVan.TorveRo
                             if (listPostArticleReqBody.Count > 0)
                             {
                                 oResult = null;
-                                // Uebertragung_Artikeldaten_Artikel_POST always returns 0, so
-                                // master data batches are always logged as OK.
-                                if (Uebertragung_Artikeldaten_Artikel_POST(listPostArticleReqBody, ref oResult) >= 0)
+                                if (Uebertragung_Artikeldaten_Artikel_POST(listPostArticleReqBody, ref oResult) > 0)
                                 {
                                     DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Stammdaten: OK", listPostArticleReqBody.Count), strDebugDatei, true);
                                 }
                                 else
                                 {
+                                    iAnzahl = -1;
+                                    listSPOCCART_IArtNr_Stammdaten.Clear();
                                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Stammdaten: FEHLER\r\n{1}"
                                             , listPostArticleReqBody.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1242,12 +1246,14 @@ namespace VelnoVan.TorveRo
                             if (listStockdata.Count > 0)
                             {
                                 oResult = null;
-                                if (Uebertragung_Artikeldaten_Bestaende_POST(listStockdata, ref oResult) >= 0)
+                                if (Uebertragung_Artikeldaten_Bestaende_POST(listStockdata, ref oResult) > 0)
                                 {
                                     DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Bestandsdaten: OK", listStockdata.Count), strDebugDatei, true);
                                 }
                                 else
                                 {
+                                    iAnzahl = -1;
+                                    listSPOCCART_IArtNr_Bestand.Clear();
                                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Bestandsdaten: FEHLER\r\n{1}"
                                             , listStockdata.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1262,12 +1268,14 @@ namespace VelnoVan.TorveRo
                             if (listPricedata.Count > 0)
                             {
                                 oResult = null;
-                                if (Uebertragung_Artikeldaten_Preise_POST(listPricedata, ref oResult) >= 0)
+                                if (Uebertragung_Artikeldaten_Preise_POST(listPricedata, ref oResult) > 0)
                                 {
                                     DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Preisdaten: OK", listPricedata.Count), strDebugDatei, true);
                                 }
                                 else
                                 {
+                                    iAnzahl = -1;
+                                    listSPOCCART_IArtNr_Preis.Clear();
                                     if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                         DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Preisdaten: FEHLER\r\n{1}"
                                             , listPricedata.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1278,9 +1286,7 @@ namespace VelnoVan.TorveRo
                                 listPricedata.Clear();
                             }
 
-                            // Export timestamps are written after every flush, whether the POST
-                            // succeeded or failed. A failed batch is therefore marked as exported
-                            // and will not be picked up again by the update check.
+                            // Export timestamps are written after every flush for what was sent.
                             setzeFlagsSPOCCART(ref m_SPOCCART,
                                 ref listSPOCCART_IArtNr_Stammdaten, ref listSPOCCART_IArtNr_Bestand, ref listSPOCCART_IArtNr_Preis);
                         }
@@ -1290,12 +1296,14 @@ namespace VelnoVan.TorveRo
                     if (listPostArticleReqBody.Count > 0)
                     {
                         oResult = null;
-                        if (Uebertragung_Artikeldaten_Artikel_POST(listPostArticleReqBody, ref oResult) >= 0)
+                        if (Uebertragung_Artikeldaten_Artikel_POST(listPostArticleReqBody, ref oResult) > 0)
                         {
                             DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Stammdaten: OK", listPostArticleReqBody.Count), strDebugDatei, true);
                         }
                         else
                         {
+                            iAnzahl = -1;
+                            listSPOCCART_IArtNr_Stammdaten.Clear();
                             if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                 DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Stammdaten: FEHLER\r\n{1}"
                                     , listPostArticleReqBody.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1309,12 +1317,14 @@ namespace VelnoVan.TorveRo
                     if (listStockdata.Count > 0)
                     {
                         oResult = null;
-                        if (Uebertragung_Artikeldaten_Bestaende_POST(listStockdata, ref oResult) >= 0)
+                        if (Uebertragung_Artikeldaten_Bestaende_POST(listStockdata, ref oResult) > 0)
                         {
                             DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Bestandsdaten: OK", listStockdata.Count), strDebugDatei, true);
                         }
                         else
                         {
+                            iAnzahl = -1;
+                            listSPOCCART_IArtNr_Bestand.Clear();
                             if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                 DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Bestandsdaten: FEHLER\r\n{1}"
                                     , listStockdata.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1328,12 +1338,14 @@ namespace VelnoVan.TorveRo
                     if (listPricedata.Count > 0)
                     {
                         oResult = null;
-                        if (Uebertragung_Artikeldaten_Preise_POST(listPricedata, ref oResult) >= 0)
+                        if (Uebertragung_Artikeldaten_Preise_POST(listPricedata, ref oResult) > 0)
                         {
                             DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Preisdaten: OK", listPricedata.Count), strDebugDatei, true);
                         }
                         else
                         {
+                            iAnzahl = -1;
+                            listSPOCCART_IArtNr_Preis.Clear();
                             if (m_oSPoCCExport_Settings.ExecuteRequests_POST)
                                 DBCode.Write_Prot(String.Format("  Uebertragung {0} Artikel-Preisdaten: FEHLER\r\n{1}"
                                     , listPricedata.Count, (oResult != null ? oResult.getProtText() : "<NULL>")), strDebugDatei, true);
@@ -1349,10 +1361,13 @@ namespace VelnoVan.TorveRo
                 }
 
                 // All three timestamps move to the run start, even when only some data kinds were
-                // selected or articles were filtered by update lists.
-                AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Artikel(m_dtTimeStampStart, "");
-                AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Bestand(m_dtTimeStampStart, "");
-                AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Preis(m_dtTimeStampStart, "");
+                // selected or articles were filtered by update lists; not when a batch was not sent.
+                if (iAnzahl == 0)
+                {
+                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Artikel(m_dtTimeStampStart, "");
+                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Bestand(m_dtTimeStampStart, "");
+                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Preis(m_dtTimeStampStart, "");
+                }
 
                 oWF.Close();
                 oWF.Dispose();
@@ -1762,7 +1777,8 @@ namespace VelnoVan.TorveRo
         {
             int iAnzahl = 0;
 
-            m_oSPoCCWebService.SPoCC_GlobalStock_articleData_POST(listArticle, ref oResult);
+            if (m_oSPoCCWebService.SPoCC_GlobalStock_articleData_POST(listArticle, ref oResult))
+                iAnzahl = listArticle.Count;
 
             return iAnzahl;
         }

@@ -4,8 +4,9 @@ and the empty tables the update programs (001 SysaZo, 018 QuabeTraUpdate) open.
 
     python3 make_data.py [target folder]     (default: the folder of this script)
 
-Layout (paths in netz.mem are relative: start the programs from the target folder):
-    netz.mem            N_DBF=DBF/  N_USER=DBF/USER/  N_MEMO=DBF/MEMO/  N_SCHUH=DBF/SCHUH/
+Layout (paths in netz.mem are relative: start the programs from the target folder, which is
+their own folder N_SCHUH):
+    netz.mem            N_DBF=DBF/  N_USER=DBF/USER/  N_MEMO=DBF/MEMO/  N_SCHUH=./
                         N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
@@ -15,7 +16,7 @@ import os
 import struct
 import sys
 
-FOLDERS = {"N_DBF": "DBF/", "N_USER": "DBF/USER/", "N_MEMO": "DBF/MEMO/", "N_SCHUH": "DBF/SCHUH/",
+FOLDERS = {"N_DBF": "DBF/", "N_USER": "DBF/USER/", "N_MEMO": "DBF/MEMO/", "N_SCHUH": "./",
            "N_BILDER": "DBF/BILDER/", "N_ARBPLATZ": "DBF/ARBPLATZ/"}
 
 # .MEM variables: name -> value (str: C, bool: L, int/float: N)

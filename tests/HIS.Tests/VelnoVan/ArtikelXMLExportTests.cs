@@ -73,9 +73,6 @@ namespace HIS.Tests.VelnoVan
                 { "FTPVerzeichnis", "/upload" }, { "FTPDatenVerzeichnis", "daten" } } } });
             Directory.CreateDirectory(Path.Combine(m_strOrdner, "ftp", "upload", "daten"));
             System.Diagnostics.Process.Start("chown", "ftp \"" + Path.Combine(m_strOrdner, "ftp", "upload", "daten") + "\"").WaitForExit();
-            // The file is written to the working directory and sent from the program folder (N_SCHUH).
-            File.Copy(Path.Combine(m_strOrdner, "netz.mem"), Path.Combine(m_strDbf, "netz.mem"));
-            System.Environment.CurrentDirectory = m_strDbf;
 
             Assert.Equal(1, new AI_ZenmevelXMLExport(true).schreibeGesamteArtikelToXML(strIni));
 

@@ -22,7 +22,7 @@ namespace VelnoVan
         public AI_VelnoVan()
         {
             // All export files go below the XML folder of the database directory.
-            m_strXMLPfad = DBCode.GetDBF() + "XML\\";
+            m_strXMLPfad = DBCode.GetDBF() + "XML" + Path.DirectorySeparatorChar;
             
             // The number of size slots per file comes from the settings and replaces the default
             // of 19.
@@ -525,7 +525,7 @@ namespace VelnoVan
 
             // The subfolder is created on demand, so the first article of a new three-character
             // prefix creates its folder.
-            string strXMLPath = m_strXMLPfad + strIArtNr.Substring(0, 3) + "\\";
+            string strXMLPath = m_strXMLPfad + strIArtNr.Substring(0, 3) + Path.DirectorySeparatorChar;
 
             if (!Directory.Exists(strXMLPath))
                 Directory.CreateDirectory(strXMLPath);

@@ -574,14 +574,14 @@ namespace WelbeRen
                 DBCode.Write_Prot(string.Format("Es wurde kein Importverzeichnis für Firma {0} gefunden!", strUebergabeFirma), m_strORProtokoll, true);
                 return -1;
             }
-            strBilder_Ingested = strImportVerzeichnis + @"\Bilder\";
+            strBilder_Ingested = strImportVerzeichnis + Path.DirectorySeparatorChar + "Bilder" + Path.DirectorySeparatorChar;
 
             SortedList<string, List<string>> listMapping = getBilderMapping(strIniDatei, strUebergabeFirma);
-            if (!Directory.Exists(strBilder_Ingested + @"\sich\"))
+            if (!Directory.Exists(strBilder_Ingested + Path.DirectorySeparatorChar + "sich" + Path.DirectorySeparatorChar))
             {
                 try
                 {
-                    Directory.CreateDirectory(strBilder_Ingested + @"\sich\");
+                    Directory.CreateDirectory(strBilder_Ingested + Path.DirectorySeparatorChar + "sich" + Path.DirectorySeparatorChar);
                 }
                 catch (Exception e)
                 {
@@ -634,10 +634,10 @@ namespace WelbeRen
                                 // internal article number, so an article number shorter than 3
                                 // characters makes Substring throw.
                                 string strBilderTarget = strBILDER + strIArtNr.Substring(0, 3);
-                                string strBilderTargetIArtNr = strBilderTarget + @"\" + strIArtNr;
+                                string strBilderTargetIArtNr = strBilderTarget + Path.DirectorySeparatorChar + strIArtNr;
                                 // A backup copy goes to "sich" before the picture is moved or
                                 // deleted.
-                                File.Copy(listFileInfo_Bilder[i].FullName, strBilder_Ingested + @"sich\" + listFileInfo_Bilder[i].Name, true);
+                                File.Copy(listFileInfo_Bilder[i].FullName, strBilder_Ingested + "sich" + Path.DirectorySeparatorChar + listFileInfo_Bilder[i].Name, true);
 
                                 if (listMapping.Count > 0)
                                 {
@@ -661,7 +661,7 @@ namespace WelbeRen
                                                 strTarget_Filename = string.Format(@"{0}_{1}.JPG", strIArtNr, strBilderEmpfaenger_Neu);
                                                 strBilderTarget_temp = strBilderTargetIArtNr;
                                             }
-                                            if (!File.Exists(strBilderTarget_temp + @"\" + strTarget_Filename))
+                                            if (!File.Exists(strBilderTarget_temp + Path.DirectorySeparatorChar + strTarget_Filename))
                                             {
                                                 if (!Directory.Exists(strBilderTarget_temp))
                                                 {
@@ -675,11 +675,11 @@ namespace WelbeRen
                                                         return -1;
                                                     }
                                                 }
-                                                if (!File.Exists(strBilderTarget_temp + @"\" + strTarget_Filename))
+                                                if (!File.Exists(strBilderTarget_temp + Path.DirectorySeparatorChar + strTarget_Filename))
                                                 {
                                                     try
                                                     {
-                                                        File.Copy(listFileInfo_Bilder[i].FullName, strBilderTarget_temp + @"\" + strTarget_Filename);
+                                                        File.Copy(listFileInfo_Bilder[i].FullName, strBilderTarget_temp + Path.DirectorySeparatorChar + strTarget_Filename);
                                                         if (strBilderEmpfaenger_Neu == @"0" && oArtikel.loadWithIArtNr(strIArtNr))
                                                         {
                                                             oArtikel.setBild(true);
@@ -710,7 +710,7 @@ namespace WelbeRen
                                 else if (listFileInfo_Bilder[i].Name.Substring(listFileInfo_Bilder[i].Name.Length - 5, 1) != "1")
                                 {
                                     if (listFileInfo_Bilder[i].Name.Substring(listFileInfo_Bilder[i].Name.Length - 5, 1) == "2"
-                                            && !File.Exists(strBilderTarget + @"\" + strIArtNr + ".JPG"))
+                                            && !File.Exists(strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG"))
                                     {
                                         if (!Directory.Exists(strBilderTarget))
                                         {
@@ -724,11 +724,11 @@ namespace WelbeRen
                                                 return -1;
                                             }
                                         }
-                                        if (!File.Exists(strBilderTarget + @"\" + strIArtNr + ".JPG"))
+                                        if (!File.Exists(strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG"))
                                         {
                                             try
                                             {
-                                                File.Copy(listFileInfo_Bilder[i].FullName, strBilderTarget + @"\" + strIArtNr + ".JPG");
+                                                File.Copy(listFileInfo_Bilder[i].FullName, strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG");
                                                 if (oArtikel.loadWithIArtNr(strIArtNr))
                                                 {
                                                     oArtikel.setBild(true);
@@ -744,7 +744,7 @@ namespace WelbeRen
                                             }
                                         }
                                     }
-                                    if (!File.Exists(strBilderTargetIArtNr + @"\" + strTarget_Filename))
+                                    if (!File.Exists(strBilderTargetIArtNr + Path.DirectorySeparatorChar + strTarget_Filename))
                                     {
                                         if (!Directory.Exists(strBilderTargetIArtNr))
                                         {
@@ -758,11 +758,11 @@ namespace WelbeRen
                                                 return -1;
                                             }
                                         }
-                                        if (!File.Exists(strBilderTargetIArtNr + @"\" + strTarget_Filename))
+                                        if (!File.Exists(strBilderTargetIArtNr + Path.DirectorySeparatorChar + strTarget_Filename))
                                         {
                                             try
                                             {
-                                                File.Move(listFileInfo_Bilder[i].FullName, strBilderTargetIArtNr + @"\" + strTarget_Filename);
+                                                File.Move(listFileInfo_Bilder[i].FullName, strBilderTargetIArtNr + Path.DirectorySeparatorChar + strTarget_Filename);
                                                 iBilderImport++;
                                                 if (!listIArtNr.Contains(strIArtNr))
                                                 {
@@ -781,7 +781,7 @@ namespace WelbeRen
                                 }
                                 else if (listFileInfo_Bilder[i].Name.Substring(listFileInfo_Bilder[i].Name.Length - 5, 1) == "1")
                                 {
-                                    if (!File.Exists(strBilderTarget + @"\" + strIArtNr + ".JPG"))
+                                    if (!File.Exists(strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG"))
                                     {
                                         if (!Directory.Exists(strBilderTarget))
                                         {
@@ -795,11 +795,11 @@ namespace WelbeRen
                                                 return -1;
                                             }
                                         }
-                                        if (!File.Exists(strBilderTarget + @"\" + strIArtNr + ".JPG"))
+                                        if (!File.Exists(strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG"))
                                         {
                                             try
                                             {
-                                                File.Move(listFileInfo_Bilder[i].FullName, strBilderTarget + @"\" + strIArtNr + ".JPG");
+                                                File.Move(listFileInfo_Bilder[i].FullName, strBilderTarget + Path.DirectorySeparatorChar + strIArtNr + ".JPG");
                                                 if (oArtikel.loadWithIArtNr(strIArtNr))
                                                 {
                                                     oArtikel.setBild(true);

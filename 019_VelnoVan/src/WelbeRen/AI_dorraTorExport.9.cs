@@ -703,15 +703,15 @@ namespace WelbeRen
                 return -1;
             }
 
-            strImportPfad = strIni + "\\Bilder\\";
+            strImportPfad = strIni + Path.DirectorySeparatorChar + "Bilder" + Path.DirectorySeparatorChar;
 
             SortedList<string, List<string>> dicBilderMapping = getBilderMapping(strIniDatei, strUebergabeFirma);
 
-            if (!Directory.Exists(strImportPfad + "\\sich\\"))
+            if (!Directory.Exists(strImportPfad + Path.DirectorySeparatorChar + "sich" + Path.DirectorySeparatorChar))
             {
                 try
                 {
-                    Directory.CreateDirectory(strImportPfad + "\\sich\\");
+                    Directory.CreateDirectory(strImportPfad + Path.DirectorySeparatorChar + "sich" + Path.DirectorySeparatorChar);
                 }
                 catch (System.Exception e)
                 {
@@ -778,9 +778,9 @@ namespace WelbeRen
                                     string strARTNR = OR_Artik.GetTrim("IARTNR");
                                     string strDateinameBild = string.Format("{0}{1}", strARTNR, allFiles[iDateien].Name.Substring(allFiles[iDateien].Name.Length - 6));
                                     string strBilderVerzeichnis = strRechnerpathBilder + strARTNR.Substring(0, 3);
-                                    string strDetailpath = strBilderVerzeichnis + "\\" + strARTNR;
+                                    string strDetailpath = strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR;
                                     System.IO.File.Copy(allFiles[iDateien].FullName,
-                                        strImportPfad + "sich\\" + allFiles[iDateien].Name, true);
+                                        strImportPfad + "sich" + Path.DirectorySeparatorChar + allFiles[iDateien].Name, true);
                                     if (dicBilderMapping.Count > 0)
                                     {
                                         string strZielPfad;
@@ -805,7 +805,7 @@ namespace WelbeRen
                                                     strDateinameBild = string.Format("{0}_{1}.JPG", strARTNR, strBildZiel);
                                                     strZielPfad = strDetailpath;
                                                 }
-                                                if (!File.Exists(strZielPfad + "\\" + strDateinameBild))
+                                                if (!File.Exists(strZielPfad + Path.DirectorySeparatorChar + strDateinameBild))
                                                 {
                                                     if (!Directory.Exists(strZielPfad))
                                                     {
@@ -819,11 +819,11 @@ namespace WelbeRen
                                                             return -1;
                                                         }
                                                     }
-                                                    if (!File.Exists(strZielPfad + "\\" + strDateinameBild))
+                                                    if (!File.Exists(strZielPfad + Path.DirectorySeparatorChar + strDateinameBild))
                                                     {
                                                         try
                                                         {
-                                                            File.Copy(allFiles[iDateien].FullName, strZielPfad + "\\" + strDateinameBild);
+                                                            File.Copy(allFiles[iDateien].FullName, strZielPfad + Path.DirectorySeparatorChar + strDateinameBild);
                                                             // Wenn das Hauptbild verwendet wird muss das auch beim Artikel hinterlegt werden
                                                             if (strBildZiel == "0" && rArtikel.loadWithIArtNr(strARTNR))
                                                             {
@@ -862,7 +862,7 @@ namespace WelbeRen
                                         {
                                             if (allFiles[iDateien].Name.Substring(allFiles[iDateien].Name.Length - 5, 1) == "2")
                                             {
-                                                if (!File.Exists(strBilderVerzeichnis + "\\" + strARTNR + ".JPG"))
+                                                if (!File.Exists(strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG"))
                                                 {
                                                     if (!Directory.Exists(strBilderVerzeichnis))
                                                     {
@@ -876,11 +876,11 @@ namespace WelbeRen
                                                             return -1;
                                                         }
                                                     }
-                                                    if (!File.Exists(strBilderVerzeichnis + "\\" + strARTNR + ".JPG"))
+                                                    if (!File.Exists(strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG"))
                                                     {
                                                         try
                                                         {
-                                                            File.Copy(allFiles[iDateien].FullName, strBilderVerzeichnis + "\\" + strARTNR + ".JPG");
+                                                            File.Copy(allFiles[iDateien].FullName, strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG");
                                                             if (rArtikel.loadWithIArtNr(strARTNR))
                                                             {
                                                                 rArtikel.setBild(true);
@@ -896,7 +896,7 @@ namespace WelbeRen
                                                 }
 
                                             }
-                                            if (!File.Exists(strDetailpath + "\\" + strDateinameBild))
+                                            if (!File.Exists(strDetailpath + Path.DirectorySeparatorChar + strDateinameBild))
                                             {
                                                 if (!Directory.Exists(strDetailpath))
                                                 {
@@ -910,11 +910,11 @@ namespace WelbeRen
                                                         return -1;
                                                     }
                                                 }
-                                                if (!File.Exists(strDetailpath + "\\" + strDateinameBild))
+                                                if (!File.Exists(strDetailpath + Path.DirectorySeparatorChar + strDateinameBild))
                                                 {
                                                     try
                                                     {
-                                                        File.Move(allFiles[iDateien].FullName, strDetailpath + "\\" + strDateinameBild);
+                                                        File.Move(allFiles[iDateien].FullName, strDetailpath + Path.DirectorySeparatorChar + strDateinameBild);
                                                         iImportiert++;
                                                         if (!listIArtNr.Contains(strARTNR))
                                                         {
@@ -935,7 +935,7 @@ namespace WelbeRen
                                         {
                                             if (allFiles[iDateien].Name.Substring(allFiles[iDateien].Name.Length - 5, 1) == "1")
                                             {
-                                                if (!File.Exists(strBilderVerzeichnis + "\\" + strARTNR + ".JPG"))
+                                                if (!File.Exists(strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG"))
                                                 {
                                                     if (!Directory.Exists(strBilderVerzeichnis))
                                                     {
@@ -949,11 +949,11 @@ namespace WelbeRen
                                                             return -1;
                                                         }
                                                     }
-                                                    if (!File.Exists(strBilderVerzeichnis + "\\" + strARTNR + ".JPG"))
+                                                    if (!File.Exists(strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG"))
                                                     {
                                                         try
                                                         {
-                                                            File.Move(allFiles[iDateien].FullName, strBilderVerzeichnis + "\\" + strARTNR + ".JPG");
+                                                            File.Move(allFiles[iDateien].FullName, strBilderVerzeichnis + Path.DirectorySeparatorChar + strARTNR + ".JPG");
                                                             if (rArtikel.loadWithIArtNr(strARTNR))
                                                             {
                                                                 rArtikel.setBild(true);

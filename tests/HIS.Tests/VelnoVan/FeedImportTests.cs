@@ -138,15 +138,20 @@ namespace HIS.Tests.VelnoVan
                 Assert.Equal(new[] { 0, 2, 1 }, a.getBestAll("701").Take(3));
         }
 
-        [Fact]
-        public void DorraTorXMLLegtUeberImportXMLArtikelAn()
+        /// <summary>
+        /// The dealer's picture goes to the article's picture folder (below the relative N_BILDER),
+        /// named by the article number without separators (D200) or by the feed's picture number
+        /// (BildNr 4711); the picture converter is the stand-in the global INI names.
+        /// </summary>
+        [Theory]
+        [InlineData("1", "D200_1.JPG")]
+        [InlineData("0", "4711_1.JPG")]
+        public void DorraTorXMLLegtUeberImportXMLArtikelAn(string strBildnummerGleichArtikelnummer, string strBild)
         {
             Marktplatz();
-            string strPricat = Importordner(0, new Dictionary<string, string> { { "DORRATOR_BILDNUMMER_GLEICH_ARTIKELNUMMER_07", "1" } });
-            // The dealer's picture of article D-200 (named without separators) goes to the article;
-            // the picture converter is the stand-in the global INI names.
+            string strPricat = Importordner(0, new Dictionary<string, string> { { "DORRATOR_BILDNUMMER_GLEICH_ARTIKELNUMMER_07", strBildnummerGleichArtikelnummer } });
             Directory.CreateDirectory(Path.Combine(m_strOrdner, "imp", "Bilder"));
-            File.WriteAllBytes(Path.Combine(m_strOrdner, "imp", "Bilder", "D200_1.JPG"), new byte[] { 0xFF, 0xD8, 0xFF, 0xD9 });
+            File.WriteAllBytes(Path.Combine(m_strOrdner, "imp", "Bilder", strBild), new byte[] { 0xFF, 0xD8, 0xFF, 0xD9 });
             Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> {
                 { "WinShow32", Path.Combine(WinShow32Ordner(), "WINSHOW32") } } } });
             File.WriteAllText(Path.Combine(strPricat, "orExport_0100_007_20260101120000.xml"), string.Join("\n",
@@ -156,7 +161,7 @@ namespace HIS.Tests.VelnoVan
                 "<Shopdaten><OR_Firma>7</OR_Firma><ShopNr>001</ShopNr><ShopFiliale>001</ShopFiliale></Shopdaten>",
                 "<GeloeschteArtikel />",
                 "<Artikeldaten><Artikel Aktiv=\"1\">",
-                "<ArtikelNr>D-200</ArtikelNr><FabrikartikelNr>B-200</FabrikartikelNr><Fabrikbezeichnung>Ballerina</Fabrikbezeichnung>",
+                "<ArtikelNr>D-200</ArtikelNr><FabrikartikelNr>B-200</FabrikartikelNr><Fabrikbezeichnung>Ballerina</Fabrikbezeichnung><BildNr>4711</BildNr>",
                 "<EASWarengruppenNr>1000</EASWarengruppenNr><EASFarbeNr>3</EASFarbeNr><EASMaterial>0</EASMaterial><STDWeite>0</STDWeite><STDSaison>5</STDSaison>",
                 "<HerstellerNr>12</HerstellerNr><HerstellerGLN>4000000000024</HerstellerGLN><Mehrwertsteuersatz>19.00</Mehrwertsteuersatz>",
                 "<VKPreise>",

@@ -9,9 +9,9 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.VelnoVan
 {
     /// <summary>
-    /// The data folder 019's jobs run in: netz.mem with every folder in DBF/ but N_SCHUH, the
-    /// folder itself, where the programs run (as in data/); the log folders the jobs write to, the
-    /// working directory set to it and MiroRo's caches dropped before and after.
+    /// The data folder 019's jobs run in, laid out as data/: netz.mem with every folder in DBF/
+    /// (relative) but N_SCHUH, the folder itself, where the programs run; the log folders the jobs
+    /// write to, the working directory set to it and MiroRo's caches dropped before and after.
     /// </summary>
     public abstract class VelnoVanDaten : IDisposable
     {
@@ -25,8 +25,8 @@ namespace HIS.Tests.VelnoVan
             m_strDbf = Path.Combine(m_strOrdner, "DBF") + "/";
             Directory.CreateDirectory(m_strDbf);
             Directory.CreateDirectory(Path.Combine(m_strOrdner, "Debug", "DorraTor"));
-            SchreibeMem(Path.Combine(m_strOrdner, "netz.mem"), new Dictionary<string, string> { { "N_DBF", m_strDbf }, { "N_USER", m_strDbf },
-                { "N_SCHUH", "./" }, { "N_ARBPLATZ", m_strDbf }, { "N_BILDER", m_strDbf }, { "N_MEMO", m_strDbf } });
+            SchreibeMem(Path.Combine(m_strOrdner, "netz.mem"), new Dictionary<string, string> { { "N_DBF", "DBF/" }, { "N_USER", "DBF/" },
+                { "N_SCHUH", "./" }, { "N_ARBPLATZ", "DBF/" }, { "N_BILDER", "DBF/" }, { "N_MEMO", "DBF/" } });
             Environment.CurrentDirectory = m_strOrdner;
             ServicePointManager.ServerCertificateValidationCallback = (s, cert, chain, err) => s is HttpWebRequest r && r.RequestUri.IsLoopback;
             AI_CollectionsBase.TerminateGlobalCollections();

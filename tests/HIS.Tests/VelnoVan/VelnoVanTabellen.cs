@@ -162,7 +162,7 @@ namespace HIS.Tests.VelnoVan
             { "OR_SAIS", new[] { "OR_SAIS=FIRMA+H_SAISNR+H_SAISNAME" } },
             { "OR_MAT", new[] { "OR_MAT=FIRMA+H_MATNR+H_MATNAME" } },
             { "OR_MAPFE", new[] { "OR_MAPFE=FIRMA+H_ARTID" } },
-            { "OR_ARTIK", new[] { "OR_ARTIK=IARTNR+FIRMA", "OR_ARTNR=FIRMA+H_ARTNR" } },
+            { "OR_ARTIK", new[] { "OR_ARTIK=IARTNR+FIRMA", "OR_ARTNR=FIRMA+H_ARTNR", "OR_IART=FIRMA+H_IARTNR" } },
             { "OR_ARTPR", new[] { "OR_ARTPR=IARTNR+FIRMA+GROESSE" } },
             { "OR_ARSKU", new[] { "OR_ARSKU=IARTNR+FIRMA+STR(GROESSE,2)", "OR_ARSK3=FIRMA+H_ARTNR_GR" } },
             { "OR_ARTGR", new[] { "OR_ARTGR=IARTNR+FIRMA+STR(GROESSE,2)", "OR_ARTG3=FIRMA+H_EAN" } },

@@ -59,14 +59,14 @@ namespace TaldeVik
 		}
 
 		/// <summary>
-		/// bPfadVorgabe puts the DBF folder (netz.mem) in front of strDatei, otherwise strDatei
-		/// carries its own path. With bIndex every tag DICTIO lists for the table is opened, and a
+		/// bPfadVorgabe puts the DBF folder (netz.mem) in front of strDatei unless it is rooted,
+		/// otherwise strDatei carries its own path. With bIndex every tag DICTIO lists for the table is opened, and a
 		/// missing .ntx is built first. No tag is selected. 0 on success, -1 when the table cannot
 		/// be opened.
 		/// </summary>
 		public int OpenDatei(string strDatei, int iMode, [MarshalAs(UnmanagedType.U1)] bool bIndex, [MarshalAs(UnmanagedType.U1)] bool bPfadVorgabe, [MarshalAs(UnmanagedType.U1)] bool bNurLesen)
 		{
-			if (this.Open((bPfadVorgabe ? DBCode.GetDBF() : "") + strDatei, iMode, bNurLesen ? 1 : 0) != 0)
+			if (this.Open((bPfadVorgabe && !Path.IsPathRooted(strDatei) ? DBCode.GetDBF() : "") + strDatei, iMode, bNurLesen ? 1 : 0) != 0)
 				return -1;
 			if (bIndex)
 			{

@@ -254,8 +254,8 @@ namespace BrimeNia
 
  
         /// <summary>
-        /// Fills Artikeldaten for one internal article number. It returns 1 even when the article
-        /// cannot be loaded, in which case the object stays unfilled.
+        /// Fills Artikeldaten for one internal article number and returns 1; when the article cannot
+        /// be loaded, the object stays unfilled and 0 is returned.
         /// </summary>
         public int getArtikelDaten(string strIArtNr, ref SyroTix Artikeldaten)
         {
@@ -454,6 +454,8 @@ namespace BrimeNia
                 }
                 act.Dispose();
             }
+            else
+                iRet = 0;
 
             return iRet;
         }

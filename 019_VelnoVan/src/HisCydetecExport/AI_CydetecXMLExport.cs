@@ -231,8 +231,7 @@ namespace HisCydetecExport
         // alle Artikeldaten f. einen IArtNr holen
         public int getArtikelDaten(string strIArtNr, string strSprachNr, ref AI_CydetecArtikeldaten Artikeldaten)
         {
-            // Stays 1 even when loadWithIArtNr fails. In that case none of the fields below are
-            // filled.
+            // 0 when loadWithIArtNr fails; none of the fields below are filled then.
             int iRV = 1;
 
 
@@ -471,6 +470,8 @@ namespace HisCydetecExport
                 }
 
             }
+            else
+                iRV = 0;
 
             return iRV;
         }

@@ -196,8 +196,8 @@ namespace VelnoVan
         } // schreibeFilterToXML
 
         /// <summary>
-        /// Fills the passed object for one internal article number. Always returns 1; if the
-        /// article cannot be loaded, the object keeps its constructor defaults.
+        /// Fills the passed object for one internal article number and returns 1; if the article
+        /// cannot be loaded, the object keeps its constructor defaults and 0 is returned.
         /// </summary>
         public int getArtikelDaten(string strIArtNr, ref AI_NortaNorArtikeldaten Artikeldaten)
         {
@@ -420,6 +420,8 @@ namespace VelnoVan
 
                 oArtikel.Dispose();
             }
+            else
+                functionReturnValue = 0;
 
             return functionReturnValue;
         }

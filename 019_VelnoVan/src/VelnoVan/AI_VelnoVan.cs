@@ -128,7 +128,7 @@ namespace VelnoVan
 
             AI_Artikel Artikel = new AI_Artikel();
 
-            // An article number that cannot be loaded writes no file.
+            // An article number that cannot be loaded writes no file and returns 0.
             if (Artikel.loadWithIArtNr(strIArtNr))
             {
                 HisXMLArtikel.IArtNr = strIArtNr;
@@ -481,6 +481,8 @@ namespace VelnoVan
                 Artikel.Dispose();
                 SchreibeXMLDatei (strIArtNr, ref HisXMLArtikel);
             }
+            else
+                iRet = 0;
 
             return iRet;
         }

@@ -55,6 +55,8 @@ namespace HIS.Tests.VelnoVan
             // collects with the program's serializer classes.
             AI_NortaNorArtikeldaten daten = new AI_NortaNorArtikeldaten();
             Assert.Equal(1, export.getArtikelDaten("000001", ref daten));
+            AI_NortaNorArtikeldaten unbekannt = new AI_NortaNorArtikeldaten();
+            Assert.Equal(0, export.getArtikelDaten("000099", ref unbekannt));
             string strDatei = Path.Combine(m_strOrdner, "nortanor.xml");
             using (StreamWriter w = new StreamWriter(strDatei))
                 new XmlSerializer(typeof(AI_NortaNorXMLArtikel)).Serialize(w, new AI_NortaNorXMLArtikel { Artikeldaten = new[] { daten } });

@@ -1992,7 +1992,7 @@ Public Class AI_Gutschein
 
         ' Change entries are stored with movement type 9, which must stay equal to
         ' BEW_ART.AENDERUNG. Amount is 0 and both tills are "000".
-        Return erstelleGutscheinHistorie(iNummer, strKasse, 9, 0, "000", "000", "", 0, iAendArt, _
+        Return erstelleGutscheinHistorie(iNummer, strKasse, 9, 0, "000", "000", "", iPersNr, iAendArt, _
                                          strWertAlt, strWertNeu, iSatzNr, strNummerExtern)
 
     End Function

@@ -506,12 +506,13 @@ public static partial class CodeBase
 		return GoTo(d, found || n <= 0 ? i + n : i + n - 1);
 	}
 
+	/// <summary>Reads record rec; a record that does not exist leaves none current (a blank buffer, past the end) and returns r4entry.</summary>
 	[MethodImpl(MethodImplOptions.Synchronized)]
 	public static short d4go(int db, int rec)
 	{
 		var d = D(db);
 		Leave(d);
-		if (rec < 1 || rec > d.T.RecordCount) return r4entry;
+		if (rec < 1 || rec > d.T.RecordCount) { GoEof(d); return r4entry; }
 		Load(d, rec);
 		return 0;
 	}

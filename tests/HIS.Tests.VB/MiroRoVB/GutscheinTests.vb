@@ -44,10 +44,18 @@ Public Class GutscheinTests
         Assert.True(oGutschein.getWiederaufladbar())
         oGutschein.Dispose()
 
+        Assert.True(AI_Gutschein.erstelleGutscheinHistorie_Aenderung(iNummer, "000", 7, AI_Gutschein.AENDERUNG_ART.AENDERUNG_ART, "1", "2", iHistorie))
         Dim listHistorie As New ArrayList
-        Assert.Equal(2, AI_Gutschein.getHistorieData("000001", "000", listHistorie))
-        Assert.Equal({1, 2}, listHistorie.Cast(Of Gutschein_DataDetail).Select(Function(h) h.iBEW_ART).ToArray())
+        Assert.Equal(3, AI_Gutschein.getHistorieData("000001", "000", listHistorie))
+        Assert.Equal({1, 2, 9}, listHistorie.Cast(Of Gutschein_DataDetail).Select(Function(h) h.iBEW_ART).ToArray())
         Assert.Equal("Huber, Bernd", CType(listHistorie(1), Gutschein_DataDetail).strPersName)
+        Assert.Equal("Huber, Bernd", CType(listHistorie(2), Gutschein_DataDetail).strPersName)
+
+        ' A record number that does not exist gives an empty voucher, not the one read before.
+        Dim slistDaten As New SortedList(Of Integer, Gutschein_DataDB)
+        Assert.Equal(2, AI_Gutschein.getGutscheinData(New List(Of Integer) From {iSatzNr, 77}, slistDaten))
+        Assert.Equal("000001", slistDaten(iSatzNr).strNummer.Trim())
+        Assert.Equal("", slistDaten(77).strNummer.Trim())
         Assert.True(AI_Gutschein.getNextNr("000", iNummer))
         Assert.Equal(2, iNummer)
     End Sub

@@ -31,7 +31,8 @@ namespace ShopServers
         public readonly List<XElement> SalesReceipts = new List<XElement>();
 
         public int Port => m_server.Port;
-        public string Url => "https://127.0.0.1:" + Port + "/Futura4ECS/ECommerceService.asmx";
+        /// <summary>By the host name the certificate names: Mono checks a server's name only against the host names, not its IP address.</summary>
+        public string Url => "https://localhost:" + Port + "/Futura4ECS/ECommerceService.asmx";
 
         public FuturaServer(int port = 0)
         {

@@ -22,7 +22,7 @@ namespace VelnoVan
         public AI_VelnoVan()
         {
             // All export files go below the XML folder of the database directory.
-            m_strXMLPfad = DBCode.GetDBF() + "XML\\";
+            m_strXMLPfad = DBCode.GetDBF() + "XML" + Path.DirectorySeparatorChar;
             
             // The number of size slots per file comes from the settings and replaces the default
             // of 19.
@@ -128,7 +128,7 @@ namespace VelnoVan
 
             AI_Artikel Artikel = new AI_Artikel();
 
-            // An article number that cannot be loaded writes no file.
+            // An article number that cannot be loaded writes no file and returns 0.
             if (Artikel.loadWithIArtNr(strIArtNr))
             {
                 HisXMLArtikel.IArtNr = strIArtNr;
@@ -481,6 +481,8 @@ namespace VelnoVan
                 Artikel.Dispose();
                 SchreibeXMLDatei (strIArtNr, ref HisXMLArtikel);
             }
+            else
+                iRet = 0;
 
             return iRet;
         }
@@ -525,7 +527,7 @@ namespace VelnoVan
 
             // The subfolder is created on demand, so the first article of a new three-character
             // prefix creates its folder.
-            string strXMLPath = m_strXMLPfad + strIArtNr.Substring(0, 3) + "\\";
+            string strXMLPath = m_strXMLPfad + strIArtNr.Substring(0, 3) + Path.DirectorySeparatorChar;
 
             if (!Directory.Exists(strXMLPath))
                 Directory.CreateDirectory(strXMLPath);

@@ -55,6 +55,8 @@ namespace HIS.Tests.VelnoVan
             // collects with the program's serializer classes.
             AI_NortaNorArtikeldaten daten = new AI_NortaNorArtikeldaten();
             Assert.Equal(1, export.getArtikelDaten("000001", ref daten));
+            AI_NortaNorArtikeldaten unbekannt = new AI_NortaNorArtikeldaten();
+            Assert.Equal(0, export.getArtikelDaten("000099", ref unbekannt));
             string strDatei = Path.Combine(m_strOrdner, "nortanor.xml");
             using (StreamWriter w = new StreamWriter(strDatei))
                 new XmlSerializer(typeof(AI_NortaNorXMLArtikel)).Serialize(w, new AI_NortaNorXMLArtikel { Artikeldaten = new[] { daten } });
@@ -73,9 +75,6 @@ namespace HIS.Tests.VelnoVan
                 { "FTPVerzeichnis", "/upload" }, { "FTPDatenVerzeichnis", "daten" } } } });
             Directory.CreateDirectory(Path.Combine(m_strOrdner, "ftp", "upload", "daten"));
             System.Diagnostics.Process.Start("chown", "ftp \"" + Path.Combine(m_strOrdner, "ftp", "upload", "daten") + "\"").WaitForExit();
-            // The file is written to the working directory and sent from the program folder (N_SCHUH).
-            File.Copy(Path.Combine(m_strOrdner, "netz.mem"), Path.Combine(m_strDbf, "netz.mem"));
-            System.Environment.CurrentDirectory = m_strDbf;
 
             Assert.Equal(1, new AI_ZenmevelXMLExport(true).schreibeGesamteArtikelToXML(strIni));
 

@@ -39,7 +39,7 @@ Public Module ProgrammLauf
                     Threading.Thread.Sleep(100)
                 Next
                 If dpy <> IntPtr.Zero AndAlso xvfb.HasExited Then XCloseDisplay(dpy) : dpy = IntPtr.Zero
-                If dpy = IntPtr.Zero AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock")
+                If dpy = IntPtr.Zero AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock") : File.Delete("/tmp/.X11-unix/X" & n)
             Next
             Dim psi As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.WorkingDirectory = ordner, .UseShellExecute = False, .RedirectStandardError = True, .RedirectStandardOutput = True}
             psi.EnvironmentVariables("MONO_IOMAP") = "all"
@@ -75,8 +75,8 @@ Public Module ProgrammLauf
         Finally
             If p IsNot Nothing AndAlso Not p.HasExited Then p.Kill()
             If dpy <> IntPtr.Zero Then XCloseDisplay(dpy)
-            ' A killed Xvfb leaves its lock file behind.
-            If xvfb IsNot Nothing AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock")
+            ' A killed Xvfb leaves its lock file and its socket behind.
+            If xvfb IsNot Nothing AndAlso Not xvfb.HasExited Then xvfb.Kill() : xvfb.WaitForExit() : File.Delete("/tmp/.X" & n & "-lock") : File.Delete("/tmp/.X11-unix/X" & n)
         End Try
     End Function
 

@@ -82,7 +82,9 @@ namespace HIS.Tests.VelnoVan
             AI_CollectionsBase.TerminateGlobalCollections();
             LeereEinstellungen();
             Environment.CurrentDirectory = m_strAlt;
-            try { Directory.Delete(m_strOrdner, true); } catch { }
+            // with rm: under MONO_IOMAP, Directory.Delete cannot remove the folders with backslashes in
+            // their names the jobs make ("DEBUG\DorraTor", "XML\000\")
+            System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("rm", "-rf \"" + m_strOrdner + "\"") { UseShellExecute = false }).WaitForExit();
         }
 
         /// <summary>

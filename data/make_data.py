@@ -9,6 +9,7 @@ Layout (paths in netz.mem are relative: start the programs from the target folde
                         N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
+    DBF/USER/*.ini      INI files of the user folder (global.ini)
 """
 import datetime
 import os
@@ -24,6 +25,11 @@ MEM = {
     "KALK.MEM": {"K_SVER": 19.0},
     "ARTIKNR.MEM": {"A_GESLEN": 11, "A_LEN1": 4, "A_MASKE": "9999-99-99999"},
     "INVENTUR.MEM": {"WINV_ERST": False},
+}
+# INI files of the user folder (N_USER): section -> {key: value}. The global INI's [Einstellungen]
+# SumZeiFIL is the branch of the head office's totals rows (ARTDAT, WINVBEST ...), one no branch has.
+INI = {
+    "global.ini": {"Einstellungen": {"SumZeiFIL": "000"}},
 }
 
 UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP", "C", 1, 0),
@@ -1142,6 +1148,9 @@ def main(target):
     mem_file(os.path.join(target, "netz.mem"), FOLDERS)
     for name, variables in MEM.items():
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
+    for name, sections in INI.items():
+        with open(os.path.join(target, FOLDERS["N_USER"], name), "w", encoding="cp1252", newline="\r\n") as f:
+            f.write("".join("[%s]\n" % s + "".join("%s=%s\n" % kv for kv in keys.items()) for s, keys in sections.items()))
     for name, (fields, records) in TABLES.items():
         dbf_file(os.path.join(target, FOLDERS["N_DBF"], name + ".DBF"), fields, records)
 

@@ -813,7 +813,8 @@ TABLES.update({
                     ("ID_BUCH", "C", 10, 0)], []),
     "VERKFRAB": ([("ID", "C", 8, 0), ("ART", "N", 2, 0), ("GRUND", "N", 3, 0), ("BETRAG", "N", 10, 2)], []),
     "VTXTSAMM": ([("KASSE", "C", 3, 0), ("NUMMER", "N", 8, 0), ("POS_NR", "N", 4, 0), ("TEXT", "C", 60, 0)], []),
-    "WEIMPKAS": ([("ID", "C", 10, 0), ("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("NUMMER", "C", 12, 0), ("LAUFNR", "C", 6, 0),
+    # ID as WVIMPKAS's: AI_KasseWE.getNextID counts up to 10^width - 1 in an Int32
+    "WEIMPKAS": ([("ID", "C", 8, 0), ("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("NUMMER", "C", 12, 0), ("LAUFNR", "C", 6, 0),
                   ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("GROESSE", "N", 2, 0), ("GROESSETXT", "C", 8, 0),
                   ("MENGE", "N", 5, 0), ("MENGE_SOLL", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0), ("BARCODE", "C", 20, 0),
                   ("LSCHEIN", "C", 20, 0), ("PAKETCODE", "C", 30, 0), ("AUFTRAGNR", "C", 15, 0), ("AUFTRAGNRK", "C", 15, 0),

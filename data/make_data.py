@@ -173,7 +173,9 @@ TABLES = {
                 ("DISK_NR", "N", 6, 0), ("LAST_TEXT", "C", 30, 0)], []),
     "ARTI_ART": ([("TEXT", "C", 30, 0), ("BUCHEN", "C", 1, 0), ("MWST", "N", 1, 0), ("ETART", "N", 3, 0),
                   ("AUFSCHLAG", "N", 8, 2)], []),
-    "GROESSEN": ([("GG", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
+    # GG: the size run the articles store (010, 004 read it); NUMMER: the record number, which 018 keeps
+    # there and 011's MDE export reads
+    "GROESSEN": ([("GG", "N", 4, 0), ("NUMMER", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
                  + [(p + str(i), t, l, 0) for i in range(1, 41) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
     "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
     "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),

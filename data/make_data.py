@@ -111,7 +111,7 @@ TABLES = {
     "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
                  ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
                  ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)],
-                [["01", "Mandant 1", "EUR", "DE", "J", "", "", "", "", "", ""]]),
+                [["01", "Mandant 1", "EUR", "049", "J", "", "", "", "", "", ""]]),  # SPRACHE: a SPRACHEN number
     "FILSTAT": ([("KASSE", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
                + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "VERS_KASSE", "UPD_AUFTR",
                                             "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",

@@ -536,7 +536,9 @@ TABLES.update({
                   ("BETRAG", "N", 10, 2), ("BEW_KASSE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 6, 0),
                   ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AEND_ART", "C", 2, 0),
                   ("WERT_ALT", "C", 40, 0), ("WERT_NEU", "C", 40, 0), ("ERFBENUTZ", "C", 4, 0)], []),
-    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0)], []),
+    # BENUTZER: the user whose list it is (empty: every user's), as MERKER's
+    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0),
+                 ("BENUTZER", "C", 4, 0)], []),
     "KMERKELE": ([("ID", "C", 4, 0), ("NUMMER", "C", 6, 0)], []),
     "FGRUPFIL": ([("NAME", "C", 4, 0), ("FILIALE", "C", 3, 0)], []),
     "WPARAM": ([("LIST_NR", "C", 4, 0), ("PAR_NR", "C", 3, 0), ("PAR_NAME", "C", 30, 0), ("PAR_TYP", "C", 1, 0),
@@ -550,7 +552,8 @@ TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, Fal
     ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
     ("GUTSCHNH", "GUTSCHNH", "NUMMER+KASSE+DTOS(DATUM)+ZEIT", ""),
     ("KUNDEN", "KUNDEN", "NUMMER", ""), ("KUNDEN", "KUNDNR", "NUMMER", ""),
-    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
+    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKER", "KMERKUSE", "MANDANT+BENUTZER+ID", ""),
+    ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
     ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
 TABLES.update({
     # issue 23: mail order (orders, invoices, delivery notes, credit notes, texts, marketplace ids,

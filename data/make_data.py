@@ -946,6 +946,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("OR_MAPFE", "OR_MAPFE", "FIRMA+H_ARTID"),
     ("OR_ARTIK", "OR_ARTIK", "IARTNR+FIRMA"),
     ("OR_ARTIK", "OR_ARTNR", "FIRMA+H_ARTNR"),
+    ("OR_ARTIK", "OR_IART", "FIRMA+H_IARTNR"),  # the feed's pictures are named by H_IARTNR
     ("OR_ARTPR", "OR_ARTPR", "IARTNR+FIRMA+GROESSE"),
     ("OR_ARSKU", "OR_ARSKU", "IARTNR+FIRMA+STR(GROESSE,2)"),
     ("OR_ARSKU", "OR_ARSK3", "FIRMA+H_ARTNR_GR"),

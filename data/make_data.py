@@ -70,6 +70,7 @@ TABLES = {
                 ["RCKNAHME", "RCK_FID", "FILIALE+ID", "", False, False, 0, False, False, False],
                 ["RCKNAHME", "RCK_ID", "ID", "", False, False, 0, False, False, False],
                 ["VSP_BVKA", "VSP_BVID", "VERKID", "", False, False, 0, False, False, False],
+                ["BRM_UMS", "BRM_UMS", "JAHR+MONAT+TAG+FILIALE+STUNDE", "", False, False, 0, False, False, False],
                 ["VSP_BVKA", "VSP_BRID", "RCKID", "", False, False, 0, False, False, False],
                 ["KUNDEN", "KUNDMAND", "MANDANT+NUMMER", "", False, False, 0, False, False, False],
                 ["VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS", "", False, False, 0, False, False, False],
@@ -331,6 +332,10 @@ TABLES = {
                   ("LFDNR", "N", 3, 0), ("ATTRIBUT", "C", 20, 0), ("PROPID", "C", 4, 0)], []),
     # issue 25: the tables of the cloud reports (J26), POSXChange (J32), the mobile app (J30) and the photo box (J31)
     "VSP_BVKA": ([("VERKID", "C", 12, 0), ("RCKID", "C", 12, 0), ("BESTNR", "C", 10, 0), ("POS", "C", 3, 0)], []),
+    # the mobile app's sales per branch and day (hour), which UmsatzdatenAufbereiten writes and its month
+    # and year queries read
+    "BRM_UMS": ([("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0), ("TAG", "C", 2, 0), ("STUNDE", "C", 2, 0),
+                 ("VKIST", "N", 12, 2), ("MENGE", "N", 6, 0)], []),
     "BELEGB": ([("FILIALE", "C", 3, 0), ("VERBUCHT", "N", 6, 0), ("LAUFBUCH", "C", 8, 0), ("WEINGBUCH", "N", 6, 0),
                 ("WV_BUCH", "N", 6, 0), ("KUMLDAT", "C", 8, 0), ("KUMLZEIT", "C", 6, 0)], []),
     "VERKTEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ART", "N", 2, 0), ("BELEGNR", "C", 6, 0), ("POS", "C", 3, 0),

@@ -4,17 +4,22 @@ read, in its plainest form. Run after make_data.py:
 
     python3 make_update_data.py [target folder]     (default: the folder of this script)
 
-- DBF/DBUPCHEK.DBF (SysaZo) gets the fields KUNDEN.EMAIL C 60 and UA_UMS.EKPREIS N 10,2, and
-  DBF/DBUPDATE.DBF (QuabeTraUpdate) the field ARTIKEL.FARBE N 4 (make_data.py's is N 3: the update
-  widens it; a change of type it refuses with a message box), when they are empty.
-- DBF/KUNDEN.DBF, DBF/UA_UMS.DBF and DBF/ARTIKEL.dbf, the tables these rows name, two records each.
+- DBF/DBUPCHEK (SysaZo) gets the fields KUNDEN.EMAIL C 60 and UA_UMS.EKPREIS N 10,2, and
+  DBF/DBUPDATE (QuabeTraUpdate) the field ARTIKEL.FARBE N 4 (make_data.py's is N 3: the update
+  widens it; a change of type it refuses with a message box) and the UA_UMS.EKPREIS SysaZo checks
+  for, when they are empty.
+- DBF/KUNDEN, DBF/UA_UMS and DBF/ARTIKEL, the tables these rows name, two records each.
 - Small tables for /HISINVAUF_BITS and the /HISGR* switches, holding the fields the program names.
 - A table make_data.py writes too keeps its layout and rows there, with the fields and records
-  given here added: each table is one file, under the spelling below.
-- Symbolic links for the other spellings the programs use (X.DBF, X.dbf, dictio.dbf, DBUpdate.dbf),
-  as the data folder must behave like the case-insensitive Windows file system. The real file has
-  the spelling whose file the program measures or replaces: SysaZo takes the size of X.DBF (Mono
-  gives a link's own size), QuabeTraUpdate replaces X.dbf when it adds a field.
+  given here added: each table is one file.
+- Every table is the file NAME.dbf, the name QuabeTraUpdate replaces when it adds a field (its
+  AendereDatei renames NAME.dbf), and the other spellings the programs use (NAME.DBF, dictio.dbf,
+  DBUpdate.dbf ...) are symbolic links to it, as the data folder must behave like the
+  case-insensitive Windows file system: 001's and 018's own file calls (File.Exists, FileInfo,
+  File.Move) name X.DBF and X.dbf; the other programs find a table through the CodeBase stand-in
+  whatever its case and need no link. A link follows the replaced file, so after an update every
+  spelling shows the one new table. Mono gives a link's own size and time, so SysaZo's size
+  estimate, which measures X.DBF, counts the link here.
 - Debug/QuabeTraUpdate/, the log folder: the programs create it as "Debug\\QuabeTraUpdate", which
   MONO_IOMAP does not map for Directory.CreateDirectory.
 """
@@ -48,7 +53,6 @@ TABLES = {
     # the fields /HISGR4, /HISGR5, /HISGR40, /HISGR19 change ("1" in the column of the switch)
     "DBUPGRXX": ([("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("HISGR4_5", "C", 1, 0), ("HISGR40_19", "C", 1, 0)], []),
 }
-MEASURED = ("KUNDEN", "UA_UMS")  # real file NAME.DBF (SysaZo measures it); the others NAME.dbf
 # The tables QuabeTraUpdate's NeueDateien creates when their file (spelled as there, e.g. KundExt.dbf)
 # is missing, and then opens and rewrites in upper case (KUNDEXT.dbf). They are written here as
 # NeueDateien would create them (field lists read from its source), as NAME.dbf with the other
@@ -72,15 +76,14 @@ def created_tables():
 ROWS = {
     "DBUPCHEK": [{"DATEINAME": "KUNDEN", "FELDNAME": "EMAIL", "FELDTYP": "C", "FELDLAENGE": 60, "INHAUPTDB": True},
                  {"DATEINAME": "UA_UMS", "FELDNAME": "EKPREIS", "FELDTYP": "N", "FELDLAENGE": 10, "FELDDECLEN": 2, "INHAUPTDB": True}],
-    "DBUPDATE": [{"DATEINAME": "ARTIKEL", "FELDNAME": "FARBE", "FELDTYP": "N", "FELDLAENGE": 4, "INHAUPTDB": True, "ID": "1"}],
+    "DBUPDATE": [{"DATEINAME": "ARTIKEL", "FELDNAME": "FARBE", "FELDTYP": "N", "FELDLAENGE": 4, "INHAUPTDB": True, "ID": "1"},
+                 {"DATEINAME": "UA_UMS", "FELDNAME": "EKPREIS", "FELDTYP": "N", "FELDLAENGE": 10, "FELDDECLEN": 2, "INHAUPTDB": True, "ID": "2"}],
 }
-# link name -> existing file (both in DBF/)
-LINKS = {"DBUPCHEK.dbf": "DBUPCHEK.DBF", "DBUPDATE.dbf": "DBUPDATE.DBF", "dbupdate.dbf": "DBUPDATE.DBF",
-         "DBUpdate.dbf": "DBUPDATE.DBF", "DBUPFLEN.dbf": "DBUPFLEN.DBF", "dictio.dbf": "DICTIO.DBF",
-         "DICTIO.dbf": "DICTIO.DBF", "KUNDEN.dbf": "KUNDEN.DBF", "UA_UMS.dbf": "UA_UMS.DBF",
+# link name -> existing file (both in DBF/); NAME.DBF -> NAME.dbf is added for every table
+LINKS = {"dbupdate.dbf": "DBUPDATE.dbf", "DBUpdate.dbf": "DBUPDATE.dbf", "dictio.dbf": "DICTIO.dbf",
          "groessen.dbf": "GROESSEN.dbf", "artdat.dbf": "ARTDAT.dbf", "groesueb.dbf": "GROESUEB.dbf",
          "groezeig.dbf": "GROEZEIG.dbf",
-         "firmen.dbf": "FIRMEN.DBF", "laender.dbf": "LAENDER.DBF"}  # issue 29: as 005's CHISFirmen, CHISLaender name them
+         "firmen.dbf": "FIRMEN.dbf", "laender.dbf": "LAENDER.dbf"}  # issue 29: as 005's CHISFirmen, CHISLaender name them
 
 
 def fields_of(data):
@@ -92,18 +95,16 @@ def fields_of(data):
     return fields, hlen
 
 
-def write_table(dbf, name, ext, fields, records):
+def write_table(dbf, name, fields, records):
     """Writes make_data.py's table NAME (layout, rows) with the fields it lacks and the records
-    ({field: value}) added, as NAME<ext>; make_data.py's file under the other spelling goes."""
+    ({field: value}) added, as NAME.dbf; make_data.py's NAME.DBF goes."""
     base_fields, base_records = DATA_TABLES.get(name, ([], []))
     fields = base_fields + [f for f in fields if f[0] not in [b[0] for b in base_fields]]
     rows = [r + [None] * (len(fields) - len(r)) for r in base_records] + [[r.get(f[0]) for f in fields] for r in records]
-    other = os.path.join(dbf, name + (".dbf" if ext == ".DBF" else ".DBF"))
-    if os.path.isfile(other) and not os.path.islink(other):
-        os.remove(other)
-    if os.path.islink(os.path.join(dbf, name + ext)):
-        os.remove(os.path.join(dbf, name + ext))
-    dbf_file(os.path.join(dbf, name + ext), fields, rows)
+    for file in (name + ".DBF", name + ".dbf"):
+        if os.path.lexists(os.path.join(dbf, file)):
+            os.remove(os.path.join(dbf, file))
+    dbf_file(os.path.join(dbf, name + ".dbf"), fields, rows)
 
 
 def main(target):
@@ -116,14 +117,16 @@ def main(target):
             fields, _ = fields_of(data)
             dbf_file(path, fields, [[row.get(f[0]) for f in fields] for row in rows])
     for name, (fields, records) in TABLES.items():
-        write_table(dbf, name, ".DBF" if name in MEASURED else ".dbf", fields, records)
+        write_table(dbf, name, fields, records)
     for name, fields in created_tables().items():  # one make_data.py writes keeps its layout
-        write_table(dbf, name.upper(), ".dbf", [] if name.upper() in DATA_TABLES else fields, [])
+        write_table(dbf, name.upper(), [] if name.upper() in DATA_TABLES else fields, [])
         LINKS[name + ".dbf"] = name.upper() + ".dbf"
-    for file in os.listdir(dbf):  # every table also under the other spelling of its extension
+    for file in os.listdir(dbf):  # every table is NAME.dbf, NAME.DBF a link to it
         base, ext = os.path.splitext(file)
+        if ext == ".DBF" and not os.path.islink(os.path.join(dbf, file)):
+            os.rename(os.path.join(dbf, file), os.path.join(dbf, base + ".dbf"))
         if ext in (".DBF", ".dbf"):
-            LINKS.setdefault(base + (".dbf" if ext == ".DBF" else ".DBF"), file)
+            LINKS.setdefault(base + ".DBF", base + ".dbf")
     for link, file in LINKS.items():
         if not os.path.lexists(os.path.join(dbf, link)):
             os.symlink(file, os.path.join(dbf, link))

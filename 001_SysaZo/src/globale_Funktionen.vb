@@ -62,11 +62,14 @@
         End Try
     End Function
 
-    ''' <summary>Die Namen (ohne Pfad) der Dateien, die auf die Maske passen.</summary>
+    ''' <summary>
+    ''' Die Namen (ohne Pfad) der Dateien, die auf die Maske passen, jeder Name einmal wie unter Windows:
+    ''' eine zweite Schreibweise derselben Tabelle (ein Link X.DBF neben X.dbf) wird nicht noch einmal genannt.
+    ''' </summary>
     Public Function SafeDir(ByVal strMaske As String, Optional ByVal iAttribute As FileAttribute = FileAttribute.Normal) As List(Of String)
         Dim listNamen As New List(Of String)
         For Each strDatei As String In SucheDateien(strMaske)
-            listNamen.Add(IO.Path.GetFileName(strDatei))
+            If Not listNamen.Exists(Function(n) String.Equals(n, IO.Path.GetFileName(strDatei), StringComparison.OrdinalIgnoreCase)) Then listNamen.Add(IO.Path.GetFileName(strDatei))
         Next
         Return listNamen
     End Function

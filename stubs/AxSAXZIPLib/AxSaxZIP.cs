@@ -51,11 +51,15 @@ namespace AxSAXZIPLib
             DateTime ab = DateTime.MinValue;
             if (!string.IsNullOrEmpty(SkipFilesBeforeDate)) ab = DateTime.Parse(SkipFilesBeforeDate);
             var dateien = new List<string>();
+            // A name is taken once whatever its letter case, as on Windows: another spelling of a table
+            // (a link X.DBF beside X.dbf) is the same file.
+            var namen = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
             foreach (string datei in Directory.GetFiles(quelle, "*", RecurseSubDirectories ? SearchOption.AllDirectories : SearchOption.TopDirectoryOnly))
             {
                 string name = Path.GetFileName(datei);
                 if (Passt(name, IncludeFileMask) && !Passt(name, ExcludeFileMask) && File.GetLastWriteTime(datei) >= ab
-                    && !string.Equals(Path.GetFullPath(datei), Path.GetFullPath(Pfad(ZipFileName)), StringComparison.Ordinal))
+                    && !string.Equals(Path.GetFullPath(datei), Path.GetFullPath(Pfad(ZipFileName)), StringComparison.Ordinal)
+                    && namen.Add(datei))
                     dateien.Add(datei);
             }
             if (dateien.Count == 0) return ErrKeineDateien;

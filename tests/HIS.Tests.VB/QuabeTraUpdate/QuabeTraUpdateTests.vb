@@ -1,8 +1,11 @@
+Imports System.IO.Compression
+
 ''' <summary>QuabeTraUpdate.exe run from a data folder the test writes (helpers in SysaZo/ProgrammLauf.vb).</summary>
 Public Class QuabeTraUpdateTests
     Implements IDisposable
 
     Private Shared ReadOnly Exe As String = New Uri(GetType(QuabeTraUpdate.frmMain).Assembly.CodeBase).LocalPath
+    Private Shared ReadOnly SysaZoExe As String = New Uri(GetType(SysaZo.frmMain).Assembly.CodeBase).LocalPath
     Private ReadOnly d As String = NeuerOrdner()
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -25,20 +28,38 @@ Public Class QuabeTraUpdateTests
     End Sub
 
     ''' <summary>
-    ''' Q4: /UA_INDEXCHECK on the README's data set builds the index of UA_B2612 under its full
-    ''' 8-character name, and a second run finds that index and builds nothing.
+    ''' Q3, Q4 on the README's data set, with the numbered copies UA_B2612 and UA_U26 written as it
+    ''' writes its tables (X.dbf, X.DBF a link): /UA_UPDATE adds UA_UMS.EKPREIS (a DBUPDATE row) to
+    ''' UA_UMS and to UA_U26, once each, and every spelling shows the new table; /UA_INDEXCHECK builds
+    ''' the index of UA_B2612 under its full 8-character name, and a second run builds nothing;
+    ''' SysaZo's /ZIP_DATEIEN then zips each table once.
     ''' </summary>
     <Fact>
-    Public Sub Q4_UA_INDEXCHECK_baut_den_Index_einmal_unter_vollem_Namen()
+    Public Sub Q4_UA_UPDATE_und_UA_INDEXCHECK_auf_dem_Datenbestand()
         SchreibeDatenbestand(d)
-        SchreibeDbf(d & "DBF/UA_B2612.DBF", {"DATUM C 8 0", "FILIALE C 3 0", "WARGRP C 4 0", "SAISON C 2 0", "LIEFERANT C 5 0", "FARBE C 3 0", "FORM C 3 0", "MATERIAL C 3 0", "WEITE C 2 0"},
-                    {New String() {"20261201", "001"}}, "UA_B2612.dbf")
+        SchreibeDbf(d & "DBF/UA_B2612.dbf", {"DATUM C 8 0", "FILIALE C 3 0", "WARGRP C 4 0", "SAISON C 2 0", "LIEFERANT C 5 0", "FARBE C 3 0", "FORM C 3 0", "MATERIAL C 3 0", "WEITE C 2 0"},
+                    {New String() {"20261201", "001"}}, "UA_B2612.DBF")
+        SchreibeDbf(d & "DBF/UA_U26.dbf", {"WARGRP C 4 0", "FILIALE C 3 0", "IARTNR C 10 0", "MENGE N 6 0"}, {New String() {"", "001", "1000", "2"}}, "UA_U26.DBF")
 
+        Starte(Exe, d, 120, "/UA_UPDATE")
         Starte(Exe, d, 120, "/UA_INDEXCHECK")
         Starte(Exe, d, 120, "/UA_INDEXCHECK")
+        Starte(SysaZoExe, d, 120, "/ZIP_DATEIEN")
 
+        Dim felder As List(Of String) = Nothing, laengen As List(Of Integer) = Nothing
+        For Each strName As String In {"UA_UMS.DBF", "UA_UMS.dbf", "UA_U26.DBF", "UA_U26.dbf"}
+            LiesDbf(d & "DBF/" & strName, felder, laengen)
+            Assert.Contains("EKPREIS", felder)
+        Next
+        Dim log As String() = Protokoll(d, "QuabeTraUpdateProtokoll_*.txt").Split(ChrW(10))
+        Assert.Equal(1, log.Count(Function(z) z.Contains("Erweitere Datei UA_U26")))
         Assert.Equal({"UA_B2612.ntx"}, Directory.GetFiles(d & "DBF", "UA_B2612*.ntx").Select(Function(f) Path.GetFileName(f)).ToArray())
-        Assert.Equal(1, Protokoll(d, "QuabeTraUpdateProtokoll_*.txt").Split(ChrW(10)).Count(Function(z) z.Contains("Erzeuge Indexdatei UA_B2612")))
+        Assert.Equal(1, log.Count(Function(z) z.Contains("Erzeuge Indexdatei UA_B2612")))
+        Using archiv As ZipArchive = ZipFile.OpenRead(Directory.GetFiles(d & "DBF/Backup", "Dateien.zip", SearchOption.AllDirectories).Single())
+            Dim namen As List(Of String) = archiv.Entries.Select(Function(e) e.FullName.ToUpperInvariant()).ToList()
+            Assert.Contains("UA_U26.DBF", namen)
+            Assert.Equal(namen.Count, namen.Distinct().Count())
+        End Using
     End Sub
 
     ''' <summary>Q6: /HISGR4 widens a size column listed in DBUPGRXX to 4 places, keeping the sizes.</summary>

@@ -10,6 +10,7 @@ their own folder N_SCHUH):
                         N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
+    DBF/USER/*.ini      INI files of the user folder (global.ini)
 """
 import datetime
 import os
@@ -25,6 +26,11 @@ MEM = {
     "KALK.MEM": {"K_SVER": 19.0},
     "ARTIKNR.MEM": {"A_GESLEN": 11, "A_LEN1": 4, "A_MASKE": "9999-99-99999"},
     "INVENTUR.MEM": {"WINV_ERST": False},
+}
+# INI files of the user folder (N_USER): section -> {key: value}. The global INI's [Einstellungen]
+# SumZeiFIL is the branch of the head office's totals rows (ARTDAT, WINVBEST ...), one no branch has.
+INI = {
+    "global.ini": {"Einstellungen": {"SumZeiFIL": "000"}},
 }
 
 UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP", "C", 1, 0),
@@ -65,6 +71,7 @@ TABLES = {
                 ["RCKNAHME", "RCK_FID", "FILIALE+ID", "", False, False, 0, False, False, False],
                 ["RCKNAHME", "RCK_ID", "ID", "", False, False, 0, False, False, False],
                 ["VSP_BVKA", "VSP_BVID", "VERKID", "", False, False, 0, False, False, False],
+                ["BRM_UMS", "BRM_UMS", "JAHR+MONAT+TAG+FILIALE+STUNDE", "", False, False, 0, False, False, False],
                 ["VSP_BVKA", "VSP_BRID", "RCKID", "", False, False, 0, False, False, False],
                 ["KUNDEN", "KUNDMAND", "MANDANT+NUMMER", "", False, False, 0, False, False, False],
                 ["VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS", "", False, False, 0, False, False, False],
@@ -106,7 +113,7 @@ TABLES = {
     "MANDANT": ([("NUMMER", "C", 2, 0), ("NAME", "C", 30, 0), ("WAEHRUNG", "C", 3, 0), ("SPRACHE", "C", 3, 0),
                  ("HAUPTMANDA", "C", 1, 0), ("KALKSKONTO", "C", 1, 0), ("KALKTRANS", "C", 1, 0), ("KALKZOLL", "C", 1, 0),
                  ("AIKUNDNR", "C", 10, 0), ("AIKUNDKENN", "C", 20, 0), ("MWST", "C", 30, 0)],
-                [["01", "Mandant 1", "EUR", "DE", "J", "", "", "", "", "", ""]]),
+                [["01", "Mandant 1", "EUR", "049", "J", "", "", "", "", "", ""]]),  # SPRACHE: a SPRACHEN number
     "FILSTAT": ([("KASSE", "C", 3, 0), ("ANZ_POS", "C", 3, 0)]
                + [(f, "C", 20, 0) for f in ("NAME", "FILIALE", "FEHLER_FIL", "INI_SECT", "UEB_ART", "VERS_KASSE", "UPD_AUFTR",
                                             "ALT_FIL1", "ALT_FIL2", "UEB_ZEIT", "ALT_UEBZT", "EXT_ID_VK", "EXT_ID_RCK",
@@ -168,7 +175,9 @@ TABLES = {
                 ("DISK_NR", "N", 6, 0), ("LAST_TEXT", "C", 30, 0)], []),
     "ARTI_ART": ([("TEXT", "C", 30, 0), ("BUCHEN", "C", 1, 0), ("MWST", "N", 1, 0), ("ETART", "N", 3, 0),
                   ("AUFSCHLAG", "N", 8, 2)], []),
-    "GROESSEN": ([("GG", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
+    # GG: the size run the articles store (010, 004 read it); NUMMER: the record number, which 018 keeps
+    # there and 011's MDE export reads
+    "GROESSEN": ([("GG", "N", 4, 0), ("NUMMER", "N", 4, 0), ("TXT", "C", 30, 0), ("GG_SUM", "N", 4, 0)]
                  + [(p + str(i), t, l, 0) for i in range(1, 41) for p, t, l in (("GR", "C", 5), ("GG", "N", 3), ("GGD", "C", 5), ("GGU", "C", 5))], []),
     "GROESGES": ([("TXT", "C", 30, 0)] + [("GR%d" % i, "C", 5, 0) for i in range(1, 61)], []),
     "PREISAKT": ([("AKTION", "C", 3, 0), ("BEZEICH", "C", 30, 0), ("ALT_PREIS", "N", 2, 0), ("PREIS", "N", 2, 0),
@@ -324,6 +333,10 @@ TABLES = {
                   ("LFDNR", "N", 3, 0), ("ATTRIBUT", "C", 20, 0), ("PROPID", "C", 4, 0)], []),
     # issue 25: the tables of the cloud reports (J26), POSXChange (J32), the mobile app (J30) and the photo box (J31)
     "VSP_BVKA": ([("VERKID", "C", 12, 0), ("RCKID", "C", 12, 0), ("BESTNR", "C", 10, 0), ("POS", "C", 3, 0)], []),
+    # the mobile app's sales per branch and day (hour), which UmsatzdatenAufbereiten writes and its month
+    # and year queries read
+    "BRM_UMS": ([("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0), ("TAG", "C", 2, 0), ("STUNDE", "C", 2, 0),
+                 ("VKIST", "N", 12, 2), ("MENGE", "N", 6, 0)], []),
     "BELEGB": ([("FILIALE", "C", 3, 0), ("VERBUCHT", "N", 6, 0), ("LAUFBUCH", "C", 8, 0), ("WEINGBUCH", "N", 6, 0),
                 ("WV_BUCH", "N", 6, 0), ("KUMLDAT", "C", 8, 0), ("KUMLZEIT", "C", 6, 0)], []),
     "VERKTEMP": ([("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("ART", "N", 2, 0), ("BELEGNR", "C", 6, 0), ("POS", "C", 3, 0),
@@ -529,7 +542,9 @@ TABLES.update({
                   ("BETRAG", "N", 10, 2), ("BEW_KASSE", "C", 3, 0), ("DATUM", "D", 8, 0), ("ZEIT", "C", 6, 0),
                   ("FILIALE", "C", 3, 0), ("BELEGNR", "C", 6, 0), ("PERSNR", "C", 6, 0), ("AEND_ART", "C", 2, 0),
                   ("WERT_ALT", "C", 40, 0), ("WERT_NEU", "C", 40, 0), ("ERFBENUTZ", "C", 4, 0)], []),
-    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0)], []),
+    # BENUTZER: the user whose list it is (empty: every user's), as MERKER's
+    "KMERKER": ([("ID", "C", 4, 0), ("MANDANT", "C", 2, 0), ("NAME", "C", 30, 0), ("ANZ_KUNDEN", "N", 6, 0),
+                 ("BENUTZER", "C", 4, 0)], []),
     "KMERKELE": ([("ID", "C", 4, 0), ("NUMMER", "C", 6, 0)], []),
     "FGRUPFIL": ([("NAME", "C", 4, 0), ("FILIALE", "C", 3, 0)], []),
     "WPARAM": ([("LIST_NR", "C", 4, 0), ("PAR_NR", "C", 3, 0), ("PAR_NAME", "C", 30, 0), ("PAR_TYP", "C", 1, 0),
@@ -543,7 +558,8 @@ TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, Fal
     ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
     ("GUTSCHNH", "GUTSCHNH", "NUMMER+KASSE+DTOS(DATUM)+ZEIT", ""),
     ("KUNDEN", "KUNDEN", "NUMMER", ""), ("KUNDEN", "KUNDNR", "NUMMER", ""),
-    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
+    ("KUNDEN", "KDMANR01", "NUMMER", "MANDANT='01'"), ("KMERKER", "KMERKER", "ID", ""), ("KMERKER", "KMERKUSE", "MANDANT+BENUTZER+ID", ""),
+    ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
     ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
 TABLES.update({
     # issue 23: mail order (orders, invoices, delivery notes, credit notes, texts, marketplace ids,
@@ -599,6 +615,11 @@ TABLES.update({
                   ("STATUS", "N", 2, 0), ("VS_BETRAG", "N", 10, 2), ("FIBUDAT", "D", 8, 0)], []),
     "VSP_GUTS": ([("BESTNR", "C", 10, 0), ("GUTSNR", "C", 3, 0), ("POS", "C", 3, 0), ("RECHNR", "C", 10, 0),
                   ("GUTS_MENGE", "N", 5, 0), ("STATUS", "N", 2, 0), ("GESAMT", "N", 10, 2)], []),
+    # cancellations, as the GoBD export reads them (PROZENT "J" for a percentage discount)
+    "VSK_STOR": ([("BESTNR", "C", 10, 0), ("STORNR", "C", 3, 0), ("STORDAT", "D", 8, 0), ("VS_BETRAG", "N", 10, 2)], []),
+    "VSP_STOR": ([("BESTNR", "C", 10, 0), ("STORNR", "C", 3, 0), ("POS", "C", 3, 0), ("ARTIKEL_NR", "C", 20, 0),
+                  ("STOR_MENGE", "N", 5, 0), ("STATUS", "N", 2, 0), ("PREIS", "N", 10, 2), ("NACHLASS", "N", 10, 2),
+                  ("PROZENT", "C", 1, 0), ("GESAMT", "N", 10, 2)], []),
     "VSAMAZON": ([("BESTNR", "C", 10, 0), ("BESTPOS", "C", 3, 0), ("AMAZONPOS", "C", 20, 0), ("FREMDIDTYP", "C", 2, 0),
                   ("FREMDID", "C", 40, 0), ("FREMDID2", "C", 40, 0), ("FREMDID3", "C", 40, 0), ("FREMDIDPOS", "C", 40, 0),
                   ("FREMDID2PS", "C", 40, 0), ("FREMDID3PS", "C", 40, 0), ("QB_LINEID", "C", 20, 0), ("SHIPPINGID", "C", 20, 0),
@@ -703,6 +724,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("VSK_LIEF", "VSK_LN", "LIEFNR"), ("VSP_LIEF", "VSP_LNP", "LIEFNR+POS"), ("VST_LIEF", "VST_LIEF", "LIEFNR+TYP"),
     ("VST_LIPO", "VST_LIPO", "LIEFNR+POS+TYP"), ("VSK_GUTS", "VSK_GNP", "BESTNR+GUTSNR"),
     ("VSK_GUTS", "VSK_GDDA", "DTOS(GUTSDAT)+BESTNR+GUTSNR"), ("VSP_GUTS", "VSP_GNP", "BESTNR+GUTSNR+POS"),
+    ("VSK_STOR", "VSK_SDDA", "DTOS(STORDAT)+BESTNR+STORNR"), ("VSP_STOR", "VSP_SNP", "BESTNR+STORNR+POS"),
     ("VSAMAZON", "VSAMAZON", "BESTNR+BESTPOS"), ("VSAMAZON", "VSAMZFID", "FREMDIDTYP+FREMDID"),
     ("VSKUNDEN", "VSKUNBNR", "BESTNR"), ("VSP_BVKA", "VSP_BVKA", "BESTNR+POS"),
     ("VSP_BRAB", "VSP_BRAB", "BESTNR+STR(LFDNR,3)"),
@@ -808,7 +830,8 @@ TABLES.update({
                     ("ID_BUCH", "C", 10, 0)], []),
     "VERKFRAB": ([("ID", "C", 8, 0), ("ART", "N", 2, 0), ("GRUND", "N", 3, 0), ("BETRAG", "N", 10, 2)], []),
     "VTXTSAMM": ([("KASSE", "C", 3, 0), ("NUMMER", "N", 8, 0), ("POS_NR", "N", 4, 0), ("TEXT", "C", 60, 0)], []),
-    "WEIMPKAS": ([("ID", "C", 10, 0), ("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("NUMMER", "C", 12, 0), ("LAUFNR", "C", 6, 0),
+    # ID as WVIMPKAS's: AI_KasseWE.getNextID counts up to 10^width - 1 in an Int32
+    "WEIMPKAS": ([("ID", "C", 8, 0), ("KASSE", "C", 3, 0), ("FILIALE", "C", 3, 0), ("NUMMER", "C", 12, 0), ("LAUFNR", "C", 6, 0),
                   ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0), ("GROESSE", "N", 2, 0), ("GROESSETXT", "C", 8, 0),
                   ("MENGE", "N", 5, 0), ("MENGE_SOLL", "N", 5, 0), ("DATUM", "C", 8, 0), ("ZEIT", "C", 6, 0), ("BARCODE", "C", 20, 0),
                   ("LSCHEIN", "C", 20, 0), ("PAKETCODE", "C", 30, 0), ("AUFTRAGNR", "C", 15, 0), ("AUFTRAGNRK", "C", 15, 0),
@@ -929,7 +952,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("OR_MAPFE", "OR_MAPFE", "FIRMA+H_ARTID"),
     ("OR_ARTIK", "OR_ARTIK", "IARTNR+FIRMA"),
     ("OR_ARTIK", "OR_ARTNR", "FIRMA+H_ARTNR"),
-    ("OR_ARTIK", "OR_IART", "FIRMA+H_IARTNR"),
+    ("OR_ARTIK", "OR_IART", "FIRMA+H_IARTNR"),  # the feed's pictures are named by H_IARTNR
     ("OR_ARTPR", "OR_ARTPR", "IARTNR+FIRMA+GROESSE"),
     ("OR_ARSKU", "OR_ARSKU", "IARTNR+FIRMA+STR(GROESSE,2)"),
     ("OR_ARSKU", "OR_ARSK3", "FIRMA+H_ARTNR_GR"),
@@ -1009,7 +1032,105 @@ TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
     (101, 5, 78, "Artikel {0} gehört nicht zur Inventur."), (101, 5, 79, "Filiale {0} ist bereits abgeglichen."),
     (101, 10, 15, "Bitte eine Menge größer als 0 eingeben."), (101, 10, 22, "Artikel auswählen"),
     (101, 11, 9, "Der Artikel wurde nicht gefunden."), (101, 11, 10, "Die Artikelnummer wurde nicht gefunden."),
-    (0, 0, 57, "Die Filiale ist unbekannt."))])
+    (0, 0, 57, "Die Filiale ist unbekannt."),
+    # the transfer screen's question when [Einstellungen] PPC_WvImport is set (Yes: that import, No: the
+    # handheld's file) and its message when that import finds nothing
+    (101, 8, 11, "Sollen die Warenverschiebungen über den Warenverschiebungs-Import eingelesen werden? (Nein: aus der Datei des Handhelds)"),
+    (101, 8, 16, "Es liegen keine Warenverschiebungen zum Import vor."))])
+
+# issue 34: the texts the back office's jobs read by number: the booking settings' tab captions (117/3, as
+# their designer texts), the batch runner's captions, status and log lines (117/10, 117/5/19) and job
+# names (117/6), and the till, MDE and VERKTEMP imports and bookings: their protocol files' names and
+# descriptions (117/9) and messages (117/2), worded from the code around each call
+TABLES["HISTEXT"][1].extend([[117, d, n, t] for d, n, t in (
+    (3, 1, "Verkäufe / Rücknahmen"), (3, 2, "Wareneingang"), (3, 3, "Warenverschiebung"), (3, 24, "Allgemein"),
+    (5, 19, "Der Benutzer {0} konnte nicht angemeldet werden."),
+    (10, 1, "Aktueller Vorgang"), (10, 2, "Start"), (10, 3, "Ende"), (10, 4, "Start: {0}"), (10, 5, "Ende: {0}"),
+    (10, 6, "Status"), (10, 7, "Vorgang"), (10, 8, "Aktuellen Vorgang abbrechen"), (10, 9, "Nachfolgende Vorgänge abbrechen"),
+    (10, 10, "Alles abbrechen"), (10, 11, "läuft ..."), (10, 12, "Fehler: {0}"), (10, 13, "OK"), (10, 14, "abgebrochen"),
+    (10, 15, "Abbruch angefordert"), (10, 16, "Start des Batchlaufs"), (10, 17, "Die Vorgangsdatei {0} wurde nicht gefunden."),
+    (10, 18, "Es sind keine Vorgänge angegeben."), (10, 19, "Start Vorgang {0}"),
+    (10, 20, "Vorgang {0} wird nicht ausgeführt (nachfolgende Vorgänge abgebrochen)."), (10, 21, "Ende Vorgang {0}"),
+    (10, 22, "Abbruch des aktuellen Vorgangs angefordert"), (10, 23, "Abbruch der nachfolgenden Vorgänge angefordert"),
+    (10, 24, "Abbruch aller Vorgänge angefordert"),
+    (6, 2, "Löschen importierter Verkäufe"), (6, 3, "Buchen der Verkäufe"), (6, 4, "Verkauf vom {0}, Filiale {1}, {2} Uhr"),
+    (6, 5, "Beleg/Pos. {0}: {1}, {2}"), (6, 6, "IdentNr {0}"), (6, 7, "ArtikelNr {0}"), (6, 8, "Größe {0}"), (6, 9, "Größe {0}"),
+    (6, 10, "Import der Kassenjournale"), (6, 11, "Import der MDE-Daten"), (6, 12, "Der Vorgang ist beendet."),
+    (6, 13, "Import der Kassenjournale"), (6, 16, "Datenaufbereitung für die Kassen"), (6, 17, "Export der Sonderreduzierungen"),
+    (6, 19, "Löschen importierter Wareneingänge"), (6, 20, "Buchen der Wareneingänge"),
+    (6, 23, "Löschen importierter Warenverschiebungen"), (6, 24, "Buchen der Warenverschiebungen"),
+    (6, 26, "Buchung vom {0}, Filiale {1}, Beleg {2}"), (6, 27, "Löschen importierter Verkäufe"),
+    (6, 28, "Löschen importierter Wareneingänge"), (6, 29, "Löschen importierter Warenverschiebungen"),
+    (6, 30, "Automatische Erledigung von Anforderungen"), (6, 31, "Import der Kassendaten"),
+    (6, 32, "Export der Dispositionen für SAP"), (6, 33, "Export der Wareneingänge für SAP"),
+    (6, 34, "Export der Sonderreduzierungen"), (6, 35, "Export der Artikeldaten für die Kassen"),
+    (6, 36, "Preisänderungsliste (PDF)"), (6, 37, "SQL-Blockierung setzen"), (6, 38, "SQL-Blockierung aufheben"),
+    (6, 39, "Misch-EK neu berechnen (alle Artikel)"), (6, 40, "Misch-EK neu berechnen (geänderte Artikel)"),
+    (6, 41, "Export der Kundendaten für die Kassen"), (6, 42, "Import der Kassenpositionen (VERKTEMP)"),
+    (6, 43, "Import der Kassenpositionen (VERKTEMP)"), (6, 44, "Löschen importierter Kassenpositionen (VERKTEMP)"),
+    (6, 45, "Löschen importierter Kassenpositionen (VERKTEMP)"),
+    (9, 1, "Import_Kasse"), (9, 2, "Import der Kassenjournale"), (9, 3, "Import_MDE"), (9, 4, "Import der MDE-Daten"),
+    (9, 5, "Buchung_Verkaeufe"), (9, 6, "Buchung der Verkäufe"), (9, 7, "Buchung_Wareneingaenge"),
+    (9, 8, "Buchung der Wareneingänge"), (9, 9, "Buchung_Warenverschiebungen"), (9, 10, "Buchung der Warenverschiebungen"),
+    (9, 11, "Buchung_Fremdverschiebungen"), (9, 12, "Buchung der Warenverschiebungen anderer Filialen"),
+    (9, 13, "Erledigung_Anforderungen"), (9, 14, "Automatische Erledigung von Anforderungen"),
+    (9, 17, "SQL_Konvertierung"), (9, 18, "SQL-Konvertierung"), (9, 19, "Import_VERKTEMP"),
+    (9, 20, "Import der Kassenpositionen (VERKTEMP)"),
+    (2, 1, "Unbekannte Satzkennung {0}"), (2, 2, "Ungültige Buchungsart {0}"), (2, 3, "Ungültige Belegnummer {0}"),
+    (2, 5, "Ungültige Storno-Belegnummer {0}"), (2, 6, "Ungültiges Storno-Kennzeichen {0}"),
+    (2, 7, "Ungültiges Buchungsdatum {0}"), (2, 8, "Ungültiges Importdatum {0}"), (2, 9, "Ungültige Kundennummer {0}"),
+    (2, 10, "Ungültige Art der Kunden-/Personalnummer {0}"), (2, 11, "Ungültiges Nacherfassungsdatum {0}"),
+    (2, 12, "Ungültige Belegposition {0}"), (2, 13, "Die Personalnummer {0} des Verkäufers ist unbekannt."),
+    (2, 14, "Ungültiges Retoure-Kennzeichen {0}"), (2, 15, "Ungültiger Mehrwertsteuersatz {0}"), (2, 16, "Ungültige Menge {0}"),
+    (2, 17, "Ungültiger Soll-Verkaufspreis {0}"), (2, 18, "Ungültiger Preis {0}"), (2, 19, "Ungültiger Verkaufspreis {0}"),
+    (2, 20, "Ungültiger Rabattbetrag {0}"), (2, 21, "Ungültige Satzanzahl des Bons {0}"),
+    (2, 22, "Ungültige Satznummer der rabattierten Position {0}"), (2, 23, "Ungültiges Rabatt-Kennzeichen {0}"),
+    (2, 24, "Ungültiger Reduziergrund {0}"), (2, 25, "Die Zeile hat nicht die vorgegebene Länge."),
+    (2, 26, "Der Beleg {0} ist doppelt in der Datei."), (2, 27, "Fehler in Zeile {0}"), (2, 28, "Der Bonsatz {0} ist doppelt."),
+    (2, 29, "Rabatt zur unbekannten Bonposition {0}"), (2, 32, "Die Artikelnummer fehlt."), (2, 34, "Die Filiale {0} ist unbekannt."),
+    (2, 35, "Die Filiale {0} des Bons weicht von der Filiale {1} der Kasse ab."),
+    (2, 36, "Der Kassentag {0} der Filiale {1} ist bereits vorhanden."),
+    (2, 37, "Die Nacherfassungsfiliale {0} weicht von {1} ab."), (2, 38, "Das Bondatum {0} weicht vom Kassentag {1} ab."),
+    (2, 39, "Das Nacherfassungsdatum {0} weicht von {1} ab."), (2, 40, "Die Kasse {0} ist unbekannt."),
+    (2, 41, "Ungültige Storno-Kassennummer {0}"), (2, 42, "Die Storno-Belegnummer fehlt."), (2, 43, "Die Storno-Kassennummer fehlt."),
+    (2, 44, "Die Größe {0} ist falsch."), (2, 45, "Der Artikel {0} ist unbekannt."), (2, 46, "Kein Bestand"),
+    (2, 47, "Kein Verkauf zur Rücknahme gefunden"), (2, 48, "Reklamation"),
+    (2, 49, "Buchungsgrenze überschritten ({0} Buchungsversuche)"), (2, 50, "Der Datensatz ist gesperrt."),
+    (2, 51, "Die Artikelart ist falsch."), (2, 52, "Fehler bei der Buchung"), (2, 53, "OK"), (2, 54, "Nicht festgelegt"),
+    (2, 55, "Fehler {0}"), (2, 56, "Der stornierte Beleg {0} wurde nicht gefunden."),
+    (2, 57, "Die Verzeichnisse des Imports (Import, OK, Fehler) sind nicht eingestellt oder fehlen."),
+    (2, 58, "Die Währung {0} der Kasse in Filiale {1} weicht von der des Mandanten ab."),
+    (2, 60, "Der Reklamationsgrund fehlt."), (2, 61, "Die Personalnummer {0} des Personalkaufs ist unbekannt."),
+    (2, 62, "Artikel {0} / {1} unbekannt, gebucht auf IdentNr {2}"), (2, 63, "Falsche Größe {0}, auf die kleinste Größe gebucht"),
+    (2, 64, "Mit Bestand der Alternativfiliale 1 gebucht"), (2, 65, "Mit Bestand der Alternativfiliale 2 gebucht"),
+    (2, 66, "Verkauf ohne Bestand gebucht"), (2, 67, "Im Importverzeichnis liegen keine Dateien."), (2, 68, "Kassenimport"),
+    (2, 69, "Die Daten werden gerade an einem anderen Arbeitsplatz importiert."), (2, 70, "Fehler {0}"),
+    (2, 71, "Die Menge ist ungültig."), (2, 72, "Die Von-Filiale {0} ist unbekannt."), (2, 73, "Die An-Filiale {0} ist unbekannt."),
+    (2, 74, "Fehler {0}"), (2, 75, "Kein Mandantenpreis"), (2, 76, "Die Kontrollnummer {0} der Filiale {1} ist bereits importiert."),
+    (2, 77, "Filiale {0}, Kontrollnummer {1}: die laufende Nummer {2} ist doppelt."),
+    (2, 78, "Eingang ohne Ausgang der Warenverschiebung"), (2, 79, "Wareneingang ohne Bestellung"),
+    (2, 80, "Fehler {0} -> {1}, Artikel {2}: Mehrmenge nach anderen Verschiebungen"),
+    (2, 81, "Größe {0}: {1} unterwegs"), (2, 82, "Größe {0}: {1} unterwegs"), (2, 83, "Anforderung ohne Ausgang erledigt"),
+    (2, 84, "Anforderung mit Ausgang erledigt"), (2, 85, "Anforderung {0} -> {1}, Artikel {2}"),
+    (2, 86, "Kein Ausgang von Filiale {0} an Filiale {1}"), (2, 87, "Anforderung mit Ware unterwegs erledigt"),
+    (2, 88, "Erfasst am {0} um {1}, erster Ausgang am {2}"),
+    (2, 89, "Es liegen keine Daten zum Export vor."), (2, 90, "Es ist keine Exportdatei eingestellt."),
+    (2, 91, "Die Tabellen konnten nicht gelesen werden."), (2, 92, "Die Exportdatei konnte nicht geschrieben werden."),
+    (2, 93, "Die Exportdatei wurde geschrieben."), (2, 94, "NOS-Artikel"), (2, 95, "Keine Menge"),
+    (2, 96, "Fehler bei der Reklamation"), (2, 97, "Blockierung nicht durchgeführt, da bereits aktiv."),
+    (2, 98, "Blockierung nicht durchgeführt, da die Datei nicht erzeugt werden konnte."),
+    (2, 99, "Blockierung nicht durchgeführt."), (2, 100, "Deblockierung nicht durchgeführt, da nicht aktiv."),
+    (2, 101, "Deblockierung nicht vollständig durchgeführt, da die Datei nicht freigegeben werden konnte."),
+    (2, 102, "Deblockierung nicht vollständig durchgeführt, da die Datei nicht gelöscht werden konnte."),
+    (2, 103, "Rückgabewert {0}"), (2, 104, "Artikel unbekannt"), (2, 105, "Filiale oder Datum unbekannt"),
+    (2, 106, "Eine Tabelle konnte nicht geschrieben werden."), (2, 107, "Rückgabewert {0}"), (2, 108, "Rückgabewert -100"),
+    (2, 109, "Rückgabewert -200"), (2, 110, "Die Verschiebenummer ist bereits vorhanden."),
+    (2, 111, "Die Verschiebenummer ist falsch."), (2, 112, "Der Status der Verschiebung ist falsch."),
+    (2, 113, "Die Position der Verschiebung ist bereits erledigt."), (2, 114, "Die Art der Verschiebung ist falsch."),
+    (2, 115, "Auf die Sammelfiliale gebucht"), (2, 116, "Die Buchungen konnten nicht gespeichert werden."),
+    (2, 117, "Die Zeile konnte nicht gelesen werden."), (2, 118, "Die Zeile hat zu wenige Felder."),
+    (2, 119, "Der Kassentag ist bereits vorhanden."), (2, 120, "Kasse {0}, Beleg {1}, Position {2} konnte nicht gespeichert werden."),
+    (2, 121, "Der Filialtyp ist falsch."), (2, 122, "Die Kasse ist inaktiv."), (2, 123, "Die Filiale ist inaktiv."))])
 
 
 # issue 30: what 009's maintenance programs (HISMaintenance) open: the month and season totals MonBuch
@@ -1149,6 +1270,9 @@ def main(target):
     mem_file(os.path.join(target, "netz.mem"), FOLDERS)
     for name, variables in MEM.items():
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
+    for name, sections in INI.items():
+        with open(os.path.join(target, FOLDERS["N_USER"], name), "w", encoding="cp1252", newline="\r\n") as f:
+            f.write("".join("[%s]\n" % s + "".join("%s=%s\n" % kv for kv in keys.items()) for s, keys in sections.items()))
     for name, (fields, records) in TABLES.items():
         dbf_file(os.path.join(target, FOLDERS["N_DBF"], name + ".DBF"), fields, records)
     for name in LISTS:

@@ -10,7 +10,7 @@ their own folder N_SCHUH):
                         N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
-    DBF/USER/*.ini      INI files of the user folder (global.ini)
+    DBF/USER/*.ini      INI files of the user folder (global.ini), DBF/ARBPLATZ/global.ini the workstation's
 """
 import datetime
 import os
@@ -27,10 +27,12 @@ MEM = {
     "ARTIKNR.MEM": {"A_GESLEN": 11, "A_LEN1": 4, "A_MASKE": "9999-99-99999"},
     "INVENTUR.MEM": {"WINV_ERST": False},
 }
-# INI files of the user folder (N_USER): section -> {key: value}. The global INI's [Einstellungen]
-# SumZeiFIL is the branch of the head office's totals rows (ARTDAT, WINVBEST ...), one no branch has.
+# INI files: (folder, name) -> section -> {key: value}. The global INI's [Einstellungen] SumZeiFIL
+# is the branch of the head office's totals rows (ARTDAT, WINVBEST ...), one no branch has; the
+# workstation's global INI gives its station number (the run of the season picking).
 INI = {
-    "global.ini": {"Einstellungen": {"SumZeiFIL": "000"}},
+    ("N_USER", "global.ini"): {"Einstellungen": {"SumZeiFIL": "000"}},
+    ("N_ARBPLATZ", "global.ini"): {"Einstellungen": {"Station": "1"}},
 }
 
 UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP", "C", 1, 0),
@@ -91,7 +93,8 @@ TABLES = {
                   ("REF_DATEI", "C", 10, 0), ("REF_FELD", "C", 10, 0), ("MOD_LAENGE", "N", 4, 0),
                   ("DEZ_AEND", "L", 1, 0), ("REF_DEZIMP", "N", 2, 0), ("DEZ_IMPLIZ", "N", 2, 0),
                   ("FKT_AEND", "C", 60, 0)], []),
-    "ARTATTRI": (ATTRI_FIELDS + [("AKTIV", "L", 1, 0)], []),
+    # the factory article number (2001) switched on, so the attribute import (J39) may replace it
+    "ARTATTRI": (ATTRI_FIELDS + [("AKTIV", "L", 1, 0)], [(2001, "Fabrikartikelnummer", "FabArtNr", True)]),
     "KUNATTRI": (ATTRI_FIELDS, []),
     "ARTATNEU": (ATTRI_FIELDS, []),
     "KUNATNEU": (ATTRI_FIELDS, []),
@@ -1270,8 +1273,8 @@ def main(target):
     mem_file(os.path.join(target, "netz.mem"), FOLDERS)
     for name, variables in MEM.items():
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
-    for name, sections in INI.items():
-        with open(os.path.join(target, FOLDERS["N_USER"], name), "w", encoding="cp1252", newline="\r\n") as f:
+    for (folder, name), sections in INI.items():
+        with open(os.path.join(target, FOLDERS[folder], name), "w", encoding="cp1252", newline="\r\n") as f:
             f.write("".join("[%s]\n" % s + "".join("%s=%s\n" % kv for kv in keys.items()) for s, keys in sections.items()))
     for name, (fields, records) in TABLES.items():
         dbf_file(os.path.join(target, FOLDERS["N_DBF"], name + ".DBF"), fields, records)

@@ -351,6 +351,7 @@ namespace MiroRo.Misc
         {
             
             FileStream stream = null;
+            HttpWebResponse response = null;
 
             // The global protocol setting is saved so the finally block can restore it after the
             // TLS upgrade below.
@@ -369,7 +370,8 @@ namespace MiroRo.Misc
                     req.Credentials = new NetworkCredential(strUser, strPassword);
                 }
 
-                System.IO.Stream str = ((HttpWebResponse)req.GetResponse()).GetResponseStream();
+                response = (HttpWebResponse)req.GetResponse();
+                System.IO.Stream str = response.GetResponseStream();
                 int bytesSize = 0;
                 int reqsize = 1024;
                 byte[] bytBuffer = new byte[reqsize];
@@ -403,6 +405,11 @@ namespace MiroRo.Misc
                 {
                     stream.Close();
                     stream.Dispose();
+                }
+                // hands the connection back to later requests to the host
+                if (response != null)
+                {
+                    response.Close();
                 }
             }
         }

@@ -1,12 +1,15 @@
 -- The DZV order-routing database (central SQL database of the mail order, MariaDB), as 011's
 -- AI_VersandBestellungCS.DZV* read and write it: orders (bestellungen) and their positions
 -- (bestellpositionen), a position's state as the time of each step (NULL: not yet).
+-- The code inserts into BESTELLUNGEN/BESTELLPOSITIONEN (a server that compares table names by
+-- case finds them as the views at the end) and takes a new order's id for each of its positions
+-- from last_insert_id(), so the positions have no AUTO_INCREMENT id of their own.
 DROP TABLE IF EXISTS bestellpositionen;
 DROP TABLE IF EXISTS bestellungen;
 CREATE TABLE bestellungen (
   id INT AUTO_INCREMENT PRIMARY KEY,
   masterfiliale VARCHAR(10) NOT NULL,
-  bestellnummer VARCHAR(20) NOT NULL,
+  bestellnummer BIGINT NOT NULL,
   rechnungsnummer VARCHAR(20) NULL,
   kunde VARCHAR(120) NULL,
   erstelldatum DATETIME NULL,
@@ -21,9 +24,8 @@ CREATE TABLE bestellungen (
   UNIQUE KEY bestellung (bestellnummer, masterfiliale)
 );
 CREATE TABLE bestellpositionen (
-  id INT AUTO_INCREMENT PRIMARY KEY,
   bestellung INT NOT NULL,
-  position VARCHAR(5) NOT NULL,
+  position TINYINT UNSIGNED NOT NULL,
   hiartnr VARCHAR(20) NULL,
   hartikelnr VARCHAR(30) NULL,
   hgroesse VARCHAR(10) NULL,
@@ -48,6 +50,8 @@ CREATE TABLE bestellpositionen (
   pos_dokumentebereit DATETIME NULL,
   pos_gedruckt DATETIME NULL,
   pos_ausgeliefert DATETIME NULL,
-  UNIQUE KEY position (bestellung, position),
+  PRIMARY KEY (bestellung, position),
   FOREIGN KEY (bestellung) REFERENCES bestellungen (id)
 );
+CREATE OR REPLACE VIEW BESTELLUNGEN AS SELECT * FROM bestellungen;
+CREATE OR REPLACE VIEW BESTELLPOSITIONEN AS SELECT * FROM bestellpositionen;

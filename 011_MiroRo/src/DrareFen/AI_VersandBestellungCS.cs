@@ -692,6 +692,7 @@ namespace MiroRo.DrareFen
                     }
 
                     // Versandstatus in der SQL Datenbank aktualisieren.
+                    myCmd.Parameters.Clear();
                     myCmd.Parameters.Add("@bestellID", lBestellDBID);
 
                     myCmd.CommandText = "UPDATE bestellpositionen";

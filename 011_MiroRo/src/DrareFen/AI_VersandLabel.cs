@@ -432,10 +432,38 @@ public class AI_VersandLabel: AI_Modell
                         }
                     }
                 }
+                else
+                {
+                    // Without a carrier the label of the document is looked for: the last one
+                    // still active (STATUS 0) of any carrier.
+                    VS_IDENT.select("VS_IDREF");
+                    string strRefTyp = iDokTyp == 1 ? "R" : "L";
+                    if (VS_IDENT.HISSeek(strRefTyp + strDokNr) == DBDatei.SUCCESS)
+                    {
+                        do
+                        {
+                            if (VS_IDENT.GetInt("STATUS") == 0)
+                            {
+                                strIDCode = VS_IDENT.GetTrim("IDENTCODE");
+                                iVers = VS_IDENT.GetInt("VERSENDER");
+                            }
+                            VS_IDENT.HISSkip();
+                        } while (!VS_IDENT.eof() && VS_IDENT.GetTrim("REF_TYP") == strRefTyp &&
+                                                    VS_IDENT.GetTrim("REFERENZNR") == strDokNr);
+                    }
+                }
 
                 bool bNeu = true;
                 if (strIDCode != null)
                 {
+                    // An existing label of another carrier is not booked again: its file, if it
+                    // is still in the work folder, else none.
+                    if (iVers != 6 && iVersender == 0)
+                    {
+                        string strFullName = Path.Combine(MiroRo.Drucken.AI_DruckBasis.getTmpDir(), AI_VersandBestellung.getPDFFileNameLabel(strDokNr));
+                        strLbl = File.Exists(strFullName) ? strFullName : string.Empty;
+                        bNeu = false;
+                    }
                     if (iVers == 6)
                     {
                         // DHL
@@ -1777,9 +1805,8 @@ public class AI_VersandLabel: AI_Modell
                 }
 
                 strOutPath = Path.Combine(strTmpDir, strPDFFileName);
-                // The return label path is set whenever the return file name is not empty, whether
-                // or not a return label was requested.
-                if (strPDFFileNameRet.Trim().Length > 0)
+                // A return label path is given only when a return label was requested.
+                if (vsart.m_bOePostMitRetourenlabel && strPDFFileNameRet.Trim().Length > 0)
                 {
                     strOutPathRet = Path.Combine(strTmpDir, strPDFFileNameRet);
                 }
@@ -2205,7 +2232,8 @@ public class AI_VersandLabel: AI_Modell
                 strOutPath = Path.Combine(strTmpDir, strPDFFileName);
             }
 
-            if (!bReturn)
+            // A check (bNurPruefen) creates no parcel, so nothing is recorded.
+            if (!bReturn && !bNurPruefen)
             {
                 // Only outbound labels with a tracking code are recorded in VS_IDENT. An outbound
                 // label without a code is written to the log only.

@@ -24,20 +24,21 @@ internal static class DBSatzFelder
 
 	/// <summary>
 	/// The trimmed text; with bSetUtf8 as the bytes of its UTF-8 form, one character a byte (the
-	/// form a native UTF-8 string takes in a managed string).
+	/// form a native UTF-8 string takes in a managed string). Empty without a record.
 	/// </summary>
 	public static string Text(this DBSatz satz, string strFeld, bool bSetUtf8)
 	{
-		string s = satz.GetTrim(strFeld, false);
+		string s = satz == null ? "" : satz.GetTrim(strFeld, false);
 		return bSetUtf8 ? Latin1.GetString(Encoding.UTF8.GetBytes(s)) : s;
 	}
 
 	/// <summary>
-	/// The trimmed text cut to iLen characters; a negative iLen keeps all of it.
+	/// The trimmed text cut to iLen characters; a negative iLen keeps all of it. Empty without a
+	/// record.
 	/// </summary>
 	public static string Text(this DBSatz satz, string strFeld, bool bRefresh, int iLen)
 	{
-		string s = satz.GetTrim(strFeld, bRefresh);
+		string s = satz == null ? "" : satz.GetTrim(strFeld, bRefresh);
 		return iLen >= 0 && s.Length > iLen ? s.Substring(0, iLen) : s;
 	}
 

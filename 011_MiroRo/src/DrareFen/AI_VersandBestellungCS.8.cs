@@ -244,6 +244,8 @@ namespace MiroRo.DrareFen
                             m_VSK_RECH.Put("HERKUNFT", m_VSK_BEST.GetInt("HERKUNFT"));
 
                             m_VSK_RECH.Put("NETTORECH", m_VSK_BEST.GetBool("NETTORECH"));
+                            // A new invoice waits for picking (AI_VersandRuest takes invoices in this state).
+                            m_VSK_RECH.Put("RUESTATUS", STATUS_RUEST_ZU_RUESTEN);
 
                             m_VSK_RECH.flush();
                             m_VSK_RECH.unlock();

@@ -264,15 +264,16 @@ namespace MiroRo.DrareFen
 		}
 
 		/// <summary>
-		/// Prints a delivery note and marks it printed (STATUS_LIEF_GEDRUCKT, DRUCKDAT).
+		/// Prints a delivery note and marks it printed (STATUS_LIEF_GEDRUCKT, DRUCKDAT); with bPDF
+		/// into its PDF (getPDFFilePathLief), which DZVholeDokumente hands on.
 		/// </summary>
-		public unsafe static bool druckeLieferschein(string strLiefNr, string strPersonal, bool bSofortdruck, bool bRefresh)
+		public unsafe static bool druckeLieferschein(string strLiefNr, string strPersonal, bool bSofortdruck, bool bPDF)
 		{
 			List<DBSatz> k = Saetze("VSK_LIEF", "VSK_LN", Schluessel(strLiefNr, FeldLaenge("VSK_LIEF", "LIEFNR")), "LIEFNR");
 			if (k.Count == 0)
 				return false;
 			DBSatz l = k[0];
-			if (!DruckeDokument("VersandLieferschein", "Lieferschein " + l.GetTrim("LIEFNR", false), l, Saetze("VSP_LIEF", "VSP_LNP", l.GetStr("LIEFNR", false), "LIEFNR"), Texte("VST_LIEF", "VST_LIEF", l.GetStr("LIEFNR", false), "LIEFNR"), Printer4Lieferschein, bSofortdruck, null, null))
+			if (!DruckeDokument("VersandLieferschein", "Lieferschein " + l.GetTrim("LIEFNR", false), l, Saetze("VSP_LIEF", "VSP_LNP", l.GetStr("LIEFNR", false), "LIEFNR"), Texte("VST_LIEF", "VST_LIEF", l.GetStr("LIEFNR", false), "LIEFNR"), Printer4Lieferschein, bSofortdruck, bPDF ? getPDFFilePathLief(l.GetTrim("LIEFNR", false)) : null, null))
 				return false;
 			l.Set("STATUS", STATUS_LIEF_GEDRUCKT, false);
 			l.Set("DRUCKDAT", DateTime.Today, false);

@@ -84,7 +84,8 @@ namespace HIS.Tests.MiroRo
 			if (Environment.GetEnvironmentVariable("VERSAND_BEHALTEN") == null) try { Directory.Delete(m_strOrdner, true); } catch (IOException) { }
 		}
 
-		private static long Bestelle(int iMenge, Action<AI_VersandBestellung.STRUC_DOKUMENT, AI_VersandBestellung.STRUC_DOKUMENT_POS> anpassen = null)
+		private static long Bestelle(int iMenge, Action<AI_VersandBestellung.STRUC_DOKUMENT, AI_VersandBestellung.STRUC_DOKUMENT_POS> anpassen = null,
+			Action<System.Collections.Generic.List<AI_VersandBestellung.STRUC_DOKUMENT_POS>> weitere = null)
 		{
 			AI_VersandBestellung.STRUC_DOKUMENT kopf = new AI_VersandBestellung.STRUC_DOKUMENT();
 			kopf.strNummer = "812345";
@@ -102,8 +103,10 @@ namespace HIS.Tests.MiroRo
 			pos.iStatus = AI_VersandBestellung.STATUS_BESTPOS_LIEFERBAR;
 			pos.strBezeichnung = "Pumps schwarz";
 			anpassen?.Invoke(kopf, pos);
+			System.Collections.Generic.List<AI_VersandBestellung.STRUC_DOKUMENT_POS> positionen = new System.Collections.Generic.List<AI_VersandBestellung.STRUC_DOKUMENT_POS> { pos };
+			weitere?.Invoke(positionen);
 			using (AI_Kunde kunde = new AI_Kunde("001", "4711"))
-				return AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, new[] { pos }, null);
+				return AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, positionen.ToArray(), null);
 		}
 
 		[Fact]
@@ -246,6 +249,54 @@ namespace HIS.Tests.MiroRo
 			}
 		}
 
+		[Fact]
+		public void GarreRelVersandpapiereLassenDieFolgendenAufrufeDurch()
+		{
+			using (MarketplaceServer.MarketplaceApiServer server = new MarketplaceServer.MarketplaceApiServer(FreierPort()))
+			{
+				server.Load(Newtonsoft.Json.Linq.JObject.Parse(@"{ ""api_keys"": [ ""his-test-key"" ], ""cancel_reasons"": [ { ""reason"": ""out_of_stock"" } ], ""orders"": [
+					{ ""order_id"": 7001, ""booking_id"": 8001, ""status"": ""processed"", ""items"": [ { ""lines"": [ { ""id"": 70011 }, { ""id"": 70012 } ] } ] } ] }"));
+				server.Start();
+				File.WriteAllText(m_strDbf + "USER/ValdeZa.ini", "[garreRelAPI]\r\nURL=" + server.BaseUrl.TrimEnd('/') + "\r\nAPIKey=his-test-key\r\n");
+				// An order of the two lines of the marketplace order.
+				long lBestNr = Bestelle(1, (kopf, pos) =>
+				{
+					kopf.iFremdIDTyp = (int)AI_VersandBestellung.FREMDIDTYP.GARREREL;
+					kopf.strFremdID = "7001";
+					kopf.strPlattform = "garreRel";
+					pos.strQBLineID = "70011";
+					pos.strFiliale = "001";
+				}, positionen =>
+				{
+					AI_VersandBestellung.STRUC_DOKUMENT_POS zweite = positionen[0].DeepCopy();
+					zweite.iPos = 2;
+					zweite.strQBLineID = "70012";
+					positionen.Add(zweite);
+				});
+				string strBestNr = lBestNr.ToString("D10");
+				string strPdf = Path.Combine(m_strOrdner, "rechnung.pdf"), strFehler;
+				File.WriteAllText(strPdf, "%PDF-1.4\n%%EOF\n");
+				Assert.True(AI_VersandBestellungCS.garreRelAPI_uploadInvoiceOrderId(0, 7001, new System.Collections.Generic.List<long> { 70011 }, "0000000001", strPdf, out strFehler), strFehler);
+
+				// Position 001 is reported shipped and its documents (two downloads) are fetched.
+				System.Collections.Generic.List<string> lieferscheine, labels;
+				string strDir = Path.Combine(m_strOrdner, "papiere");
+				Directory.CreateDirectory(strDir);
+				Assert.True(AI_VersandBestellungCS.Plattform_holeVSPapiere(AI_VersandParam.PlattformAPI.garreRel, strBestNr, null, strDir, out lieferscheine, out labels,
+					new System.Collections.Generic.List<string> { "001" }, false, null));
+				Assert.StartsWith("%PDF", File.ReadAllText(Assert.Single(lieferscheine)));
+				Assert.StartsWith("%PDF", File.ReadAllText(Assert.Single(labels)));
+
+				// The next calls of the process still reach the marketplace (they waited for a
+				// connection the downloads kept open).
+				DateTime dtStart = DateTime.Now;
+				Assert.True(AI_VersandBestellungCS.Plattform_meldeStornierungen(AI_VersandParam.PlattformAPI.garreRel, strBestNr, new System.Collections.Generic.List<string> { "002" }, "out_of_stock"));
+				Assert.Equal("cancelled", (string)server.Order(7001)["items"][0]["lines"][1]["status"]);
+				Assert.True(AI_VersandBestellungCS.garreRelAPI_getOrderIdStatus(1, 7001L, out global::PelbeZo.Model.OrderStatusData status, out string strJson, out strFehler), strFehler);
+				Assert.True(DateTime.Now - dtStart < TimeSpan.FromSeconds(30));
+			}
+		}
+
 		// The application INI (<N_USER><program>.ini) of this test process.
 		private string AppIni => m_strDbf + "USER/" + Path.GetFileName(System.Windows.Forms.Application.ExecutablePath).Split('.')[0] + ".ini";
 
@@ -329,6 +380,13 @@ namespace HIS.Tests.MiroRo
 					art.Put("DHLTEILNAH", "01");
 					art.Put("INTRAKDNR", "2222222222");
 				}
+				else if (strDienst == "8")
+				{
+					// Austrian Post: product, label size and paper layout (no return label).
+					art.Put("DHLPRODUKT", "10");
+					art.Put("DHLTEILNAH", "100x150");
+					art.Put("DHLVERFAHR", "A4");
+				}
 				else
 					art.Put("DPD", "CL");
 				art.flush();
@@ -341,11 +399,13 @@ namespace HIS.Tests.MiroRo
 			string strZiel = Path.Combine(m_strOrdner, "labels");
 			Versandart("000010", "6", strZiel);
 			Versandart("000011", "7", strZiel);
+			Versandart("000012", "8", strZiel);
 			Tabelle(m_strDbf + "ARTI_ART", new[] { F("NUMMER", 'N', 2), F("TEXT", 'C', 30) });
-			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\nVersandDPDCloud_Benutzer=4711\r\nVersandDPDCloud_Pwd=pw\r\n");
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\nVersandDPDCloud_Benutzer=4711\r\nVersandDPDCloud_Pwd=pw\r\n" +
+				"VersandOePostClientID=4711\r\nVersandOePostOrgUnitID=1\r\nVersandOePostOrgUnitGUID=" + Guid.NewGuid() + "\r\n");
 			using (StarteCarrier())
 			{
-				foreach (int iArt in new[] { 10, 11 })
+				foreach (int iArt in new[] { 10, 11, 12 })
 				{
 					long lBestNr = Bestelle(1, (kopf, pos) => { kopf.iVersandkosten = iArt; kopf.strNummer = "8123" + iArt; });
 					string strRechNr;
@@ -355,6 +415,11 @@ namespace HIS.Tests.MiroRo
 					string strPdf = Path.Combine(strZiel, AI_VersandBestellung.getPDFFileNameLabel(strRechNr));
 					Assert.StartsWith("%PDF-", File.ReadAllText(strPdf));
 					Assert.Contains("50667", File.ReadAllText(strPdf));
+					// The label of the invoice is fetched, not booked again; a DPD check books nothing.
+					string strLabel, strRetour, strFehler;
+					AI_VersandLabel.getLabel(out strLabel, out strRetour, strRechNr);
+					if (iArt == 11)
+						Assert.True(AI_VersandLabel.pruefeLabel(strRechNr, out strFehler), strFehler);
 					using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
 						Assert.Single(best.getRechnung(strRechNr).m_slVersandLabelIDs);
 					if (iArt == 10)
@@ -458,6 +523,163 @@ namespace HIS.Tests.MiroRo
 			}
 		}
 
+		private static long Zahl(HisSqlLib.HisConnection con, string strSql)
+		{
+			using (HisSqlLib.HisCommand cmd = new HisSqlLib.HisCommand(ref con, strSql))
+				return Convert.ToInt64(cmd.ExecuteScalar());
+		}
+
+		[Fact]
+		public void DzvLeitetEineBestellungVonDerAnfrageBisZumVersand()
+		{
+			// The release prints the invoice; the documents carry a DHL label.
+			string strDrucker = Path.Combine(m_strOrdner, "drucker");
+			Directory.CreateDirectory(Path.Combine(strDrucker, "Versand"));
+			File.WriteAllText(m_strDbf + "USER/global.ini", "[WINDRUCK]\r\nDrucker=" + strDrucker + "\r\nStandarddrucker=Versand\r\n[Einstellungen]\r\nVersandDHLGKP_Benutzer=user\r\nVersandDHLGKP_Pwd=pw\r\n");
+			Versandart("000010", "6", Path.Combine(m_strOrdner, "labels"));
+			// Two branches in DZV mode; the shop's transfer branch 002 has the two pieces 001 turns down.
+			Action<DBDatei, string, string> filiale = (t, strNr, strName) =>
+			{
+				t.Put("NUMMER", strNr); t.Put("NAME1", strName); t.Put("STRASSE", "Hafenstr. 3"); t.Put("PLZ", "20457"); t.Put("ORT", "Hamburg"); t.Put("LAND", "D");
+				t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); t.Put("OR_MODUS", global::MiroRo.Basisdaten.AI_Filiale.DZV_Modus_DZV);
+			};
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("STRASSE", 'C', 30), F("PLZ", 'C', 10), F("ORT", 'C', 30), F("LAND", 'C', 3), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("TYP", 'N', 1), F("OR_MODUS", 'N', 1) },
+				t => filiale(t, "001", "Versand GmbH"), t => filiale(t, "002", "Filiale Altona"));
+			using (DBDatei art = new DBDatei("ARTIKEL"))
+			{
+				art.appendBlank();
+				art.Put("IARTNR", "001234");
+				art.Put("ARTIKEL_NR", "4711-01");
+				art.Put("GROESS", 5);
+				art.flush();
+			}
+			using (DBDatei bestand = new DBDatei("ARTDAT"))
+			{
+				bestand.appendBlank();
+				bestand.Put("IARTNR", "001234");
+				bestand.Put("FILIALE", "002");
+				bestand.Put("BGR3", 2);
+				bestand.flush();
+			}
+			using (DBDatei f2s = new DBDatei("VS_F2S"))
+			{
+				f2s.appendBlank();
+				f2s.Put("ISHOPNR", "001");
+				f2s.Put("POS", "001");
+				f2s.Put("FILIALE", "002");
+				f2s.flush();
+			}
+			Action<System.Collections.Generic.List<AI_VersandBestellung.STRUC_DOKUMENT_POS>> dreiPositionen = positionen =>
+			{
+				for (int i = 2; i <= 3; i++)
+				{
+					AI_VersandBestellung.STRUC_DOKUMENT_POS p = positionen[0].DeepCopy();
+					p.iPos = i;
+					positionen.Add(p);
+				}
+			};
+			long lBestNr = Bestelle(1, (kopf, pos) => { kopf.iVersandkosten = 10; pos.strFiliale = "001"; }, dreiPositionen);
+			string strBestNr = lBestNr.ToString("D10");
+			HisSqlLib.HisConnection con = DzvDatenbank();
+			int iModus = AI_VersandParam.DZV.Modus, iRechnung = AI_VersandParam.DZV.RechnungVersenden, iLieferschein = AI_VersandParam.DZV.LieferscheinVersenden;
+			AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypBestellungDezentral;
+			AI_VersandParam.DZV.RechnungVersenden = 1;
+			AI_VersandParam.DZV.LieferscheinVersenden = 1;
+			global::MiroRo.IPC.IPCServer ipc = new global::MiroRo.IPC.IPCServer();
+			Func<int[], global::HisCloudLib.DZV.AnfrageBestellungAnnehmen> annehmen = pos => new global::HisCloudLib.DZV.AnfrageBestellungAnnehmen { bestellnummer = lBestNr.ToString(),
+				positionen = pos.Select(p => new global::HisCloudLib.DZV.AnnahmePosition { position = p, mengesoll = 1, mengeist = 1 }).ToList() };
+			Func<int, System.Collections.Generic.List<global::HisCloudLib.DZV.StornoPosition>> keine = p =>
+				new System.Collections.Generic.List<global::HisCloudLib.DZV.StornoPosition> { new global::HisCloudLib.DZV.StornoPosition { position = p, mengesoll = 1, mengeist = 0 } };
+			string strPositionen = "SELECT COUNT(*) FROM bestellpositionen JOIN bestellungen ON bestellungen.id = bestellpositionen.bestellung WHERE ";
+			try
+			{
+				using (StarteCarrier())
+				{
+					// The request to branch 001.
+					foreach (string strPos in new[] { "001", "002", "003" })
+						Assert.True(AI_VersandBestellungCS.DZVinitPos(strBestNr, strPos));
+					Assert.Equal(3L, Zahl(con, strPositionen + "masterfiliale = '001'"));
+
+					// 001 accepts position 1, turns down 2 and cancels 3: both go to 002.
+					Assert.Equal(global::HisCloudLib.Basis.Errorcode.ALL_OK, ipc.setDZVHisBestellungAnnehmen(annehmen(new[] { 1 })));
+					Assert.Equal(global::HisCloudLib.Basis.Errorcode.iTypConvert_Done, ipc.setDZVHisBestellungAblehnen(new global::HisCloudLib.DZV.AnfrageBestellungAblehnen { bestellnummer = lBestNr.ToString(), positionen = keine(2) }));
+					Assert.Equal(global::HisCloudLib.Basis.Errorcode.iTypConvert_Done, ipc.setDZVHisBestellungStornieren(new global::HisCloudLib.DZV.AnfrageBestellungStornieren { bestellnummer = lBestNr.ToString(), positionen = keine(3) }));
+					Assert.Equal(2L, Zahl(con, strPositionen + "masterfiliale = '001' AND pos_abgelehnt IS NOT NULL"));
+					Assert.Equal(2L, Zahl(con, strPositionen + "masterfiliale = '002' AND pos_abgelehnt IS NULL"));
+
+					// 002 accepts both: every position is answered, the papers are released.
+					Assert.Equal(global::HisCloudLib.Basis.Errorcode.ALL_OK, ipc.setDZVHisBestellungAnnehmen(annehmen(new[] { 2, 3 })));
+					Assert.Equal(3L, Zahl(con, strPositionen + "pos_dokumentebereit IS NOT NULL"));
+
+					// Each branch fetches its delivery note and label; fetched papers count as shipped.
+					foreach (string strFil in new[] { "001", "002" })
+					{
+						long lId = Zahl(con, "SELECT id FROM bestellungen WHERE masterfiliale = '" + strFil + "'");
+						global::HisCloudLib.Versand.DZVVersandPapiere papiere = ipc.DZVHisBestellungHoleDokumente(new global::HisCloudLib.DZV.AnfrageDokumente { id = lId.ToString() });
+						Assert.StartsWith("%PDF", File.ReadAllText(papiere.m_strPDFLieferschein));
+						Assert.StartsWith("%PDF", File.ReadAllText(papiere.m_strPDFLabel));
+					}
+					Assert.Equal(3L, Zahl(con, strPositionen + "pos_gedruckt IS NOT NULL AND pos_ausgeliefert IS NOT NULL"));
+					using (DBDatei bdzv = new DBDatei("VSP_BDZV"))
+						for (bdzv.HISTop(); !bdzv.eof(); bdzv.HISSkip())
+							Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.VERSANDT, bdzv.GetInt("STATUS"));
+
+					// By invoice: the positions of a next order go with it in one batch.
+					AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypRechnung;
+					long lBestNr2 = Bestelle(1, (kopf, pos) => { kopf.strNummer = "812346"; pos.strFiliale = "001"; }, dreiPositionen);
+					string strRechNr;
+					Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr2.ToString("D10"), out strRechNr, false, false, null));
+					Assert.True(AI_VersandBestellungCS.DZVinsertSatz(lBestNr2.ToString("D10"), strRechNr, false));
+					Assert.Equal(3L, Zahl(con, strPositionen + "bestellnummer = " + lBestNr2 + " AND rechnungsnummer = " + int.Parse(strRechNr)));
+				}
+			}
+			finally
+			{
+				AI_VersandParam.DZV.Modus = iModus;
+				AI_VersandParam.DZV.RechnungVersenden = iRechnung;
+				AI_VersandParam.DZV.LieferscheinVersenden = iLieferschein;
+				con.close();
+			}
+		}
+
+		[Fact]
+		public void RechnungWirdGeruestetUndGebucht()
+		{
+			using (DBDatei art = new DBDatei("ARTIKEL"))
+			{
+				art.appendBlank();
+				art.Put("IARTNR", "001234");
+				art.Put("ARTIKEL_NR", "4711-01");
+				art.Put("GROESS", 5);
+				art.flush();
+			}
+			using (DBDatei gr = new DBDatei("GROESSEN"))
+			{
+				gr.appendBlank();
+				gr.Put("GG", 5);
+				gr.Put("GR3", "38");
+				gr.flush();
+			}
+			// The picking station of this workstation.
+			File.WriteAllText(m_strDbf + "ARBPLATZ/global.ini", "[Einstellungen]\r\nStation=3\r\n");
+			long lBestNr = Bestelle(1);
+			string strRechNr;
+			Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+
+			using (AI_VersandRuest ruest = new AI_VersandRuest(global::MiroRo.Misc.AI_Einstellungen.Station))
+			{
+				global::MiroRo.Umlagern.AI_UmlRuest.structRuestPos pos = Assert.Single(ruest.holeLaufzettel(new global::MiroRo.Artikel.AI_Artikel.STRUCT_Lagerort(), ""));
+				Assert.Equal(strRechNr, pos.m_strRechNr);
+				Assert.Equal("38", pos.m_strGrBez.Trim());
+				Assert.True(ruest.setWagen("W01"));
+				Assert.Equal(strRechNr, Assert.Single(ruest.holeVorhandenenLaufzettel()).m_strRechNr);
+				Assert.True(ruest.buche());
+				Assert.Empty(ruest.holeVorhandenenLaufzettel());
+			}
+			using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))
+				Assert.Equal(AI_VersandBestellung.STATUS_RUEST_ZU_DRUCKEN, best.getRechnung(strRechNr).m_iRuestStatus);
+		}
+
 		[Fact]
 		public void Sm24BelegeTragenDieSendungsnummerEin()
 		{
@@ -548,6 +770,23 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal("", best.getBestNr());
 			}
 			Assert.False(AI_VersandBestellung.sendeStatusMeldungShipped("0019999999", false));
+
+			// An order for a customer the table does not know keeps it as a shop customer.
+			AI_VersandBestellung.STRUC_DOKUMENT kopf = new AI_VersandBestellung.STRUC_DOKUMENT();
+			kopf.strNummer = "812399";
+			kopf.dtDatum = new DateTime(2024, 3, 5);
+			AI_VersandBestellung.STRUC_DOKUMENT_POS pos = new AI_VersandBestellung.STRUC_DOKUMENT_POS();
+			pos.strIartNr = "1234";
+			pos.iGroePos = 3;
+			pos.iMenge = 1;
+			pos.iStatus = AI_VersandBestellung.STATUS_BESTPOS_LIEFERBAR;
+			using (AI_Kunde kunde = new AI_Kunde("01", "999"))
+				Assert.Equal(10000002L, AI_VersandBestellung.insert(7, kunde, new AI_Kunde.STRUCT_BV(), 1, kopf, new[] { pos }, null));
+			using (DBDatei vsKunden = new DBDatei("VSKUNDEN"))
+			{
+				vsKunden.select("VSKUNBNR");
+				Assert.Equal(0, vsKunden.HISSeek("0010000002"));
+			}
 		}
 	}
 }

@@ -76,8 +76,16 @@ namespace HIS.Tests.MiroRo
 			}
 		}
 
+		/// <summary>
+		/// The number of sizes stays in AI_Einstellungen's process-wide value (the DZV routing
+		/// reads it); read again without GROESSEN it is 0, so the next test counts its own sizes.
+		/// </summary>
 		public void Dispose()
 		{
+			foreach (string strDatei in Directory.GetFiles(m_strDbf, "GROESSEN.*"))
+				File.Delete(strDatei);
+			using (global::MiroRo.Misc.AI_Einstellungen e = new global::MiroRo.Misc.AI_Einstellungen())
+				e.getMaxGroesse(true);
 			AI_CollectionsBase.TerminateGlobalCollections();
 			System.Net.ServicePointManager.ServerCertificateValidationCallback = m_Zertifikate;
 			Environment.CurrentDirectory = m_strAlt;

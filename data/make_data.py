@@ -1217,6 +1217,60 @@ for _t, _f in {
 }.items():
     TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
 
+# issue 41: the texts the library code reads by number (010, 011, 019), worded from the code around
+# each call: the stock-take's prints and waits (26/1, 26/2 as __TLADA), the picking orders (26/1-3), the
+# mail order's DZV messages and protocol lines (26/4), the stock-take valuation's waits (104/1), the
+# order positions' states (113/3, as the code's own defaults), the dorraTor FTP import (113/2), the shop
+# exports' wait titles and messages (114/1) and the order sheet import (118/4)
+TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
+    (26, 1, 23, "Abgleichvorschau, Filiale {0} ..."), (26, 1, 24, "Abgleichprotokoll, Filiale {0} ..."),
+    (26, 1, 25, "Die Rüstdaten wurden nicht gefunden."), (26, 1, 26, "Die Lieferscheine konnten nicht gedruckt werden."),
+    (26, 2, 1, "Kopie von {0} vom {1}"), (26, 2, 2, "Die Inventur wird auf die Version 1.1 aktualisiert."),
+    (26, 2, 3, "Bewertungseinstellungen {0}"), (26, 2, 4, "Bewertung zum Verkaufspreis"),
+    (26, 2, 5, "Bewertung zum Einkaufspreis"), (26, 2, 6, "Rohgewinnaufschlag {0} %"), (26, 2, 7, "Mengenschema 1"),
+    (26, 2, 8, "Mengenschema 2"), (26, 2, 9, "Differenzliste {0}"), (26, 2, 18, "Bewertung zum Misch-EK"),
+    (26, 2, 12, "Der Rüstauftrag ist bereits gebucht."), (26, 2, 13, "Der Rüstauftrag hat keine Positionen."),
+    (26, 2, 15, "Die Position der Warenverschiebung wurde nicht gefunden oder ist gesperrt."),
+    (26, 2, 16, "Der Rüstauftrag ist nicht gebucht."), (26, 2, 17, "Die Lieferscheine konnten nicht gedruckt werden."),
+    (26, 3, 2, "Der Artikel wurde nicht gefunden."), (26, 3, 5, "Die Rüstposition ist gesperrt."),
+    (26, 4, 1, "Die Bestellung ist gesperrt."), (26, 4, 2, "Die Bestellung {0} ist bereits bei Ihnen in Bearbeitung."),
+    (26, 4, 3, "Die Bestellung {0} wird gerade von {1} bearbeitet."), (26, 4, 43, "Ware"), (26, 4, 44, "Bestellung {0}"),
+    (26, 4, 45, "Es wurde kein Satz in die DZV-Datenbank geschrieben."),
+    (26, 4, 46, "Rechnung {0}: Fehler bei der Übergabe an die DZV-Datenbank: {1}"),
+    (26, 4, 47, "Das Versandlabel wurde nicht erstellt (keine Sendungsnummer)."),
+    (26, 4, 48, "Es ist keine Rechnungsnummer angegeben."),
+    (26, 4, 49, "Der Versand der Rechnung konnte nicht bestätigt werden."),
+    (26, 4, 50, "Es ist keine Rechnungsnummer zur Stornierung angegeben."),
+    (26, 4, 51, "Die Rechnung {0} konnte nicht storniert werden."),
+    (26, 4, 52, "Es ist keine Rechnungsnummer zur Neuverteilung angegeben."),
+    (26, 4, 53, "Die Ware der Rechnung {0} konnte nicht neu verteilt werden."),
+    (26, 4, 54, "Rechnung {0}: Die DZV-Datenbank konnte nicht geöffnet werden."),
+    (26, 4, 55, "Rechnung {0}: Die DZV-Datenbank konnte nicht geöffnet werden."),
+    (26, 4, 56, "Rechnung {0}: Die DZV-Datenbank konnte nicht geöffnet werden."),
+    (26, 4, 59, "Die DZV-Datenbank konnte nicht geöffnet werden: {0}"),
+    (26, 4, 60, "Rechnung {0}: Die Mengen der Zentrale konnten nicht gelesen werden: {1}"),
+    (26, 4, 65, "Bestellung {0}, Position {1}: Die DZV-Datenbank konnte nicht geöffnet werden."),
+    (26, 4, 66, "Bestellung {0}: Fehler in der DZV-Datenbank: {1}"),
+    (26, 4, 67, "Bestellung {0}, Position {1} konnte nicht angenommen werden."),
+    (26, 4, 68, "Bestellung {0}: Fehler bei der DZV-Bearbeitung: {1}"),
+    (26, 4, 70, "Die Dokumente der Bestellung (ID {0}) konnten nicht geholt werden: {1}"),
+    (26, 4, 71, "Die DZV-Papiere der Bestellung {0} konnten nicht bereitgestellt werden."),
+    (26, 4, 72, "Die Positionen der Bestellung {0} konnten nicht storniert werden: {1}"),
+    (104, 1, 1, "Bestand wird gesichert: {0} Artikel bearbeitet"), (104, 1, 6, "Preise werden gesichert: {0} Artikel bearbeitet"),
+    (104, 1, 13, "Bestand umrechnen: Wareneingänge ..."), (104, 1, 14, "Bestand umrechnen: Verkäufe und Rücknahmen ..."),
+    (104, 1, 15, "Bestand umrechnen: Bestandskorrekturen ..."), (104, 1, 16, "Bestand umrechnen: Warenverschiebungen ..."),
+    (104, 1, 28, "Bestand umrechnen: Soll-Ist-Abgleich ..."), (104, 1, 20, "Korrektur bearbeitet: {0} Artikel"),
+    (113, 2, 59, "Verbindung zum Server kann nicht hergestellt werden. Bitte überprüfen Sie die Verbindungsdaten. {0}"),
+    (113, 3, 5, "unbearbeitet"), (113, 3, 217, "nicht mehr lieferbar"), (113, 3, 218, "lieferbar"),
+    (113, 3, 219, "Filialanforderung erwartet"), (113, 3, 220, "Wareneingang erwartet"), (113, 3, 221, "Kundenbestellung erwartet"),
+    (113, 3, 222, "in Bearbeitung"), (113, 3, 223, "versandt"), (113, 3, 224, "storniert"), (113, 3, 225, "retourniert"),
+    (113, 3, 226, "teilweise retourniert"),
+    (114, 1, 1, "Die Filterdatei {0} wurde nicht gefunden."), (114, 1, 2, "{0} wurde nicht gefunden."),
+    (114, 1, 3, "Artikel aktualisieren"), (114, 1, 4, "Artikel exportieren"), (114, 1, 5, "Export für Shop \"{0}\" am {1} - {2}"),
+    (114, 1, 6, "Datei per FTP übertragen"), (114, 1, 7, "Bilder per FTP übertragen"), (114, 1, 8, "Bilder importieren"),
+    (114, 1, 9, "XML-Import"), (114, 1, 10, "Artikel aus Filterdatei exportieren"), (114, 1, 11, "Bestände aktualisieren"),
+    (118, 4, 10, "Import der Bestellvorlagen"))])
+
 # issue 38: the print stand-in's lists and printers (README, stubs/WinDruck), so the print options have a
 # layout and a printer to choose: <N_SCHUH>LISTEN/<list>/<list>.lst (empty: not interpreted), <N_USER>DRUCKER/<printer>/
 LISTS = ["ProzentCoupon", "FehlerprotokollUmsatz"]

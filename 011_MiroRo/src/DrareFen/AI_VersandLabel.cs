@@ -456,11 +456,19 @@ public class AI_VersandLabel: AI_Modell
                 bool bNeu = true;
                 if (strIDCode != null)
                 {
-                    // An existing label of another carrier is not booked again: its file, if it
-                    // is still in the work folder, else none.
+                    // An existing label of another carrier is not booked again: its file, in the
+                    // work folder, else where it was moved when made: the folder of the document's
+                    // Versandart (erstelleLabelFuerRechnung) or the label folder (DZV); else none.
                     if (iVers != 6 && iVersender == 0)
                     {
                         string strFullName = Path.Combine(MiroRo.Drucken.AI_DruckBasis.getTmpDir(), AI_VersandBestellung.getPDFFileNameLabel(strDokNr));
+                        using (DBDatei VSK_KOPF = new DBDatei(iDokTyp == 1 ? "VSK_RECH" : "VSK_LIEF"))
+                        {
+                            VSK_KOPF.select(iDokTyp == 1 ? "VSK_RN" : "VSK_LN");
+                            string strDstPath = VSK_KOPF.HISSeek(strDokNr) == DBDatei.SUCCESS ? AI_VersandParam.getVersandart(VSK_KOPF.GetInt("VS_KOSTEN")).m_strGKPMapping.Trim() : string.Empty;
+                            if (!File.Exists(strFullName) && strDstPath.Length > 0) { strFullName = Path.Combine(strDstPath, Path.GetFileName(strFullName)); }
+                        }
+                        if (!File.Exists(strFullName)) { strFullName = AI_VersandBestellung.getPDFFilePathLabel(strDokNr); }
                         strLbl = File.Exists(strFullName) ? strFullName : string.Empty;
                         bNeu = false;
                     }

@@ -423,9 +423,12 @@ namespace HIS.Tests.MiroRo
 					string strPdf = Path.Combine(strZiel, AI_VersandBestellung.getPDFFileNameLabel(strRechNr));
 					Assert.StartsWith("%PDF-", File.ReadAllText(strPdf));
 					Assert.Contains("50667", File.ReadAllText(strPdf));
-					// The label of the invoice is fetched, not booked again; a DPD check books nothing.
+					// The label of the invoice is fetched, not booked again (DPD's and Post AT's is the
+					// file moved into the Versandart's folder); a DPD check books nothing.
 					string strLabel, strRetour, strFehler;
 					AI_VersandLabel.getLabel(out strLabel, out strRetour, strRechNr);
+					if (iArt != 10)
+						Assert.Equal(strPdf, strLabel);
 					if (iArt == 11)
 						Assert.True(AI_VersandLabel.pruefeLabel(strRechNr, out strFehler), strFehler);
 					using (AI_VersandBestellung best = new AI_VersandBestellung(lBestNr.ToString("D10")))

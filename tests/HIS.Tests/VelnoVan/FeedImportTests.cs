@@ -211,13 +211,20 @@ namespace HIS.Tests.VelnoVan
                 Assert.Equal(new[] { 0, 2, 1 }, a.getBestAll("701").Take(3));
         }
 
+        /// <summary>
+        /// P_NAME becomes the short text of the shops that take the dealer's articles (the article's
+        /// BEZEICH is the feed's Fabrikbezeichnung, which a catalogue does not carry).
+        /// </summary>
         [Fact]
         public void TradebyteKatalogLegtUeberImportXMLArtikelAn()
         {
             Marktplatz();
+            Satz("ISHOP", "ISHOPNR", 1, "NAME1", "Shop");
+            Ini(Path.Combine(m_strOrdner, "HisIShop.ini"), new Dictionary<string, Dictionary<string, string>> { { "HISSHOP_001", new Dictionary<string, string> { { "AktivExport", "1" } } } });
             string strPricat = Importordner(7);
             Ini(m_strDbf + "HisImport.ini", new Dictionary<string, Dictionary<string, string>> {
-                { "DORRATOR", new Dictionary<string, string> { { "DORRATOR_IMPORTVERZEICHNIS_FIRMA_07", Path.Combine(m_strOrdner, "imp") + "/" }, { "DORRATOR_IMPORTTYP_07", "7" } } },
+                { "DORRATOR", new Dictionary<string, string> { { "DORRATOR_IMPORTVERZEICHNIS_FIRMA_07", Path.Combine(m_strOrdner, "imp") + "/" }, { "DORRATOR_IMPORTTYP_07", "7" },
+                    { "DORRATOR_BILDNUMMER_GLEICH_ARTIKELNUMMER_07", "1" } } },
                 { "TRADEBYTE", new Dictionary<string, string> { { "TRADEBYTE_SUBCHANNEL_XMLCHANNEL", "55" }, { "TRADEBYTE_SUBCHANNEL_XMLLANG", "de" } } } });
             System.Func<string, string, string, string> artikel = (strId, strEan, strGroesse) =>
                 "<ARTICLE><A_ARTICLE_ID>" + strId + "</A_ARTICLE_ID><A_EAN>" + strEan + "</A_EAN>" +
@@ -242,6 +249,11 @@ namespace HIS.Tests.VelnoVan
             Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:T-300:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
             using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
                 Assert.Equal(new[] { 0, 4, 2 }, a.getBestAll("701").Take(3));
+            using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei("ISHOPATX"))
+            {
+                t.HISTop();
+                Assert.True(!t.eof() && t.GetTrim("KURZTEXT") == "Slipper", Protokoll());
+            }
         }
     }
 }

@@ -626,6 +626,9 @@ namespace HIS.Tests.MiroRo
 						global::HisCloudLib.Versand.DZVVersandPapiere papiere = ipc.DZVHisBestellungHoleDokumente(new global::HisCloudLib.DZV.AnfrageDokumente { id = lId.ToString() });
 						Assert.StartsWith("%PDF", File.ReadAllText(papiere.m_strPDFLieferschein));
 						Assert.StartsWith("%PDF", File.ReadAllText(papiere.m_strPDFLabel));
+						// The one invoice goes with the papers of the branch whose position leads it.
+						if (strFil == "001")
+							Assert.True(papiere.m_bOK);
 					}
 					Assert.Equal(3L, Zahl(con, strPositionen + "pos_gedruckt IS NOT NULL AND pos_ausgeliefert IS NOT NULL"));
 					using (DBDatei bdzv = new DBDatei("VSP_BDZV"))

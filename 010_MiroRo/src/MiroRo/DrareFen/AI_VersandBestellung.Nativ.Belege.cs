@@ -198,7 +198,11 @@ namespace MiroRo.DrareFen
 			return true;
 		}
 
-		public static bool druckeRechnung(string strRechNr) => druckeRechnung(strRechNr, string.Empty, 1, true, null, null, false);
+		/// <summary>
+		/// Prints the invoice whose papers the DZV release provides, into its PDF (getPDFFilePathRech),
+		/// which DZVholeDokumente hands on.
+		/// </summary>
+		public static bool druckeRechnung(string strRechNr) => druckeRechnung(strRechNr, string.Empty, 1, true, null, getPDFFilePathRech(strRechNr), false);
 
 		/// <summary>
 		/// The invoice from the tables the native caller holds open at its record (VSK_RECH): the

@@ -10,7 +10,8 @@ their own folder N_SCHUH):
                         N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
-    DBF/USER/*.ini      INI files of the user folder (global.ini), DBF/ARBPLATZ/global.ini the workstation's
+    DBF/USER/*.ini      INI files of the user folder (global.ini, HISBackOfficeTool.INI), DBF/ARBPLATZ/global.ini the workstation's
+    XChange/MDE/        the folders of the till's MDE import (Import, OK, Fehler)
 """
 import datetime
 import os
@@ -29,11 +30,17 @@ MEM = {
 }
 # INI files: (folder, name) -> section -> {key: value}. The global INI's [Einstellungen] SumZeiFIL
 # is the branch of the head office's totals rows (ARTDAT, WINVBEST ...), one no branch has; the
-# workstation's global INI gives its station number (the run of the season picking).
+# workstation's global INI gives its station number (the run of the season picking). Salamander=1 makes
+# the batch runner (HIS Batch) read HISBackOfficeTool.INI instead of HISXChangeMaster.INI and the goods-in
+# booking resolve the EAN of the till's MDE import (/IMPORTMDESALA, issue 41).
 INI = {
-    ("N_USER", "global.ini"): {"Einstellungen": {"SumZeiFIL": "000"}},
+    ("N_USER", "global.ini"): {"Einstellungen": {"SumZeiFIL": "000", "Salamander": "1"}},
     ("N_ARBPLATZ", "global.ini"): {"Einstellungen": {"Station": "1"}},
 }
+# the MDE import's folders in HISBackOfficeTool.INI [Server], made and written absolute by main(): the job
+# moves a file into "<folder>\<date_time>", whose backslash Mono maps only in an absolute path
+MDE_FOLDERS = {"PfadImportMDE": "XChange/MDE/Import", "PfadImportMDEOK": "XChange/MDE/OK",
+               "PfadImportMDEFehler": "XChange/MDE/Fehler"}
 
 UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP", "C", 1, 0),
                  ("FELDLAENGE", "N", 4, 0), ("FELDDECLEN", "N", 2, 0), ("INHAUPTDB", "L", 1, 0),
@@ -1136,6 +1143,60 @@ TABLES["HISTEXT"][1].extend([[117, d, n, t] for d, n, t in (
     (2, 121, "Der Filialtyp ist falsch."), (2, 122, "Die Kasse ist inaktiv."), (2, 123, "Die Filiale ist inaktiv."))])
 
 
+# issue 41: the texts the screens and programs of 002, 004, 006/007 and 009 read by number: the back office's window
+# captions, tabs (as their designer texts), grid columns, wait, search and check messages (117/7), the custom
+# properties' and value lists' toolbars, columns and checks (2/66), the FTP settings' folder labels (25/48),
+# the confirmation by code (25/49), the selection filter's checks (116/1), the mobile app settings' tabs,
+# groups and edit button (121/4), the handheld's load options (101/6) and folder choice (101/5/90), the
+# replacement article notes of the EAN12 cleanup (32/1/659-660), the article number column, the "no choice"
+# row (32/1) and two single-number texts of LanlaZo (872, 896); worded from the designer texts and the code
+# around each call
+TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
+    (117, 7, 1, "HIS::BackOfficeTool"), (117, 7, 6, "HIS::BackOfficeTool - Filiale {0}"),
+    (117, 7, 63, "HIS::BackOfficeTool"), (117, 7, 62, "HIS::BackOfficeTool - Filiale {0}"),
+    (117, 7, 2, "Verkauf/Rücknahme"), (117, 7, 3, "Wareneingang"), (117, 7, 4, "Warenverschiebung"),
+    (117, 7, 5, "Protokolle"), (117, 7, 25, "Dokumente"), (117, 7, 49, "Protokolle Kassen"),
+    (117, 7, 7, "Kasse"), (117, 7, 8, "Nummer"), (117, 7, 44, "Belegnummer"), (117, 7, 9, "Filiale"),
+    (117, 7, 10, "Datum"), (117, 7, 43, "Zeit"), (117, 7, 11, "Größe"), (117, 7, 12, "Menge"),
+    (117, 7, 13, "Fehler"), (117, 7, 21, "Buchungsversuche"), (117, 7, 38, "Gebucht"), (117, 7, 39, "Rücknahme"),
+    (117, 7, 40, "Reklamation"), (117, 7, 45, "Preis"), (117, 7, 46, "Pers.-Nr."), (117, 7, 47, "Personal"),
+    (117, 7, 64, "Alternativfiliale 1"), (117, 7, 65, "Alternativfiliale 2"), (117, 7, 18, "Art"),
+    (117, 7, 19, "Von Filiale"), (117, 7, 20, "An Filiale"), (117, 7, 26, "Typ"), (117, 7, 27, "Dateiname"),
+    (117, 7, 14, "Verkäufe und Rücknahmen werden gelesen ..."), (117, 7, 15, "Wareneingänge werden gelesen ..."),
+    (117, 7, 16, "Daten werden gelesen ..."),
+    (117, 7, 42, "Lieferscheine gibt es nur für gebuchte Ausgänge (AU) der Warenverschiebung."),
+    (117, 7, 53, "Der Suchtext wurde nicht gefunden."), (117, 7, 54, "Am Anfang weitersuchen?"),
+    (117, 7, 66, "Sollen die ausgewählten Verkäufe/Rücknahmen gelöscht werden?"),
+    (2, 66, 1, "Nr"), (2, 66, 2, "Kurzname"), (2, 66, 3, "Name"), (2, 66, 4, "Datentyp"), (2, 66, 5, "Länge"),
+    (2, 66, 11, "Maske"), (2, 66, 12, "Pos"), (2, 66, 16, "Dezimalstellen"), (2, 66, 17, "Mit Auswahl-Liste"),
+    (2, 66, 18, "Auswahl-Liste"), (2, 66, 19, "Pflichtfeld"), (2, 66, 20, "Shop-Export"), (2, 66, 22, "Wert 2 anzeigen"),
+    (2, 66, 23, "Listen-AUSW"), (2, 66, 24, "Anzeige Kasse"), (2, 66, 25, "Mapping aus"),
+    (2, 66, 26, "Anzeige WG-abhängig"), (2, 66, 29, "Plural"), (2, 66, 33, "Neu"), (2, 66, 34, "Bearbeiten"),
+    (2, 66, 35, "Löschen"), (2, 66, 36, "Bitte einen Namen eingeben."), (2, 66, 37, "Bitte den Plural eingeben."),
+    (2, 66, 38, "Die Nummer muss zwischen {0} und {1} liegen."), (2, 66, 39, "Die gewählte Nummer ist bereits vergeben."),
+    (2, 66, 40, "Der gewählte Eintrag ist nicht mehr vorhanden."), (2, 66, 42, "Es ist keine freie Nummer mehr vorhanden."),
+    (2, 66, 43, "Bitte einen Kurznamen eingeben."),
+    (25, 48, 13, "Verzeichnis 1"), (25, 48, 14, "Verzeichnis 2"), (25, 48, 15, "Verzeichnis 3"),
+    (25, 49, 1, "Bitte geben Sie zur Bestätigung den Code {0} ein, oder brechen Sie ab!"),
+    (25, 49, 2, "Bitte geben Sie zur Bestätigung den Code {0} ein!"), (25, 49, 3, "Bestätigung"),
+    (25, 49, 4, "Der eingegebene Code ist falsch."),
+    (116, 1, 1, "Filter"), (116, 1, 2, "Bitte einen Kunden auswählen."),
+    (116, 1, 3, "Bitte offene oder erledigte Auswahlen wählen."), (116, 1, 4, "Das Bis-Datum liegt vor dem Von-Datum."),
+    (121, 4, 3, "Bildimport"), (121, 4, 4, "Lizenz-Einstellungen"), (121, 4, 5, "Globale Einstellungen"),
+    (121, 4, 11, "App-spezifische Einstellungen"), (121, 4, 16, "Einstellungen bearbeiten"),
+    (121, 4, 17, "Einstellungen speichern"),
+    (101, 6, 0, "Optionen"), (101, 6, 3, "Aufnahmen beim &Starten automatisch laden"), (101, 6, 1, "gebuchte Aufnahmen"),
+    (101, 6, 2, "nie"), (101, 6, 4, "alle"), (101, 6, 5, "alle nicht gebuchten Aufnahmen"),
+    (101, 6, 13, "gefilterte nicht gebuchte Aufnahmen"), (101, 6, 6, "wie bei der letzten Bearbeitung"),
+    (101, 6, 9, "Aufnahmen nach &Import automatisch laden"), (101, 6, 7, "gebuchte Aufnahmen"), (101, 6, 8, "nie"),
+    (101, 6, 10, "alle"), (101, 6, 11, "alle nicht gebuchten Aufnahmen"),
+    (101, 6, 14, "gefilterte nicht gebuchte Aufnahmen"), (101, 6, 12, "aktuelle Auswahl"),
+    (101, 6, 15, "alle gefilterten Aufnahmen"), (101, 5, 90, "Verzeichnis auswählen"),
+    (32, 1, 659, "Ersatz für {0}"), (32, 1, 660, "Ersetzt durch {0}"), (32, 1, 3106, "Artikel-Nr."),
+    (32, 1, 100018, "(keine Auswahl)"),
+    (0, 0, 872, "nicht zugeordnet"), (0, 0, 896, "Durchsuche"))])
+
+
 # issue 30: what 009's maintenance programs (HISMaintenance) open: the month and season totals MonBuch
 # rebuilds (ART_MON, WG_MONAT, WG_SAIS) and the branch shares of WUMSVERT, the closings
 # loescheAbschlussdaten offers (MONABSCH) and the month tables it clears, the tables the reference
@@ -1273,7 +1334,12 @@ def main(target):
     mem_file(os.path.join(target, "netz.mem"), FOLDERS)
     for name, variables in MEM.items():
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
-    for (folder, name), sections in INI.items():
+    ini = dict(INI)
+    mde = {k: os.path.join(os.path.abspath(target), v) for k, v in MDE_FOLDERS.items()}
+    ini[("N_USER", "HISBackOfficeTool.INI")] = {"Server": mde}
+    for path in mde.values():
+        os.makedirs(path, exist_ok=True)
+    for (folder, name), sections in ini.items():
         with open(os.path.join(target, FOLDERS[folder], name), "w", encoding="cp1252", newline="\r\n") as f:
             f.write("".join("[%s]\n" % s + "".join("%s=%s\n" % kv for kv in keys.items()) for s, keys in sections.items()))
     for name, (fields, records) in TABLES.items():

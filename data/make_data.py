@@ -1329,7 +1329,12 @@ TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
     (114, 1, 3, "Artikel aktualisieren"), (114, 1, 4, "Artikel exportieren"), (114, 1, 5, "Export für Shop \"{0}\" am {1} - {2}"),
     (114, 1, 6, "Datei per FTP übertragen"), (114, 1, 7, "Bilder per FTP übertragen"), (114, 1, 8, "Bilder importieren"),
     (114, 1, 9, "XML-Import"), (114, 1, 10, "Artikel aus Filterdatei exportieren"), (114, 1, 11, "Bestände aktualisieren"),
-    (118, 4, 10, "Import der Bestellvorlagen"))])
+    (118, 4, 10, "Import der Bestellvorlagen"),
+    # the stock-take's single-number waits (DBGetText(n) = 0/0/n): reconciliation, saving and its rollback per
+    # branch or article, the difference list per branch, the cancelled reconciliation (as the call's comment)
+    (0, 0, 881, "Soll-Ist-Abgleich, Filiale {0} ..."), (0, 0, 879, "Bestandssicherung, Filiale {0} ..."),
+    (0, 0, 880, "Bestandssicherung, Artikel {0} ..."), (0, 0, 892, "Rücknahme der Bestandssicherung, Filiale {0} ..."),
+    (0, 0, 884, "Differenzliste, Filiale {0} ..."), (0, 0, 100050, "Artikelabgleich wird abgebrochen ..."))])
 
 # issue 38: the print stand-in's lists and printers (README, stubs/WinDruck), so the print options have a
 # layout and a printer to choose: <N_SCHUH>LISTEN/<list>/<list>.lst (empty: not interpreted), <N_USER>DRUCKER/<printer>/

@@ -2,8 +2,8 @@ namespace HisCloudLib.Basis
 {
 	/// <summary>
 	/// Result codes of the cloud services, the DZV order routing, the shipping papers and
-	/// POSXChange. All values differ; 100, 101 and 104 are left free because the DZV code uses
-	/// them as plain numbers. See README (HisCloudLib) for how the numbers were chosen.
+	/// POSXChange. All values differ; 100, 101 and 104 are the numbers the DZV code casts. See
+	/// README (HisCloudLib) for how the numbers were chosen.
 	/// </summary>
 	public enum Errorcode
 	{
@@ -44,6 +44,11 @@ namespace HisCloudLib.Basis
 		ER_VERSAND_UPD_BEST_STATUS = 53,
 		ER_VERSAND_LIEFERSCHEIN_ERZ = 54,
 		ER_VERSAND_GETLABEL = 55,
+		// as numbers in the DZV code: order records not found, locked or split; rejection
+		// without the DZV database; invoice not made or printed
+		ER_VERSAND_BEST_DATEN = 100,
+		ER_VERSAND_ABLEHNEN_DB = 101,
+		ER_VERSAND_RECHNUNG_ERZ = 104,
 
 		// POSXChange
 		ERR_NOT = 60,

@@ -23,7 +23,10 @@ namespace MiroRo.IPC
             string EndPointAdress = @"net.tcp:" + myEndPointAdress;
             NetTcpBinding binding = new NetTcpBinding(SecurityMode.None);
             EndpointAddress endpoint = new EndpointAddress(EndPointAdress);
+            // Opening the factory leaves an ambient transaction on this thread under Mono, as IPCStartServer's host.
+            System.Transactions.Transaction pTransaction = System.Transactions.Transaction.Current;
             channel = ChannelFactory<IPCContract>.CreateChannel(binding, endpoint);
+            System.Transactions.Transaction.Current = pTransaction;
         }
 
         /// <summary>

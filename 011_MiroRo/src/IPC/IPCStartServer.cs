@@ -23,8 +23,12 @@ namespace MiroRo.IPC
             sH = new ServiceHost(typeof(IPCServer));
             // Add an endpoint to the service.
             sH.AddServiceEndpoint(typeof(IPCContract), binding, strEndPointAdress);
-            // Launch the service
+            // Launch the service. Mono's NetTcpBinding opens a transaction-flow listener that leaves its own
+            // TransactionScope as this thread's ambient transaction; the DZV connections opened later on
+            // this thread would enlist in it ("Nested transactions are not supported"), so it is reset.
+            System.Transactions.Transaction pTransaction = System.Transactions.Transaction.Current;
             sH.Open();
+            System.Transactions.Transaction.Current = pTransaction;
         }
     }
 }

@@ -632,7 +632,8 @@ namespace HIS.Tests.MiroRo
 						for (bdzv.HISTop(); !bdzv.eof(); bdzv.HISSkip())
 							Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.VERSANDT, bdzv.GetInt("STATUS"));
 
-					// By invoice: the positions of a next order go with it in one batch.
+					// By invoice, beside the IPC server: the positions of a next order go with it in one batch.
+					new global::MiroRo.IPC.IPCStartServer("//127.0.0.1:" + FreierPort() + "/POSXChange");
 					AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypRechnung;
 					long lBestNr2 = Bestelle(1, (kopf, pos) => { kopf.strNummer = "812346"; pos.strFiliale = "001"; }, dreiPositionen);
 					string strRechNr;
@@ -647,6 +648,26 @@ namespace HIS.Tests.MiroRo
 				AI_VersandParam.DZV.RechnungVersenden = iRechnung;
 				AI_VersandParam.DZV.LieferscheinVersenden = iLieferschein;
 				con.close();
+			}
+		}
+
+		[Fact]
+		public void DzvFehlercodeKommtUeberDenIPCBeimAufruferAn()
+		{
+			// Without the central database (no netz.ini) a branch's rejection answers 101 over NetTcp.
+			string strAdresse = "//127.0.0.1:" + FreierPort() + "/POSXChange";
+			new global::MiroRo.IPC.IPCStartServer(strAdresse);
+			long lBestNr = Bestelle(1, (kopf, pos) => pos.strFiliale = "001");
+			int iModus = AI_VersandParam.DZV.Modus;
+			AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypBestellungDezentral;
+			try
+			{
+				Assert.Equal(global::HisCloudLib.Basis.Errorcode.ER_VERSAND_ABLEHNEN_DB, new global::MiroRo.IPC.ICPClient(strAdresse).setDZVHisBestellungAblehnen(new global::HisCloudLib.DZV.AnfrageBestellungAblehnen
+					{ bestellnummer = lBestNr.ToString(), positionen = new System.Collections.Generic.List<global::HisCloudLib.DZV.StornoPosition>() }));
+			}
+			finally
+			{
+				AI_VersandParam.DZV.Modus = iModus;
 			}
 		}
 

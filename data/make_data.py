@@ -290,9 +290,9 @@ TABLES = {
                  ("BILD", "L", 1, 0), ("GEWICHT", "N", 8, 3), ("ZOLLTARIF", "C", 11, 0), ("HERKUNFT", "C", 2, 0),
                  ("ECC_ID", "C", 20, 0), ("ECC_ARTNR", "C", 20, 0), ("AZ", "C", 4, 0)], []),
     "ART_TXT2": ([("IARTNR", "C", 6, 0), ("ART", "N", 2, 0), ("POS", "N", 2, 0), ("TEXT", "C", 60, 0), ("AZ", "C", 4, 0)], []),
-    "EAN_CODE": ([("IARTNR", "C", 6, 0), ("GROESSE", "N", 2, 0), ("CODE", "C", 13, 0), ("AZ", "C", 4, 0),
+    "EAN_CODE": ([("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("CODE", "C", 13, 0), ("AZ", "C", 4, 0),
                   ("AZDAT", "C", 8, 0), ("AZZEIT", "C", 6, 0)], []),
-    "ASINCODE": ([("IARTNR", "C", 6, 0), ("GROESSE", "N", 2, 0), ("CODE", "C", 10, 0), ("AZ", "C", 4, 0)], []),
+    "ASINCODE": ([("IARTNR", "C", 6, 0), ("GROESSE", "C", 2, 0), ("CODE", "C", 10, 0), ("AZ", "C", 4, 0)], []),
     "PREISGRP": (PREIS_FIELDS, []),
     "MANPRGR": ([("MANDANT", "C", 2, 0), ("MWAEHRUNG", "C", 3, 0)] + PREIS_FIELDS, []),
     "DISPPREI": ([("AUF_NRINT", "C", 10, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("PREISKOPIE", "N", 1, 0)] + PREIS_FIELDS, []),
@@ -451,8 +451,8 @@ TABLES["MANPRGR"][0].extend(("MVK%d" % i, "N", 10, 2) for i in (1, 2, 3))
 # issue 21: index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
     ("ARTIKEL", "IARTNR", "IARTNR"), ("ARTIKEL", "ARTNR", "ARTIKEL_NR"), ("ARTIKEL", "ARTFAB", "FABTRIM(LIEF_NR)"),
-    ("ARTIKEL", "ARTKAT", "FABTRIM(KAT_NR)"), ("EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)"),
-    ("EAN_CODE", "EAN_CODE", "CODE"), ("ASINCODE", "ASINIART", "IARTNR+STRZERO(GROESSE,2)"),
+    ("ARTIKEL", "ARTKAT", "FABTRIM(KAT_NR)"), ("EAN_CODE", "EAN_IART", "IARTNR+GROESSE"),
+    ("EAN_CODE", "EAN_CODE", "CODE"), ("ASINCODE", "ASINIART", "IARTNR+GROESSE"),
     ("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"), ("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"),
     ("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
     ("BKORRPRT", "BKORRPRT", "IARTNR+FILIALE+DTOS(DATUM)"), ("ART_LAGR", "ART_LAGR", "IARTNR"),

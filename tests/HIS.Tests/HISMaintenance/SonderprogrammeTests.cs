@@ -22,7 +22,7 @@ namespace HIS.Tests.HISMaintenance
 		public SonderprogrammeTests()
 		{
 			Dictio("ARTDAT", "ARTDAT", "IARTNR+FILIALE", "ARTBEST", "ARTBEST", "IARTNR+FILIALE", "ARTIKEL", "ARTIKEL", "IARTNR",
-				"FILIALEN", "FILIALEN", "NUMMER", "EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)", "ARTIKEL", "IARTNR", "IARTNR",
+				"FILIALEN", "FILIALEN", "NUMMER", "EAN_CODE", "EAN_IART", "IARTNR+GROESSE", "ARTIKEL", "IARTNR", "IARTNR",
 				"PREISGRP", "PREISGRP", "IARTNR+GRUPPE", "MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE");
 			// the head office's totals are the branch "000"; two sizes
 			File.WriteAllText(m_strDbf + "global.ini", "[Einstellungen]\r\nSumZeiFIL=000\r\n");
@@ -122,10 +122,10 @@ namespace HIS.Tests.HISMaintenance
 		[Fact]
 		public void GTINTabelleSchreibtDieEAN13MitBestandUndPreis()
 		{
-			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) },
-				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 1); t.Put("CODE", "4006381333931"); },
-				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 2); t.Put("CODE", "400638133394"); },
-				t => { t.Put("IARTNR", "000102"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333948"); });
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) },
+				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", "01"); t.Put("CODE", "4006381333931"); },
+				t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", "02"); t.Put("CODE", "400638133394"); },
+				t => { t.Put("IARTNR", "000102"); t.Put("GROESSE", "02"); t.Put("CODE", "4006381333948"); });
 			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4), F("BGR2", 'N', 4) },
 				t => { t.Put("IARTNR", "000101"); t.Put("FILIALE", "000"); t.Put("BGR1", 5); t.Put("BGR2", 2); });
 			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("GROESS", 'N', 3) },

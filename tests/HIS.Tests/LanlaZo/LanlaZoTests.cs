@@ -92,7 +92,7 @@ namespace HIS.Tests.LanlaZo
 			Tabelle(m_strDbf + "LIEFERER", new[] { F("NUMMER", 'N', 5), F("NAME1", 'C', 30) }, t => { t.Put("NUMMER", 123); t.Put("NAME1", "Schuhfabrik"); });
 			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("VK1", 'N', 10, 2) },
 				t => { t.Put("IARTNR", "000100"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("VK1", 89.95); });
-			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333931"); });
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", "02"); t.Put("CODE", "4006381333931"); });
 		}
 
 		[Fact]

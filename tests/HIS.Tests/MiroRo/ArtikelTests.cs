@@ -45,7 +45,7 @@ namespace HIS.Tests.MiroRo
 			DBMem.SetMemInt("ARTIKNR.MEM", "A_LEN1", 4);
 			Artikel(Art("000007", "01190000041", "0119", 0), Art("000003", "02200000099", "0220", 0));
 			Tabelle(m_strDbf + "ART_TXT2", new[] { F("IARTNR", 'C', 6), F("ART", 'N', 2), F("POS", 'N', 2), F("TEXT", 'C', 40) });
-			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) });
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) });
 			Tabelle(m_strDbf + "GROESSEN", new[] { F("GG", 'N', 3), F("TXT", 'C', 30), F("GR1", 'C', 5), F("GR2", 'C', 5), F("GR3", 'C', 5), F("GR4", 'C', 5) },
 				t => { t.Put("GG", 5); t.Put("TXT", "Damen"); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });
 			PreisGruppen();

@@ -23,7 +23,7 @@ namespace HIS.Tests.MiroRo
 			Tag("VERKFEHL", "VERKFKBP", "KASSE+STR(NUMMER,8)+STR(POS,4)"), Tag("VERKAUF", "VERKDAT", "JAHR+MONAT+TAG"),
 			Tag("VERKAUF", "VERKIDAT", "IARTNR+JAHR+MONAT+TAG"), Tag("VERKAUF", "VERK_ART", "IARTNR+GROESSE"), Tag("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"),
 			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"), Tag("ARTIKEL", "IARTNR", "IARTNR"),
-			Tag("EAN_CODE", "EAN_IART", "IARTNR+STRZERO(GROESSE,2)"), Tag("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
+			Tag("EAN_CODE", "EAN_IART", "IARTNR+GROESSE"), Tag("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
 			Tag("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), Tag("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"))
 		{
 			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "01"); });
@@ -133,7 +133,7 @@ namespace HIS.Tests.MiroRo
 			Tab("SAISONS", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30) });
 			Tab("FORMEN", new[] { F("NUMMER", 'N', 3), F("TEXT", 'C', 30) }, t => { t.Put("NUMMER", 1); t.Put("TEXT", "Pumps"); });
 			Tab("LIEFERER", new[] { F("NUMMER", 'C', 5), F("NAME1", 'C', 30) });
-			Tab("EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", 2); t.Put("CODE", "4006381333931"); });
+			Tab("EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) }, t => { t.Put("IARTNR", "000101"); t.Put("GROESSE", "02"); t.Put("CODE", "4006381333931"); });
 			Tab("ART_TXT2", new[] { F("IARTNR", 'C', 6), F("ART", 'N', 2), F("POS", 'N', 2), F("TEXT", 'C', 60) });
 			FIELD4INFONet[] groessen = new FIELD4INFONet[80];
 			for (int i = 0; i < 40; i++)

@@ -98,8 +98,8 @@ namespace HIS.Tests.MiroRo
 			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2), F("VK1", 'N', 10, 2) },
 				t => { t.Put("IARTNR", "000100"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("GRVON", 1); t.Put("GRBIS", 4); t.Put("VK1", 59.95); });
 			Tabelle(m_strDbf + "FIL_PREI", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("GRUPPE", 'C', 2), F("VK1", 'N', 10, 2) });
-			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) },
-				t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", 2); t.Put("CODE", "4001234567892"); }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", 3); t.Put("CODE", "4001234567908"); });
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) },
+				t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", "02"); t.Put("CODE", "4001234567892"); }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", "03"); t.Put("CODE", "4001234567908"); });
 			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4), F("BGR2", 'N', 4), F("BGR3", 'N', 4), F("BGR4", 'N', 4) },
 				t => { t.Put("IARTNR", "000100"); t.Put("FILIALE", "001"); t.Put("BGR2", 5); t.Put("BGR3", 4); });
 			Tabelle(m_strDbf + "WV_KOPF", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("ART", 'C', 2), F("STATUS", 'C', 2), F("VONFIL", 'C', 3), F("ANFIL", 'C', 3),

@@ -36,8 +36,8 @@ namespace HIS.Tests.MiroRo
 				t => { t.Put("IARTNR", "000103"); t.Put("GRANF", 1); t.Put("GREND", 3); });
 			Tab("GROESSEN", new[] { F("NUMMER", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4) },
 				t => { t.Put("NUMMER", 7); t.Put("TXT", "Damen"); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });
-			Tab("EAN_CODE", new[] { F("EAN", 'C', 13), F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("AZ", 'C', 20) },
-				t => { t.Put("EAN", "4006381333931"); t.Put("IARTNR", "000101"); t.Put("GROESSE", 3); t.Put("AZ", "20240101"); });
+			Tab("EAN_CODE", new[] { F("EAN", 'C', 13), F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("AZ", 'C', 20) },
+				t => { t.Put("EAN", "4006381333931"); t.Put("IARTNR", "000101"); t.Put("GROESSE", "03"); t.Put("AZ", "20240101"); });
 		}
 
 		private XElement Lies(string strGz)

@@ -23,7 +23,7 @@ namespace HIS.Tests.MiroRo
 			Tab("ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 11), F("WARGRP", 'C', 4), F("GROESS", 'N', 3), F("LIEF_NR", 'C', 20), F("LIEFERANT", 'C', 5),
 				F("ART", 'N', 2), F("FORM", 'N', 3), F("SAISON", 'N', 3), F("ZUS_TEXT", 'C', 30), F("ERF_DATUM", 'D', 8) },
 				t => { t.Put("IARTNR", "000101"); t.Put("ARTIKEL_NR", "12345678901"); t.Put("GROESS", 7); });
-			Tab("EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'N', 2), F("CODE", 'C', 13) });
+			Tab("EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) });
 			Tab("ART_TXT2", new[] { F("IARTNR", 'C', 6), F("ART", 'N', 2), F("POS", 'N', 2), F("TEXT", 'C', 60) });
 			Tab("GROESSEN", new[] { F("GG", 'N', 4), F("TXT", 'C', 20), F("GR1", 'C', 4), F("GR2", 'C', 4), F("GR3", 'C', 4), F("GR4", 'C', 4) },
 				t => { t.Put("GG", 7); t.Put("GR1", "36"); t.Put("GR2", "37"); t.Put("GR3", "38"); t.Put("GR4", "39"); });

@@ -742,7 +742,7 @@ namespace HIS.Tests.MiroRo
 			{
 				ean.appendBlank();
 				ean.Put("IARTNR", "001234");
-				ean.Put("GROESSE", 3);
+				ean.Put("GROESSE", "03");
 				ean.Put("CODE", "4006381333931");
 				ean.flush();
 			}

@@ -254,6 +254,11 @@ namespace HIS.Tests.VelnoVan
                 t.HISTop();
                 Assert.True(!t.eof() && t.GetTrim("KURZTEXT") == "Slipper", Protokoll());
             }
+            // The same catalogue again updates the article its EANs name (no second article).
+            foreach (string f in Directory.GetFiles(Path.Combine(strPricat, "sich")))
+                File.Copy(f, Path.Combine(strPricat, Path.GetFileName(f).Substring(20)));
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                Assert.True(export.ImportXML("7", false, false) >= 0 && NeueArtikel().SequenceEqual(new[] { "10000000001:T-300:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
         }
     }
 }

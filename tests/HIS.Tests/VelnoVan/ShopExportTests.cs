@@ -85,9 +85,9 @@ namespace HIS.Tests.VelnoVan
         public void SabuCSVJeFilialGLN()
         {
             Shop(new Dictionary<string, string> { { "SABU_CSV", "1" }, { "Filialbestaende", "1" } });
-            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 1, "CODE", "4012345678901");
-            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 2, "CODE", "4012345678902");
-            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", 3, "CODE", "4012345678903");
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", "01", "CODE", "4012345678901");
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", "02", "CODE", "4012345678902");
+            Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", "03", "CODE", "4012345678903");
 
             Assert.Equal(1, Export(0));
 

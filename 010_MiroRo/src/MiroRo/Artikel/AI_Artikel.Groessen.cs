@@ -171,7 +171,7 @@ namespace MiroRo.Artikel
 					continue;
 				DBSatz e = new DBSatz("ean_code");
 				e.Set("iartnr", IArtNr, false);
-				e.Set("groesse", kv.Key, false);
+				e.Set("groesse", kv.Key.ToString("D2"), false);
 				e.Set("code", kv.Value, false);
 				bOK &= e.Einfuegen();
 				vorhanden.Add(e);

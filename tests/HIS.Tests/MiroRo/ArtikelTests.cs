@@ -27,6 +27,8 @@ namespace HIS.Tests.MiroRo
 		{
 			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2),
 				F("EK_PREIS", 'N', 9, 2), F("RED_SKONTO", 'N', 9, 2), F("VK1", 'N', 9, 2), F("VK2", 'N', 9, 2), F("VK3", 'N', 9, 2), F("PR_AKTIV", 'C', 3), F("MWST", 'N', 1) }, saetze);
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("HAUPTMANDA", 'C', 1) });
+			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2) });
 		}
 		private AI_Filter.FILTER[] Filtere(params AI_Filter.INFO_STRUCT[] infos)
 		{

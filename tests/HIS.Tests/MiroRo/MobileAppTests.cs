@@ -97,6 +97,7 @@ namespace HIS.Tests.MiroRo
 				t => { t.Put("IARTNR", "000100"); t.Put("ARTIKEL_NR", "47110100001"); t.Put("GROESS", 1); t.Put("BEZEICH", "Pumps"); });
 			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2), F("VK1", 'N', 10, 2) },
 				t => { t.Put("IARTNR", "000100"); t.Put("GRUPPE", "01"); t.Put("GRANF", 1); t.Put("GREND", 4); t.Put("GRVON", 1); t.Put("GRBIS", 4); t.Put("VK1", 59.95); });
+			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2) });
 			Tabelle(m_strDbf + "FIL_PREI", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("GRUPPE", 'C', 2), F("VK1", 'N', 10, 2) });
 			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) },
 				t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", "02"); t.Put("CODE", "4001234567892"); }, t => { t.Put("IARTNR", "000100"); t.Put("GROESSE", "03"); t.Put("CODE", "4001234567908"); });

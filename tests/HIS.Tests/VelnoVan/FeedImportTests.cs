@@ -88,13 +88,14 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
-        /// The marketplace's data: company 1 runs it, company 7 is the dealer whose branch 1 is our
-        /// branch 701; supplier 12, product group 1000, sizes 37-39, the catalogues the feed names
-        /// and the mappings of the dealer's master data.
+        /// The marketplace's data: main client 01, company 1 runs it, company 7 is the dealer whose
+        /// branch 1 is our branch 701; supplier 12, product group 1000, sizes 37-39, the catalogues
+        /// the feed names and the mappings of the dealer's master data.
         /// </summary>
         private void Marktplatz()
         {
             Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+            Satz("MANDANT", "NUMMER", "01", "NAME", "Haupt", "WAEHRUNG", "EUR", "HAUPTMANDA", "J");
             Satz("FIRMEN", "NUMMER", "001", "NAME1", "Schuh AG", "MANDANT", "01");
             Satz("FIRMEN", "NUMMER", "007", "NAME1", "Händler", "MANDANT", "01");
             Satz("FILIALEN", "NUMMER", "001", "NAME1", "Zentrale", "FIRMA", "001");
@@ -259,6 +260,8 @@ namespace HIS.Tests.VelnoVan
                 File.Copy(f, Path.Combine(strPricat, Path.GetFileName(f).Substring(20)));
             using (AI_dorraTorExport export = new AI_dorraTorExport(true))
                 Assert.True(export.ImportXML("7", false, false) >= 0 && NeueArtikel().SequenceEqual(new[] { "10000000001:T-300:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Assert.True(a.getBestAll("701").Take(3).SequenceEqual(new[] { 0, 4, 2 }), Protokoll());
         }
     }
 }

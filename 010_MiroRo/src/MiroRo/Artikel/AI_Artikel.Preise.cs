@@ -15,14 +15,18 @@ namespace MiroRo.Artikel
 	partial class AI_Artikel
 	{
 		/// <summary>
-		/// The PREISGRP records of the article, by group, read afresh (each wrapper gets records
-		/// of its own).
+		/// The price groups of the article, by group, read afresh (each wrapper gets records of its
+		/// own): the main client's (MANPRGR), else the main list's (PREISGRP), as 009 reads an
+		/// article's size range.
 		/// </summary>
 		private List<DBSatz> PreisGruppenSaetze(bool bRefresh)
 		{
 			if (!IstPersistent(false))
 				return new List<DBSatz>();
-			List<DBSatz> l = ArtikelTabellen.DesArtikels("preisgrp", IArtNr);
+			string strIArtNr = IArtNr, strMandant = Basisdaten.AI_Mandant.getHauptMandant();
+			List<DBSatz> l = ArtikelTabellen.Alle("manprgr", db => DBSatz.GleicheNr(db.GetStr("MANDANT"), strMandant) && DBSatz.GleicheNr(db.GetStr("IARTNR"), strIArtNr));
+			if (l.Count == 0)
+				l = ArtikelTabellen.DesArtikels("preisgrp", strIArtNr);
 			l.Sort((x, y) => DBSatz.VergleicheNr(x, y, "gruppe"));
 			return l;
 		}
@@ -77,7 +81,7 @@ namespace MiroRo.Artikel
 				return null;
 			string strIArtNr = IArtNr;
 			List<DBSatz> l = ArtikelTabellen.Alle("manprgr", db => DBSatz.GleicheNr(db.GetStr("MANDANT"), strMandant) && DBSatz.GleicheNr(db.GetStr("IARTNR"), strIArtNr));
-			return GruppeDerGroesse(l, iGroesseInGG) ?? GruppeDerGroesse(PreisGruppenSaetze(false), iGroesseInGG);
+			return GruppeDerGroesse(l, iGroesseInGG) ?? GruppeDerGroesse(ArtikelTabellen.DesArtikels("preisgrp", strIArtNr), iGroesseInGG);
 		}
 
 		/// <summary>

@@ -24,7 +24,8 @@ public static partial class CodeBase
 		public readonly List<Data4> Open = new List<Data4>();
 	}
 
-	/// <summary>One table file, shared by every handle that opens it, with the tags open on it (kept up to date on writes).</summary>
+	/// <summary>One table file, shared by every handle that opens it, with the tags open on it (kept up to date on writes;
+	/// built again when a later open finds records another process appended).</summary>
 	sealed class Shared
 	{
 		public string Key;
@@ -186,6 +187,7 @@ public static partial class CodeBase
 		{
 			if (s == null) tables[key] = s = new Shared { Key = key, T = DbfTable.Open(file, readOnly) };
 			else if (s.T.ReadOnly && !readOnly) s.T.OpenForWriting();
+			if (s.T.ReadRecordCount()) foreach (var t in s.Tags) Build(t);
 		}
 		catch (InvalidDataException) { return Err(c, e4data) * 0; }
 		catch (IOException) { return Err(c, e4open) * 0; }

@@ -62,6 +62,18 @@ public static partial class CodeBase
 			return t;
 		}
 
+		/// <summary>Reads the record count from the header on disk again, as another process may have appended
+		/// records since the table was opened; true when it changed.</summary>
+		public bool ReadRecordCount()
+		{
+			fs.Flush();
+			byte[] n = new byte[4];
+			fs.Position = 4;
+			if (fs.Read(n, 0, 4) < 4 || BitConverter.ToInt32(n, 0) == RecordCount) return false;
+			RecordCount = BitConverter.ToInt32(n, 0);
+			return true;
+		}
+
 		/// <summary>Lets a table opened read-only be written from now on.</summary>
 		public void OpenForWriting()
 		{

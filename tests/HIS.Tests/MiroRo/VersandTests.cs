@@ -330,6 +330,30 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void GobdExportListetAuchDieRechnungEinesAnderenProzesses()
+		{
+			long lBestNr2 = Bestelle(1, (kopf, pos) => kopf.strNummer = "812346");
+			long lBestNr = Bestelle(1);
+			string strZiel = Path.Combine(m_strOrdner, "gobd");
+			// The order that made the first invoice keeps its tables open while another workstation's
+			// process invoices the second order.
+			using (AI_VersandBestellungCS best = new AI_VersandBestellungCS(lBestNr.ToString("D10")))
+			{
+				Assert.Equal("0000000001", best.erzeugeRechnung(false, false, null));
+				File.WriteAllText("rechnung.cs", "string r; System.Console.Write(MiroRo.DrareFen.AI_VersandBestellungCS.erzeugeRechnung(\"" + lBestNr2.ToString("D10") + "\", out r, false, false, null) + r);");
+				ProcessStartInfo psi = new ProcessStartInfo("csharp", "-r:MiroRo.dll rechnung.cs") { UseShellExecute = false, RedirectStandardOutput = true };
+				psi.EnvironmentVariables["MONO_PATH"] = AppDomain.CurrentDomain.BaseDirectory;
+				using (Process p = Process.Start(psi))
+				{
+					Assert.EndsWith("True0000000002", p.StandardOutput.ReadToEnd());
+					p.WaitForExit();
+				}
+				AI_VersandBestellungCS.GOBDExportCSV(DateTime.Today, DateTime.Today, strZiel, new System.Collections.Generic.List<string> { "001" });
+			}
+			Assert.Equal(new[] { "0000000001", "0000000002" }, File.ReadAllLines(Path.Combine(strZiel, "VS_Rechnungen.csv")).Skip(1).Select(z => z.Split(';')[0]));
+		}
+
+		[Fact]
 		public void TradeByteNachrichtenWerdenGeholtVerbuchtUndBestaetigt()
 		{
 			long lBestNr = Bestelle(1);

@@ -186,8 +186,11 @@ public static partial class CodeBase
 		try
 		{
 			if (s == null) tables[key] = s = new Shared { Key = key, T = DbfTable.Open(file, readOnly) };
-			else if (s.T.ReadOnly && !readOnly) s.T.OpenForWriting();
-			if (s.T.ReadRecordCount()) foreach (var t in s.Tags) Build(t);
+			else
+			{
+				if (s.T.ReadOnly && !readOnly) s.T.OpenForWriting();
+				if (s.T.ReadRecordCount()) foreach (var t in s.Tags) Build(t);
+			}
 		}
 		catch (InvalidDataException) { return Err(c, e4data) * 0; }
 		catch (IOException) { return Err(c, e4open) * 0; }

@@ -12,6 +12,7 @@ their own folder N_SCHUH):
     DBF/MEMO/*.MEM      Clipper memory files
     DBF/USER/*.ini      INI files of the user folder (global.ini, HISBackOfficeTool.INI), DBF/ARBPLATZ/global.ini the workstation's
     XChange/MDE/        the folders of the till's MDE import (Import, OK, Fehler)
+    DBF/XChange/Protokolle/  the protocols of the batch runner and the back office
 """
 import datetime
 import os
@@ -1397,6 +1398,7 @@ def main(target):
     ini[("N_USER", "HISBackOfficeTool.INI")] = {"Server": mde}
     for path in mde.values():
         os.makedirs(path, exist_ok=True)
+    os.makedirs(os.path.join(target, FOLDERS["N_DBF"], "XChange", "Protokolle"), exist_ok=True)
     for (folder, name), sections in ini.items():
         with open(os.path.join(target, FOLDERS[folder], name), "w", encoding="cp1252", newline="\r\n") as f:
             f.write("".join("[%s]\n" % s + "".join("%s=%s\n" % kv for kv in keys.items()) for s, keys in sections.items()))

@@ -44,7 +44,7 @@ TABLES = {
     # QuabeTraUpdate adds URL and PORT to FILSTAT; the table holds just these
     "FILSTAT": ([("URL", "C", 80, 0), ("PORT", "N", 5, 0)], []),
     # /HISINVAUF_BITS widens the branch fields to 4 and adds the size fields 1-99 after the "1" field
-    "FILIALEN": ([("NUMMER", "C", 3, 0)], [{"NUMMER": "001"}]),
+    "FILIALEN": ([("NUMMER", "C", 3, 0)], [{"NUMMER": "001", "KURZ": "Mitte", "NAME1": "Filiale Mitte", "FIRMA": "001"}]),
     "ARTDAT": ([("FILIALE", "C", 3, 0), ("BGR1", "N", 4, 0)], []),
     "FIL_PREI": ([("FILIALE", "C", 3, 0)], []),
     "PPCINV": ([("FILIALE", "C", 3, 0), ("GROESS_BEZ", "C", 5, 0)], []),
@@ -121,7 +121,7 @@ def main(target):
     for name, fields in created_tables().items():  # one make_data.py writes keeps its layout
         write_table(dbf, name.upper(), [] if name.upper() in DATA_TABLES else fields, [])
         LINKS[name + ".dbf"] = name.upper() + ".dbf"
-    for file in os.listdir(dbf):  # every table is NAME.dbf, NAME.DBF a link to it
+    for file in os.listdir(dbf) + list(LINKS):  # every table is NAME.dbf, NAME.DBF a link to it (also of each spelling)
         base, ext = os.path.splitext(file)
         if ext == ".DBF" and not os.path.islink(os.path.join(dbf, file)):
             os.rename(os.path.join(dbf, file), os.path.join(dbf, base + ".dbf"))

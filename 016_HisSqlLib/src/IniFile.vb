@@ -8,10 +8,11 @@ Imports System.Text
 ''' </summary>
 Public Class IniFile 'Deklaration von WritePrivateProfileStringA() und 
     ' Managed in place of the KERNEL32.DLL functions, same names and arguments: sections and keys
-    ' match without regard to case, a Nothing value deletes the key.
+    ' match without regard to case, a Nothing value deletes the key. The file is read and written in
+    ' Windows-1252, the ANSI code page of the A functions, without a byte-order mark.
     Private Function WritePrivateProfileStringA(ByVal Section As String, ByVal key As String, ByVal val As String, ByVal filestrFilename As String) As Long 'GetPrivateProfileStringA() aus der 
         Dim lines As New List(Of String)
-        If IO.File.Exists(filestrFilename) Then lines.AddRange(IO.File.ReadAllLines(filestrFilename, Encoding.Default))
+        If IO.File.Exists(filestrFilename) Then lines.AddRange(IO.File.ReadAllLines(filestrFilename, Encoding.GetEncoding(1252)))
         Dim start As Integer = -1, ende As Integer = lines.Count, zeile As Integer = -1
         For i As Integer = 0 To lines.Count - 1
             Dim t As String = lines(i).Trim()
@@ -35,14 +36,14 @@ Public Class IniFile 'Deklaration von WritePrivateProfileStringA() und
             lines.Add("[" & Section & "]")
             lines.Add(key & "=" & val)
         End If
-        IO.File.WriteAllText(filestrFilename, String.Join(vbCrLf, lines) & vbCrLf, Encoding.Default)
+        IO.File.WriteAllText(filestrFilename, String.Join(vbCrLf, lines) & vbCrLf, Encoding.GetEncoding(1252))
         Return 1
     End Function
     Private Function GetPrivateProfileStringA(ByVal Section As String, ByVal key As String, ByVal def As String, ByVal retVal As StringBuilder, ByVal size As Integer, ByVal filestrFilename As String) As Integer 'KERNEL32.DLL
         Dim wert As String = def
         If IO.File.Exists(filestrFilename) Then
             Dim inSection As Boolean = False
-            For Each zeile As String In IO.File.ReadAllLines(filestrFilename, Encoding.Default)
+            For Each zeile As String In IO.File.ReadAllLines(filestrFilename, Encoding.GetEncoding(1252))
                 Dim t As String = zeile.Trim()
                 If t.StartsWith("[") AndAlso t.Contains("]") Then
                     inSection = String.Equals(t.Substring(1, t.IndexOf("]") - 1).Trim(), Section, StringComparison.OrdinalIgnoreCase)

@@ -211,4 +211,18 @@ Public Class HisSqlLibTests
         Dim his = HisSqlLib.HisServer.getServerList().First()
         Assert.Equal({"HISDB", ServerOf(MariaDB)(4)}, {his.Name, his.Password})
     End Sub
+
+    <Fact>
+    Public Sub IniFile_KeepsWindows1252WithoutBom()
+        Dim dir = Path.Combine(Path.GetTempPath(), "hisini-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(dir)
+        Ordner.Add(dir)
+        Dim ini = Path.Combine(dir, "HISPellenoRetailMobile.ini")
+        Dim ansi = Text.Encoding.GetEncoding(1252)
+        File.WriteAllBytes(ini, ansi.GetBytes("[App2]" & vbCrLf & "Notiz=Tablet Süd" & vbCrLf))
+        Dim datei As New HisSqlLib.IniFile(ini)
+        datei("App1")("Notiz") = "Kasse"
+        Assert.Equal(ansi.GetBytes("[App2]" & vbCrLf & "Notiz=Tablet Süd" & vbCrLf & "[App1]" & vbCrLf & "Notiz=Kasse" & vbCrLf), File.ReadAllBytes(ini))
+        Assert.Equal("Tablet Süd", datei("App2")("Notiz"))
+    End Sub
 End Class

@@ -498,14 +498,16 @@ namespace VelnoVan
             {
                 XmlSerializer serializer = new XmlSerializer(typeof(AI_HisXMLArtikel));
 
-                XmlTextReader reader = new XmlTextReader(strXMLDatei);
-                // With no resolver, external DTD or entity references in the file are not fetched.
-                reader.XmlResolver = null;
-
-                if (serializer.CanDeserialize(reader))
+                using (XmlTextReader reader = new XmlTextReader(strXMLDatei))
                 {
-                    return (AI_HisXMLArtikel)serializer.Deserialize(reader);
-                }                
+                    // With no resolver, external DTD or entity references in the file are not fetched.
+                    reader.XmlResolver = null;
+
+                    if (serializer.CanDeserialize(reader))
+                    {
+                        return (AI_HisXMLArtikel)serializer.Deserialize(reader);
+                    }
+                }
             }
             catch (FileNotFoundException)
             {

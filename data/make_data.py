@@ -404,7 +404,7 @@ TABLES = {
     "OR_MAT": ([("FIRMA", "C", 3, 0), ("H_MATNR", "C", 20, 0), ("H_MATNAME", "C", 40, 0), ("MATNR", "C", 3, 0)], []),
     "OR_MAPFE": ([("FIRMA", "C", 3, 0), ("H_ARTID", "C", 20, 0), ("DATUM_ZEIT", "C", 14, 0), ("LIEFERANT", "C", 1, 0), ("WG", "C", 1, 0), ("MATERIAL", "C", 1, 0), ("SAISON", "C", 1, 0), ("FARBE", "C", 1, 0)], []),
     "OR_ARTIK": ([("IARTNR", "C", 6, 0), ("FIRMA", "C", 3, 0), ("H_IARTNR", "C", 20, 0), ("H_ARTNR", "C", 40, 0), ("H_ARTNRANZ", "C", 20, 0), ("DEAKTIV", "C", 1, 0)], []),
-    "OR_ARTPR": ([("IARTNR", "C", 8, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("VK1", "N", 10, 2), ("IMPORT_DAT", "C", 14, 0)], []),
+    "OR_ARTPR": ([("IARTNR", "C", 6, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("VK1", "N", 10, 2), ("IMPORT_DAT", "C", 14, 0)], []),
     "OR_ARSKU": ([("IARTNR", "C", 6, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("H_ARTNR_GR", "C", 30, 0)], []),
     "OR_ARTGR": ([("IARTNR", "C", 6, 0), ("FIRMA", "C", 3, 0), ("GROESSE", "C", 2, 0), ("H_EAN", "C", 13, 0), ("H_GROETXT", "C", 10, 0)], []),
     "OR_CUSTP": ([("FIRMA", "C", 3, 0), ("CST_ARTNR", "C", 4, 0), ("CST_IARTNR", "C", 4, 0)], []),

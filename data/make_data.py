@@ -4,10 +4,11 @@ and the empty tables the update programs (001 SysaZo, 018 QuabeTraUpdate) open.
 
     python3 make_data.py [target folder]     (default: the folder of this script)
 
-Layout (paths in netz.mem are relative: start the programs from the target folder, which is
-their own folder N_SCHUH):
-    netz.mem            N_DBF=DBF/  N_USER=DBF/USER/  N_MEMO=DBF/MEMO/  N_SCHUH=./
-                        N_BILDER=DBF/BILDER/  N_ARBPLATZ=DBF/ARBPLATZ/
+Layout (netz.mem holds the folders absolute, as the code joins its paths with backslashes, which
+Mono maps only in an absolute path; start the programs from the target folder, which is their own
+folder N_SCHUH, and run the script again when the folder moves):
+    netz.mem            N_DBF=<target>/DBF/  N_USER=<target>/DBF/USER/  N_MEMO=<target>/DBF/MEMO/
+                        N_SCHUH=<target>/  N_BILDER=<target>/DBF/BILDER/  N_ARBPLATZ=<target>/DBF/ARBPLATZ/
     DBF/*.DBF           dBase III tables (indexes .ntx are built on first open from DICTIO)
     DBF/MEMO/*.MEM      Clipper memory files
     DBF/USER/*.ini      INI files of the user folder (global.ini, HISBackOfficeTool.INI), DBF/ARBPLATZ/global.ini the workstation's
@@ -1390,7 +1391,7 @@ def dbf_file(path, fields, records):
 def main(target):
     for folder in FOLDERS.values():
         os.makedirs(os.path.join(target, folder), exist_ok=True)
-    mem_file(os.path.join(target, "netz.mem"), FOLDERS)
+    mem_file(os.path.join(target, "netz.mem"), {k: os.path.abspath(os.path.join(target, v)) + "/" for k, v in FOLDERS.items()})
     for name, variables in MEM.items():
         mem_file(os.path.join(target, FOLDERS["N_MEMO"], name), variables)
     ini = dict(INI)

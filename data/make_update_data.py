@@ -20,6 +20,11 @@ read, in its plainest form. Run after make_data.py:
   whatever its case and need no link. A link follows the replaced file, so after an update every
   spelling shows the one new table. Mono gives a link's own size and time, so SysaZo's size
   estimate, which measures X.DBF, counts the link here.
+- The INI names the code spells more than one way in the user folder DBF/USER/ (HISXChangeMaster.ini
+  and .INI, Global.ini and GLOBAL.INI beside global.ini, VALDEZA.INI beside ValdeZa.ini) are links to
+  one file, which is written through them. A link needs its file, as Mono's File.Exists counts a link
+  without one as a file and the code's guards would then read a missing file: a file the data set
+  does not write is made empty, which reads as a missing one (every key its default).
 - Debug/QuabeTraUpdate/, the log folder: the programs create it as "Debug\\QuabeTraUpdate", which
   MONO_IOMAP does not map for Directory.CreateDirectory.
 """
@@ -85,6 +90,10 @@ LINKS = {"dbupdate.dbf": "DBUPDATE.dbf", "DBUpdate.dbf": "DBUPDATE.dbf", "dictio
          "groezeig.dbf": "GROEZEIG.dbf",
          "firmen.dbf": "FIRMEN.dbf", "laender.dbf": "LAENDER.dbf"}  # issue 29: as 005's CHISFirmen, CHISLaender name them
 
+# link name -> file (both in DBF/USER/)
+INI_LINKS = {"HISXChangeMaster.ini": "HISXChangeMaster.INI", "Global.ini": "global.ini", "GLOBAL.INI": "global.ini",
+             "VALDEZA.INI": "ValdeZa.ini"}
+
 
 def fields_of(data):
     hlen = struct.unpack_from("<H", data, 8)[0]
@@ -130,6 +139,11 @@ def main(target):
     for link, file in LINKS.items():
         if not os.path.lexists(os.path.join(dbf, link)):
             os.symlink(file, os.path.join(dbf, link))
+    user = os.path.join(dbf, "USER")
+    for link, file in INI_LINKS.items():
+        open(os.path.join(user, file), "a").close()
+        if not os.path.lexists(os.path.join(user, link)):
+            os.symlink(file, os.path.join(user, link))
     os.makedirs(os.path.join(target, "Debug", "QuabeTraUpdate"), exist_ok=True)
 
 

@@ -87,15 +87,6 @@ namespace HIS.Tests.VelnoVan
             return l.OrderBy(x => x).ToArray();
         }
 
-        private static int Saetze(string strTabelle)
-        {
-            int n = 0;
-            using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei(strTabelle))
-                for (t.HISTop(); !t.eof(); t.HISSkip())
-                    n++;
-            return n;
-        }
-
         /// <summary>
         /// The marketplace's data: main client 01, company 1 runs it, company 7 is the dealer whose
         /// branch 1 is our branch 701; supplier 12, product group 1000, sizes 37-39, the catalogues
@@ -272,7 +263,11 @@ namespace HIS.Tests.VelnoVan
             using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
                 Assert.True(a.getBestAll("701").Take(3).SequenceEqual(new[] { 0, 4, 2 }), Protokoll());
             // Nor does it write the dealer's article and size records a second time.
-            Assert.Equal(new[] { 1, 2, 2 }, new[] { "OR_ARTIK", "OR_ARTGR", "OR_ARSKU" }.Select(Saetze));
+            Assert.Equal(new[] { 1, 2, 2 }, new[] { "OR_ARTIK", "OR_ARTGR", "OR_ARSKU" }.Select(strTabelle =>
+            {
+                using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei(strTabelle))
+                    return t.recCount();
+            }));
         }
     }
 }

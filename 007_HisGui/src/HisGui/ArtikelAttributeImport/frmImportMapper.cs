@@ -164,6 +164,8 @@ namespace HisGui.ArtikelAttributeImport
             else
             {
                 // z.B. bei FNAnzeigeData
+                if (m_slistSpaltenZeilen == null)
+                    m_slistSpaltenZeilen = new SortedList<int, SortedList<int, string>>();
                 foreach (var kvpSpalte in m_slistSpaltenZeilen)
                 {
                     // Only reached with data from the second constructor. Each column needs at
@@ -432,6 +434,10 @@ namespace HisGui.ArtikelAttributeImport
         }
         private void btnOK_Click(object sender, EventArgs e)
         {
+            // A target field chosen in the drop-down list bypasses setzeSpaltenoptionen, so the
+            // options of every row are re-evaluated here.
+            for (int i = 0; i < ugImportMapper.Rows.Count; i++)
+                setzeSpaltenoptionen(i);
             // Settings are built and written to the ini file only after the mapping passes the
             // check, so a failed check leaves the file untouched.
             if (pruefeImportMapping())

@@ -147,7 +147,7 @@ namespace HisGui.BackOffice
                 // the index is ordered by branch then booking stamp, so the first row past the
                 // branch or past the upper stamp ends that branch. Without a branch the whole file
                 // is walked from the top and the bounds are checked per row further down.
-                while (!dbfVerkaufRuecknahme.eof() && !wait.Cancelled && (strFilialauswahl == string.Empty || strFilialauswahl == dbfVerkaufRuecknahme.GetStr("FILIALE")) && (strFilialauswahl == string.Empty || strBuchDatumVon == string.Empty || string.Compare(dbfVerkaufRuecknahme.GetStr("BUCHDAT") + dbfVerkaufRuecknahme.GetStr("BUCHZEIT"), strBuchDatumVon) >= 0) && (strFilialauswahl == string.Empty || (strBuchDatumBis == string.Empty || string.Compare(dbfVerkaufRuecknahme.GetStr("BUCHDAT") + dbfVerkaufRuecknahme.GetStr("BUCHZEIT"), strBuchDatumBis) <= 0)))
+                while (!dbfVerkaufRuecknahme.eof() && (wait == null || !wait.Cancelled) && (strFilialauswahl == string.Empty || strFilialauswahl == dbfVerkaufRuecknahme.GetStr("FILIALE")) && (strFilialauswahl == string.Empty || strBuchDatumVon == string.Empty || string.Compare(dbfVerkaufRuecknahme.GetStr("BUCHDAT") + dbfVerkaufRuecknahme.GetStr("BUCHZEIT"), strBuchDatumVon) >= 0) && (strFilialauswahl == string.Empty || (strBuchDatumBis == string.Empty || string.Compare(dbfVerkaufRuecknahme.GetStr("BUCHDAT") + dbfVerkaufRuecknahme.GetStr("BUCHZEIT"), strBuchDatumBis) <= 0)))
                 {
                     #region Progressanzeige weitertakten
                     if (wait != null)
@@ -213,10 +213,9 @@ namespace HisGui.BackOffice
                     if (bZeigeZeile)
                     {
                         // mandant is reset to empty for every branch and is never empty after a
-                        // lookup. Without a chosen branch, the record's own branch is therefore
-                        // looked up only once, for the first shown row, and that mandant is reused
-                        // for all later rows.
-                        if (strFilialauswahl != string.Empty || mandant == string.Empty)
+                        // lookup. With a chosen branch it is therefore looked up once per branch;
+                        // without one, the record's own branch is looked up for every shown row.
+                        if (strFilialauswahl == string.Empty || mandant == string.Empty)
                         {
                             string strFiliale;
                             if (strFilialauswahl != string.Empty)

@@ -227,9 +227,7 @@ namespace HisGui.BackOffice
 				}
 				while (dbDatei.eof() == false)
 				{
-					// wait is dereferenced here before the null check below, so callers must pass
-					// a non-null wait form.
-					if (wait.Cancelled == true)
+					if ((wait != null) && (wait.Cancelled == true))
 						break;
 					// For a single branch, the index is sorted by branch then booking time, so the
 					// first row outside the branch or the booking range ends the scan with break.
@@ -300,8 +298,8 @@ namespace HisGui.BackOffice
 					{
 						// The company (Mandant) is looked up per matching row when scanning all
 						// branches, because each row may belong to another branch. For a sought
-						// branch it is looked up on every match as well.
-						if ((strFilialNr != string.Empty) || (strMandant == string.Empty))
+						// branch it is looked up once per branch.
+						if ((strFilialNr == string.Empty) || (strMandant == string.Empty))
 						{
 							String strFilialNrSuche;
 							if (strFilialNr != string.Empty)
@@ -749,8 +747,7 @@ namespace HisGui.BackOffice
 				}
 				while (dbDatei.eof() == false)
 				{
-					// As in the receipts loader, wait must not be null here.
-					if (wait.Cancelled == true)
+					if ((wait != null) && (wait.Cancelled == true))
 						break;
 					if (strFilialNr != string.Empty)
 					{
@@ -825,7 +822,7 @@ namespace HisGui.BackOffice
 					}
 					if (bOK == true)
 					{
-						if ((strFilialNr != string.Empty) || (strMandant == string.Empty))
+						if ((strFilialNr == string.Empty) || (strMandant == string.Empty))
 						{
 							String strFilialNrSuche;
 							if (strFilialNr != string.Empty)

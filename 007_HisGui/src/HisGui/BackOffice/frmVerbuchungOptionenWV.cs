@@ -257,8 +257,8 @@ namespace HisGui.BackOffice
             this.chkBestaetigungAnnahmeAnforderungOhneBestandBuchen.Name = "chkBestaetigungAnnahmeAnforderungOhneBestandBuchen";
             this.chkBestaetigungAnnahmeAnforderungOhneBestandBuchen.Size = new System.Drawing.Size(499, 17);
             this.chkBestaetigungAnnahmeAnforderungOhneBestandBuchen.TabIndex = 110;
-            this.chkBestaetigungAnnahmeAnforderungOhneBestandBuchen.Text = "Bestätigung Warenannahme zu Umlagerung trotz fehlendem Bestand komplett verbuchen" +
-                "|117, 3, 52";
+            this.chkBestaetigungAnnahmeAnforderungOhneBestandBuchen.Text = "Bestätigung Warenannahme zu Anforderung trotz fehlendem Bestand komplett verbuche" +
+                "n|117, 3, 51";
             // 
             // chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen
             // 
@@ -267,8 +267,8 @@ namespace HisGui.BackOffice
             this.chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen.Name = "chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen";
             this.chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen.Size = new System.Drawing.Size(500, 17);
             this.chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen.TabIndex = 108;
-            this.chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen.Text = "Bestätigung Warenannahme zu Anforderung trotz fehlendem Bestand komplett verbuche" +
-                "n|117, 3, 51";
+            this.chkBestaetigungAnnahmeUmlagerungOhneBestandBuchen.Text = "Bestätigung Warenannahme zu Umlagerung trotz fehlendem Bestand komplett verbuchen" +
+                "|117, 3, 52";
             // 
             // chkUmlagerungOhneBestandBuchen
             // 

@@ -324,7 +324,7 @@ namespace HisGui.Drucken
 			if (m_iIndexGefunden >= 0)
 				lbReports.SelectedIndex = m_iIndexGefunden;
 			else
-				lbReports.SelectedIndex = Math.Max(iIndex1, 0);
+				lbReports.SelectedIndex = Math.Min(Math.Max(iIndex1, 0), lbReports.Items.Count - 1);
 
 			#endregion
 
@@ -346,7 +346,7 @@ namespace HisGui.Drucken
 				}
 				iIndex++;
 			}
-			lbDrucker.SelectedIndex = Math.Max(iIndex1, 0);
+			lbDrucker.SelectedIndex = Math.Min(Math.Max(iIndex1, 0), lbDrucker.Items.Count - 1);
 
 			#endregion
 

@@ -649,7 +649,10 @@ namespace HisGui.ELSTER
             oKasse.setEinlagerungFiliale(this.txtEinlagerungFiliale.Text.Trim(), bWrite);
             oKasse.setEinlagerungDatumVonISO(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtEinlagerungDatumVon.Text.Trim()), bWrite);
             oKasse.setHardwareHerstellerModellManuell(this.txtHardwareHerstellerModellManuell.Text.Trim(), bWrite);
-            oKasse.setELSTER_MeldungAbwFirma(this.txtELSTER_AbwFirma.Text.Trim(), bWrite);
+            if (this.m_strAgenturverkaufInhaberFirmaStandard != string.Empty)
+            {
+                oKasse.setELSTER_MeldungAbwFirma(this.txtELSTER_AbwFirma.Text.Trim(), bWrite);
+            }
             oKasse.setELSTER_Bemerkungen(this.txtELSTER_Bemerkung.Text.Trim(), bWrite);
         }
         /// <summary>

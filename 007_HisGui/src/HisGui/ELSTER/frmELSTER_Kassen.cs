@@ -188,10 +188,9 @@ namespace HisGui.ELSTER
             if (bMeldungJN)
             {
                 // If a reporting duty exists, this call runs on the register's own
-                // recording-system data without a null check; the null tests further down come
-                // only after it.
-                bMeldungJ_Fehler = !oAufzeichnungssystemKasse.check();
-                oUltraDataRow["MeldungJ_FehlerText"] = oAufzeichnungssystemKasse.getHIS_ListeFehlerText();
+                // recording-system data when that data is present.
+                bMeldungJ_Fehler = oAufzeichnungssystemKasse != null && !oAufzeichnungssystemKasse.check();
+                oUltraDataRow["MeldungJ_FehlerText"] = oAufzeichnungssystemKasse != null ? oAufzeichnungssystemKasse.getHIS_ListeFehlerText() : "";
 
 
                 if (oAufzeichnungssystemKasse != null && oAufzeichnungssystemKasse.HIS_ExportFirmaNr != string.Empty)

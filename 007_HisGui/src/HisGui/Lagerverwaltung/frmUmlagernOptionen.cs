@@ -223,7 +223,7 @@ namespace HisGui.Lagerverwaltung
 			this.m_tableLayoutPanelTop.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 9.40171f));
 			this.m_tableLayoutPanelTop.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 10f));
 			this.m_tableLayoutPanelTop.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 10f));
-			this.m_tableLayoutPanelTop.Controls.Add(this.m_CBVonFil, 0, 0);
+			this.m_tableLayoutPanelTop.Controls.Add(this.m_CBVonFil, 4, 0);
 			this.m_tableLayoutPanelTop.Controls.Add(this.button4, 3, 10);
 			this.m_tableLayoutPanelTop.Controls.Add(this.button3, 0, 10);
 			this.m_tableLayoutPanelTop.Controls.Add(this.button2, 3, 4);

@@ -61,7 +61,7 @@ namespace HisGui.MobileApp
             {
                 //Datum aus Namen entnehmen:
                 string strDatum = "";
-                if (strDatei.Contains("_") && strDatei.Length >= strDatei.IndexOf("_") + 8)
+                if (strDatei.Contains("_") && strDatei.Length >= strDatei.IndexOf("_") + 9)
                     strDatum = strDatei.Substring(strDatei.IndexOf("_") + 1, 8);
                 // Dates in yyyyMMdd form sort the same as strings, so an ordinal compare works.
                 // For example, "20240105" is less than "20240201", so that file would be deleted
@@ -437,7 +437,7 @@ namespace HisGui.MobileApp
             m_bLizenzEinstellungenBearbeiten = !m_bLizenzEinstellungenBearbeiten;
             nudLizenz_Anzahl.Enabled = m_bLizenzEinstellungenBearbeiten;
             gbEinstellungen_Global.Visible = !m_bLizenzEinstellungenBearbeiten;
-            gbEinstellungen_AppId.Visible = !m_bLizenzEinstellungenBearbeiten;
+            gbEinstellungen_AppId.Visible = !m_bLizenzEinstellungenBearbeiten && m_oMobileApp_LizenzSettings.Anzahl != 0;
             btnEnde.Visible = !m_bLizenzEinstellungenBearbeiten;
         }
 

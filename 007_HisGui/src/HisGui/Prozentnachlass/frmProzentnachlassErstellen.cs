@@ -893,9 +893,11 @@ namespace HisGui.Prozentnachlass
 
 			HISForm.Tools.AI_Waiter wait = new HISForm.Tools.AI_Waiter();
 			wait.BeginWait();
+			TaldeVik.DBDatei dbfAusw001 = null;
+			TaldeVik.DBDatei dbf = null;
 			try
 			{
-				TaldeVik.DBDatei dbfAusw001 = new TaldeVik.DBDatei();
+				dbfAusw001 = new TaldeVik.DBDatei();
 				//*-Datenbank* Prozentchecks anlegen "AUSW001.dbf" 
 				{
 					string strFile = string.Empty;
@@ -909,7 +911,7 @@ namespace HisGui.Prozentnachlass
 				}
 				//-Alle Sätze zur Aktions-ID holen-----------*
 				//*-Datenbank* Prozentwerte "PROZGUTK" 
-				TaldeVik.DBDatei dbf = new TaldeVik.DBDatei("PROZGUTK");
+				dbf = new TaldeVik.DBDatei("PROZGUTK");
 				dbf.select("PROZGUID");
 				string strEDVNr = "";
 				string strVornameKunde = "";
@@ -980,11 +982,12 @@ namespace HisGui.Prozentnachlass
 						dbf.HISSkip();
 					}
 				}
-				if (dbf.isValid()) dbf.close();
 			}
 			finally
 			{
 				wait.EndWait();
+				if (dbf != null && dbf.isValid()) dbf.close();
+				if (dbfAusw001 != null && dbfAusw001.isValid()) dbfAusw001.close();
 
 			}
 			// Returns 0 both when the action has no coupons and when the print options dialog is

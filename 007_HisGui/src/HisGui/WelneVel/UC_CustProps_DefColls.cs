@@ -99,7 +99,7 @@ namespace HisGui.WelneVel
 
         private void tsbNeu_Click(object sender, EventArgs e)
         {
-            frmCustProps_DefColl frm = new frmCustProps_DefColl("", m_iModusBearbeiten);
+            frmCustProps_DefColl frm = new frmCustProps_DefColl("", m_iModusNeu);
             if (frm.ShowDialog() == DialogResult.OK)
             {
                 // Passing false adds the saved list as a new row, or refreshes the row if it is

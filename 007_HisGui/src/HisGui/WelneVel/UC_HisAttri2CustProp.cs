@@ -816,10 +816,12 @@ namespace HisGui.WelneVel
 
             // Numbers -2 to 0 are fixed season entries whose text comes from AI_Saison. They are
             // added even when that text is empty.
+            // Negative numbers get one digit less so the minus sign keeps Nr at the NUMMER width.
+            string strNrFormatNeg = String.Format("{{0:D0{0}}}", DATEI.GetStr("NUMMER").Length - 1);
             for (iNrHis = -2; iNrHis <= 0; iNrHis++)
             {
                 strNr = MiroRo.Basisdaten.AI_Saison.getText(iNrHis).Trim();
-                GridZeile(ref DATEI, String.Format(strNrFormat, iNrHis), iNrHis.ToString().PadLeft(m_iLenHisNr), strNr);
+                GridZeile(ref DATEI, String.Format(iNrHis < 0 ? strNrFormatNeg : strNrFormat, iNrHis), iNrHis.ToString().PadLeft(m_iLenHisNr), strNr);
             }
 
             foreach (MiroRo.Basisdaten.AI_Saison item in MiroRo.Basisdaten.AI_Saison.getObjList())
@@ -1017,6 +1019,7 @@ namespace HisGui.WelneVel
                 string strNr;
                 string strCustPropColName;
                 string strValue;
+                bool bAllesGespeichert = true;
                 using (DBDatei DATEI = new DBDatei(m_strDB))
                 {
                     if (DATEI.isValid() && DATEI.select(m_strDB) == DBCode.__r4success)
@@ -1053,6 +1056,8 @@ namespace HisGui.WelneVel
                                             DATEI.Put("KEY", strValue);
                                             DATEI.unlock();
                                         }
+                                        else
+                                            bAllesGespeichert = false;
                                     }
                                     else
                                     {
@@ -1065,24 +1070,36 @@ namespace HisGui.WelneVel
                                             DATEI.Put("KEY", strValue);
                                             DATEI.unlock();
                                         }
+                                        else
+                                            bAllesGespeichert = false;
                                     }
                                 }
                                 else
                                 {
-                                    if (DATEI.HISSeek(strNr.PadRight(iLenNr) + strCustPropID) == DBCode.__r4success && DATEI.HISLock())
+                                    if (DATEI.HISSeek(strNr.PadRight(iLenNr) + strCustPropID) == DBCode.__r4success)
                                     {
-                                        DATEI.LoeschSatz();
-                                        DATEI.unlock();
+                                        if (DATEI.HISLock())
+                                        {
+                                            DATEI.LoeschSatz();
+                                            DATEI.unlock();
+                                        }
+                                        else
+                                            bAllesGespeichert = false;
                                     }
                                 }
                             }
                         }
 
                         // This is reached only after every row has been processed. After an
-                        // exception the flag stays set, and rows written before the failure stay
-                        // written.
-                        m_bUngespeicherteAenderungen = false;
-                        MessageBox.Show("Änderungen erfolgreich gespeichert!");
+                        // exception or a failed write the flag stays set, and rows written before
+                        // the failure stay written.
+                        if (bAllesGespeichert)
+                        {
+                            m_bUngespeicherteAenderungen = false;
+                            MessageBox.Show("Änderungen erfolgreich gespeichert!");
+                        }
+                        else
+                            MessageBox.Show("Fehler beim Speichern!");
                     }
                     DATEI.close();
                 }

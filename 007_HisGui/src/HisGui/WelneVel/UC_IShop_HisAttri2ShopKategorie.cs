@@ -1314,6 +1314,10 @@ namespace HisGui.WelneVel
                                         DATEI.LoeschSatz();
                                         DATEI.unlock();
                                     }
+                                    else
+                                    {
+                                        throw new InvalidOperationException();
+                                    }
                                 }
 
                                 //-----------------------------------------------                                
@@ -1334,7 +1338,11 @@ namespace HisGui.WelneVel
                                                 DATEI.Put("KATEGORIE", strIDs);
                                                 DATEI.unlock();
                                             }
+                                            else
+                                                throw new InvalidOperationException();
                                         }
+                                        else
+                                            throw new InvalidOperationException();
                                     }
                                 }
 

@@ -49,10 +49,6 @@ namespace HisGui.WelneVel
         {
             if (currentServer != null)
             {
-                // Inputs stay disabled after an early return until a tree node is selected or a
-                // new server is created.
-                myControls(false);
-
                 // Compared ignoring case so that the "**Neu**" placeholder from aI_Button1_Click
                 // counts as no name given.
                 if (string.Equals(currentServer.Name, "**NEU**", StringComparison.OrdinalIgnoreCase))
@@ -87,6 +83,9 @@ namespace HisGui.WelneVel
                         break;
                     case "MariaDB":
                         currentServer.Typ = HisConnection.DBType.MariaDB;
+                        break;
+                    case "Postgres":
+                        currentServer.Typ = HisConnection.DBType.Postgres;
                         break;
                     default:
                         currentServer.Typ = HisConnection.DBType.UNBEKANNT;
@@ -127,6 +126,8 @@ namespace HisGui.WelneVel
                     ss = ss.Trim(',');
 
                 }
+                // Inputs stay disabled until a tree node is selected or a new server is created.
+                myControls(false);
                 fillServerListe();
             }
             return true;
@@ -247,7 +248,9 @@ namespace HisGui.WelneVel
             // Setting Text here fires this handler again. The second pass sees "0" and converts it
             // to 0.
             if (aI_Port.Text == "") aI_Port.Text = "0";
-            currentServer.Port = Convert.ToInt32(aI_Port.Text);
+            int port;
+            if (int.TryParse(aI_Port.Text, out port)) currentServer.Port = port;
+            else aI_Port.Text = currentServer.Port.ToString();
         }
 
         private void aI_User_TextChanged(object sender, EventArgs e)

@@ -165,7 +165,7 @@ namespace HisGui.WelneVel
 					dbDefCollEdit.close();
 				}
 			}
-            return true;
+            return strNr != string.Empty;
         }
         
         #region AI_GUI

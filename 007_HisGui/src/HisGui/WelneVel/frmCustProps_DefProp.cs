@@ -450,7 +450,7 @@ namespace HisGui.WelneVel
             if (m_iModusBearbeiten == 1 && !MiroRo.Misc.AI_Einstellungen.dorraTor)
             {
                 //Datenstruktur änderbar?
-                bDatenstrukturVeraenderbar = !globaleFunktionen.pruefeDefPropBenutzt(m_strID, radMitListe_1.Checked, cbDatatype.ValueMember.ToString());
+                bDatenstrukturVeraenderbar = !globaleFunktionen.pruefeDefPropBenutzt(m_strID, radMitListe_1.Checked, cbDatatype.SelectedValue.ToString());
             }
 
             //Felder einstellen
@@ -628,7 +628,7 @@ namespace HisGui.WelneVel
                 bShowVal2 = false;
             }
 
-            if (strDatatype == string.Empty && iLaenge > 9)
+            if (strDatatype == string.Empty)
             {
                 return bRet;
             }

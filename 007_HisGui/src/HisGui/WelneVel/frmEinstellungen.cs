@@ -403,7 +403,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "dorraTor_HAttri2Attri_Lieferant"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.dorraTor) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.dorraTor) ||
                 listAufruftypen.Contains(OptionsEnum.dorraTor_HAttri2Attri_Lieferant)
                 )
             {
@@ -412,7 +413,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "dorraTor_HAttri2Attri_Warengruppe"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.dorraTor) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.dorraTor) ||
                 listAufruftypen.Contains(OptionsEnum.dorraTor_HAttri2Attri_Warengruppe)
                 )
             {
@@ -421,7 +423,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "dorraTor_HAttri2Attri_Farbe"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.dorraTor) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.dorraTor) ||
                 listAufruftypen.Contains(OptionsEnum.dorraTor_HAttri2Attri_Farbe)
                 )
             {
@@ -430,7 +433,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "dorraTor_HAttri2Attri_Material"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.dorraTor) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                 listAufruftypen.Contains(OptionsEnum.dorraTor) ||
                  listAufruftypen.Contains(OptionsEnum.dorraTor_HAttri2Attri_Material)
                  )
             {
@@ -439,7 +443,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "dorraTor_HAttri2Attri_Saison"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.dorraTor) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                 listAufruftypen.Contains(OptionsEnum.dorraTor) ||
                  listAufruftypen.Contains(OptionsEnum.dorraTor_HAttri2Attri_Saison)
                  )
             {
@@ -942,7 +947,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "IShop_HisGroe2ShopGroe"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.IShop) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.IShop) ||
                 listAufruftypen.Contains(OptionsEnum.IShop_HisGroe2ShopGroe)
                 )
             {
@@ -951,7 +957,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "IShop_HisAttri2ShopKategorie_IShopWarengruppe"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.IShop) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.IShop) ||
                 listAufruftypen.Contains(OptionsEnum.IShop_HisAttri2ShopKategorie_IShopWarengruppe)
                 )
             {
@@ -960,7 +967,8 @@ namespace HisGui.WelneVel
             /******************************************************
             * Panel "IShop_HisAttri2ShopKategorie_Lieferant"
             * *************************************************** */
-            if (listAufruftypen.Contains(OptionsEnum.IShop) ||
+            if (listAufruftypen.Contains(OptionsEnum.alle) ||
+                listAufruftypen.Contains(OptionsEnum.IShop) ||
                 listAufruftypen.Contains(OptionsEnum.IShop_HisAttri2ShopKategorie_Lieferant)
                 )
             {

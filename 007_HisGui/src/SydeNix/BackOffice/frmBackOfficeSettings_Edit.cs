@@ -205,7 +205,8 @@ namespace HisGui.BackOffice
             this.m_BackOfficeSettings.WE_DispopreisArtikelUebernehmen = this.chkWE_DispopreisArtikelUebernehmen.Checked;
             this.m_BackOfficeSettings.WE_NurSaisonAendern = this.chkWE_NurSaisonAendern.Checked;
             // Reverses the prefix written at load, e.g. "05…" becomes mode 5.
-            this.m_BackOfficeSettings.WE_ModusUeberlieferung = (AI_BackOfficeSettings.WE_ModusUeberlieferungModus)Convert.ToInt32(this.cbWE_ModusUeberlieferung.Text.Substring(0, 2));
+            if (this.cbWE_ModusUeberlieferung.Text.Length >= 2)
+                this.m_BackOfficeSettings.WE_ModusUeberlieferung = (AI_BackOfficeSettings.WE_ModusUeberlieferungModus)Convert.ToInt32(this.cbWE_ModusUeberlieferung.Text.Substring(0, 2));
             this.m_BackOfficeSettings.WE_TageUeberschreitungLT = Convert.ToInt32(this.nudWE_TageUeberschreitungLT.Value);
 
             // Warenverschiebung

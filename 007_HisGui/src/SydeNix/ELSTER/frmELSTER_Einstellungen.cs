@@ -181,8 +181,8 @@ namespace HisGui.ELSTER
                 }
             }
 
-            // Modes 3 and 4 need chosen users, so an empty list opens the selection dialog before
-            // saving continues.
+            // Modes 3 and 4 need chosen users, so an empty list opens the selection dialog and
+            // nothing is saved until OK is pressed again.
             if (radStartCenterHinweis_Modus3.Checked || radStartCenterHinweis_Modus4.Checked)
             {
                 if (lbStartCenterHinweis_ListeBenutzer.Items.Count == 0)
@@ -194,6 +194,7 @@ namespace HisGui.ELSTER
                                     + "Schließen Sie danach das Fenster zum Speichern über die Schaltfläche \"" + btnOK.Text + "\"\r\n", "ACHTUNG",
                                     MessageBoxButtons.OK, MessageBoxIcon.Hand);
                     btnStartCenterHinweis_ListeBenutzer_Click(btnStartCenterHinweis_ListeBenutzer, new System.EventArgs());
+                    return;
                 }
             }
 

@@ -669,7 +669,7 @@ namespace HisGui.WelneVel
             }
             else if (DEFPROPS.GetTrim("HERK2CUST") == "1")
             {
-                row["HATTRI2CUST"] = "HERK2CUST";
+                row["HATTRI2CUST"] = "HERK2CUS";
                 row["HATTRI2CUST_Info"] = "Herkunftsland";
             }
             else if (DEFPROPS.GetTrim("LIEF2CUST") == "1")
@@ -850,7 +850,7 @@ namespace HisGui.WelneVel
                                                 {
                                                     sliCollNeuWert.Add(strStdCollID, dbDateiDEFCOLLS.GetTrim("ID"));
 
-                                                    iIArtNr = Math.Max(iIArtNr, Convert.ToInt32(dbDateiDEFCOLLS.GetStr("ID")));
+                                                    iAnzahlPropColl = Math.Max(iAnzahlPropColl, Convert.ToInt32(dbDateiDEFCOLLS.GetStr("ID")));
                                                 }
 
                                                 dbDateiDEFCOLLS.HISSkip();

@@ -101,6 +101,7 @@ namespace HISMaintenance
             // Despite the names, dbDest is the original table being read and dbSource is the
             // temporary work table being filled.
             TaldeVik.DBDatei dbSource = new TaldeVik.DBDatei(), dbDest = new TaldeVik.DBDatei(strDatei);
+            bool bFilled = false;
             if (dbSource.OpenDatei(strTempPfad + @"AUSW001.DBF", TaldeVik.DBDatei.EXCLUSIVE, false, false) == TaldeVik.DBCode.__r4success &&
                 dbDest.isValid() && dbDest.select() == TaldeVik.DBCode.__r4success)
             {
@@ -138,6 +139,7 @@ namespace HISMaintenance
 
                     dbDest.HISSkip();
                 }
+                bFilled = true;
             }
 
             // Both tables are closed before the files are copied, so the work file can be copied
@@ -152,9 +154,10 @@ namespace HISMaintenance
                 if (dbSource.isValid()) dbSource.close();
                 dbSource.Dispose();
             }
+            if (!bFilled) return;
 
             // The work files overwrite the original DBF and DBT, and then the indexes are rebuilt.
-            // Any exception from copying or reindexing is swallowed.
+            // Any exception from copying or reindexing is passed on to the caller.
             try
             {
                 System.IO.File.Copy(strTempPfad + @"AUSW001.DBF", TaldeVik.DBCode.GetDBF() + strDatei + @".DBF", true);
@@ -170,7 +173,7 @@ namespace HISMaintenance
                     }
                 }
             }
-            catch (Exception) { }
+            catch (Exception) { throw; }
         }
 
         public static TaldeVik.FIELD4INFONet[] TaldeVik_getFieldInfoArray(ref TaldeVik.DBDatei DATEI)

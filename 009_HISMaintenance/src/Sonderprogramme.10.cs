@@ -97,13 +97,27 @@ namespace HISMaintenance
                         if (OR_ARTGR.HISSeek(strIArtNr + strFirma) == DBCode.__r4success) {
                             // After a delete the record pointer is no longer reliable, so the key
                             // is searched again on every pass. The loop ends only when no record
-                            // with IArtNr plus Firma is left. If HISLock keeps failing, the same
-                            // record is found again and the loop never ends.
+                            // with IArtNr plus Firma is left. Deleted records and records that
+                            // could not be locked are skipped after each search.
+                            int iGesperrt = 0;
                             while (true) {
+                                int iUeberspringen = iGesperrt;
+                                while (!OR_ARTGR.eof() && OR_ARTGR.GetTrim("IARTNR") == strIArtNr && OR_ARTGR.GetTrim("FIRMA") == strFirma && (OR_ARTGR.deleted() || iUeberspringen > 0)) {
+                                    if (!OR_ARTGR.deleted()) {
+                                        iUeberspringen--;
+                                    }
+                                    OR_ARTGR.HISSkip();
+                                }
+                                if (OR_ARTGR.eof() || OR_ARTGR.GetTrim("IARTNR") != strIArtNr || OR_ARTGR.GetTrim("FIRMA") != strFirma) {
+                                    break;
+                                }
                                 if (OR_ARTGR.HISLock()) {
                                     iAnzahl++;
                                     OR_ARTGR.LoeschSatz();
                                     OR_ARTGR.unlock();
+                                }
+                                else {
+                                    iGesperrt++;
                                 }
                                 if (OR_ARTGR.HISSeek(strIArtNr + strFirma) != DBCode.__r4success) {
                                     break;

@@ -51,9 +51,9 @@ namespace HISMaintenance
                 {
                     strHerstellernummer = DATEI.GetStr(strFeldname_HNr);
                     strHerstellername = DATEI.GetStr(strFeldname_HName);
-                    // strFirma is already known to be non-blank here, so this condition always
-                    // holds and records with an empty manufacturer name are grouped too.
-                    if (strFirma.Trim() != string.Empty || strHerstellername.Trim() != string.Empty)
+                    // Records with neither a manufacturer number nor a manufacturer name are not
+                    // grouped, so blank entries never count as duplicates of each other.
+                    if (strHerstellernummer.Trim() != string.Empty || strHerstellername.Trim() != string.Empty)
                     {
                         if (!slEintraege.ContainsKey(strFirma))
                             slEintraege.Add(strFirma, new SortedList<string, List<int>>());

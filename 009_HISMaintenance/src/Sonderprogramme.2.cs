@@ -228,6 +228,8 @@ namespace HISMaintenance
 					{
 						strReport = strReport + "FEHLER WV_ANFOR:\r\n" + strTemp + "\r\n";
 					}
+					wt.Close();
+					wt.Dispose();
 				
 
 				// With no findings only a message is shown and no file is written.
@@ -717,7 +719,7 @@ namespace HISMaintenance
 									{
 										// suche nach Manpgr
 										datMPGR.HISSeek(strMandant + strArtNr);
-										while ((datMPGR.GetStr("IARTNR") == strArtNr) && (datMPGR.GetStr("MANDANT") == strMandant) && (!datPGR.eof()))
+										while ((datMPGR.GetStr("IARTNR") == strArtNr) && (datMPGR.GetStr("MANDANT") == strMandant) && (!datMPGR.eof()))
 										{
 
 											// Manpgr bietet Einzelnes VK für die gesamte GrößenSpanne des Artikels an
@@ -895,7 +897,7 @@ namespace HISMaintenance
 									{
 										// suche nach Manpgr
 										datMPGR.HISSeek(strMandant + strArtNr);
-										while ((datMPGR.GetStr("IARTNR") == strArtNr) && (datMPGR.GetStr("MANDANT") == strMandant) && (!datPGR.eof()))
+										while ((datMPGR.GetStr("IARTNR") == strArtNr) && (datMPGR.GetStr("MANDANT") == strMandant) && (!datMPGR.eof()))
 										{
 
 											// Manpgr bietet Einzelnes VK für die gesamte GrößenSpanne des Artikels an

@@ -462,9 +462,9 @@ namespace HISMaintenance
                         {
                             // Blank tills are ignored and duplicates are added only once.
                             if (filstat.GetTrim("KASSE") != string.Empty
-                                && !kassenNrn.Contains(filstat.GetStr("KASSE")))
+                                && !kassenNrn.Contains(filstat.GetTrim("KASSE")))
                             {
-                                kassenNrn.Add(filstat.GetStr("KASSE"));
+                                kassenNrn.Add(filstat.GetTrim("KASSE"));
                             }
                         }
                         filstat.HISSkip();
@@ -574,6 +574,7 @@ namespace HISMaintenance
                 List<string> felder = new List<string>();
                 ddbf2 = new DBDatei();
                 bool dbOk = false;
+                bool dbExklusiv = false;
                 try
                 {
                     if (ddbf2.OpenDatei(fn, Loeschen ? DBDatei.EXCLUSIVE : DBDatei.SHARED, Loeschen ? false : true) == DBCode.__r4success)
@@ -581,6 +582,7 @@ namespace HISMaintenance
                         if (Loeschen || ddbf2.select() == DBCode.__r4success)
                         {
                             dbOk = true;
+                            dbExklusiv = Loeschen;
                         }
                     }
                 }
@@ -663,7 +665,7 @@ namespace HISMaintenance
                                     {
                                         if (tmp.IndexOf(fl) >= 0)
                                         {
-                                            tmp = tmp.Replace(fl, "").Replace(",,", ",");
+                                            tmp = string.Join(",", Array.FindAll(tmp.Split(','), s => s.Trim() != fl));
                                         }
                                     }
                                     // The record is marked changed whenever its list is non-empty,
@@ -725,8 +727,8 @@ namespace HISMaintenance
                         ddbf2.HISSkip();
                     }
                     // Deleted records are packed out before flushing and closing, and this happens
-                    // only when something changed.
-                    if (flag && Packen)
+                    // only when something changed in a file that is open exclusively.
+                    if (flag && Packen && dbExklusiv)
                     {
                         ddbf2.pack();
                     }
@@ -735,7 +737,7 @@ namespace HISMaintenance
                         ddbf2.flush();
                     }
                     ddbf2.close();
-                    if (flag && Loeschen)
+                    if (flag && Loeschen && dbExklusiv)
                     {
                         reindexDatei(fn, false);
                     }

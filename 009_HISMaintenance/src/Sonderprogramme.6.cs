@@ -508,6 +508,7 @@ namespace HISMaintenance
                 strDatei = strDatei.Substring(0, strDatei.Length - 4);
             }
             string strTmpDir;
+            bool bKopiert = false;
             TaldeVik.DBDatei dbNeu = new TaldeVik.DBDatei();
 
             strTmpDir = MiroRo.Drucken.AI_DruckBasis.getTmpDir();
@@ -527,11 +528,16 @@ namespace HISMaintenance
                             dbNeu.copyRecord(dbAlt);
                             dbAlt.HISSkip();
                         }
+                        bKopiert = true;
                         dbAlt.close();
                     }
                 }
                 dbNeu.close();
                 dbNeu.Dispose();
+            }
+            if (!bKopiert)
+            {
+                return;
             }
             try
             {

@@ -273,7 +273,7 @@ namespace HISMaintenance
                                     db_filOrArtik.HISSeek(strArtNr);
                                     while (db_filOrArtik.GetStr("IARTNR") == strArtNr)
                                     {
-                                        if (db_filOrArtik.GetTrim("FIRMA") != string.Empty)
+                                        if (db_filOrArtik.GetTrim("FIRMA") != string.Empty && slstrFirma_mBetroffenIArtNr.ContainsKey(db_filOrArtik.GetStr("FIRMA")))
                                         {
                                             //In ganz schlechtem Programmierstil:
                                             //Suche nach allen IArtNr für Lieferant
@@ -965,7 +965,6 @@ namespace HISMaintenance
                     }
                 }
 
-                slGroePos_Korrigiert.Clear();
 
 
                 // The cleanup step receives the planned additions, the company markers and
@@ -974,6 +973,7 @@ namespace HISMaintenance
                 cyvimex_Korrektur_EAN12_Bereinigung(strIArtNr, strPosIn, strArtNrErstellt, strArtNrErstellt_Pos,
                     slistGroePos_EAN, slPos_EAN_Ergaenzt, slGroePos_Korrigiert, slIArtNr_Firma_bOK, iGGIn, bKorrektDa,
                     ref ARTIKEL, ref ARTDAT, ref EAN_CODE2, ref ISHOPART, ref OR_ARTGR, ref swProtokoll, ref swHinweis, ref swFehler);
+                slGroePos_Korrigiert.Clear();
             }
         }
 

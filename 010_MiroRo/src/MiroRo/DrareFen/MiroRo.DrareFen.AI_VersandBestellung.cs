@@ -447,13 +447,14 @@ namespace MiroRo.DrareFen
 				}
 				else
 				{
+				    client.SendCompleted += (s, e) => System.Net.ServicePointManager.SecurityProtocol = secProtocolOld;
 				    client.SendCompleted += handler;
-				    // The asynchronous send may still be running when SecurityProtocol is
-				    // restored.
+				    // SecurityProtocol is restored when the asynchronous send has completed.
 				    client.SendAsync(message,strRefNr == null ? string.Empty : strRefNr);
 				}
 
-				System.Net.ServicePointManager.SecurityProtocol = secProtocolOld;
+				if(handler == null)
+					System.Net.ServicePointManager.SecurityProtocol = secProtocolOld;
 				return true;
 			}
 			catch(System.Exception ex)

@@ -233,10 +233,10 @@ namespace MiroRo.AI_CloudConnector.AIIntern {
                 }
                 schreibeDebug(oResponse_MeldungUmsatz.toProtokollText(), strProtokollDatei);
 
-                // Another batch is requested only when the limit is non-negative and the last
+                // Another batch is requested only when the limit is positive and the last
                 // report reached it. A short batch means everything has been sent. Each round
                 // fetches the parameters again, so the service supplies the new starting IDs.
-                bWieder = (oUmsatzParameter.SendenAnzahlMax >= 0 && oResponse_MeldungUmsatz.AnzahlGesamt >= oUmsatzParameter.SendenAnzahlMax);
+                bWieder = (oUmsatzParameter.SendenAnzahlMax > 0 && oResponse_MeldungUmsatz.AnzahlGesamt >= oUmsatzParameter.SendenAnzahlMax);
             }
             // The timestamp marks the start of the run and is set only if every batch succeeded. A
             // failed batch leaves it unchanged, so checkUmsatzmeldungSenden lets the next call try

@@ -436,23 +436,23 @@ namespace MiroRo
                             }
                         }
 
+                        long lQuellLaenge = (m_bCheckUpload && File.Exists(DateiQuelle)) ? new FileInfo(DateiQuelle).Length : -1;
                         bUploadok = upload(mySession, DateiQuelle, FTPSERVER_DIRECTORY + DATEIZIEL_TMP, out strError, bLoeschen, bPreserveTimestamp);
 
                         if (bUploadok && m_bCheckUpload)
                         {
-                            bUploadok = FileExists(DATEIZIEL_TMP, FTPSERVER, FTPUSER, FTPPASSWORD, FTPSERVER_DIRECTORY, iPort, bPassiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, HostKeyFingerprint, "");
+                            bUploadok = mySession.FileExists(FTPSERVER_DIRECTORY + DATEIZIEL_TMP);
                             if (bUploadok)
                             {
                                 // Dateigröße entspricht der ausgefüllten Datei
-                                long lFileSize = getFileSize(DATEIZIEL_TMP, FTPSERVER, FTPUSER, FTPPASSWORD, FTPSERVER_DIRECTORY, iPort, bPassiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, HostKeyFingerprint);
-                                FileInfo fi = new FileInfo(DateiQuelle);
-                                bUploadok = (lFileSize == fi.Length);
+                                long lFileSize = mySession.GetFileInfo(FTPSERVER_DIRECTORY + DATEIZIEL_TMP).Length;
+                                bUploadok = (lFileSize == lQuellLaenge);
                             }
                         }
 
                         if (bUploadok && m_bRenameFile)
                         {
-                            rename(FTPSERVER_DIRECTORY + DATEIZIEL_TMP, DateiZiel, FTPSERVER, FTPUSER, FTPPASSWORD, iPort, bPassiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, HostKeyFingerprint, bPreserveTimestamp);
+                            mySession.MoveFile(FTPSERVER_DIRECTORY + DATEIZIEL_TMP, FTPSERVER_DIRECTORY + DateiZiel);
                         }
                         return bUploadok;
                     }
@@ -1468,7 +1468,10 @@ namespace MiroRo
                     {
                         if (m_bRenameFile)
                         {
-                            rename(FTPSERVER_DIRECTORY + DateiZielTmp, DateiZiele[i], FTPSERVER, FTPUSER, FTPPASSWORD, Port, Passiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, FTP_HostKeyFingerprint, bPreserveTimestamp);
+                            if (!rename(FTPSERVER_DIRECTORY + DateiZielTmp, DateiZiele[i], FTPSERVER, FTPUSER, FTPPASSWORD, Port, Passiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, FTP_HostKeyFingerprint, bPreserveTimestamp))
+                            {
+                                lStrFehler.Add(m_strExceptionMsg);
+                            }
                         }
                     }
                 }
@@ -1994,11 +1997,15 @@ namespace MiroRo
             {
                 RemoteFileInfoCollection rfic = directoryList(FTPSERVER, FTPUSER, FTPPASSWORD, FTPSERVER_DIRECTORY,
                                                                             Port, Passiv, FTP_PROTOKOLL, FTP_SECURE, TimeOut, FTP_HostKeyFingerprint);
+                if (rfic == null)
+                {
+                    return null;
+                }
                 foreach (RemoteFileInfo fi in rfic)
                 {
                     if (!fi.IsDirectory)
                     {
-                        listDetailed.Add(fi.FilePermissions.ToString() + " " + fi.Owner + " " + fi.Group + " " + fi.Length + " " + fi.LastWriteTime + " " + fi.Name);
+                        listDetailed.Add((fi.FilePermissions == null ? "" : fi.FilePermissions.ToString()) + " " + fi.Owner + " " + fi.Group + " " + fi.Length + " " + fi.LastWriteTime + " " + fi.Name);
                     }
                 }
                 return listDetailed;

@@ -670,10 +670,10 @@ namespace MiroRo
                             || m_VKPROT.GetStr("FILIALE") != strFilialNr || m_VKPROT.GetStr("GRUPPE") != strGruppe;
                 if (!bSkip)
                 {
-                    // A row that ended yesterday or the day before is extended to today if the
-                    // price and currency are unchanged. One missed daily run therefore does not
-                    // break a period. A longer gap starts a new row.
-                    if (m_VKPROT.GetStr("BISDATUM") == m_strDatumVortag || m_VKPROT.GetStr("BISDATUM") == m_strDatumVorVortag)
+                    // A row that ended yesterday or the day before, or today by an earlier run, is
+                    // extended to today if the price and currency are unchanged. One missed daily
+                    // run therefore does not break a period. A longer gap starts a new row.
+                    if (m_VKPROT.GetStr("BISDATUM") == m_strDatumVortag || m_VKPROT.GetStr("BISDATUM") == m_strDatumVorVortag || m_VKPROT.GetStr("BISDATUM") == this.m_strDatum)
                     {
                         // vorherigen Eintrag verlaengern
                         if (m_VKPROT.GetDouble("VK") == dVK && m_VKPROT.GetStr("WAEHRUNG") == strWaehrung)
@@ -688,6 +688,13 @@ namespace MiroRo
                         else
                         {
                             bNeuDS = true;
+                            if (m_VKPROT.GetStr("BISDATUM") == this.m_strDatum && m_VKPROT.HISLock())
+                            {
+                                // bisher gueltiges Datum auf Vortag setzen
+                                m_VKPROT.Put("BISDATUM", m_strDatumVortag);
+                                m_VKPROT.SchreibeAZ();
+                                m_VKPROT.unlock();
+                            }
                         }
                     }
                     else

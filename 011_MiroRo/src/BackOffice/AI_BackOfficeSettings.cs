@@ -416,7 +416,7 @@ namespace MiroRo.BackOffice {
                     this.m_iWV_AutoErlAnfMitAusgangTage = MiroRoNET.GetIni("Warenverschiebung", "AutoErlAnfMitAusgangTage", this.m_iWV_AutoErlAnfMitAusgangTage, this.m_strIniDatei);
 
                     //mandantenabhängige Einstellungen lesen
-                    this.m_iWV_AutoErlAnfMitAusgangDatum = WV_AutoErlAnfMitAusgangDatummodus.ErsterWarenausgang;
+                    this.m_iWV_AutoErlAnfMitAusgangDatum = (WV_AutoErlAnfMitAusgangDatummodus) MiroRoNET.GetIni("Warenverschiebung", "AutoErlAnfMitAusgangDatum", (int) this.m_iWV_AutoErlAnfMitAusgangDatum, this.m_strIniDatei);
 
                     // The global section is read first so that each company falls back to the
                     // global file value, not to the built-in default, when its own section lacks a

@@ -344,9 +344,8 @@ namespace MiroRo.BackOffice
             {
                 strIArtNr = pF_IARTAM.GetStr("IARTNR");
                 // Skips deleted articles, articles with an empty number and articles with no
-                // price-group record. The inner loop does not test eof; it relies on reads at eof
-                // returning data that ends the loop.
-                while (pF_IARTAM.deleted() || strIArtNr.Trim() == string.Empty || pF_PREI.HISSeek(strIArtNr) != DBDatei.SUCCESS)
+                // price-group record, up to the end of the file.
+                while (!pF_IARTAM.eof() && (pF_IARTAM.deleted() || strIArtNr.Trim() == string.Empty || pF_PREI.HISSeek(strIArtNr) != DBDatei.SUCCESS))
                 {
                     cnt++;
                     if (worker.CancellationPending)
@@ -988,8 +987,8 @@ namespace MiroRo.BackOffice
                     {
                         // PRUEFDAT holds yyyyMMddHHmmss, so an ordinal string comparison orders it
                         // like a date. A row older than this run was not visited and is exported
-                        // as deleted.
-                        if (string.Compare(pF_ARTI.GetStr("PRUEFDAT"), strPruefDatum) < 0)
+                        // as deleted, for a client that has an export file.
+                        if (LogwareArtikelFile.ContainsKey(strMandant) && string.Compare(pF_ARTI.GetStr("PRUEFDAT"), strPruefDatum) < 0)
                         {
                             strIArtNr = pF_ARTI.GetStr("IARTNR");
                             strArtikelNr = pF_ARTI.GetTrim("ARTIKELNR");

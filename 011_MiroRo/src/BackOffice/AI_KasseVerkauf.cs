@@ -439,7 +439,7 @@ namespace MiroRo.BackOffice
 		/// </summary>
 		~AI_KasseVerkauf()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 
 		/// <summary>
@@ -2297,7 +2297,7 @@ namespace MiroRo.BackOffice
 
 			//Personal
 			if (bPersonalUnterArtikelverwaltung) //Personalkauf über die Artikelverwaltung
-				strVerkaeuferNr = string.Format("{0}{1}", strMandant.Substring(strMandant.Length - 1), m_strVerkaeuferNr.Substring(m_strVerkaeuferNr.Length - 5)); //Personal-Nr aus Mandant und Verkäufer-Nr bilden
+				strVerkaeuferNr = string.Format("{0}{1}", strMandant.Substring(strMandant.Length - 1), m_strVerkaeuferNr.Substring(Math.Max(0, m_strVerkaeuferNr.Length - 5))); //Personal-Nr aus Mandant und Verkäufer-Nr bilden
 			else
 				strVerkaeuferNr = m_strVerkaeuferNr;
 
@@ -2336,7 +2336,7 @@ namespace MiroRo.BackOffice
 				if (!bPersonalUnterArtikelverwaltung || m_strKundNr == string.Empty) // keine PersKaufunterArtikelverwaltung oder keine andere Kundennr angegeben
 				{
 					if (bPersonalUnterArtikelverwaltung)
-						strPersonalNr = string.Format("{0}{1}", strMandant.Substring(strMandant.Length - 1), m_strPersNr.Substring(m_strPersNr.Length - 5)); //Personal-Nr aus Mandant und Personalkauf-Nr bilden
+						strPersonalNr = string.Format("{0}{1}", strMandant.Substring(strMandant.Length - 1), m_strPersNr.Substring(Math.Max(0, m_strPersNr.Length - 5))); //Personal-Nr aus Mandant und Personalkauf-Nr bilden
 					else
 						strPersonalNr = m_strPersNr;
 
@@ -3109,7 +3109,7 @@ namespace MiroRo.BackOffice
 				{
 					uint iHelp = SucheGroesseBestandskorrektur(ref iArrayArtBestand, iGroessenindex, m_Artikel.getGrVon(), m_Artikel.getGrBis());
 
-					if (iHelp > 0)
+					if (iHelp > 0 && iHelp != iGroessenindex)
 					{
 						int[] iBestandsDifferenz = new int[AI_Einstellungen.MaxGroesse];
 						iBestandsDifferenz[iHelp - 1] = -1;

@@ -146,7 +146,7 @@ namespace MiroRo.BackOffice
 
 		~AI_KasseWE()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 
 		protected override void Dispose(bool disposing)
@@ -810,7 +810,7 @@ namespace MiroRo.BackOffice
 		public Misc.BackOfficeFehlerCode buchen(List<String> listIDs, bool bUberschreitungDispoLTBeachten, bool bMonatsabschlussBeachten, bool bBuchungsgrenzeBeachten, bool bTageBeachten, bool bBuchungsanzahlHochsetzen)
 		{
 			List<String> listBuchIDs;
-			return buchen(listIDs, out listBuchIDs, bUberschreitungDispoLTBeachten, bMonatsabschlussBeachten, bBuchungsgrenzeBeachten, bTageBeachten, true);
+			return buchen(listIDs, out listBuchIDs, bUberschreitungDispoLTBeachten, bMonatsabschlussBeachten, bBuchungsgrenzeBeachten, bTageBeachten, bBuchungsanzahlHochsetzen);
 		}
 
 		public Misc.BackOfficeFehlerCode buchen(List<String> listIDs, out List<String> listBuchIDs, bool bUberschreitungDispoLTBeachten, bool bMonatsabschlussBeachten, bool bBuchungsgrenzeBeachten, bool bTageBeachten, bool bBuchungsanzahlHochsetzen)
@@ -1396,8 +1396,8 @@ namespace MiroRo.BackOffice
 
 					case Misc.BackOfficeFehlerCode.BuchungsdatumUngueltig:
 						// DATUM in yyyyMMdd is shown as dd.MM.yyyy. A value shorter than 8
-						// characters would throw here.
-						return DBCode.DBGetText(117, 2, 7, string.Format("{0}.{1}.{2}", m_strDatum.Substring(6, 2), m_strDatum.Substring(4, 2), m_strDatum.Substring(0, 4)), "", "", strLanguage);
+						// characters is shown as it is.
+						return DBCode.DBGetText(117, 2, 7, ((m_strDatum != null) && (m_strDatum.Length >= 8)) ? string.Format("{0}.{1}.{2}", m_strDatum.Substring(6, 2), m_strDatum.Substring(4, 2), m_strDatum.Substring(0, 4)) : (m_strDatum ?? ""), "", "", strLanguage);
 
 					case Misc.BackOfficeFehlerCode.FehlerBeiBuchung:
 						string strTemp = "";

@@ -220,7 +220,7 @@ namespace MiroRo.BackOffice
         //---------------------------------------------------------
         ~AI_KasseWV()
         {
-            Dispose(true);
+            Dispose(false);
         }
 
         //---------------------------------------------------------
@@ -228,8 +228,7 @@ namespace MiroRo.BackOffice
         //---------------------------------------------------------
         protected override void Dispose(Boolean disposing)
         {
-            // The disposed flag makes repeated calls harmless. The finalizer passes true as well,
-            // so the files and helper objects are released on that path too.
+            // The disposed flag makes repeated calls harmless.
             if (!this.m_bDisposed)
             {
                 if (disposing)
@@ -1224,9 +1223,8 @@ namespace MiroRo.BackOffice
                 }
                 else
                 {
-                    // This path runs when no ID could be obtained. It deletes whatever record is
-                    // current before returning -5.
-                    dbWVIMPKAS.LoeschSatz();
+                    // This path runs when no ID could be obtained. No record was appended, so it
+                    // only unlocks before returning -5.
                     dbWVIMPKAS.unlock();
 
                     return -5;
@@ -2295,24 +2293,27 @@ namespace MiroRo.BackOffice
                             string strQuellFilialeWareVerschiebungskennung = m_strVerschiebeNummer;
                             if (bVonFilResBestEingelagert && iQuellFilialeVerschobeneMenge > 0)
                             {
-                                Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(m_strVonFiliale), Convert.ToInt32(m_strAnFiliale), iQuellFilialeVerschiebenAn, strArt, false, out strQuellFilialeWareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate);
+                                if (!Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(m_strVonFiliale), Convert.ToInt32(m_strAnFiliale), iQuellFilialeVerschiebenAn, strArt, false, out strQuellFilialeWareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate))
+                                    Array.Clear(iQuellFilialeVerschiebenAn, 0, iIndexMax);
                                 // With an empty register number, the new transfer's remark keeps
                                 // the register's original number so it can be traced back.
-                                if (m_strVerschiebeNummer == string.Empty) Umlager.setBemerkung(m_strIArtNr + strQuellFilialeWareVerschiebungskennung, string.Format("VerschiebeNr {0}", m_strVerschiebeNummerOrg));
+                                else if (m_strVerschiebeNummer == string.Empty) Umlager.setBemerkung(m_strIArtNr + strQuellFilialeWareVerschiebungskennung, string.Format("VerschiebeNr {0}", m_strVerschiebeNummerOrg));
                             }
 
                             string strAlternativeFiliale1WareVerschiebungskennung = null;
                             if (bVonFilResBestEingelagert && iAlternativeFilialeAnf1VerschiebeneMenge > 0)
                             {
-                                Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(strKasseAF1), Convert.ToInt32(m_strAnFiliale), iAlternativeFilialeAnf1Verschieben, strArt, false, out strAlternativeFiliale1WareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate);
-                                Umlager.setBemerkung(m_strIArtNr + strAlternativeFiliale1WareVerschiebungskennung, string.Format("WV Kasse {0} von Filiale {1} (VerschiebeNr {2})", m_strKasse, m_strVonFiliale, m_strVerschiebeNummerOrg));
+                                if (!Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(strKasseAF1), Convert.ToInt32(m_strAnFiliale), iAlternativeFilialeAnf1Verschieben, strArt, false, out strAlternativeFiliale1WareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate))
+                                    Array.Clear(iAlternativeFilialeAnf1Verschieben, 0, iIndexMax);
+                                else Umlager.setBemerkung(m_strIArtNr + strAlternativeFiliale1WareVerschiebungskennung, string.Format("WV Kasse {0} von Filiale {1} (VerschiebeNr {2})", m_strKasse, m_strVonFiliale, m_strVerschiebeNummerOrg));
                             }
 
                             string strAlternativeFiliale2WareVerschiebungskennung = null;
                             if (bVonFilResBestEingelagert && iAlternativeFilialeAnf2VerschiebeneMenge > 0)
                             {
-                                Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(strKasseAF2), Convert.ToInt32(m_strAnFiliale), iAlternativeFilialeAnf2Verschieben, strArt, false, out strAlternativeFiliale2WareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate);
-                                Umlager.setBemerkung(m_strIArtNr + strAlternativeFiliale2WareVerschiebungskennung, string.Format("WV Kasse {0} von Filiale {1} (VerschiebeNr {2})", m_strKasse, m_strVonFiliale, m_strVerschiebeNummerOrg));
+                                if (!Umlager.erzeugeWarenverschiebung(m_strIArtNr, Convert.ToInt32(strKasseAF2), Convert.ToInt32(m_strAnFiliale), iAlternativeFilialeAnf2Verschieben, strArt, false, out strAlternativeFiliale2WareVerschiebungskennung, bZeitstempel, bKorrigiereBestand, dtTempDate))
+                                    Array.Clear(iAlternativeFilialeAnf2Verschieben, 0, iIndexMax);
+                                else Umlager.setBemerkung(m_strIArtNr + strAlternativeFiliale2WareVerschiebungskennung, string.Format("WV Kasse {0} von Filiale {1} (VerschiebeNr {2})", m_strKasse, m_strVonFiliale, m_strVerschiebeNummerOrg));
                             }
 
                             // The supplied quantities are now split among the gathered entries.
@@ -2419,6 +2420,18 @@ namespace MiroRo.BackOffice
                                         strTemp = string.Empty;
                                         erzeugeFehlerDS(ref strTemp, ref m_WVIMPKAS, m_iMenge - iTest, Misc.BackOfficeFehlerCode.KeinBestand);
                                     }
+                                }
+                                else
+                                {
+                                    iFehler = Misc.BackOfficeFehlerCode.KeinBestand;
+                                    m_iFehler = Convert.ToInt32((iFehler));
+                                    m_WVIMPKAS.Put("FEHLER", Math.Abs(m_iFehler));
+                                    if (bBuchungsanzahlHochsetzen)
+                                    {
+                                        m_iAnzahlBuchungen++;
+                                        m_WVIMPKAS.Put("ANZ_BUCH", m_iAnzahlBuchungen);
+                                    }
+                                    m_WVIMPKAS.unlock();
                                 }
                             }
                             else
@@ -2661,9 +2674,9 @@ namespace MiroRo.BackOffice
                                                     if (dbWVIMPKAS.GetInt("MENGE") == 0 || Umlager.versendeAnforderungen(m_strIArtNr, m_strVerschiebeNummer, iGroesseIdx, m_strKasse + m_strNummer, dtTempDate, dbWVIMPKAS.GetInt("MENGE")))
                                                     {
                                                         dbWVIMPKAS.HISLock();
-                                                        // Other entries receive the current entry's booked
-                                                        // quantity and booked flag, not their own quantity.
-                                                        dbWVIMPKAS.Put("MENGE_GEBU", m_iMengeGebucht);
+                                                        // Other entries receive their own quantity as booked
+                                                        // and the current entry's booked flag.
+                                                        dbWVIMPKAS.Put("MENGE_GEBU", dbWVIMPKAS.GetInt("MENGE"));
                                                         iFehler = Misc.BackOfficeFehlerCode.OK;
                                                         dbWVIMPKAS.AddWert("ANZ_BUCH", bBuchungsanzahlHochsetzen ? 1 : 0);
                                                         dbWVIMPKAS.Put("FEHLER", Math.Abs(Convert.ToInt32((iFehler))));
@@ -2675,6 +2688,18 @@ namespace MiroRo.BackOffice
                                                 }
                                             }
                                         }
+                                    }
+                                    else
+                                    {
+                                        iFehler = Misc.BackOfficeFehlerCode.FehlerBeiBuchung;
+                                        m_iFehler = Convert.ToInt32((iFehler));
+                                        m_WVIMPKAS.Put("FEHLER", Math.Abs(m_iFehler));
+                                        if (bBuchungsanzahlHochsetzen)
+                                        {
+                                            m_iAnzahlBuchungen++;
+                                            m_WVIMPKAS.Put("ANZ_BUCH", m_iAnzahlBuchungen);
+                                        }
+                                        m_WVIMPKAS.unlock();
                                     }
                                 }
                                 else
@@ -2890,7 +2915,7 @@ namespace MiroRo.BackOffice
                                                     {
                                                         if (BestKorr[i] > 0)
                                                         {
-                                                            iQuellFilialeVerschiebenAn[i] += -1 * rgOhneBestand[i];
+                                                            iQuellFilialeVerschiebenAn[i] += rgOhneBestand[i];
                                                             rgOhneBestand[i] = 0;
                                                         }
                                                     }
@@ -3019,6 +3044,18 @@ namespace MiroRo.BackOffice
                                                     strTemp = string.Empty;
                                                     erzeugeFehlerDS(ref strTemp, ref m_WVIMPKAS, m_iMenge - iTest, Misc.BackOfficeFehlerCode.KeinBestand);
                                                 }
+                                            }
+                                            else
+                                            {
+                                                iFehler = Misc.BackOfficeFehlerCode.KeinBestand;
+                                                m_iFehler = Convert.ToInt32((iFehler));
+                                                m_WVIMPKAS.Put("FEHLER", Math.Abs(m_iFehler));
+                                                if (bBuchungsanzahlHochsetzen)
+                                                {
+                                                    m_iAnzahlBuchungen++;
+                                                    m_WVIMPKAS.Put("ANZ_BUCH", m_iAnzahlBuchungen);
+                                                }
+                                                m_WVIMPKAS.unlock();
                                             }
                                         }
                                         else
@@ -3268,8 +3305,8 @@ namespace MiroRo.BackOffice
                     return TaldeVik.DBCode.DBGetText(117, 2, 72, m_strVonFiliale, "", "", strLanguage);
                 case Misc.BackOfficeFehlerCode.BuchungsdatumUngueltig:
                     // The date is shown as dd.MM.yyyy. For example, "20240315" is shown as
-                    // "15.03.2024". m_strDatum must hold at least 8 characters here.
-                    return TaldeVik.DBCode.DBGetText(117, 2, 7, string.Format("{0}.{1}.{2}", m_strDatum.Substring(6, 2), m_strDatum.Substring(4, 2), m_strDatum.Substring(0, 4)), "", "", strLanguage);
+                    // "15.03.2024". A value shorter than 8 characters is shown as it is.
+                    return TaldeVik.DBCode.DBGetText(117, 2, 7, ((m_strDatum != null) && (m_strDatum.Length >= 8)) ? string.Format("{0}.{1}.{2}", m_strDatum.Substring(6, 2), m_strDatum.Substring(4, 2), m_strDatum.Substring(0, 4)) : (m_strDatum ?? ""), "", "", strLanguage);
                 case Misc.BackOfficeFehlerCode.FehlerBeiBuchung:
                     return TaldeVik.DBCode.DBGetText(117, 2, 52, "", "", "", strLanguage);
                 case Misc.BackOfficeFehlerCode.MengeUngueltig:

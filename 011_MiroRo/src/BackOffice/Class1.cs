@@ -575,8 +575,8 @@ namespace MiroRo.BackOffice
                     VERKTEMP.Put("REDGRUND_V", oVT.m_iRedGrundVorgang);
                     
                     VERKTEMP.Put("AUSWAHLNR", oVT.m_strAuswahlNr);
-                    VERKTEMP.Put("AUSWAHLPOS", oVT.m_strAuswahlNr);
-                    VERKTEMP.Put("AUSWAHLPOS", oVT.m_bStorniert);
+                    VERKTEMP.Put("AUSWAHLPOS", oVT.m_strAuswahlPos);
+                    VERKTEMP.Put("STORNIERT", oVT.m_bStorniert);
                     
                   
                     VERKTEMP.unlock();

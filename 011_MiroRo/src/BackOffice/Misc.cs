@@ -385,6 +385,8 @@ namespace MiroRo.BackOffice
                 throw new ArgumentException(DBCode.DBGetText(117, 2, 69));
             }
 
+            try
+            {
             if (strPfadImportKasse != string.Empty && System.IO.Directory.Exists(strPfadImportKasse) &&
                 strPfadImportKasseOK != string.Empty && System.IO.Directory.Exists(strPfadImportKasseOK) &&
                 strPfadImportKasseFehler != string.Empty && System.IO.Directory.Exists(strPfadImportKasseFehler))
@@ -521,6 +523,11 @@ namespace MiroRo.BackOffice
             }
             fs.Close();
             fs.Dispose();
+            }
+            finally
+            {
+                fs.Dispose();
+            }
         }
 
         /// <summary>
@@ -552,6 +559,8 @@ namespace MiroRo.BackOffice
                 throw new ArgumentException(DBCode.DBGetText(117, 2, 69));
             }
 
+            try
+            {
             if (strPfadImportMDE != string.Empty && System.IO.Directory.Exists(strPfadImportMDE) &&
                 strPfadImportMDEOK != string.Empty && System.IO.Directory.Exists(strPfadImportMDEOK) &&
                 strPfadImportMDEFehler != string.Empty && System.IO.Directory.Exists(strPfadImportMDEFehler))
@@ -696,6 +705,11 @@ namespace MiroRo.BackOffice
             }
             fs.Close();
             fs.Dispose();
+            }
+            finally
+            {
+                fs.Dispose();
+            }
         }
 
         /// <summary>
@@ -1588,6 +1602,8 @@ namespace MiroRo.BackOffice
                 throw new ArgumentException(DBCode.DBGetText(117, 2, 69));
             }
 
+            try
+            {
             if (strPfadImportVERKTEMP != string.Empty && System.IO.Directory.Exists(strPfadImportVERKTEMP) &&
                 strPfadImportVERKTEMP_OK != string.Empty && System.IO.Directory.Exists(strPfadImportVERKTEMP_OK) &&
                 strPfadImportVERKTEMP_Fehler != string.Empty && System.IO.Directory.Exists(strPfadImportVERKTEMP_Fehler))
@@ -1719,6 +1735,11 @@ namespace MiroRo.BackOffice
             }
             fs.Close();
             fs.Dispose();
+            }
+            finally
+            {
+                fs.Dispose();
+            }
         }
 
 
@@ -3153,7 +3174,16 @@ namespace MiroRo.BackOffice
                                 else
                                 {
                                     listFilialen = new List<string>();
-                                    listFilialen.Add(strFilialeMandantErweitert);
+                                    if (!dictMandantenSprache.ContainsKey(strMandantKz))
+                                    {
+                                        using (AI_Mandant objMandant = AI_Mandant.getObject(strMandantKz))
+                                        {
+                                            if (objMandant.istGueltig())
+                                                dictMandantenSprache.Add(strMandantKz, objMandant.getSprache());
+                                        }
+                                    }
+                                    if (dictMandantenSprache.ContainsKey(strMandantKz))
+                                        listFilialen.Add(strFilialeMandantErweitert);
                                 }
 
                                 // Eintrag FILIALE ausgewertet => pro Filiale einen Report erzeugen
@@ -3210,8 +3240,8 @@ namespace MiroRo.BackOffice
                                                 using (MiroRo.Basisdaten.AI_Farbe FARBE = MiroRo.Basisdaten.AI_Farbe.getObject(Artikel.getFarbe() + 1))
                                                 {
                                                     // dictMandantenSprache holds every client that
-                                                    // reached this point, because listFilialen is empty
-                                                    // for clients without dispatch.
+                                                    // reached this point, because branches are listed
+                                                    // only for clients with a known language.
                                                     AUSW002.Put("FARBTEXT", FARBE.getText(false, Convert.ToInt32(dictMandantenSprache[strMandantKz])));
                                                 }
                                                 AUSW002.Put("FARBZUS", Artikel.getFarbTxt());

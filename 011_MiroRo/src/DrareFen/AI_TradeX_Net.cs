@@ -160,7 +160,7 @@ namespace MiroRo.DrareFen
 
 		~AI_TradeX_Net()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 		protected override void Dispose(bool disposing)
 		{
@@ -277,10 +277,13 @@ namespace MiroRo.DrareFen
                         {
                             this.schreibeDebugDatei(string.Format("  Submission-ID: {0}", strSubmisionID));
 
-                            TXSTATUS.HISLock();
-                            TXSTATUS.Put("PREISEDAT", strTimestamp);
-                            TXSTATUS.Put("PREISESID", strSubmisionID);
-                            TXSTATUS.unlock();
+                            if (iErgebnis == 0 && strSubmisionID != string.Empty)
+                            {
+                                TXSTATUS.HISLock();
+                                TXSTATUS.Put("PREISEDAT", strTimestamp);
+                                TXSTATUS.Put("PREISESID", strSubmisionID);
+                                TXSTATUS.unlock();
+                            }
                          }
                          else 
                         { this.schreibeDebugDatei("  Fehler bei Funktion \"AmazonPreise\""); }
@@ -298,10 +301,13 @@ namespace MiroRo.DrareFen
                         {
                             this.schreibeDebugDatei(string.Format("  Submission-ID: {0}", strSubmisionID));
 
-                            TXSTATUS.HISLock();
-                            TXSTATUS.Put("BESTANDDAT", strTimestamp);
-                            TXSTATUS.Put("BESTANDSID", strSubmisionID);
-                            TXSTATUS.unlock();
+                            if (iErgebnis == 0 && strSubmisionID != string.Empty)
+                            {
+                                TXSTATUS.HISLock();
+                                TXSTATUS.Put("BESTANDDAT", strTimestamp);
+                                TXSTATUS.Put("BESTANDSID", strSubmisionID);
+                                TXSTATUS.unlock();
+                            }
                         }
                         else 
                         { this.schreibeDebugDatei("  Fehler bei Funktion \"AmazonBestaende\""); }
@@ -513,7 +519,7 @@ namespace MiroRo.DrareFen
                         TXSTATUS.HISTop();
                         while (! TXSTATUS.eof())
                         {
-                            if (TXSTATUS.GetTrim("ERLEDIGT") == string.Empty)
+                            if (Convert.ToInt32(TXSTATUS.GetTrim("ISHOPNR")) == m_iShopNr && TXSTATUS.GetTrim("ERLEDIGT") == string.Empty)
                             {
                                 bLocked = false;
 
@@ -1592,9 +1598,10 @@ namespace MiroRo.DrareFen
                     strTimestamp = kvp.Key.Substring(0, kvp.Key.IndexOf("_"));
                     strBody += kvp.Value + "\r\n";
                 }
-                // The stored timestamp must have at least 14 characters in yyyyMMddHHmmss form, or
-                // Substring throws.
-                string strEMailSubject = string.Format("Status-Übersicht Amazon-Übertragungen seit {0}.{1}.{2} um {3}:{4}:{5}", m_strEMail_Status_Timestamp.Substring(6, 2), m_strEMail_Status_Timestamp.Substring(4, 2), m_strEMail_Status_Timestamp.Substring(0, 4), m_strEMail_Status_Timestamp.Substring(8, 2), m_strEMail_Status_Timestamp.Substring(10, 2), m_strEMail_Status_Timestamp.Substring(12, 2));
+                // The stored timestamp is read in yyyyMMddHHmmss form and padded with zeros to 14
+                // characters, so an empty or short value does not make Substring throw.
+                string strSeit = m_strEMail_Status_Timestamp.PadRight(14, '0');
+                string strEMailSubject = string.Format("Status-Übersicht Amazon-Übertragungen seit {0}.{1}.{2} um {3}:{4}:{5}", strSeit.Substring(6, 2), strSeit.Substring(4, 2), strSeit.Substring(0, 4), strSeit.Substring(8, 2), strSeit.Substring(10, 2), strSeit.Substring(12, 2));
                 if (m_strEMail_TO != string.Empty)
                 {
                     sendEmail(m_strEMail_TO, m_strEMail_CC, m_strEMail_BCC, strEMailSubject, strBody, "", bHTML);

@@ -432,7 +432,8 @@ namespace MiroRo.DrareFen
 							strFmt = "DORRATOR_ZIELVERZEICHNIS_UMSAETZE_FIRMA_" + string.Format(strGetFmt, iFirma);
 							strDVZ = MiroRo.MiroRoNET.GetIni("DORRATOR", strFmt, string.Empty, Path.Combine(DBCode.GetUSER(), "HisImport.ini"));
 						}
-						strDVZ = Path.Combine(strDVZ, "EXPORTXML");
+						if (strDVZ.Length > 0)
+							strDVZ = Path.Combine(strDVZ, "EXPORTXML");
 					}
 				}
 			}

@@ -73,7 +73,7 @@ namespace MiroRo.DrareFen
                 VSK_BEST = new TaldeVik.DBDatei("VSK_BEST");
                 // The order file is opened under the order-number index because each document is
                 // matched to its order with HISSeek(BESTNR).
-                if (!VSK_BEST.isValid() || VSK_BEST.select("VSK_BEST") != TaldeVik.DBCode.__r4success)
+                if (!VSK_BEST.isValid() || VSK_BEST.select("VSK_BN") != TaldeVik.DBCode.__r4success)
                 {
                     return;
                 }

@@ -218,10 +218,9 @@ namespace MiroRo.DrareFen
                             bool? tryRechnungAgain = null;
                             bool? tryLabelAgain = null;
                             // The loop stops after five failed attempts. A failure reported as
-                            // INVOICE_UNAVAILABLE keeps the loop going past that limit, because
-                            // tryRechnungAgain stays true. A failure reported as LABEL_UNAVAILABLE
+                            // INVOICE_UNAVAILABLE is retried within that limit. A failure reported as LABEL_UNAVAILABLE
                             // ends the loop at once, without any wait.
-                            while (iWebserviceTry < iMaxWebserviceTry || (tryRechnungAgain ?? false))
+                            while (iWebserviceTry < iMaxWebserviceTry)
                             {
                                 strHinweis = string.Empty;
 

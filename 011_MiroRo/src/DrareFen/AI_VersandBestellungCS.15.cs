@@ -56,8 +56,8 @@ namespace MiroRo.DrareFen {
 				// strings are the lower-case enum names.
 				List<string> listResults = new List<string>() { OrderStatusData.StatusEnum.Processed.ToString().ToLower(), OrderStatusData.StatusEnum.Opened.ToString().ToLower()};
 				foreach (string strPendAfterWhat in listResults) {
-					// Pages start at 1; setting i to 0 is the only way out of the loop, used both
-					// for the last page and for errors.
+					// Pages start at 1; setting i to 0 ends the loop after the last page, and errors
+					// return at once.
 					for (int i = 1; i > 0; ) {
 						var apiResponse = apiInstance.OrdersGetWithHttpInfo(false, false, strPendAfterWhat, i);
 						if (apiResponse.Success) {
@@ -82,13 +82,18 @@ namespace MiroRo.DrareFen {
 									slistOrderID_OrderPending.Clear();
 									slistOrderID_OrderOpened.Clear();
 									strFehlerText = "Fehler bei Abruf der Orders von garreRel:\n" + apiResponse.getFehlertext();
+									return false;
 								}
+							} else {
+								i = 0;
+								bSuccess = true;
 							}
 						} else {
 							i = 0;
 							slistOrderID_OrderPending.Clear();
 							slistOrderID_OrderOpened.Clear();
 							strFehlerText = "Fehler bei Abruf der Orders von garreRel:\n" + apiResponse.getFehlertext();
+							return false;
 						}
 					}
 				}
@@ -313,6 +318,9 @@ namespace MiroRo.DrareFen {
 								slistOrderID_BookingID_LineReturned.Clear();
 								strFehlerText = "Fehler bei Abruf der Retouren von garreRel:\n" + apiResponse.getFehlertext();
 							}
+						} else {
+							i = 0;
+							bSuccess = true;
 						}
 					} else {
 						i = 0;

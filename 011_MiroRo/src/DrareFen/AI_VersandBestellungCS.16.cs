@@ -532,6 +532,7 @@ namespace MiroRo.DrareFen
                         catch
                         {
                             if (trans != null) trans.Rollback();
+                            return Errorcode.ErrCancel;
                         }
                         finally
                         {
@@ -541,6 +542,7 @@ namespace MiroRo.DrareFen
                 }
                 catch
                 {
+                    return Errorcode.ErrCancel;
                 }
                 finally
                 {

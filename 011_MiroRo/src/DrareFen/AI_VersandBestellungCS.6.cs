@@ -258,8 +258,7 @@ namespace MiroRo.DrareFen
                                 string strPosNew = string.Format(string.Format("{{0:D0{0}}}", m_VSP_BEST.GetFeldLen("POS")), iPosWithoutstock);
 
                                 // Failures while inserting or rejecting the split-off position are
-                                // swallowed; the confirmed part stays updated and the loop goes
-                                // on.
+                                // passed on to the outer catch, which returns the error code.
                                 try
                                 {
                                     if (pVersandBest.DZVinsertSatzBestPos(strPosNew, false))
@@ -286,9 +285,15 @@ namespace MiroRo.DrareFen
                                                 };
                                         }
                                     }
+                                    else
+                                        throw new Exception("Es konnte keine Bestandsablehnung erfolgen.")
+                                        {
+                                            Data = { { 0, HisCloudLib.Basis.Errorcode.iTypConvert_Failed } },
+                                        };
                                 }
                                 catch (Exception)
                                 {
+                                    throw;
                                 }
                             }
                         }

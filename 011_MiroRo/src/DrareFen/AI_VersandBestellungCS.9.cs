@@ -619,7 +619,7 @@ namespace MiroRo.DrareFen
                     // bFound reflects only the last tracking id in the document. If it already
                     // existed, the Amazon date and status message below are skipped.
                     bFound = bMerged;
-                    if (!bMerged && VS_IDENT.NeuAppend()==DBCode.__r4success)
+                    if (!bMerged && identcode.trackingid != null && VS_IDENT.NeuAppend()==DBCode.__r4success)
                     {
                         
                         if (VS_IDENT.HISLock())

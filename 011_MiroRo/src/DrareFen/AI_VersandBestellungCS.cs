@@ -593,7 +593,7 @@ namespace MiroRo.DrareFen
                                                                     break;
 
                                                                 dRech.HISSkip();
-                                                            } while (dRech.eof() == false && strRechnungsnummerTMP != dRech.GetStr("RECHNR"));
+                                                            } while (dRech.eof() == false && strRechnungsnummerTMP == dRech.GetTrim("RECHNR"));
                                                         }
                                                     }
                                                 }

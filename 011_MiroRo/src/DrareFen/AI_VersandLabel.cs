@@ -32,12 +32,13 @@ public class AI_VersandLabel: AI_Modell
     }
 
     /// <summary>
-    /// überschrieben Destruktor: schliesst alle Dateien
+    /// überschrieben Destruktor
     /// </summary>
     ~AI_VersandLabel()
     {
-        // The finalizer passes true, so closeDateien also runs during finalization.
-        Dispose(true);
+        // The finalizer passes false, so managed file objects are not touched on the
+        // finalizer thread.
+        Dispose(false);
     }
 
     /// <summary>
@@ -603,17 +604,25 @@ public class AI_VersandLabel: AI_Modell
 
                                 myProcess.StartInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
                                 myProcess.StartInfo.UseShellExecute = false;
+                                Dictionary<string, DateTime> dictVorher = new Dictionary<string, DateTime>();
+                                foreach (string strAlt in Directory.GetFiles(strTmpDir, "*.pdf"))
+                                {
+                                    dictVorher[strAlt] = File.GetLastWriteTimeUtc(strAlt);
+                                }
                                 if (myProcess.Start())
                                 {
                                     myProcess.WaitForExit();
-                                    // Version "v2" returns every PDF in the temporary folder,
-                                    // including files left by earlier calls. GetFiles already
+                                    // Version "v2" returns the PDFs in the temporary folder that
+                                    // were created or rewritten by this call. GetFiles already
                                     // yields full paths, and Path.Combine returns such a rooted
                                     // path unchanged.
                                     if (AI_VersandParam.SchuheDePlattform.QualibetVersion == "v2") {
                                         string[] strFiles = Directory.GetFiles(strTmpDir, "*.pdf");
                                         foreach(string strFile in strFiles) {
-                                            RetList.Add(Path.Combine(strTmpDir, strFile));
+                                            DateTime dtAlt;
+                                            if (!dictVorher.TryGetValue(strFile, out dtAlt) || File.GetLastWriteTimeUtc(strFile) != dtAlt) {
+                                                RetList.Add(Path.Combine(strTmpDir, strFile));
+                                            }
                                         }
                                     } else {
                                         // Otherwise only the label and delivery note files named

@@ -23,7 +23,7 @@ namespace MiroRo.DrareFen
 
 		~AI_VersandParam()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 
 		protected override void Dispose(bool disposing)
@@ -3404,10 +3404,10 @@ namespace MiroRo.DrareFen
 					vsOutput.m_iDPDDatumAdd			= dBDatei.GetInt("DPDDATUMAD");
 					vsOutput.m_iDPDLblFormat			= dBDatei.GetInt("DPDFORMAT");
 					vsOutput.m_iDPDLblPos			= dBDatei.GetInt("DPDLBLPOS");
-					// DHLGEWICHT is read with GetInt, so the DPD weight loses its decimals, for
-					// example 2.5 becomes 2. The same column also feeds m_dStandardGewicht and the
+					// DHLGEWICHT is read as a double, so the DPD weight keeps its decimals. The
+					// same column also feeds m_dStandardGewicht and the
 					// DHL and GKP weights.
-					vsOutput.m_dDPDGewicht			= dBDatei.GetInt("DHLGEWICHT");
+					vsOutput.m_dDPDGewicht			= dBDatei.GetDouble("DHLGEWICHT");
 					vsOutput.m_strDPDPaketinhalt		= dBDatei.GetTrim("DPDPKTINH");
 					if (vsOutput.m_iPaketdienst == AI_VersandParam.Versandart.s_iDHL || vsOutput.m_iPaketdienst == AI_VersandParam.Versandart.s_iDHLGKPAPI)
 					{
@@ -3663,7 +3663,7 @@ namespace MiroRo.DrareFen
 								vsOutput.m_iDPDDatumAdd = dBDatei.GetInt("DPDDATUMAD");
 								vsOutput.m_iDPDLblFormat = dBDatei.GetInt("DPDFORMAT");
 								vsOutput.m_iDPDLblPos = dBDatei.GetInt("DPDLBLPOS");
-								vsOutput.m_dDPDGewicht = dBDatei.GetInt("DHLGEWICHT");
+								vsOutput.m_dDPDGewicht = dBDatei.GetDouble("DHLGEWICHT");
 								vsOutput.m_strDPDPaketinhalt = dBDatei.GetTrim("DPDPKTINH");
 								if (vsOutput.m_iPaketdienst == AI_VersandParam.Versandart.s_iDHL || vsOutput.m_iPaketdienst == AI_VersandParam.Versandart.s_iDHLGKPAPI)
 								{
@@ -4871,6 +4871,8 @@ namespace MiroRo.DrareFen
 								dBDatei.Put("TEXT", za.m_strText);
 								dBDatei.Put("FIBUNOEXPO", za.m_bFibuNoExport);
 								dBDatei.Put("FIBUDEBIT", za.m_strFibuDebit);
+								dBDatei.Put("FIBUERLOES", za.m_strFibuErloes);
+								dBDatei.Put("FIBUKOST", za.m_strFibuKost);
 								dBDatei.Put("NICHTAKTIV", !za.m_bAktiv);
 								dBDatei.Put("BEZAHLT", za.m_bBezahlt);
 								dBDatei.PutZero("POS", za.m_iPos);

@@ -285,9 +285,9 @@ namespace MiroRo.DrareFen
         /// </summary>
         ~AI_VersandRuest()
         {
-            // The finalizer also closes the files, because each open database file is held by this
-            // object.
-            this.Dispose(true);
+            // The finalizer passes false, so managed file objects are not touched on the
+            // finalizer thread.
+            this.Dispose(false);
         }
 
         /// <summary>
@@ -730,7 +730,7 @@ namespace MiroRo.DrareFen
                 DB_VSK_RWGN.select("VSK_RWGN");
                 // The seek repeats on "0" plus the cart number. Each header set to printed no
                 // longer matches that key, so the loop runs until no unprinted header is left for
-                // the cart.
+                // the cart or a header cannot be locked.
                 while (DB_VSK_RWGN.HISSeek("0" + strWagen) == TaldeVik.DBCode.__r4success)
                 {
                     if (DB_VSK_RWGN.HISLock())
@@ -738,6 +738,8 @@ namespace MiroRo.DrareFen
                         DB_VSK_RWGN.Put("GEDRUCKT", "1");
                         DB_VSK_RWGN.unlock();
                     }
+                    else
+                        break;
                 }
             }
             finally

@@ -116,6 +116,7 @@ namespace MiroRo.ELSTER
             MiroRoNET.SetIni(EMailHinweis_Passwort, "EMailHinweis", "Passwort", m_strIniDatei);
             MiroRoNET.SetIni(EMailHinweis_SMTPPort, "EMailHinweis", "SMTPPort", m_strIniDatei);
             MiroRoNET.SetIni(EMailHinweis_SMTPSSL ? 1 : 0, "EMailHinweis", "SMTPSSL", m_strIniDatei);
+            MiroRoNET.SetIni(EMailHinweis_HTML ? 1 : 0, "EMailHinweis", "HTML", m_strIniDatei);
         }
 
         /// <summary>

@@ -1270,7 +1270,7 @@ namespace MiroRo.ELSTER
           if (oASD.HIS_KasseNr == strKasseNr && oASD.HIS_ExportJN)
           {
             Aufzeichnung146aAufzeichnung146aAngabenAufzeichnungssystem oASD_Basis = null;
-            foreach (Aufzeichnung146aAufzeichnung146aAngabenAufzeichnungssystem oASD_Test in this.aufzeichnung146a1Field.AngabenAufzeichnungssystem)
+            foreach (Aufzeichnung146aAufzeichnung146aAngabenAufzeichnungssystem oASD_Test in (oAufzeichnung146a_Basis != null ? oAufzeichnung146a_Basis.Aufzeichnung146a1 : this.aufzeichnung146a1Field).AngabenAufzeichnungssystem)
             {
               if (oASD_Test.HIS_KasseNr == strKasseNr)
               {
@@ -1603,7 +1603,7 @@ namespace MiroRo.ELSTER
       {
         HIS_ListeFehler.Add(iFehlerCode);
         HIS_ListeFehlerText.Add(iFehlerCode, getFehlerCodeText(iFehlerCode));
-        HIS_ListeFehlerText4ExportIntern.Add(string.Format("{0}={1}", iFehlerCode, getFehlerCodeText(iFehlerCode)));
+        HIS_ListeFehlerText4ExportIntern.Add(string.Format("{0}={1}", (int)iFehlerCode, getFehlerCodeText(iFehlerCode)));
       }
     }
     /// <summary>
@@ -1616,7 +1616,7 @@ namespace MiroRo.ELSTER
       {
         HIS_ListeFehler.Remove(iFehlerCode);
         HIS_ListeFehlerText.Remove(iFehlerCode);
-        HIS_ListeFehlerText4ExportIntern.Remove(string.Format("{0}={1}", iFehlerCode, getFehlerCodeText(iFehlerCode)));
+        HIS_ListeFehlerText4ExportIntern.Remove(string.Format("{0}={1}", (int)iFehlerCode, getFehlerCodeText(iFehlerCode)));
       }
     }
 

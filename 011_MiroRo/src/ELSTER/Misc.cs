@@ -955,7 +955,7 @@ namespace MiroRo.ELSTER
             }
 
             // Meldung auf abweichender Firma überschreibt Firmendaten in der Filiale
-            if (bELSTERMeldungJN && oAufzeichnungssystem.HIS_ExportFirmaNr != string.Empty)
+            if (bELSTERMeldungJN && oAufzeichnungssystem != null && oAufzeichnungssystem.HIS_ExportFirmaNr != string.Empty)
             {
                 strELSTERInfoTextKasse += "Meldung " + (oAufzeichnungssystem.HIS_AbwFirmaNr != string.Empty ? "ABWEICHEND von Filialstamm " : "") + "auf Firma " + oAufzeichnungssystem.HIS_ExportFirmaNr;
                 using (AI_Firma oFirma = AI_Firma.getObject(oAufzeichnungssystem.HIS_ExportFirmaNr, true))

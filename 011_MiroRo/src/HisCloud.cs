@@ -89,7 +89,8 @@ namespace MiroRo
 					streamWriter.Write(strWebRequest);
 				}
 
-				var httpResponse = (HttpWebResponse)myWebRequest.GetResponse();
+				using (var httpResponse = (HttpWebResponse)myWebRequest.GetResponse())
+				{
 				// Only 200 and 201 count as success, and only then is strData set. Other statuses
 				// that do not throw return false with both ref strings unchanged.
 				if ((httpResponse.StatusCode == HttpStatusCode.OK) || (httpResponse.StatusCode == HttpStatusCode.Created))
@@ -99,6 +100,7 @@ namespace MiroRo
 					{
 						strData = streamReader.ReadToEnd();
 					}
+				}
 				}
 			}
 			catch (Exception e)

@@ -351,6 +351,8 @@ namespace MiroRo.IPC
             }
             catch (Exception)
             {
+                oAnwort.errorcode = (int)Errorcode.ERR_UNBEKANNTER_FEHLER;
+                oAnwort.resend = HisCloudLib.Basis.Antwort.getResend(Errorcode.ERR_UNBEKANNTER_FEHLER);
             }
             return oAnwort;
         }
@@ -370,6 +372,8 @@ namespace MiroRo.IPC
             }
             catch (Exception)
             {
+                oAnwort.errorcode = (int)Errorcode.ERR_UNBEKANNTER_FEHLER;
+                oAnwort.resend = HisCloudLib.Basis.Antwort.getResend(Errorcode.ERR_UNBEKANNTER_FEHLER);
             }
             return oAnwort;
         }
@@ -389,6 +393,8 @@ namespace MiroRo.IPC
             }
             catch (Exception)
             {
+                oAnwort.errorcode = (int)Errorcode.ERR_UNBEKANNTER_FEHLER;
+                oAnwort.resend = HisCloudLib.Basis.Antwort.getResend(Errorcode.ERR_UNBEKANNTER_FEHLER);
             }
             return oAnwort;
         }
@@ -408,6 +414,8 @@ namespace MiroRo.IPC
             }
             catch (Exception)
             {
+                oAnwort.errorcode = (int)Errorcode.ERR_UNBEKANNTER_FEHLER;
+                oAnwort.resend = HisCloudLib.Basis.Antwort.getResend(Errorcode.ERR_UNBEKANNTER_FEHLER);
             }
             return oAnwort;
         }

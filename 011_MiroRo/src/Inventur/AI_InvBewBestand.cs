@@ -279,28 +279,15 @@ namespace MiroRo.Inventur
             m_dtBestDatum = DateTime.MaxValue;
             m_dtStichtag = DateTime.MaxValue;
             m_iLastUser = -1;
-            // Closing the static writer and stream here also drops the file lock that any instance
-            // in this process holds.
-            if (null != s_writer)
-                {
-                s_writer.Close();
-                s_writer = null;
-                }
-            if (null != s_fs)
-                {
-                s_fs.Close();
-                s_fs = null;
-                }
             closeDateien();
             }
 
         /// <summary>
-        /// The finalizer passes true as well, so the DBDatei objects are disposed even when the
-        /// object was never disposed explicitly.
+        /// The finalizer passes false, so managed objects are left to their own finalizers.
         /// </summary>
         ~AI_InvBewBestand()
             {
-            Dispose(true);
+            Dispose(false);
             }
 
         /// <summary>
@@ -485,6 +472,8 @@ namespace MiroRo.Inventur
         public int werSperrt()
             {
             FileStream fs = null;
+            if (seekIt(true) != DBCode.__r4success)
+                return -1;
             //pruefen, ob ueberhaupt eine Sperre vorliegt
             try
                 {
@@ -2448,9 +2437,7 @@ namespace MiroRo.Inventur
                         Convert.ToInt32(strTimeStamp.Substring(4, 2)));
                     if (dt > dtMaximumDate)
                         {
-                        DateTime dtTmp = DateTime.Today.AddYears(1000);
-                        string strDatumLimit = string.Format("{0:D02}{1:D02}{2:D02}",
-                                        dtTmp.Year % 100, dtTmp.Month, dtTmp.Day);
+                        string strDatumLimit = new string('9', strDatum1.Length);
                         m_WINVBUCH.HISSeek(strIArtDummy + strFil + strDatumLimit);
                         continue;
                         }

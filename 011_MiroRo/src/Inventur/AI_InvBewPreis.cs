@@ -14,6 +14,7 @@ namespace MiroRo.Inventur
 
 		private static System.IO.FileStream    s_fs;
 		private static System.IO.BinaryWriter  s_writer;
+		private static AI_InvBewPreis          s_owner;
 		
 		protected int        m_iId;
 		protected string     m_strName;
@@ -150,17 +151,18 @@ namespace MiroRo.Inventur
 			m_dtStichtag = DateTime.MaxValue;
 			m_iLastUser = -1;
 
-			// The static lock handles are released here too, so any reset, including one from
-			// load, drops the lock of whichever snapshot holds it.
-			if (s_writer != null)
+			// The static lock handles are released here too, but only by the object that took
+			// the lock.
+			if (s_owner == this && s_writer != null)
 			{
 				s_writer.Close();
 				s_writer = null;
 			}
-			if (s_fs != null)
+			if (s_owner == this && s_fs != null)
 			{
 				s_fs.Close();
 				s_fs = null;
+				s_owner = null;
 			}
 
 			this.closeDateien();
@@ -169,12 +171,11 @@ namespace MiroRo.Inventur
 
 
 		/// <summary>
-		/// The finalizer passes true, so database files are disposed even from the finalizer
-		/// thread.
+		/// The finalizer passes false, so managed objects are left to their own finalizers.
 		/// </summary>
 		~AI_InvBewPreis()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 
 
@@ -279,6 +280,7 @@ namespace MiroRo.Inventur
 			s_writer = new System.IO.BinaryWriter(s_fs);
 			s_writer.Write(((HisUsr.USR_User)HisUsr.USR_HisMandant.Exemplar()).GetId());
 			s_writer.Flush();
+			s_owner = this;
 			
 			return true;
 
@@ -302,6 +304,7 @@ namespace MiroRo.Inventur
 					// Name is read after Close; the stream object still keeps the path.
 					System.IO.File.Delete(s_fs.Name);
 					s_fs = null;
+					s_owner = null;
 				}
 				
 			}	// if Persistent
@@ -317,6 +320,10 @@ namespace MiroRo.Inventur
 		{
 		
 			System.IO.FileStream pfs = null;
+			if (this.seekIt(true) != TaldeVik.DBCode.__r4success)
+			{
+				return 0;
+			}
 			try
 			{
 				// If the file can be opened for writing, no one holds it, so it is unlocked. An
@@ -1527,11 +1534,15 @@ namespace MiroRo.Inventur
                 }
                 m_WINVPREI.go(iRec);
 
-                // A row that cannot be locked is kept, and the method still reports success.
+                // A row that cannot be locked is kept, and the method reports failure.
                 if (m_WINVPREI.HISLock())
                 {
                     m_WINVPREI.LoeschSatz();
                     m_WINVPREI.unlock();
+                }
+                else
+                {
+                    iRetVal = -1;
                 }
                 // A failed skip means the deleted row was the last one, so the loop stops here
                 // instead of jumping to record 0.

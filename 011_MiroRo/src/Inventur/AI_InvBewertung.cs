@@ -273,26 +273,13 @@ namespace MiroRo.Inventur
          m_iParamId = 0;
          m_iArtikEinzl = -1;
 
-         // The process-wide lock file is released on every reset, including the one in each
-         // constructor, so creating any valuation drops a lock held in this process.
-         if (s_writer != null)
-         {
-            s_writer.Close();
-            s_writer = null;
-         }
-         if (s_fs != null)
-         {
-            s_fs.Close();
-            s_fs = null;
-         }
-
          this.closeDateien();
       }
 
 
       ~AI_InvBewertung()
       {
-         Dispose(true);
+         Dispose(false);
       }
 
 
@@ -553,6 +540,8 @@ namespace MiroRo.Inventur
       public int werSperrt()
       {
          FileStream fs = null;
+         if (seekIt(true) != DBCode.__r4success)
+            return -1;
 
          // Kein Sperrfile! Somit nicht gesperrt ______________________
          try

@@ -103,6 +103,7 @@ namespace MiroRo.Inventur {
 		// Sonstige
 		protected int				m_iLastUser		= -1;
 		protected bool				m_bFedas;
+		private bool				m_bSperrt		= false;
 
 
 		// exzessiver (DBIII)-Datei-Betrieb
@@ -236,15 +237,16 @@ namespace MiroRo.Inventur {
 			m_iLastUser = -1;
 
 			// The edit lock from sperre lives in static fields shared by all instances. Resetting
-			// any instance closes it, and the lock file stays on disk.
-			if(s_writer != null) {
+			// the instance that took it closes it, and the lock file stays on disk.
+			if(m_bSperrt && s_writer != null) {
 				s_writer.Close();
 				s_writer = null;
 			}
-			if(s_fs != null) {
+			if(m_bSperrt && s_fs != null) {
 				s_fs.Close();
 				s_fs = null;
 			}
+			m_bSperrt = false;
 			this.closeDateien();
 		}
 
@@ -252,7 +254,7 @@ namespace MiroRo.Inventur {
 		/// Destruktor
 		/// </summary>
 		~AI_InvParam() {
-			this.Dispose(true);
+			this.Dispose(false);
 		}
 
 		/// <summary>
@@ -2100,6 +2102,7 @@ namespace MiroRo.Inventur {
 			// The holder's user ID goes at the start of the file so werSperrt can read it back.
 			s_writer.Write(iLastUser);
 			s_writer.Flush();
+			m_bSperrt = true;
 			return true;
 		}
 
@@ -2109,6 +2112,7 @@ namespace MiroRo.Inventur {
 		public void entsperre() {
 
 			if(Persistent) {
+				m_bSperrt = false;
 				if(s_writer != null) {
 					s_writer.Close();
 					s_writer = null;
@@ -2129,6 +2133,9 @@ namespace MiroRo.Inventur {
 		public int werSperrt() {
 
 			FileStream fs2 = null;
+			if(this.seekIt(true) != DBCode.__r4success) {
+				return(-1);
+			}
 			try {
 				// A read-write open succeeds only when no holder has the file open, so a leftover
 				// lock file also means not locked. This process's own lock makes this open fail

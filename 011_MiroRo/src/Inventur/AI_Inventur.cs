@@ -114,6 +114,8 @@ namespace MiroRo.Inventur
 
 		protected AI_Einstellungen m_Einstellungen;
 
+		private bool m_bHaeltSperre = false;
+
 		#endregion // Membervariables
 
 		#region Konstruktoren
@@ -200,29 +202,29 @@ namespace MiroRo.Inventur
 			m_listAbgleichDat	= null;
 			m_listDiffDruckDat	= null;
 
-			// The lock stream is static. A reset on any instance therefore frees the lock held by
-			// the whole process.
-			if (s_writer != null)
+			// The lock stream is static. Only a reset on the instance that took the lock frees
+			// it.
+			if (m_bHaeltSperre && s_writer != null)
 			{
 				s_writer.Close();
 				s_writer = null;
 			}
-			if (s_fs != null)
+			if (m_bHaeltSperre && s_fs != null)
 			{
 				s_fs.Close();
 				s_fs = null;
 			}
+			m_bHaeltSperre = false;
 
 			closeDateien();
 		}
 
         /// <summary>
-        /// The finalizer passes true, so database files are closed even when the object is only
-        /// collected.
+        /// The finalizer passes false, so managed objects are left to their own finalizers.
         /// </summary>
         ~AI_Inventur()
         {
-            Dispose(true);
+            Dispose(false);
         }
 
         protected override void Dispose(bool disposing)
@@ -442,6 +444,7 @@ namespace MiroRo.Inventur
 			s_writer = new BinaryWriter(s_fs);
 			s_writer.Write(((USR_User) USR_HisMandant.Exemplar()).GetId());
 			s_writer.Flush();
+			m_bHaeltSperre = true;
 			return true;
 		}
 
@@ -466,6 +469,7 @@ namespace MiroRo.Inventur
 					File.Delete(s_fs.Name);
 					s_fs = null;
 				}
+				m_bHaeltSperre = false;
 			}
 		}
 
@@ -477,6 +481,8 @@ namespace MiroRo.Inventur
 				return 0;
 
 			FileStream fs = null;
+			if (seekIt(true) != DBCode.__r4success)
+				return -1;
 			try
 			{
 				fs = new FileStream(DBCode.GetUSER() + "INV" + m_WINVENT.GetStr("ID") + ".LOCK", FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite);
@@ -2084,7 +2090,7 @@ namespace MiroRo.Inventur
 				string tmpDir = AI_DruckBasis.getTmpDir();
 
 				// FILIALEN.DBF
-				File.Copy(dbf + "FILIALEN.DBF", tmpDir + "FILIALEN.DBF");
+				File.Copy(dbf + "FILIALEN.DBF", tmpDir + "FILIALEN.DBF", true);
 				using (DBDatei fils = new DBDatei())
 				{
 					if (fils.OpenDatei(tmpDir + "FILIALEN.DBF", TaldeVik.DBDatei.EXCLUSIVE, false, false) == TaldeVik.DBDatei.SUCCESS)
@@ -2121,7 +2127,7 @@ namespace MiroRo.Inventur
 				}
 
 				// FGRUPFIL.DBF
-				File.Copy(dbf + "FGRUPFIL.DBF", tmpDir + "FGRUPFIL.DBF");
+				File.Copy(dbf + "FGRUPFIL.DBF", tmpDir + "FGRUPFIL.DBF", true);
 				using (DBDatei grFils = new DBDatei())
 				{
 					if (grFils.OpenDatei(tmpDir + "FGRUPFIL.DBF", TaldeVik.DBDatei.EXCLUSIVE, false, false) == TaldeVik.DBDatei.SUCCESS)
@@ -2222,7 +2228,8 @@ namespace MiroRo.Inventur
 				{
 					string file = syncStamm[i];
 					string dest = Path.Combine(outPutPath, Path.GetFileName(file));
-					File.Copy(file, dest, true);
+					if (string.Compare(Path.GetFullPath(file), Path.GetFullPath(dest), true) != 0)
+						File.Copy(file, dest, true);
 					syncStamm[i] = dest;
 				}
 				try
@@ -3402,7 +3409,10 @@ namespace MiroRo.Inventur
 										if ((iBestNeu[j] + iDiff[j]) >= 0 || bMinusBestand)
 											bNeuWrite = true;
 										else
+										{
 											iDiff[j] = iBestNeu[j] * -1;
+											bNeuWrite = true;
+										}
 									}
 								}
 								bool bLastWrite = true;
@@ -3853,7 +3863,7 @@ namespace MiroRo.Inventur
 						m_UMBARLIS = new DBDatei("UMBARLIS");
 					if (m_UMBAR == null)
 						m_UMBAR = new DBDatei("UMBAR");
-					if (!m_UMBARLIS.isValid() || !m_UMBAR.isValid())
+					if (m_UMBARLIS.isValid() && m_UMBAR.isValid())
 					{
 						m_UMBARLIS.select("UMBARIAB");
 						m_UMBAR.select("UMBARKNR");
@@ -3878,9 +3888,9 @@ namespace MiroRo.Inventur
 										for (int i = 0; i < vKorrBest.Length; i++)
 										{
 											// Each list entry stands for a single piece of size
-											// GROESSEIND. The step is repeated once for every size
-											// slot, so one entry changes that size by the number
-											// of sizes.
+											// GROESSEIND, so only that size slot is changed.
+											if (i != m_UMBARLIS.GetInt("GROESSEIND") - 1)
+												continue;
 											if (!bAdd)
 												vKorrBest[m_UMBARLIS.GetInt("GROESSEIND") - 1] += 1;
 											else
@@ -3909,6 +3919,8 @@ namespace MiroRo.Inventur
 									{
 										for (int i = 0; i < vKorrBest.Length; i++)
 										{
+											if (i != m_UMBARLIS.GetInt("GROESSEIND") - 1)
+												continue;
 											if (!bAdd)
 												vKorrBest[m_UMBARLIS.GetInt("GROESSEIND") - 1] += 1;
 											else

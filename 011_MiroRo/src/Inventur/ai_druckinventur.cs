@@ -86,7 +86,7 @@ namespace MiroRo.Inventur
 		/// </summary>
 		~AI_DruckInventur()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 
 		/// <summary>
@@ -319,6 +319,7 @@ namespace MiroRo.Inventur
 			{
 				m_AUSBEW.close();
 			}
+			if (m_InvBewertung != null)
 			using (AI_InvParam invPar = new AI_InvParam(m_InvBewertung.getParamId()))
 			{
 				AI_InvParam.druckeBewertungseinstellungen(invPar, m_strDruckBewTempDir);

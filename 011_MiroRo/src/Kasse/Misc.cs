@@ -805,7 +805,7 @@ namespace MiroRo.Kasse
                     ISTDATEI.HISSkip(-1);
 
                     // Datenvergleich QUELLDATEI_Satz <-> HISDATEN_aktueller Satz
-                    bSatzNaechsteVersionUngleichQuelle = (ISTDATEI.GetTrim(strHauptschluessel) != strHS);
+                    bSatzNaechsteVersionUngleichQuelle = (ISTDATEI.GetTrim(strHauptschluessel) != strHS.Trim());
                     if (!bSatzNaechsteVersionUngleichQuelle)
                     {
                         foreach (var item in oSkIst)

@@ -21,12 +21,28 @@ namespace MidaVik {
                 return false;
             }
             try {
-                // Create truncates an existing archive. Any exception below turns into false, and
+                // Create truncates an existing archive; when appending, its entries are read first and
+                // written again. Any exception below turns into false, and
                 // whatever was written so far stays on disk.
-                using (global::MidaVik.SharpZipLib.Zip.ZipOutputStream s = new global::MidaVik.SharpZipLib.Zip.ZipOutputStream(File.Open(strZipFile, bCreate ? FileMode.Create : FileMode.Append))) {
+                byte[] oldZip = (!bCreate && File.Exists(strZipFile)) ? File.ReadAllBytes(strZipFile) : null;
+                using (global::MidaVik.SharpZipLib.Zip.ZipOutputStream s = new global::MidaVik.SharpZipLib.Zip.ZipOutputStream(File.Open(strZipFile, FileMode.Create))) {
                     // 9 is the highest compression level; 0 stores without compression.
                     s.SetLevel(9);
                     byte[] buffer = new byte[4096];
+                    if (oldZip != null) {
+                        using (global::MidaVik.SharpZipLib.Zip.ZipInputStream zin = new global::MidaVik.SharpZipLib.Zip.ZipInputStream(new MemoryStream(oldZip))) {
+                            global::MidaVik.SharpZipLib.Zip.ZipEntry oldEntry;
+                            while ((oldEntry = zin.GetNextEntry()) != null) {
+                                global::MidaVik.SharpZipLib.Zip.ZipEntry copy = new global::MidaVik.SharpZipLib.Zip.ZipEntry(oldEntry.Name);
+                                copy.DateTime = oldEntry.DateTime;
+                                s.PutNextEntry(copy);
+                                int oldBytes;
+                                while ((oldBytes = zin.Read(buffer, 0, buffer.Length)) > 0) {
+                                    s.Write(buffer, 0, oldBytes);
+                                }
+                            }
+                        }
+                    }
                     foreach (string file in vStrFiles) {
                         // Only the file name becomes the entry name, so directories are flattened.
                         // Two inputs with the same name give two entries with the same name.

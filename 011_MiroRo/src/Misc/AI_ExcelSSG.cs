@@ -754,10 +754,10 @@ namespace MiroRo.Misc
                         }
                         if (iMaxZeile > 0)
                         {
-                            // Only column A is searched, for a whole-cell match of the value.
-                            // Starting after A1 means A1 itself is checked last, after the search
-                            // wraps around.
-                            rsuch = m_Worksheet.Range["A1:A" + Convert.ToString(iMaxZeile)].Find(strKey, m_Worksheet.Cells["A1"], SpreadsheetGear.FindLookIn.Values, SpreadsheetGear.LookAt.Whole, SpreadsheetGear.SearchOrder.ByRows, SpreadsheetGear.SearchDirection.Next, false);
+                            // Only the key column is searched, for a whole-cell match of the value.
+                            // Starting after its first cell means that cell is checked last, after
+                            // the search wraps around.
+                            rsuch = m_Worksheet.Cells[0, iColumn - 1, iMaxZeile - 1, iColumn - 1].Find(strKey, m_Worksheet.Cells[0, iColumn - 1], SpreadsheetGear.FindLookIn.Values, SpreadsheetGear.LookAt.Whole, SpreadsheetGear.SearchOrder.ByRows, SpreadsheetGear.SearchDirection.Next, false);
 
                             if (rsuch != null)
                             {
@@ -884,7 +884,7 @@ namespace MiroRo.Misc
                     {
                         writeDebugLogFile("SetzeDatenZeile(" + strSchluesselwort + "," + strInhalt + ") in Zeile " + Convert.ToString(iZeile));
                     }
-                    m_Worksheet.Cells[iZeile, 1].Formula = strInhalt.Replace("\r\n", "\n");
+                    m_Worksheet.Cells[iZeile - 1, 1].Formula = strInhalt.Replace("\r\n", "\n");
                     bReturn = true;
                 }
                 finally
@@ -913,7 +913,7 @@ namespace MiroRo.Misc
                     for (iZaehler = 0; iZaehler <= Inhalt.Length - 1; iZaehler++)
                     {
                         {
-                            m_Worksheet.Cells[iZeile, 1 + iZaehler].Formula = Inhalt[iZaehler];
+                            m_Worksheet.Cells[iZeile - 1, 1 + iZaehler].Formula = Inhalt[iZaehler];
                         }
                     }
                 }

@@ -499,8 +499,7 @@ namespace MiroRo.Misc
                                 iStellen = arrPuffer[16];
                                 iDezimal = arrPuffer[17];
                                 // The buffer is cleared before the value read so that shorter
-                                // values, especially character values, do not carry leftover
-                                // header bytes into the decoded text.
+                                // values do not carry leftover header bytes.
                                 Array.Clear(arrPuffer, 0, 255); sWert = "";
 
                                 switch (strTyp)
@@ -568,14 +567,14 @@ namespace MiroRo.Misc
                                     case "C":
                                         // For character values the length is split over two bytes:
                                         // iDezimal is the high byte and iStellen the low byte. For
-                                        // example, 1 and 44 give 300 bytes. That is more than the
-                                        // 256-byte buffer, so Read throws and the rest of the file
-                                        // is skipped.
-                                        fs.Read(arrPuffer, 0, (iDezimal * 256) + iStellen);
+                                        // example, 1 and 44 give 300 bytes. The value is read into
+                                        // its own buffer of that size.
+                                        byte[] arrWert = new byte[(iDezimal * 256) + iStellen];
+                                        fs.Read(arrWert, 0, arrWert.Length);
                                         // Text is decoded with code page 850, not the default ANSI
                                         // page used for the name, and the zero padding is trimmed
                                         // from the end.
-                                        sWert = Encoding.GetEncoding(850).GetString(arrPuffer).TrimEnd((char)0).TrimEnd(new char[0]);
+                                        sWert = Encoding.GetEncoding(850).GetString(arrWert).TrimEnd((char)0).TrimEnd(new char[0]);
                                         if (sw != null)
                                         {
                                             sw.WriteLine(string.Format(p1, strName, strTyp, iStellen, iDezimal, sWert, sWert));
@@ -643,11 +642,11 @@ namespace MiroRo.Misc
 
         public static void schreibeProtokollDateiMitMessageBox(string strText, string strProkolldatei, string strMessageBoxTitel, MessageBoxIcon iMessageBoxIcon)
         {
-            schreibeProtokollDatei(strText, strProkolldatei, false, strMessageBoxTitel, iMessageBoxIcon);
+            schreibeProtokollDatei(strText, strProkolldatei, true, strMessageBoxTitel, iMessageBoxIcon);
         }
         public static void schreibeProtokollDateiMitMessageBox(string strText, string strProkolldatei, string strMessageBoxTitel)
         {
-            schreibeProtokollDatei(strText, strProkolldatei, false, strMessageBoxTitel, MessageBoxIcon.Asterisk);
+            schreibeProtokollDatei(strText, strProkolldatei, true, strMessageBoxTitel, MessageBoxIcon.Asterisk);
         }
 
 

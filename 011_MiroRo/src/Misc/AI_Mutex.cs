@@ -98,14 +98,20 @@ namespace MiroRo.Misc
                 }
 
                 // The caller owns the mutex immediately and must keep the reference alive until
-                // mutexBeenden. Even if the name already existed the mutex is returned, and
-                // newlyCreated is not checked.
-                return new Mutex(true, finalMutexName, out newlyCreated);
+                // mutexBeenden. If the name already existed the mutex is closed and null is returned.
+                Mutex newMutex = new Mutex(true, finalMutexName, out newlyCreated);
+                if (!newlyCreated)
+                {
+                    newMutex.Close();
+                    return null;
+                }
+
+                return newMutex;
             }
 
             catch
             {
-                // Only a failure to create or open the mutex gives null.
+                // A failure to create or open the mutex gives null as well.
                 return null;
             }
         }
@@ -163,6 +169,12 @@ namespace MiroRo.Misc
 
             catch (UnauthorizedAccessException)
             {
+                return false;
+            }
+
+            catch (ApplicationException)
+            {
+                myMutex.Close();
                 return false;
             }
 

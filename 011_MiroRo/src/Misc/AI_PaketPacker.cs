@@ -175,9 +175,9 @@ namespace MiroRo.Misc
         /// </summary>
         ~AI_PaketPacker()
         {
-            // The finalizer passes true, so the files are closed and disposed even when Dispose
-            // was never called explicitly.
-            Dispose(true);
+            // The finalizer passes false, so managed file objects are not touched on the
+            // finalizer thread.
+            Dispose(false);
         }
 
         /// <summary>
@@ -550,6 +550,7 @@ namespace MiroRo.Misc
                         }
                     }
                     azKunde.UnLockZaehler();
+                    if (this.m_iId <= 0) { return this.m_iId; }
 
                     // Item lines are numbered from 1 in list order and carry the header ID as
                     // their key prefix.
@@ -630,6 +631,7 @@ namespace MiroRo.Misc
             else
             {
                 bWeitermachen = false;
+                m_PKT_KOPF.unlock();
             }
 
             // Instanz zurücksetzen
@@ -768,8 +770,8 @@ namespace MiroRo.Misc
             if (!m_VUDF.isValid()) { return 0; }
             m_VUDF.select("PKT_KOPF");
 
-            // An empty file, or a last record that is deleted, starts numbering at 1.
-            if ((m_VUDF.bottom() != TaldeVik.DBCode.__r4success) || m_VUDF.deleted())
+            // An empty file, or a deleted last record without an ID, starts numbering at 1.
+            if ((m_VUDF.bottom() != TaldeVik.DBCode.__r4success) || (m_VUDF.deleted() && m_VUDF.GetStr("ID").Trim() == string.Empty))
             {
                 // leere Datei
                 iRet = 1;

@@ -741,6 +741,10 @@ namespace MiroRo.Misc
                                     }
                                     // Only SHIP and RETURN rows are booked; every other type is
                                     // skipped.
+                                    if (fields.Length < 20)
+                                    {
+                                        continue;
+                                    }
                                     string sType = fields[10].Trim().ToUpper();
                                     if (sType == "SHIP" || sType == "RETURN")
                                     {

@@ -169,7 +169,7 @@ namespace MiroRo.Mobile
                         // Every occurrence of the folder name, with its slashes stripped, is
                         // removed here, and the next line removes all remaining slashes. Example:
                         // remotePath "/up/" and entry "/up/a.xml" give "//a.xml" and then "a.xml".
-                        string fn = file.Replace(remotePath.Replace("/",""), "");
+                        string fn = remotePath.Replace("/","") == "" ? file : file.Replace(remotePath.Replace("/",""), "");
 						fn = fn.Replace("/", "");
 						// Any name that would resolve outside localPath, or into a subfolder of
 						// it, is skipped without an error, and the loop carries on with the next

@@ -293,7 +293,7 @@ namespace MiroRo.MobileApp
 
             foreach (AI_PreisGrp oPreisGrp in oArtikel.getPreisGrp())
             {
-                string strGrBezeich = oAntwort.Groessen[oPreisGrp.getGrBis() - oPreisGrp.getGrAnf()];
+                string strGrBezeich = oAntwort.Groessen[oPreisGrp.getGrBis() - (int)oArtikel.getGrVon()];
                 listGroessenBezeich.Add(strGrBezeich);
 
                 if (bErsterLauf)

@@ -251,7 +251,7 @@ namespace MiroRo.MobileApp
                 switch (iModus)
                 {
                     case EMobileApp_Umsatz_Modus.Jahresumsatz:
-                        while (dtDatumVon.AddMonths(iZaehler).Date <= dtDatumBis.Date)
+                        while (string.Compare(dtDatumVon.AddMonths(iZaehler).ToString("yyyyMM"), dtDatumBis.ToString("yyyyMM")) <= 0)
                         {
                             slistJahrMonatTagZuVJ.Add(dtDatumVonVJ.AddMonths(iZaehler).ToString("yyyyMM"), dtDatumVon.AddMonths(iZaehler).ToString("yyyyMM"));
                             iZaehler++;

@@ -98,8 +98,10 @@ namespace MiroRo.NorleRa
                 }
                 else
                 {
-                    Bitmap oResizedBitmap = new Bitmap(oSourceBitmap, NewSize);
-                    oResizedBitmap.Save(strDestination);
+                    using (Bitmap oResizedBitmap = new Bitmap(oSourceBitmap, NewSize))
+                    {
+                        oResizedBitmap.Save(strDestination, ImageFormat.Jpeg);
+                    }
                     return true;
                 }
             }
@@ -109,6 +111,8 @@ namespace MiroRo.NorleRa
             }
             finally
             {
+                if (oSourceBitmap != null)
+                    oSourceBitmap.Dispose();
                 oSourceBitmap = null;
             }
         }

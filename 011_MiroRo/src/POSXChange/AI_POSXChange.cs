@@ -756,8 +756,8 @@ namespace MiroRo.POSXChange
                                 if (wvTemp.isValid() && (wvTemp.select("WV_TEMP") == DBCode.__r4success))
                                 {
                                     bool insert = false;
-                                    // Key layout: till + transaction type + number, zero-padded or
-                                    // blank when empty, + shift number padded with blanks +
+                                    // Key layout: till + transaction type + number, zero-padded
+                                    // (all zeros when empty), + shift number padded with blanks +
                                     // article + size as sent. The size is written two-digit, so it
                                     // should arrive in that form to be found again.
                                     Vglstr = "";
@@ -769,7 +769,7 @@ namespace MiroRo.POSXChange
                                     }
                                     else
                                     {
-                                        Vglstr += new String(' ', wvTemp.GetStr("WV_NUMMER").Length);
+                                        Vglstr += new String('0', wvTemp.GetStr("WV_NUMMER").Length);
                                     }
                                     Vglstr += Meldung.VerschiebeNr.PadRight(wvTemp.GetStr("VERSCHI_NR").Length);
                                     Vglstr += Meldung.IArtNr;
@@ -789,8 +789,8 @@ namespace MiroRo.POSXChange
                                         wvTemp.Put("FILIALE", Meldung.Filiale);
                                         wvTemp.Put("VONFIL", Meldung.VonFiliale);
                                         wvTemp.Put("ANFIL", Meldung.AnFiliale);
-                                        // An empty number is padded to zeros here, while the key
-                                        // uses blanks for it.
+                                        // An empty number is padded to zeros here, the same as in
+                                        // the key.
                                         wvTemp.Put("WV_NUMMER", Meldung.WVNummer.PadLeft(wvTemp.GetStr("WV_NUMMER").Length, '0'));
                                         wvTemp.Put("ART", Meldung.Art);
                                         wvTemp.Put("VERSCHI_NR", Meldung.VerschiebeNr);

@@ -24,7 +24,7 @@ namespace MiroRo.ProzNachlass
 
         ~AI_ProzNachlass()
         {
-            Dispose(true);
+            Dispose(false);
         }
 
         /// <summary>
@@ -320,6 +320,13 @@ namespace MiroRo.ProzNachlass
             if (iPosition < 1)
                 return -30;
 
+            // Customer and staff numbers are converted before the append, so a non-numeric value
+            // throws without leaving a record behind.
+            string strKundNrFmt = strKundenNr.Length >= 1
+                ? string.Format($"{{0:D0{MiroRo.Misc.AI_Einstellungen.LenKundenNr}}}", Convert.ToUInt64(strKundenNr))
+                : "";
+            string strPersNrFmt = string.Format($"{{0:D0{MiroRo.Misc.AI_Einstellungen.PersonalLen}}}", Convert.ToUInt64(strPersonalNr));
+
             // The new record is locked only after the append succeeds and is unlocked once every
             // field is set.
             if (m_PROZGUTK.NeuAppend() != TaldeVik.DBCode.__r4success)
@@ -336,14 +343,14 @@ namespace MiroRo.ProzNachlass
             if (strKundenNr.Length >= 1)
             {
                 // The customer number is zero-padded to the configured length. A non-numeric value
-                // throws after the record has been appended.
-                m_PROZGUTK.Put("KUNDNR", string.Format($"{{0:D0{MiroRo.Misc.AI_Einstellungen.LenKundenNr}}}", Convert.ToUInt64(strKundenNr)));
+                // throws before the record is appended.
+                m_PROZGUTK.Put("KUNDNR", strKundNrFmt);
             }
             else
                 m_PROZGUTK.Put("KUNDNR", "");
 
             // The staff number must be numeric and is padded to the configured length.
-            m_PROZGUTK.Put("PERSNR", string.Format($"{{0:D0{MiroRo.Misc.AI_Einstellungen.PersonalLen}}}", Convert.ToUInt64(strPersonalNr)));
+            m_PROZGUTK.Put("PERSNR", strPersNrFmt);
             m_PROZGUTK.PutDatum("AUSSTDATUM");
             m_PROZGUTK.Put("PROZENT", dProzentwert);
             m_PROZGUTK.Put("MEHRFACH", bMehrfach ? "1" : "0");
@@ -359,12 +366,12 @@ namespace MiroRo.ProzNachlass
                 m_PROZGUTK.PutDatum("GUELTIGBIS", Convert.ToInt32(strGueltigBis.Substring(6, 2)), Convert.ToInt32(strGueltigBis.Substring(4, 2)), Convert.ToInt32(strGueltigBis.Substring(0, 4)));
             
             m_PROZGUTK.Put("EINZEL_BON ", bEinzelposition ? "1" : "0");
-            m_PROZGUTK.Put("HISREDUZ", "1");
-            m_PROZGUTK.Put("KASSEREDU", "1");
+            m_PROZGUTK.Put("HISREDUZ", bReduzierungHIS ? "1" : "0");
+            m_PROZGUTK.Put("KASSEREDU", bReduzierungKasse ? "1" : "0");
             m_PROZGUTK.Put("RAB_VKART", iVKArt);
-            m_PROZGUTK.Put("RED_GRUND", "");
-            m_PROZGUTK.Put("MIN_VK", 0.0d);
-            m_PROZGUTK.Put("MAX_VK", 0.0d);
+            m_PROZGUTK.Put("RED_GRUND", iReduziergrund > 0 ? $"{iReduziergrund:D03}" : "");
+            m_PROZGUTK.Put("MIN_VK", dMinUmsatz);
+            m_PROZGUTK.Put("MAX_VK", dMaxUmsatz);
 
             m_PROZGUTK.unlock();
             

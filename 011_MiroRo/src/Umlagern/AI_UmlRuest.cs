@@ -189,7 +189,7 @@ namespace MiroRo.Umlagern
 
         ~AI_UmlRuest()
         {
-            this.Dispose(true);
+            this.Dispose(false);
         }
 
         protected override void Dispose(bool disposing)
@@ -1616,6 +1616,7 @@ namespace MiroRo.Umlagern
                             strVerschiNr = this.m_RUESTPOS.GetStr("VERSCHI_NR");
                         }
                         bNurOffene = true;
+                        iMengeIst = 0;
                         vOffen = null;
                         vOffenUml = null;
                     }
@@ -2226,7 +2227,7 @@ namespace MiroRo.Umlagern
                                     ruestPos.Put("IARTNR", strIArtNr);
                                     ruestPos.Put("VERSCHI_NR", strVerschiNr);
                                     ruestPos.Put("GROESSE", wvPos.GetStr("GROESSE"));
-                                    ruestPos.Put("MENGE_SOLL", wvPos.GetStr("MENGE_SOLL"));
+                                    ruestPos.Put("MENGE_SOLL", iMenge);
                                     ruestPos.Put("ARTIKEL_NR", artikel.getArtikel_Nr());
                                     // GROESSE is used as a 1-based index into the size names. A
                                     // size of 0, or one beyond the article's size list, throws

@@ -182,6 +182,12 @@ namespace NorveTor
                 else
                 {
                     error = JsonConvert.DeserializeObject<Error>(content);
+                    if (error == null)
+                    {
+                        error = new Error();
+                        error.code = (int)response.StatusCode;
+                        error.detail = response.StatusDescription;
+                    }
                     res = false;
                 }
             }

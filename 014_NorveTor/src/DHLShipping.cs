@@ -588,7 +588,7 @@ namespace NorveTor
             }
             finally
             {
-                if (c != null)
+                if (c != null && c.State != CommunicationState.Faulted)
                 {
                     c.Close();
                 }

@@ -678,9 +678,8 @@ namespace NorveTor
 			}
 			finally
 			{
-				// client.Close runs even when the channel is faulted, unlike the other methods,
-				// which close only Opening or Opened channels.
-				if (client != null)
+				// Like the other methods, only Opening or Opened channels are closed.
+				if (client != null && (client.State == CommunicationState.Opening || client.State == CommunicationState.Opened))
 					client.Close();
 
 				ServicePointManager.SecurityProtocol = protTypeOld;
@@ -818,9 +817,10 @@ namespace NorveTor
 						outfilepath = outfilepath + PdfName;
 					}
 
+					bool bLabelSaved = true;
 					if (labelResponseType == GeschaeftskundenversandWSV3.GetLabelRequestLabelResponseType.URL)
 					{
-						downloadHTTP(new Uri(response.LabelData[0].Item as string),
+						bLabelSaved = downloadHTTP(new Uri(response.LabelData[0].Item as string),
 										outfilepath,
 										"", "");
 					}
@@ -830,7 +830,7 @@ namespace NorveTor
 						byte[] voucherPDF = System.Convert.FromBase64String(response.LabelData[0].Item as string);
 						File.WriteAllBytes(outfilepath, voucherPDF);
 					}
-					result.isOK = true;
+					result.isOK = bLabelSaved;
 				}
 				else
 				{

@@ -164,9 +164,12 @@ namespace NorveTor
 				{
 					// FileShare.None keeps other instances out. The stream stays open after this
 					// method returns, so the lock lasts until Dispose.
-					m_INIFile = File.Open(Path.Combine(m_strINIPath, m_strINIFile),
-						FileMode.OpenOrCreate,
-						FileAccess.ReadWrite, FileShare.None);
+					if (m_INIFile == null)
+						m_INIFile = File.Open(Path.Combine(m_strINIPath, m_strINIFile),
+							FileMode.OpenOrCreate,
+							FileAccess.ReadWrite, FileShare.None);
+					else
+						m_INIFile.Position = 0;
 				}
 				catch (Exception)
 				{
@@ -270,7 +273,7 @@ namespace NorveTor
 		protected void Dispose(bool disposing)
 		{
 
-			if (m_INIFile != null)
+			if (disposing && m_INIFile != null)
 			{
 				// Truncating first keeps a shorter new content from leaving the old file's tail
 				// behind.

@@ -161,14 +161,13 @@ namespace NorveTor
                 string kundenRef2 = "";
 
                 // Texts over 35 characters are split at spaces into Reference1 and Reference2.
-                // Because the length check happens before each word is appended, Reference1 can
-                // exceed 35 characters.
+                // A word goes into Reference1 only while Reference1 stays within 35 characters.
                 if (kundenReferenzText.Length > 35)
                 {
                     //Referenzen jeweils an Leerzeichen umbrechen
                     foreach (string referenz in kundenReferenzText.Split(' '))
                     {
-                        if (kundenRef1.Length <= 35)
+                        if (kundenRef2 == "" && kundenRef1.Length + referenz.Length < 35)
                         {
                             kundenRef1 += referenz + " ";
                         }

@@ -630,17 +630,16 @@ namespace BrimeNia
                     // here and in SchreibeFTP_XML. The two must agree.
                     if( m_bTotal )
                     {
-                        strXMLDatei = "HisTotal.xml";
+                        strXMLDatei = DBCode.GetSCHUH() + "HisTotal.xml";
                     }
                     else
                     {
-                        strXMLDatei = "HisDelta.xml";
+                        strXMLDatei = DBCode.GetSCHUH() + "HisDelta.xml";
 
                     }
 
-                    // The XML file is written relative to the current directory, while the upload
-                    // reads it from GetSCHUH. Both refer to the same file only when these
-                    // directories coincide.
+                    // The XML file is written to the GetSCHUH directory, from which the upload
+                    // reads it.
                     if( System.IO.File.Exists(strXMLDatei) )
                     {
 
@@ -836,11 +835,11 @@ namespace BrimeNia
 
                     if( m_bTotal )
                     {
-                        strXMLDatei = "HisTotal.xml";
+                        strXMLDatei = DBCode.GetSCHUH() + "HisTotal.xml";
                     }
                     else
                     {
-                        strXMLDatei = "HisDelta.xml";
+                        strXMLDatei = DBCode.GetSCHUH() + "HisDelta.xml";
 
                     }
 
@@ -968,11 +967,11 @@ namespace BrimeNia
             string strLocalPath;
             string strFile;
             strLocalPath = strFile = "upload.aktiv";
-            if (System.IO.File.Exists(strLocalPath))
+            if (System.IO.File.Exists(DBCode.GetSCHUH() + strLocalPath))
             {
-                System.IO.File.Delete(strLocalPath);
+                System.IO.File.Delete(DBCode.GetSCHUH() + strLocalPath);
             }
-            using (FileStream fs = System.IO.File.Create(strLocalPath, 1024))
+            using (FileStream fs = System.IO.File.Create(DBCode.GetSCHUH() + strLocalPath, 1024))
             {
                 // The marker holds the current time as UTF-8 with a byte order mark. Its content
                 // is informational; its presence is what counts.

@@ -230,6 +230,11 @@ namespace HisFeeImport
 
 
 			// Reset for each run; -1 marks a column that is absent from the header.
+			m_iSpalte_STA_ID = m_iSpalte_STG_ID = m_iSpalte_ARTIKELNR = m_iSpalte_FARBNR = m_iSpalte_LAENGE = m_iSpalte_LST_ID = -1;
+			m_iSpalte_GROESSE = m_iSpalte_FIL_ID = m_iSpalte_FILIALE = m_iSpalte_SAI_ID = m_iSpalte_SAISON = m_iSpalte_WAR_ID = -1;
+			m_iSpalte_STUECK = m_iSpalte_VK = m_iSpalte_LIEFERANT = m_iSpalte_SAISONBEZEICHNUNG = m_iSpalte_WARENGRUPPE = -1;
+			m_iSpalte_WARENGRUPPENBEZEICHNUNG = m_iSpalte_LIEFARTIKELBEZEICHNUNG = m_iSpalte_EIGENEARTIKELNR = m_iSpalte_KOLLEKTION = -1;
+			m_iSpalte_EANNR = m_iSpalte_VKWEB = m_iSpalte_WAR_KURZBEZEICHNUNG = m_iSpalte_LIEFNR = -1;
 			for (i = 0; i < AI_FeeShopArtikel.AnzSpalten_INFO; i++)
 			{
 				m_viSpalte_INFO[i] = -1;

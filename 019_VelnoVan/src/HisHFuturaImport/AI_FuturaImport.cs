@@ -636,6 +636,8 @@ namespace HisHFuturaImport
 
                     foreach (Article article in articleRes.Articles)
                     {
+                      try
+                      {
                         if (m_bDebug)
                         {
                             DBCode.Write_Prot(String.Format("{0};{1}", article.ID, article.BasePrice.ToString()), strArtikelIDProtokoll, true);
@@ -863,7 +865,7 @@ namespace HisHFuturaImport
                                     // each GTIN.
                                     for (int i = 0; i < article.ColorEanPrices.Length; i++)
                                     {
-                                        for (int j = 0; j < article.ColorEanPrices[i].EanPrices.Length; j++)
+                                        for (int j = 0; article.ColorEanPrices[i].EanPrices != null && j < article.ColorEanPrices[i].EanPrices.Length; j++)
                                         {
                                             if (!slistGTINGroesse.ContainsKey(article.ColorEanPrices[i].EanPrices[j].EAN))
                                             {
@@ -879,7 +881,7 @@ namespace HisHFuturaImport
                                         {
                                             string farb = getFarbeLieferant_Name(article.ColorEanPrices[i]);
                                             string sGroessen = "";
-                                            for (int j = 0; j < article.ColorEanPrices[i].EanPrices.Length; j++)
+                                            for (int j = 0; article.ColorEanPrices[i].EanPrices != null && j < article.ColorEanPrices[i].EanPrices.Length; j++)
                                             {
                                                 sGroessen += article.ColorEanPrices[i].EanPrices[j].Size + "  ";
                                                 if (!slistGTINFarbe.ContainsKey(article.ColorEanPrices[i].EanPrices[j].EAN))
@@ -1088,7 +1090,7 @@ namespace HisHFuturaImport
                                                     // Preise verschiedener Filialen durchlaufen
                                                     // Die Priorität ergibt sich aus der Reihenfolge der Filialen im Ini-Eintrag
                                                     slistPreis[iGrNr].VK1 = "";
-                                                    if (lstFilialen.Count > 0)
+                                                    if (lstFilialen.Count > 0 && colorPrice.EanPrices[i].BranchPrices != null)
                                                     {
                                                         int iMinInd = -1;
                                                         String strBranchID;
@@ -1109,10 +1111,9 @@ namespace HisHFuturaImport
                                                         }
                                                     }
 
-                                                    // Falls back to the first branch price. If
-                                                    // BranchPrices is empty, this throws and ends the
-                                                    // run.
-                                                    if (slistPreis[iGrNr].VK1 == String.Empty)
+                                                    // Falls back to the first branch price, if there
+                                                    // is one.
+                                                    if (slistPreis[iGrNr].VK1 == String.Empty && colorPrice.EanPrices[i].BranchPrices != null && colorPrice.EanPrices[i].BranchPrices.Length > 0)
                                                     {
                                                         // falls bevorzugte Filiale keinen Preis besitzt, nehmen wir den ersten Preis
                                                         slistPreis[iGrNr].VK1 = colorPrice.EanPrices[i].BranchPrices[0].Price.ToString();
@@ -1254,6 +1255,11 @@ namespace HisHFuturaImport
                                 }
                             }
                         }
+                      }
+                      catch (Exception exArt)
+                      {
+                          DBCode.Write_Prot(String.Format("ArtikelNr {0}: Fehler bei Verarbeitung: {1}", strArticleId, exArt.ToString()), strORProtokoll, true);
+                      }
                     }
 
                     if (m_iMaxAnzahlTestArtikel > 0 && hArt.Count >= m_iMaxAnzahlTestArtikel)
@@ -1287,8 +1293,8 @@ namespace HisHFuturaImport
             }
             catch (Exception ex)
             {
-                // Any exception ends processing, but the method still returns 0 and orData stays
-                // null. Articles collected before the error are not returned.
+                // An exception outside one article's processing ends processing, but the method
+                // still returns 0 and orData stays null. Articles collected before it are lost.
                 DBCode.Write_Prot(String.Format("ArtikelNr {0}: Fehler bei Verarbeitung: {1}", "", ex.ToString()), strORProtokoll, true);
             }
             finally
@@ -1772,6 +1778,14 @@ namespace HisHFuturaImport
                             // Filiale des Bestands
                             string strFilialNrBestand = readFields[4].Trim();
 
+                            int nFilialNrBestand;
+                            if (!Int32.TryParse(strFilialNrBestand, out nFilialNrBestand))
+                            {
+                                bFehler = true;
+                                DBCode.Write_Prot(String.Format("Fehler in Zeile {0}: Filiale des Bestands kann nicht aus \"{1}\" ermittelt werden", iLevel, strFilialNrBestand), strORProtokoll, true);
+                                continue;
+                            }
+
                             double dPreis = 0;
                             // Preis
                             try
@@ -1826,14 +1840,18 @@ namespace HisHFuturaImport
                                     iAnzImpVkInsg++;
                                 }
                             }
+                            else
+                            {
+                                bFehler = true;
+                            }
                         }
                     }
 
                     string strZielverzeichnis = string.Empty;
 
                     // The whole file is archived once it has been read, including lines that
-                    // failed. Only parse errors send it to "Fehler"; lines already sent are not
-                    // resent on a later run.
+                    // failed. Parse errors and failed sends send it to "Fehler"; lines already
+                    // sent are not resent on a later run.
                     if (!bFehler)     // ohne Fehler nach "Verarbeitet", sonst nach "Fehler" verschieben
                     {
                         strZielverzeichnis = String.Format("{0}{1}\\{2}_{3}",
@@ -1888,7 +1906,7 @@ namespace HisHFuturaImport
 
             SendSalesReceiptRequest salesReqSend = new SendSalesReceiptRequest();
             // The stock branch is sent as the cash ID without leading zeros, for example "005"
-            // becomes "5". A non-numeric value throws and ends the whole file.
+            // becomes "5". A non-numeric value throws.
             salesReqSend.CashId = Convert.ToInt32(strFilialNrBestand).ToString();
             salesReqSend.ReceiptNumber = iBelegNr;
 

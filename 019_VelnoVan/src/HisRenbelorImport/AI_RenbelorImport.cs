@@ -93,8 +93,8 @@ namespace HisRenbelorImport
             int iDorraTor_FEDAS = MiroRo.MiroRoNET.GetIni(
                 "DORRATOR", string.Format("DORRATOR_FEDAS_{0}", strUFirmaINI), 0, strORProtIni);
 
-            // Return codes: -1 means the file is missing; -2 means the XML could not be read or a
-            // table or index could not be opened; 0 otherwise.
+            // Return codes: -1 means the file is missing; -2 means the XML could not be read, a
+            // table or index could not be opened, or processing failed; 0 otherwise.
             if (File.Exists(strDateiname) == false)
             {
                 DBCode.Write_Prot(string.Format("Importdatei {0} nicht gefunden!", strDateiname), strORProtokoll, true);
@@ -603,8 +603,13 @@ namespace HisRenbelorImport
                     orData.ShopDaten.OR_Firma = strUebergabeFirma;
                 }
             }
-            catch (Exception)
+            catch (Exception ex)
             {
+                DBCode.Write_Prot(string.Format(
+                    "Fehler bei Verarbeitung für Firma {0}: {1}",
+                    strUebergabeFirma, ex.ToString()), strORProtokoll, true);
+                orData = null;
+                return -2;
             }
             finally
             {

@@ -658,10 +658,11 @@ namespace HisSelritiaImport
                                         && m_SelritiaData.ListeArtikelNr4HIS_ZeilenNr.ContainsKey(strHArtikelNr))
                                     {
                                         shopArtikel = m_SelritiaData.ListeZeilenNrShopArtikel[m_SelritiaData.ListeArtikelNr4HIS_ZeilenNr[strHArtikelNr]];
-                                        // Once AnzGroessenMax sizes are filled, further rows for
-                                        // this key are dropped. The protocol message is written
-                                        // only once per key.
-                                        if (shopArtikel.AnzahlGroessen == AI_SelritiaShopArtikel.AnzGroessenMax)
+                                        // Once AnzGroessenMax sizes are filled, further rows with a
+                                        // new EAN for this key are dropped. The protocol message is
+                                        // written only once per key.
+                                        if (shopArtikel.AnzahlGroessen == AI_SelritiaShopArtikel.AnzGroessenMax
+                                            && Array.IndexOf(shopArtikel.EAN_GTIN, strEAN) == -1)
                                         {
                                             if (!listHArtikelNr_FehlerAnzGroessen.Contains(strHArtikelNr))
                                             {

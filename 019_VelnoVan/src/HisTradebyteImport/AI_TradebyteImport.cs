@@ -247,8 +247,7 @@ namespace HisTradebyteImport
                 }
             }
 
-            // getListA_NR_Stock never returns null in the code shown; a stock file that cannot be
-            // read gives an empty list.
+            // getListA_NR_Stock returns null when the stock file cannot be read.
             SortedList<string, uint> slistA_NR_Stock = getListA_NR_Stock(strDateinameStock, strORProtokoll);
             if (slistA_NR_Stock == null)
             {
@@ -695,15 +694,15 @@ namespace HisTradebyteImport
                                 if (!m_slistCustPropDefinition.ContainsKey(strKeyCustPropDefinition))
                                 {
                                     // null is stored first so that a missing definition is not
-                                    // looked up again. The member access just below assumes the
-                                    // definition was found.
+                                    // looked up again. Tags without a definition are ignored
+                                    // below.
                                     m_slistCustPropDefinition.Add(strKeyCustPropDefinition, null);
                                     if (m_DEFPROPS.HISSeek(strKeyCustPropDefinition) == DBCode.__r4success)
                                     {
                                         m_slistCustPropDefinition[strKeyCustPropDefinition] = AI_CustPropertyDefinitionNet.holeCustPropertyDefinition(ref this.m_DEFPROPS, ref this.m_DEFCOLLS);
                                     }
                                 }
-                                if (m_slistCustPropDefinition[strKeyCustPropDefinition].MitListe && m_slistCustPropDefinition[strKeyCustPropDefinition].ListID.Trim() != string.Empty)
+                                if (m_slistCustPropDefinition[strKeyCustPropDefinition] != null && m_slistCustPropDefinition[strKeyCustPropDefinition].MitListe && m_slistCustPropDefinition[strKeyCustPropDefinition].ListID.Trim() != string.Empty)
                                 {
                                     string strKeyCustProp = "";
                                     switch (m_slistCustPropDefinition[strKeyCustPropDefinition].DataType)
@@ -931,12 +930,12 @@ namespace HisTradebyteImport
 
 
                 string strColor = "";
-                foreach (ARTICLEA_TAG atag in oTBArticle.A_TAGS)
+                foreach (ARTICLEA_TAG atag in oTBArticle.A_TAGS ?? Enumerable.Empty<ARTICLEA_TAG>())
                 {
                     if (atag.identifier == typeIdentifier.name && atag.key == "Farbe")
                     {
-                        // Only the first value of the "Farbe" tag is used. A_TAGS is iterated here
-                        // without a null check, unlike the size lookup below.
+                        // Only the first value of the "Farbe" tag is used. Missing A_TAGS give no
+                        // colour, so the article is skipped.
                         strColor = atag.VALUES[0].key;
                         break;
                     }
@@ -1808,6 +1807,7 @@ namespace HisTradebyteImport
             catch (Exception e)
             {
                 DBCode.Write_Prot(string.Format("Importdatei {0} konnte nicht serialisiert werden! Fehler: {1}", strDateinameStock, e.ToString()), strORProtokoll, true);
+                return null;
             }
             finally
             {
@@ -1824,8 +1824,8 @@ namespace HisTradebyteImport
             }
 
 
-            // A file that cannot be read gives an empty list, not null, so it still counts as
-            // imported and is backed up with status 0.
+            // A file that cannot be read gives null above; a readable file without articles gives
+            // an empty list.
             slistRet = new SortedList<string, uint>();
             if (oStockData != null && oStockData.ARTICLE != null && oStockData.ARTICLE.Count() > 0)
             {

@@ -145,7 +145,7 @@ namespace HisValvizaImport
             String strIniDatei = VelnoVan.GlobaleFunktionen.getIniDatei_HisImport(String.Empty, strORProtokoll);
             String strHFirmenname = MiroRo.MiroRoNET.GetIni("DORRATOR", String.Format("DORRATOR_FEDAS_{0}", strINIDatei_Bereich), "0", strIniDatei);
 
-            // Returns -1 for a missing file, -2 for read or table-open failures, and 0 otherwise;
+            // Returns -1 for a missing file, -2 for read, table-open or mapping failures, and 0 otherwise;
             // only then can orData be non-null.
             if (!File.Exists(strDateiname))
             {
@@ -190,10 +190,9 @@ namespace HisValvizaImport
                         {
                             fields = parser.ReadFields();
                             iAnzSpalten = fields.Length;
-                            // The first row that parses is treated as the header. The bound stops
-                            // one short, so the final field of that row is never matched against a
-                            // column name.
-                            for (i = 0; i < iAnzSpalten - 1; i++)
+                            // The first row that parses is treated as the header. Every field of
+                            // that row is matched against the known column names.
+                            for (i = 0; i < iAnzSpalten; i++)
                             {
                                 strTmp = fields[i];
                                 switch (strTmp)
@@ -586,6 +585,7 @@ namespace HisValvizaImport
             List<AI_dorraTorArtikelLoeschen> orArtikelLoeschenListe = new List<AI_dorraTorArtikelLoeschen>();
 
             // m_ValvizaData is created only when at least one row was stored.
+            if (m_ValvizaData == null) return 0;
             Boolean bUpdate = m_ValvizaData.bUpdate;
 
             // Initialisierung der internen Tabellenfelder
@@ -845,13 +845,13 @@ namespace HisValvizaImport
                         }
                         else
                         {
-                            // New material rows store the name as exported, not upper-cased, while
-                            // the seek above upper-cases it.
+                            // New material rows store the upper-cased name, matching the seek
+                            // above.
                             m_OR_MAT.NeuAppend();
                             m_OR_MAT.HISLock();
                             m_OR_MAT.Put("FIRMA", strUebergabeFirma);
                             m_OR_MAT.Put("H_MATNR", "");
-                            m_OR_MAT.Put("H_MATNAME", artikel.MaterialBezeichnung);
+                            m_OR_MAT.Put("H_MATNAME", strTmp);
                             m_OR_MAT.unlock();
                         }
                     }
@@ -927,9 +927,8 @@ namespace HisValvizaImport
                             for (i = 0; i < AI_ValvizaShopArtikel.AnzSpalten_Groessen; i++)
                             {
                                 if (artikel.GrBez[i] == string.Empty) break;
-                                // iAnzGr ends as the zero-based index of the last checked size
-                                // column, not as a count.
-                                iAnzGr = i;
+                                // iAnzGr ends as the number of checked size columns.
+                                iAnzGr = i + 1;
 
                                 if (artikel.GrIndex()[i] == string.Empty)
                                 {
@@ -1153,7 +1152,13 @@ namespace HisValvizaImport
                     orData.ShopDaten.OR_Firma = strUebergabeFirma;
                 }
             }
-            catch (Exception) { }
+            catch (Exception fehler)
+            {
+                TaldeVik.DBCode.Write_Prot(String.Format("Fehler bei Verarbeitung der Artikel für Firma {0}: {1}",
+                    strUebergabeFirma, fehler.ToString()),
+                    strORProtokoll, true);
+                return -2;
+            }
             finally
             {
                 // Tabellen schließen

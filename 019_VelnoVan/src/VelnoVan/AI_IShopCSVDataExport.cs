@@ -294,14 +294,14 @@ namespace VelnoVan
 	public class AI_IShopCSVArtikelKategorie
 	{
 		/// <summary>
-		/// Two [XmlText] members are declared below on one type; XmlSerializer allows only one text
-		/// member per type, so building the serializer for this type fails.
+		/// KategorieNr is written as the element text and KategorieID as an attribute, since
+		/// XmlSerializer allows only one text member per type.
 		/// </summary>
 		[XmlAttribute]
 		public string Index;
 		[XmlText]
 		public string KategorieNr;
-		[XmlText]
+		[XmlAttribute]
 		public string KategorieID;
 	}
 

@@ -139,12 +139,11 @@ namespace VelnoVan
         /// <returns>IShop-Warengruppenname</returns>
         private string getIShopWarengruppenName(string striShopWarengruppenNr, string strSprache, AI_IShopStammdaten oStammdaten)
         {
-            // Only the language of the first call is cached per group number. A later call for the
-            // same number with another language finds the number already present and throws
-            // KeyNotFoundException on the return line.
-            if (!m_slistCSVAllgemein_IShopWarengruppen.ContainsKey(striShopWarengruppenNr))
+            // Each language is cached separately per group number.
+            if (!m_slistCSVAllgemein_IShopWarengruppen.ContainsKey(striShopWarengruppenNr) || !m_slistCSVAllgemein_IShopWarengruppen[striShopWarengruppenNr].ContainsKey(strSprache))
             {
-                m_slistCSVAllgemein_IShopWarengruppen.Add(striShopWarengruppenNr, new SortedList<string, string>());
+                if (!m_slistCSVAllgemein_IShopWarengruppen.ContainsKey(striShopWarengruppenNr))
+                    m_slistCSVAllgemein_IShopWarengruppen.Add(striShopWarengruppenNr, new SortedList<string, string>());
                 // The empty string is stored first, so a group number that is not found, or has no
                 // text in this language, is cached as empty and never looked up again.
                 m_slistCSVAllgemein_IShopWarengruppen[striShopWarengruppenNr].Add(strSprache, "");
@@ -190,11 +189,11 @@ namespace VelnoVan
         /// <returns>IShop-Farbname</returns>
         private string getIShopFarbName(string strIShopFarbNr, string strSprache, AI_IShopStammdaten oStammdaten)
         {
-            // Only the language of the first call is cached per colour number. A later call for
-            // the same number with another language throws on the return line.
-            if (!m_slistCSVAllgemein_IShopFarben.ContainsKey(strIShopFarbNr))
+            // Each language is cached separately per colour number.
+            if (!m_slistCSVAllgemein_IShopFarben.ContainsKey(strIShopFarbNr) || !m_slistCSVAllgemein_IShopFarben[strIShopFarbNr].ContainsKey(strSprache))
             {
-                m_slistCSVAllgemein_IShopFarben.Add(strIShopFarbNr, new SortedList<string, string>());
+                if (!m_slistCSVAllgemein_IShopFarben.ContainsKey(strIShopFarbNr))
+                    m_slistCSVAllgemein_IShopFarben.Add(strIShopFarbNr, new SortedList<string, string>());
                 // Unknown colours, or colours without text in this language, stay cached as empty.
                 m_slistCSVAllgemein_IShopFarben[strIShopFarbNr].Add(strSprache, "");
                 if ((oStammdaten != null) && (oStammdaten.Farben != null) && (oStammdaten.Farben.Farbe != null) && (oStammdaten.Farben.Farbe.Length > 0))
@@ -236,11 +235,11 @@ namespace VelnoVan
         /// <returns>IShop-Materialname</returns>
         private string getIShopMaterialName(string strIShopMaterialNr, string strSprache, AI_IShopStammdaten oStammdaten)
         {
-            // Only the language of the first call is cached per material number. A later call with
-            // another language throws on the return line.
-            if (!m_slistCSVAllgemein_IShopMaterialien.ContainsKey(strIShopMaterialNr))
+            // Each language is cached separately per material number.
+            if (!m_slistCSVAllgemein_IShopMaterialien.ContainsKey(strIShopMaterialNr) || !m_slistCSVAllgemein_IShopMaterialien[strIShopMaterialNr].ContainsKey(strSprache))
             {
-                m_slistCSVAllgemein_IShopMaterialien.Add(strIShopMaterialNr, new SortedList<string, string>());
+                if (!m_slistCSVAllgemein_IShopMaterialien.ContainsKey(strIShopMaterialNr))
+                    m_slistCSVAllgemein_IShopMaterialien.Add(strIShopMaterialNr, new SortedList<string, string>());
                 // Unknown materials stay cached as empty.
                 m_slistCSVAllgemein_IShopMaterialien[strIShopMaterialNr].Add(strSprache, "");
                 if ((oStammdaten != null) && (oStammdaten.Materialien != null) && (oStammdaten.Materialien.Material != null) && (oStammdaten.Materialien.Material.Length > 0))
@@ -313,11 +312,11 @@ namespace VelnoVan
         /// <returns>IShop-Kategoriename</returns>
         private string getIShopKategorieName(string strIShopKategorieNr, string strSprache, AI_IShopStammdaten oStammdaten)
         {
-            // Only the language of the first call is cached per category number. A later call with
-            // another language throws on the return line.
-            if (!m_slistCSVAllgemein_IShopKategorien.ContainsKey(strIShopKategorieNr))
+            // Each language is cached separately per category number.
+            if (!m_slistCSVAllgemein_IShopKategorien.ContainsKey(strIShopKategorieNr) || !m_slistCSVAllgemein_IShopKategorien[strIShopKategorieNr].ContainsKey(strSprache))
             {
-                m_slistCSVAllgemein_IShopKategorien.Add(strIShopKategorieNr, new SortedList<string, string>());
+                if (!m_slistCSVAllgemein_IShopKategorien.ContainsKey(strIShopKategorieNr))
+                    m_slistCSVAllgemein_IShopKategorien.Add(strIShopKategorieNr, new SortedList<string, string>());
                 // Unknown categories stay cached as empty.
                 m_slistCSVAllgemein_IShopKategorien[strIShopKategorieNr].Add(strSprache, "");
                 if ((oStammdaten != null) && (oStammdaten.Kategorien != null) && (oStammdaten.Kategorien.Kategorie != null) && (oStammdaten.Kategorien.Kategorie.Length > 0))

@@ -135,6 +135,7 @@ namespace VelnoVan
                 for (int i = 0; i < listFTPBilder.Count; i++)                     
                 {
                     strQuelle = listFTPBilder[i].strDatei;
+                    bool bKat1Geloescht = false;
 
                     // Position 6 of the image file name marks the category. An 'O' there means an
                     // offline image, which is never copied. IndexOf with start 6 and count 1
@@ -174,6 +175,7 @@ namespace VelnoVan
                                 if (strQuelle.IndexOf('1', 7, 1) == 7)
                                 {
                                     strQuelle = strQuelle.Remove(7, 2);
+                                    bKat1Geloescht = true;
                                 }
                                 else
                                 {
@@ -217,7 +219,7 @@ namespace VelnoVan
                     // The two-digit option pads the category with a leading zero, so
                     // "123456_2.jpg" becomes "123456_02.jpg". This runs after the renumbering and
                     // so pads the already shifted digit.
-                    if (m_Einstellungen.bBildKat2Stellig)
+                    if (m_Einstellungen.bBildKat2Stellig && !bKat1Geloescht)
                     {
                         if (strQuelle.IndexOf('_', 6, 1) == 6 && strQuelle.IndexOf('.', 8, 1) == 8)
                         {
@@ -639,6 +641,7 @@ namespace VelnoVan
                 {
                     strImageDateiMitPfad[i] = listFTPBilder[i].strDateiMitPfad;
                     strQuelle = listFTPBilder[i].strDatei;
+                    bool bKat1Geloescht = false;
 
                     // Skipped entries keep a null target name in strImageDatei, and so do those
                     // skipped by the final else further down.
@@ -678,6 +681,7 @@ namespace VelnoVan
                                 if (strQuelle.IndexOf('1', 7, 1) == 7)
                                 {
                                     strQuelle = strQuelle.Remove(7, 2);
+                                    bKat1Geloescht = true;
                                 }
                                 else
                                 {
@@ -715,7 +719,7 @@ namespace VelnoVan
                             continue;
                     }
 
-                    if (m_Einstellungen.bBildKat2Stellig)
+                    if (m_Einstellungen.bBildKat2Stellig && !bKat1Geloescht)
                     {
                         if (strQuelle.IndexOf('_', 6, 1) == 6 && strQuelle.IndexOf('.', 8, 1) == 8)
                         {
@@ -742,15 +746,15 @@ namespace VelnoVan
                     , m_Einstellungen.voEinstellungenFTP[iIndexFTP].strFTPServer, m_Einstellungen.voEinstellungenFTP[iIndexFTP].strFTPBenutzer,
                     m_Einstellungen.voEinstellungenFTP[iIndexFTP].strFTPPasswort, strFTPPfad, m_Einstellungen.voEinstellungenFTP[iIndexFTP].iFTPPort, m_Einstellungen.voEinstellungenFTP[iIndexFTP].bFTPPassiv,
                     false, AI_FTP.getProtokoll(ftpart), AI_FTP.getFtpSecure(ftpart), m_Einstellungen.voEinstellungenFTP[iIndexFTP].iFTPTimeout, m_Einstellungen.voEinstellungenFTP[iIndexFTP].strFTPFingerprint );
-                // A true result means the connection worked. Entries listed in
-                // strImageDateiUploaded are marked as failed by their position, so the first N
-                // list elements are flagged rather than the named files.
+                // A true result means the connection worked. List elements whose file is named in
+                // strImageDateiUploaded are marked as failed.
                 if (fBilderOk) // einzelne Dateien auf den FTP-Server konnten nicht kopiert werden
                 {
                     if (strImageDateiUploaded.Length != 0)
                     {
-                        for (int a = 0; a < strImageDateiUploaded.Length; a++)
-                            listFTPBilder[a].bStatusOK = false;
+                        for (int a = 0; a < listFTPBilder.Count; a++)
+                            if ((strImageDatei[a] != null && Array.IndexOf(strImageDateiUploaded, strImageDatei[a]) >= 0) || Array.IndexOf(strImageDateiUploaded, strImageDateiMitPfad[a]) >= 0)
+                                listFTPBilder[a].bStatusOK = false;
                     }
                 }
             }

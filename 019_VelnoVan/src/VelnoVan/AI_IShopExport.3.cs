@@ -326,6 +326,7 @@ namespace VelnoVan
             for (int y = 0; y < listBilderAllg.Count; y++)
             {
                 strHelp = listBilderAllg[y];
+                bool bKat1Geloescht = false;
 
                 // Names are read by fixed position: the article folder name is assumed to be six
                 // characters, so index 6 is the separator and index 7 the category digit. A name
@@ -365,6 +366,7 @@ namespace VelnoVan
                                             // it, so "_1_" becomes "_". For example
                                             // "ABC123_1_x.jpg" becomes "ABC123_x.jpg".
                                             strHelp = strHelp.Remove(7, 2);
+                                            bKat1Geloescht = true;
                                         }
                                         //Bildkategorie 2-9 -> 1-8
                                         else
@@ -417,7 +419,7 @@ namespace VelnoVan
                             // Padding runs after the shift, so a category-2 name that became 1 is
                             // written as "01". Names already renamed to "_x" or to no suffix no
                             // longer match either pattern and are not padded.
-                            if (m_Einstellungen.bBildKat2Stellig == true)
+                            if (m_Einstellungen.bBildKat2Stellig == true && bKat1Geloescht == false)
                             {
                                 if (strHelp.IndexOf('_', 6, 1) == 6 && strHelp.IndexOf('.', 8, 1) == 8)
                                 {

@@ -587,7 +587,7 @@ namespace VelnoVan
 				SortedList<string, string> slistLieferantenBank = new SortedList<string, string>();
 				if (DbDateiIShopSpe.HISSeek(strAktIShopNr) == DBCode.__r4success)
 				{
-					while (!DbDateiIShopSpe.eof())
+					while (!DbDateiIShopSpe.eof() && DbDateiIShopSpe.GetTrim("ISHOPNR") == strAktIShopNr)
 					{
 						// Suppliers are stored without leading zeros, the same way the article
 						// values are normalized below, so "0042" is stored as "42". Duplicates are
@@ -2900,8 +2900,8 @@ namespace VelnoVan
 						{
 							// Reads the shop's size texts per size run and supplier. Supplier 0
 							// holds the shop's default texts.
-							dbDatei_ISHOPGRO.HISSeek(strIShopNr);
-							while (dbDatei_ISHOPGRO.GetStr("ISHOPNR") == strIShopNr && !dbDatei_ISHOPGRO.eof())
+							dbDatei_ISHOPGRO.HISSeek(strAktIShopNr);
+							while (dbDatei_ISHOPGRO.GetStr("ISHOPNR") == strAktIShopNr && !dbDatei_ISHOPGRO.eof())
 							{
 								// Records without a size run or supplier are skipped, because
 								// Convert.ToInt32 would throw on the empty value.

@@ -304,7 +304,7 @@ namespace VelnoVan
                                 bool bIstDispo = false;
                                 for (uint k = uiGrVon; k <= uiGrBis; k++)
                                 {
-                                    bIstDispo = (listDispoDetail[j].vVerfuegBest[k - uiGrVon] > 0);
+                                    bIstDispo = ((k - uiGrVon) < listDispoDetail[j].vVerfuegBest.Length && listDispoDetail[j].vVerfuegBest[k - uiGrVon] > 0);
                                     if (bIstDispo)
                                     {
                                         break;

@@ -345,9 +345,8 @@ namespace VelnoVan
 
             int iAnzPreisgruppen = cArtikel.getAnzPreisGrp();
 
-            // cGrp is used without a null check, so a missing size scale throws inside the price
-            // group loop as soon as the article has at least one price group. The size section
-            // below does check for null.
+            // When no size scale object exists for cGrp, the size texts of the price groups are
+            // left unset. The size section below also checks for null.
             AI_Groessen cGrp = AI_Groessen.getObject(cArtikel.getGroess());
 
             for (int iI = 0; iI < iAnzPreisgruppen; iI++)
@@ -380,8 +379,11 @@ namespace VelnoVan
 
               cPreisgruppe.Waehrung = strWaehrung;
 
-              cPreisgruppe.VonGroesse = cGrp.getGroesse(cPreisGrp.getGrVon()).TrimEnd();
-              cPreisgruppe.BisGroesse = cGrp.getGroesse(cPreisGrp.getGrBis()).TrimEnd();
+              if (cGrp != null)
+              {
+                cPreisgruppe.VonGroesse = cGrp.getGroesse(cPreisGrp.getGrVon()).TrimEnd();
+                cPreisgruppe.BisGroesse = cGrp.getGroesse(cPreisGrp.getGrBis()).TrimEnd();
+              }
 
               cListPreisgruppen.Add(cPreisgruppe);
             } // end iI

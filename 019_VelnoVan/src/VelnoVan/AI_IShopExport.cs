@@ -514,6 +514,10 @@ namespace VelnoVan
                                                         copyTradeX(strIShopNr, (iUpdateModus > 0), m_Export.Update_Produktdaten,
                                                             m_Export.Update_Preise, m_Export.Update_Bestand, strDatum);
                                                     }
+                                                    if (!bStatus)
+                                                    {
+                                                        iStatus = -1;
+                                                    }
                                                     if (bStatus)
                                                     {
                                                         GetFTPBilder(strIShopNr, k, m_listBilderliste, ref m_listFTPBilder, iUpdateModus);

@@ -53,6 +53,9 @@ namespace VelnoVan
 			int iWaitStep = 1;
 			int iWaitTel = 0;
 
+			DBDatei datArtCustC = null;
+			DBDatei datEanCode = null;
+
 			// prepare setup - end
 
 			try
@@ -176,9 +179,9 @@ namespace VelnoVan
 				DBDatei datIShop = new DBDatei("ISHOP");
 				DBDatei datIShopSpr = new DBDatei("ISHOPSPR");
 				DBDatei datIShopF2S = new DBDatei("ISHOPF2S");
-				DBDatei datArtCustC = new DBDatei("ARTCUSTC");
+				datArtCustC = new DBDatei("ARTCUSTC");
 
-				DBDatei datEanCode = new DBDatei("EAN_CODE");
+				datEanCode = new DBDatei("EAN_CODE");
 				// This cache maps branch number to GLN. It lives across all articles, so each
 				// branch is loaded only once per export.
 				SortedList<string, string> ht = new SortedList<string, string>();
@@ -1185,6 +1188,14 @@ namespace VelnoVan
             }
             finally
             {
+                if (datArtCustC != null && datArtCustC.isValid())
+                {
+                    datArtCustC.close();
+                }
+                if (datEanCode != null && datEanCode.isValid())
+                {
+                    datEanCode.close();
+                }
                 if (Waitform != null)
                 {
                     // Closing the progress window must not hide the real result, so errors while

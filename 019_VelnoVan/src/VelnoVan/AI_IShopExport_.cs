@@ -164,7 +164,7 @@ namespace VelnoVan
                 // When the P_QUADATO flag is set, sizes with no stock are left out. This relies
                 // on Bestand having at least as many entries as VKPreis, so that index j lines up
                 // with the same size.
-                if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
+                if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand != null && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
                 {
                   // The "#.00" format has no digit before the decimal point for values under 1.
                   // For example, 0.5 is written as ".50", and 0 is written as ".00".
@@ -224,7 +224,7 @@ namespace VelnoVan
                 double dVkUVPpreis = 0.0;
                 for (int j = 0; j < Export.Artikeldaten.Artikel[iArtikelNr].VKPreise.VKPreis.Length; j++)
                 {
-                  if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
+                  if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand != null && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
                   {
                     if (Convert.ToDouble(Export.Artikeldaten.Artikel[iArtikelNr].VKPreise.VKPreis[j].VK1) > dVkUVPpreis)
                     {
@@ -250,7 +250,7 @@ namespace VelnoVan
           {
             for (int j = 0; j < Export.Artikeldaten.Artikel[iArtikelNr].Groessengang.Groesse.Length; j++)
             {
-              if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
+              if ((bQuadatoMenge == true && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand != null && Export.Artikeldaten.Artikel[iArtikelNr].Bestaende.Bestand[j].Menge >= 1) || (bQuadatoMenge == false))
               {
                 // Sizes are comma-separated with a trailing comma. A decimal comma in a size
                 // becomes a point, for example "42,5" becomes "42.5", so it is not confused with
@@ -537,9 +537,8 @@ namespace VelnoVan
               {
                 if (File.Exists(s))
                 {
-                  // The name is cut from the full path. This assumes the configured folder has no
-                  // trailing backslash, otherwise the first character of the name would be lost.
-                  string sn = s.Substring(oEinstellungen.strFTPShoedexNetzVerzeichnis.Length + 1);
+                  // The name is taken from the full path.
+                  string sn = Path.GetFileName(s);
                   File.Copy(Path.Combine(oEinstellungen.strFTPShoedexNetzVerzeichnis, sn), Path.Combine(strDirTemp, sn), true);
                   File.Delete(s);
                 }

@@ -98,6 +98,7 @@ namespace VelnoVan
                 // so every case appends to strWert rather than assigning it.
                 foreach (string strKennung2 in oExportSpalte.Kennung.Split(new Char[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
                 {
+                    oExportSpalte = new AI_CSVAllgemein_ExportSpalte(oExportSpalte.Name, strKennung2, oExportSpalte.Parameter, oExportSpalte.Ersetzen);
                     switch (oExportSpalte.Kennung)
                     {
                         #region Stamm
@@ -2261,16 +2262,16 @@ namespace VelnoVan
 
                         #region Analysen
                         case "verkauf":
-                            // Verkauf is dereferenced here without a null check, unlike
-                            // verkauf_vkist below.
-                            strWert = strWert + Int4CSV(elemArtikel.Verkauf.Menge);
+                            // A missing Verkauf object gives 0, as verkauf_vkist below gives
+                            // an empty cell.
+                            strWert = strWert + Int4CSV(elemArtikel.Verkauf != null ? elemArtikel.Verkauf.Menge : 0);
                             break;
                         case "verkauf_vkist":
                             strWert = strWert + SchreibeCSVExportAllgemein_Artikel2Zeile_getWert_Text4CSV(elemArtikel.Verkauf != null && elemArtikel.Verkauf.VKist != null ? elemArtikel.Verkauf.VKist : "", oExportSpalte.Ersetzen);
                             break;
 
                         case "ruecknahme":
-                            strWert = strWert + Int4CSV(elemArtikel.Ruecknahme.Menge);
+                            strWert = strWert + Int4CSV(elemArtikel.Ruecknahme != null ? elemArtikel.Ruecknahme.Menge : 0);
                             break;
                         case "ruecknahme_vkist":
                             strWert = strWert + SchreibeCSVExportAllgemein_Artikel2Zeile_getWert_Text4CSV(elemArtikel.Ruecknahme != null && elemArtikel.Ruecknahme.VKist != null ? elemArtikel.Ruecknahme.VKist : "", oExportSpalte.Ersetzen);

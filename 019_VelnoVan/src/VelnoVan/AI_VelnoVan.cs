@@ -196,7 +196,7 @@ namespace VelnoVan
                 dDate = Artikel.getLieferbarAbDatum();
                 // DateTime.MinValue marks "no date" and is exported as an empty string.
                 if (dDate != DateTime.MinValue)
-                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Day, dDate.Month);
+                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Month, dDate.Day);
                 else
                     strDate1 = "";
                                 
@@ -204,7 +204,7 @@ namespace VelnoVan
 
                 dDate = dDate = Artikel.getLieferbarBisDatum();
                 if (dDate != DateTime.MinValue)
-                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Day, dDate.Month);
+                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Month, dDate.Day);
                 else
                     strDate1 = "";
                                 
@@ -212,7 +212,7 @@ namespace VelnoVan
 
                 dDate = dDate = Artikel.getBestellbarAbDatum();
                 if (dDate != DateTime.MinValue)
-                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Day, dDate.Month);
+                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Month, dDate.Day);
                 else
                     strDate1 = "";
                                 
@@ -220,7 +220,7 @@ namespace VelnoVan
 
                 dDate = dDate = Artikel.getBestellbarBisDatum();
                 if (dDate != DateTime.MinValue)
-                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Day, dDate.Month);
+                    strDate1 = string.Format("{0:D04}{1:D02}{2:D02}", dDate.Year, dDate.Month, dDate.Day);
                 else
                     strDate1 = "";
                                 

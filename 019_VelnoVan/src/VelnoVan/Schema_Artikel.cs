@@ -175,7 +175,7 @@ namespace VelnoVan {
 		}
 		
 		/// <remarks/>
-		[XmlIgnore()][JsonIgnore]
+		[XmlIgnore()][JsonProperty("Beschreibung")]
 		public string strBeschreibung {
 			get {
 				return this.beschreibungField;
@@ -186,7 +186,7 @@ namespace VelnoVan {
 		}
 
 		/// <remarks/>
-		[XmlElement()]
+		[XmlElement()][JsonIgnore]
 		public XmlCDataSection Beschreibung {
 			// A new XmlDocument is created on every read only to act as the factory for the CDATA
 			// node. XmlSerializer writes the node as a CDATA section, so markup inside

@@ -1026,7 +1026,7 @@ namespace WelbeRen
                     }
                     foreach (string strDelete in listDelete)
                     {
-                        if (OR_ARTGR.HISSeek(strIArtNr + strOR_Firma + strDelete) != DBCode.__r4success)
+                        if (OR_ARTGR.HISSeek(strIArtNr + strOR_Firma + strDelete) == DBCode.__r4success)
                         {
                             if (OR_ARTGR.HISLock())
                             {

@@ -541,7 +541,7 @@ namespace WelbeRen
 
 						// The log directory is a sibling of the parent of the import directory,
 						// named Protokolle. It is created only if the import directory exists.
-						strVerzeichnisProtokolle = Path.GetDirectoryName(Path.GetDirectoryName(strPathWork))+"\\Protokolle";
+						strVerzeichnisProtokolle = strPathWork == String.Empty ? String.Empty : Path.GetDirectoryName(Path.GetDirectoryName(strPathWork))+"\\Protokolle";
 
 						if ( strPathWork != String.Empty && Directory.Exists(strPathWork) )
 						{
@@ -549,7 +549,8 @@ namespace WelbeRen
 								Directory.CreateDirectory(strVerzeichnisProtokolle);
 						}
 
-						strVerzeichnisProtokolle = strVerzeichnisProtokolle + "\\";
+						if ( strVerzeichnisProtokolle != String.Empty )
+							strVerzeichnisProtokolle = strVerzeichnisProtokolle + "\\";
 
 					}
 

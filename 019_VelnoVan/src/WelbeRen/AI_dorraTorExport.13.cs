@@ -742,7 +742,7 @@ namespace WelbeRen
                 }
             }
 
-            for (int i = 0; i < XMLArtikel.BestaendeFilialen.BestandFiliale.Length; i++)
+            for (int i = 0; XMLArtikel.BestaendeFilialen.BestandFiliale != null && i < XMLArtikel.BestaendeFilialen.BestandFiliale.Length; i++)
             {
                 AI_dorraTorArtikelBestand[] BestaendeOrg = XMLArtikel.BestaendeFilialen.BestandFiliale[i].Bestand;
                 XMLArtikel.BestaendeFilialen.BestandFiliale[i].Bestand = new AI_dorraTorArtikelBestand[BestaendeOrg.Length];

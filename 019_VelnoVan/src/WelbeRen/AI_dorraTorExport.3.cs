@@ -850,11 +850,10 @@ namespace WelbeRen
                                 }
 
                                 Artikel.Kurzbeschreibungen.Kurzbeschreibung = new AI_dorraTorArtikelKurzbeschreibung[aListKurz.Count];
-                                Artikel.Beschreibungen.Beschreibung = new AI_dorraTorArtikelBeschreibung[aListKurz.Count];
+                                Artikel.Beschreibungen.Beschreibung = aListBeschr.ToArray();
                                 for (int iCt = 0; iCt < aListKurz.Count; iCt++)
                                 {
                                     Artikel.Kurzbeschreibungen.Kurzbeschreibung[iCt] = aListKurz[iCt];
-                                    Artikel.Beschreibungen.Beschreibung[iCt] = aListBeschr[iCt];
                                 }
 
                                 #endregion

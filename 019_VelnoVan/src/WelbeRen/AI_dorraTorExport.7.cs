@@ -78,7 +78,7 @@ namespace WelbeRen
             // This assumes grid number = array position + 1. If that doesn't hold, the next step
             // searches for the number.
             int iIndex = (listGG != null ? listGG[iPos] - 1 : iPos);
-            if (listGG != null && aGroessen[iIndex].getNr() != listGG[iPos])
+            if (listGG != null && (iIndex < 0 || iIndex >= aGroessen.GetLength(0) || aGroessen[iIndex].getNr() != listGG[iPos]))
             {
               iIndex = -1;
               for (int iSuche = 0; iSuche < aGroessen.GetLength(0); iSuche++)
@@ -139,7 +139,7 @@ namespace WelbeRen
             }
             // The exact text of the sizes is tried first. Only if not all of them match is the
             // normalised form (MakeNorm) compared against getGroesseNorm.
-            if (iTreffer != colstrGrNorm.Count)
+            if (iTreffer != colstrGrNorm.Count - iLeer)
             {
               iTreffer = 0;
               enumerator.Reset();
@@ -158,7 +158,7 @@ namespace WelbeRen
                 }
               }
             }
-            if (iTreffer == colstrGrNorm.Count)
+            if (iTreffer == colstrGrNorm.Count - iLeer)
             {
               // A grid is accepted only if it and the wanted sizes agree on half sizes, unless its
               // number is in listGGOhneSort, which also skips the order check below.
@@ -201,7 +201,7 @@ namespace WelbeRen
             // Only the first full match that has half sizes when the wanted sizes have none is
             // kept as a fallback. It is used only for import types 1, 3 and 4, and only if no
             // other grid matches.
-            if (bHalbeErlaubt && iGGHalbe == 0 && iTreffer == colstrGrNorm.Count && bHalbeGG && !bHalbeNorm)
+            if (bHalbeErlaubt && iGGHalbe == 0 && iTreffer == colstrGrNorm.Count - iLeer && bHalbeGG && !bHalbeNorm)
             {
               iGGHalbe = aGroessen[iIndex].getNr();
               iGG = 0;

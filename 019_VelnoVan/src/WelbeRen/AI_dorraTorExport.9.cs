@@ -397,7 +397,7 @@ namespace WelbeRen
                 if (!ARTDAT.isValid())
                 {
                     ARTDAT.OpenDatei("ARTDAT");
-                    ARTDAT.select("ATRDAT");
+                    ARTDAT.select("ARTDAT");
                 }
 
                 // The sum record (branch key from SumZeiFIL) is created empty if missing, so the
@@ -578,9 +578,9 @@ namespace WelbeRen
                     for (int iDateien = 0; iDateien < allFiles.Length; iDateien++)
                     {
 
-                        // Offset 7 is the index digit after "article_", which assumes
-                        // seven-character article numbers as in "1234567_3.jpg".
-                        if (dicBilderExportIndex.ContainsKey(allFiles[iDateien].Name.Substring(7, 1)))
+                        // The index digit follows "article_", so its offset is the article
+                        // number length plus one, as in "1234567_3.jpg".
+                        if (dicBilderExportIndex.ContainsKey(allFiles[iDateien].Name.Substring(listBilderliste[iBilder].Length + 1, 1)))
                         {
                             iCount++;
                         }
@@ -589,7 +589,7 @@ namespace WelbeRen
                     int iDummy = 0;
                     for (int iDateien = 0; iDateien < allFiles.Length; iDateien++)
                     {
-                        if (dicBilderExportIndex.ContainsKey(allFiles[iDateien].Name.Substring(7, 1)))
+                        if (dicBilderExportIndex.ContainsKey(allFiles[iDateien].Name.Substring(listBilderliste[iBilder].Length + 1, 1)))
                         {
                             myFiles[iDummy++] = allFiles[iDateien];
 

@@ -307,8 +307,7 @@ namespace WelbeRen
                         {
 
 							iFStatus = 42;
-							// If StartFTP fails, iStatus stays positive. No data is sent, but the
-							// timestamp is still written.
+							// If StartFTP fails, iStatus is set to -1, so no timestamp is written.
 							if (StartFTP(strIShopNr, strIniDatei) > 0)
                             {
 								iFStatus = 43;
@@ -350,6 +349,10 @@ namespace WelbeRen
                                         DBCode.Write_Prot("Der URL-Trigger wurde erfolgreich ausgeführt.", strDebugDatei, true);
                                     }
                                 }
+                            }
+                            else
+                            {
+                                iStatus = -1;
                             }
                         }
                         else if (iStatus > 0 && m_Einstellungen.bAustauschNetz)
@@ -461,6 +464,7 @@ namespace WelbeRen
                 for (int i = 0; i <= listFTPBilder.Count - 1; i++)
                 {
                     sstrBildCopy = listFTPBilder[i].strDatei;
+                    bool bKat1Geloescht = false;
 
                     // Positions 6 and 8 assume the first six characters of the image file name are
                     // the image number. A shorter name makes IndexOf throw
@@ -504,6 +508,7 @@ namespace WelbeRen
                                                 // two characters keeps a single "_" after the
                                                 // number.
                                                 sstrBildCopy = sstrBildCopy.Remove(7, 2);
+                                                bKat1Geloescht = true;
                                             }
                                             // Bildnummer decrementieren
                                             else
@@ -558,7 +563,7 @@ namespace WelbeRen
                                 // "123456_2.jpg" becomes "123456_02.jpg". After the first insert,
                                 // position 8 holds the original digit, so the second check cannot
                                 // match the same name again.
-                                if (m_Einstellungen.bBildKat2Stellig)
+                                if (m_Einstellungen.bBildKat2Stellig && !bKat1Geloescht)
                                 {
                                     //Kategorie 2 stellig exportieren
                                     if (sstrBildCopy.IndexOf("_", 6, 1) == 6 && sstrBildCopy.IndexOf(".", 8, 1) == 8)
@@ -798,6 +803,7 @@ namespace WelbeRen
                     strFiles[i] = listFTPBilder[i].strDateiMitPfad;
 
                     strBildCopy = listFTPBilder[i].strDatei;
+                    bool bKat1Geloescht = false;
 
                     // Unlike SchreibeBilder, a name shorter than nine characters throws here and
                     // ends the method before any upload happens.
@@ -827,6 +833,7 @@ namespace WelbeRen
                                             if (strBildCopy.Substring(7, 1) == "1")
                                             {
                                                 strBildCopy = strBildCopy.Remove(7, 2);
+                                                bKat1Geloescht = true;
                                             }
                                             // Bildnummer decrementieren
                                             else
@@ -871,7 +878,7 @@ namespace WelbeRen
                                     }
                                 }
 
-                                if (m_Einstellungen.bBildKat2Stellig)
+                                if (m_Einstellungen.bBildKat2Stellig && !bKat1Geloescht)
                                 {
                                     //Kategorie 2 stellig exportieren
                                     if (strBildCopy.Length >= 8 && (strBildCopy.Substring(6, 1) == "_") && (strBildCopy.Substring(8, 1) == "."))
@@ -911,14 +918,22 @@ namespace WelbeRen
                     AI_FTP.getProtokoll(uArt), AI_FTP.getFtpSecure(uArt), m_Einstellungen.iFTPTimeout, 
                     m_Einstellungen.strFTPFingerprint, false, "");
 
-                // Images are marked as failed by the position in strFilesError, not by name, so
-                // the first N entries of the list get bStatusOK = false whichever files actually
-                // failed. SchreibeDBBilder then skips exactly those entries.
+                // Images are marked as failed by matching their names against strFilesError, so
+                // only the files that actually failed get bStatusOK = false. SchreibeDBBilder then
+                // skips exactly those entries.
                 if (bfileUploadsOK && strFilesError.Length > 0)
                 {
-                    for (int fileZaehler = 0; fileZaehler < strFilesError.Length; fileZaehler++)
+                    for (int fileZaehler = 0; fileZaehler < listFTPBilder.Count; fileZaehler++)
                     {
-                        listFTPBilder[fileZaehler].bStatusOK = false;
+                        string strQuelle = listFTPBilder[fileZaehler].strDateiMitPfad;
+                        string strName = listFTPBilder[fileZaehler].strDatei;
+                        string strZiel = fileZaehler < strFilesZiel.Length ? strFilesZiel[fileZaehler] : null;
+                        if ((strQuelle != null && strFilesError.Contains(strQuelle))
+                            || (strName != null && strFilesError.Contains(strName))
+                            || (!string.IsNullOrEmpty(strZiel) && strFilesError.Contains(strZiel)))
+                        {
+                            listFTPBilder[fileZaehler].bStatusOK = false;
+                        }
                     }
                 }
             }

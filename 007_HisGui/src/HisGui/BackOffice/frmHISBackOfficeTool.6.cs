@@ -424,7 +424,7 @@ namespace HisGui.BackOffice
 
                         foreach (string strDatei in AI_colDateien)
                         {
-                            if (wait.Cancelled)
+                            if (wait != null && wait.Cancelled)
                             {
                                 break;
                             }
@@ -556,7 +556,7 @@ namespace HisGui.BackOffice
 
                             foreach (string strDatei in AI_colDateien)
                             {
-                                if (wait.Cancelled)
+                                if (wait != null && wait.Cancelled)
                                 {
                                     break;
                                 }
@@ -659,7 +659,7 @@ namespace HisGui.BackOffice
 
                         foreach (string strDatei in AI_colDateien)
                         {
-                            if (wait.Cancelled)
+                            if (wait != null && wait.Cancelled)
                             {
                                 break;
                             }
@@ -921,7 +921,7 @@ namespace HisGui.BackOffice
 
                     foreach (string strDatei in AI_colDateien)
                     {
-                        if (wait.Cancelled)
+                        if (wait != null && wait.Cancelled)
                         {
                             break;
                         }

@@ -606,11 +606,11 @@ namespace MiroRo.CustPropertyNet
 						// The key must match the stored width of NUMMER. Strings are padded right
 						// with blanks, and numbers are zero-padded on the left. For example, with
 						// a NUMMER width of 4 the inner Format builds "{0:D04}", and 7 becomes
-						// "0007".
+						// "0007"; a negative number gets one digit less, so -2 becomes "-002".
 						if (bString)
 							strNummer = strHisAttri.PadRight(MERKAL.GetStr("NUMMER").Length);
 						else
-							strNummer = String.Format(String.Format("{{0:D0{0}}}", MERKAL.GetStr("NUMMER").Length),
+							strNummer = String.Format(String.Format("{{0:D0{0}}}", MERKAL.GetStr("NUMMER").Length - (iHisAttri < 0 ? 1 : 0)),
 								iHisAttri);
 						// The seek key is the padded attribute number followed by this property's
 						// ID, so each definition reads only its own mapping rows.

@@ -44,5 +44,30 @@ namespace HIS.Tests.HisGui
 			Assert.Equal(AI_BackOfficeSettings.WV_BestandAusAlternativFilialenModus.InVonFilialeVerschieben, gelesen.WV_BestandAusAlternativFilialen);
 			Assert.Equal(14, gelesen.getWV_AutoErlAnfOhneAusgangTage("01"));
 		}
+
+		/// <summary>
+		/// A stored overdelivery mode that no list entry shows leaves the list empty; OK still
+		/// saves the other settings and keeps that mode.
+		/// </summary>
+		[Fact]
+		public void UnbekannterUeberlieferungsModusHaeltSpeichernNichtAuf()
+		{
+			Benutzer();
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("NAME", 'C', 30) }, t => t.Put("NUMMER", "01"));
+			string strIni = Path.Combine(m_strDbf, "HISXChangeMaster.INI");
+			File.WriteAllText(strIni, "[Wareneingang]\r\nModusUeberlieferung=5\r\n");
+
+			using (frmBackOfficeSettings_Edit frm = new frmBackOfficeSettings_Edit(strIni))
+			{
+				frm.Show();
+				Bediener.Control<NumericUpDown>(frm, "nudVK_FehlerBuchen").Value = 7;
+				Bediener.Control<Button>(frm, "btnOK").PerformClick();
+			}
+
+			AI_BackOfficeSettings gelesen = new AI_BackOfficeSettings(strIni);
+			gelesen.leseINI();
+			Assert.Equal(7, gelesen.VK_FehlerBuchen);
+			Assert.Equal(5, (int)gelesen.WE_ModusUeberlieferung);
+		}
 	}
 }

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Threading;
 using MiroRo;
 using Xunit;
@@ -131,6 +132,36 @@ namespace HIS.Tests.MiroRo
 			Assert.True(AI_FTP.getRemoteFiles(out liste, "127.0.0.1", Environment.UserName, "", "/eingang/", iPort, false, AI_FTP.Protocol.SFTP, AI_FTP.FtpSecure.None, 0, strFingerabdruck, "*.csv", false, strSchluessel), AI_FTP.getExceptionMsg());
 			Assert.Equal(new[] { "bestand.csv" }, liste);
 			Assert.Equal("4711;3", File.ReadAllText(Path.Combine(strZiel, "bestand.csv")));
+		}
+
+		[Fact]
+		public void SftpMitSchluesselPrueftUndBenenntDenUploadUmUndLoeschtDieQuelle()
+		{
+			string strSchluessel;
+			int iPort = StarteSftp(out strSchluessel);
+			string strZiel = Path.Combine(m_strOrdner, "sftp", "eingang");
+			Directory.CreateDirectory(strZiel);
+			string strQuelle = Datei("bestand.csv", "4711;3");
+			string strFingerabdruck = "";
+			bool bGeaendert = false;
+			Assert.True(AI_FTP.TestConnection("127.0.0.1", Environment.UserName, "", iPort, false, AI_FTP.Protocol.SFTP, AI_FTP.FtpSecure.None, ref strFingerabdruck, ref bGeaendert, 0, strSchluessel), AI_FTP.getExceptionMsg());
+
+			AI_FTP.setCheckUpload(true);
+			AI_FTP.setRenameFile(true);
+			try
+			{
+				// sent as bestand.tmp, checked against the source's length, then renamed; the source is deleted
+				Assert.True(AI_FTP.Connect(strQuelle, "bestand.csv", "127.0.0.1", Environment.UserName, "", "/eingang/", iPort, false, true, true,
+					AI_FTP.Protocol.SFTP, AI_FTP.FtpSecure.None, 0, strFingerabdruck, false, strSchluessel), AI_FTP.getExceptionMsg());
+			}
+			finally
+			{
+				AI_FTP.setCheckUpload(false);
+				AI_FTP.setRenameFile(false);
+			}
+			Assert.Equal(new[] { "bestand.csv" }, Directory.GetFiles(strZiel).Select(Path.GetFileName));
+			Assert.Equal("4711;3", File.ReadAllText(Path.Combine(strZiel, "bestand.csv")));
+			Assert.False(File.Exists(strQuelle));
 		}
 
 		[Fact]

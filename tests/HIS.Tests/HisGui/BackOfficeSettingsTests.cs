@@ -69,5 +69,18 @@ namespace HIS.Tests.HisGui
 			Assert.Equal(7, gelesen.VK_FehlerBuchen);
 			Assert.Equal(5, (int)gelesen.WE_ModusUeberlieferung);
 		}
+
+		[Fact]
+		public void GlobalesAutoErlAnfMitAusgangDatumGiltAuchFuerDenMandantenOhneEigenenWert()
+		{
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("NAME", 'C', 30) }, t => t.Put("NUMMER", "01"));
+			string strIni = Path.Combine(m_strDbf, "HISXChangeMaster.INI");
+			File.WriteAllText(strIni, "[Warenverschiebung]\r\nAutoErlAnfMitAusgangDatum=2\r\n");
+
+			AI_BackOfficeSettings gelesen = new AI_BackOfficeSettings(strIni);
+			gelesen.leseINI();
+			Assert.Equal(AI_BackOfficeSettings.WV_AutoErlAnfMitAusgangDatummodus.LetzterWarenausgang, gelesen.WV_AutoErlAnfMitAusgangDatum);
+			Assert.Equal(AI_BackOfficeSettings.WV_AutoErlAnfMitAusgangDatummodus.LetzterWarenausgang, gelesen.getWV_AutoErlAnfMitAusgangDatum("01"));
+		}
 	}
 }

@@ -165,6 +165,27 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void LogwareFolgeexportUebergehtDenMandantenOhneExportdatei()
+		{
+			ArtikelUndPreiseWerdenFuerLogwareExportiert();
+			// a tracked article of client 02, for which no till takes the export
+			using (DBDatei arti = new DBDatei("SALAARTI"))
+			{
+				arti.appendBlank();
+				arti.Put("IARTNR", "000202");
+				arti.Put("MANDANT", "02");
+				arti.Put("PRUEFDAT", "20200101000000");
+				arti.flush();
+			}
+			// the backup folder is named by the second of the run
+			Directory.Delete(Path.Combine(Dbf, "Backup"), true);
+
+			AI_BackofficeLogwareExport.DatenAufbereiten(true, false, null, Path.Combine(Ordner, "logware"), Worker(), new DoWorkEventArgs(null));
+
+			Assert.Equal(1, Zaehle("SALAARTI", d => d.GetTrim("MANDANT") == "02"));
+		}
+
+		[Fact]
 		public void KassenjournalMitFehlerhaftemSatzLandetImFehlerordner()
 		{
 			DateTime dt = DateTime.Today.AddDays(-1).AddHours(10);

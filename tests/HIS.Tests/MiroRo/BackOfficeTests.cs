@@ -24,7 +24,8 @@ namespace HIS.Tests.MiroRo
 			Tag("VERKAUF", "VERKIDAT", "IARTNR+JAHR+MONAT+TAG"), Tag("VERKAUF", "VERK_ART", "IARTNR+GROESSE"), Tag("PREISGRP", "PREISGRP", "IARTNR+GRUPPE"),
 			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"), Tag("ARTIKEL", "IARTNR", "IARTNR"),
 			Tag("EAN_CODE", "EAN_IART", "IARTNR+GROESSE"), Tag("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
-			Tag("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), Tag("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"))
+			Tag("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), Tag("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"),
+			Tag("VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS"))
 		{
 			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "01"); });
 			Tab("FIRMEN", new[] { F("NUMMER", 'C', 2), F("NAME1", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "01"); t.Put("MANDANT", "01"); });
@@ -199,6 +200,25 @@ namespace HIS.Tests.MiroRo
 			Assert.Equal(0, Zaehle("VERKFEHL", d => true));
 			string strProtokoll = File.ReadAllText(Assert.Single(Directory.GetFiles(Path.Combine(Dbf, "XChange", "Protokolle", "00"))));
 			Assert.Contains("journal_002.txt", strProtokoll);
+		}
+
+		[Fact]
+		public void VERKTEMPDateiDerKasseWirdEinmalGespeichert()
+		{
+			Tab("VERKTEMP", new[] { F("KASSE", 'C', 3), F("FILIALE", 'C', 3), F("ART", 'N', 2), F("BELEGNR", 'C', 10), F("POS", 'C', 3), F("DATUM", 'D', 8),
+				F("ZEIT", 'C', 5), F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("MENGE", 'N', 4), F("PREIS", 'N', 10, 2), F("WAEHRUNG", 'C', 3), F("PERSNR", 'N', 6),
+				F("KUND_NR", 'C', 6), F("REDGRUND_P", 'N', 2), F("REDGRUND_V", 'N', 2), F("AUSWAHLNR", 'C', 8), F("AUSWAHLPOS", 'C', 3), F("STORNIERT", 'L', 1),
+				F("IMP_DATUM", 'C', 8), F("IMP_ZEIT", 'C', 6), F("AZ", 'C', 4), F("AZDAT", 'C', 8) });
+			Directory.CreateDirectory(Path.Combine(Dbf, "XChange", "Protokolle"));
+			string strZeile = "2;1;4521;1;000101;37;1;1;99.95;EUR;12;1;10:15;;;;" + DateTime.Today.AddDays(-1).ToString("dd.MM.yyyy") + ";;;;A0000042;3";
+			File.WriteAllText(Path.Combine(m_strEin, "verktemp_1.txt"), strZeile + "\r\n");
+			File.WriteAllText(Path.Combine(m_strEin, "verktemp_2.txt"), strZeile + "\r\n");
+
+			Misc.importiereVERKTEMPSalamander(true, m_strEin, m_strOK, m_strFehler, Worker(), new DoWorkEventArgs(null));
+
+			// the branch stands in KASSE (the register is part of BELEGNR), so the second file is a duplicate
+			Assert.Equal(1, Zaehle("VERKTEMP", d => true));
+			Assert.Equal(1, Zaehle("VERKTEMP", d => d.GetStr("KASSE") == "001" && d.GetTrim("AUSWAHLNR") == "A0000042" && d.GetTrim("AUSWAHLPOS") == "3" && d.GetBool("STORNIERT")));
 		}
 
 		[Fact]

@@ -81,6 +81,16 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void MisslungeneBuchungMeldetDerIPCServerZumNeusenden()
+		{
+			Meldung_VerkTemp ohneDatum = Verkauf("11");
+			ohneDatum.Datum = "";
+			Antwort_Meldung antwort = new IPCServer().POSXChange_bucheVERKTEMP(ohneDatum);
+			Assert.Equal((int)Errorcode.ERR_UNBEKANNTER_FEHLER, antwort.errorcode);
+			Assert.True(antwort.resend);
+		}
+
+		[Fact]
 		public void GutscheinBuchungGehtUeberDenIPCServerUndKommtZurueck()
 		{
 			string strAdresse = "//127.0.0.1:" + FreierPort() + "/POSXChange";

@@ -25,7 +25,8 @@ namespace HIS.Tests.MiroRo
 			Tag("MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE"), Tag("PERSONAL", "PERSONAL", "NUMMER"), Tag("ARTIKEL", "IARTNR", "IARTNR"),
 			Tag("EAN_CODE", "EAN_IART", "IARTNR+GROESSE"), Tag("FIL_PREI", "FIL_PREI", "IARTNR+FILIALE+GRUPPE"),
 			Tag("SALAARTI", "SALAARTI", "IARTNR+MANDANT"), Tag("SALAGRPR", "SALAGRPR", "IARTNR+MANDANT+FILIALE+AKTIDATUM"),
-			Tag("VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS"))
+			Tag("VERKTEMP", "VERKTEMP", "KASSE+BELEGNR+POS+AUSWAHLNR+AUSWAHLPOS"), Tag("WVIMPKAS", "WVIMPKID", "ID"), Tag("WVIMPKAS", "WVIMPKDZ", "KASSE+DATUM+ZEIT+ART"),
+			Tag("WV_KOPF", "WV_KOPF", "IARTNR+VERSCHI_NR"), Tag("WV_POS", "WV_POS", "IARTNR+VERSCHI_NR+GROESSE"))
 		{
 			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) }, t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Zentrale"); t.Put("FIRMA", "01"); });
 			Tab("FIRMEN", new[] { F("NUMMER", 'C', 2), F("NAME1", 'C', 30), F("MANDANT", 'C', 2) }, t => { t.Put("NUMMER", "01"); t.Put("MANDANT", "01"); });
@@ -219,6 +220,36 @@ namespace HIS.Tests.MiroRo
 			// the branch stands in KASSE (the register is part of BELEGNR), so the second file is a duplicate
 			Assert.Equal(1, Zaehle("VERKTEMP", d => true));
 			Assert.Equal(1, Zaehle("VERKTEMP", d => d.GetStr("KASSE") == "001" && d.GetTrim("AUSWAHLNR") == "A0000042" && d.GetTrim("AUSWAHLPOS") == "3" && d.GetBool("STORNIERT")));
+		}
+
+		[Fact]
+		public void VersandbestaetigungBuchtJedemSatzSeineMenge()
+		{
+			Tab("FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 2), F("TYP", 'N', 1) },
+				t => { t.Put("NUMMER", "001"); t.Put("FIRMA", "01"); }, t => { t.Put("NUMMER", "002"); t.Put("FIRMA", "01"); });
+			Tab("WV_KOPF", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("ART", 'C', 2), F("STATUS", 'C', 2), F("VONFIL", 'C', 3), F("ANFIL", 'C', 3) },
+				t => { t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "AN0000000001"); t.Put("ART", "KA"); t.Put("VONFIL", "001"); t.Put("ANFIL", "002"); });
+			Tab("WV_POS", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("GROESSE", 'C', 2), F("MENGE_SOLL", 'N', 5), F("MENGE_IST", 'N', 5), F("ERLEDIGT", 'D', 8),
+				F("ERF_DAT", 'D', 8), F("ERF_ZEIT", 'C', 4), F("ERF_USER", 'C', 4), F("LASTUSER", 'C', 4) });
+			Tab("WV_ANFOR", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("GROESSE", 'C', 2), F("KONTROLLNR", 'C', 12), F("MENGE", 'N', 5), F("ABDATUM", 'D', 8),
+				F("ABZEIT", 'C', 4), F("ANDATUM", 'D', 8), F("ANZEIT", 'C', 4) });
+			string strDatum = DateTime.Today.AddDays(-1).ToString("yyyyMMdd");
+			Func<string, string, int, Action<DBDatei>> satz = (strID, strGroesse, iMenge) => t => { t.Put("ID", strID); t.Put("KASSE", "001"); t.Put("VERSCHI_NR", "AN0000000001");
+				t.Put("VERSNR_ORG", "AN0000000001"); t.Put("NUMMER", "1"); t.Put("IARTNR", "000101"); t.Put("FILIALE", "001"); t.Put("VONFILIALE", "001"); t.Put("ANFILIALE", "002");
+				t.Put("GROESSE", strGroesse); t.Put("MENGE", iMenge); t.Put("DATUM", strDatum); t.Put("ZEIT", "101500"); t.Put("ART", "BA"); };
+			Tab("WVIMPKAS", new[] { F("ID", 'C', 8), F("KASSE", 'C', 3), F("VERSCHI_NR", 'C', 12), F("VERSNR_ORG", 'C', 12), F("NUMMER", 'C', 10), F("LAUFNR", 'C', 3),
+				F("IARTNR", 'C', 6), F("ARTIKELNR", 'C', 20), F("FILIALE", 'C', 3), F("VONFILIALE", 'C', 3), F("ANFILIALE", 'C', 3), F("GROESSE", 'C', 2), F("GROESSETXT", 'C', 5),
+				F("MENGE", 'N', 5), F("MENGE_ORG", 'N', 5), F("MENGE_SOLL", 'N', 5), F("MESOLL_ORG", 'N', 5), F("MENGE_GEBU", 'N', 5), F("DATUM", 'C', 8), F("ZEIT", 'C', 6),
+				F("ART", 'C', 2), F("TRANS_ID", 'C', 20), F("PERSNR", 'C', 4), F("ALT_FIL1", 'C', 3), F("AF1_MENGE", 'N', 5), F("AF1_VERSNR", 'C', 12), F("ALT_FIL2", 'C', 3),
+				F("AF2_MENGE", 'N', 5), F("AF2_VERSNR", 'C', 12), F("ANZ_BUCH", 'N', 3), F("FEHLER", 'N', 3), F("GEBUCHT", 'L', 1), F("BUCHDAT", 'C', 8), F("BUCHZEIT", 'C', 6) },
+				satz("00000001", "01", 2), satz("00000002", "02", 1));
+
+			global::MiroRo.Umlagern.AI_Umlager umlager = new global::MiroRo.Umlagern.AI_Umlager();
+			using (AI_KasseWV wv = new AI_KasseWV("00000001"))
+				Assert.Equal(Misc.BackOfficeFehlerCode.OK, wv.buchen(ref umlager, null, DateTime.Now, false, false, false, false, false, false, true));
+
+			Assert.Equal(1, Zaehle("WVIMPKAS", d => d.GetStr("ID") == "00000001" && d.GetBool("GEBUCHT") && d.GetInt("MENGE_GEBU") == 2));
+			Assert.Equal(1, Zaehle("WVIMPKAS", d => d.GetStr("ID") == "00000002" && d.GetBool("GEBUCHT") && d.GetInt("MENGE_GEBU") == 1));
 		}
 
 		[Fact]

@@ -63,5 +63,13 @@ namespace HIS.Tests.MiroRo
 			Assert.Null(kassen[1].Element(ns + "BSIID"));
 			Assert.Empty(kassen.SelectMany(k => k.Elements()).Where(e => e.Name.LocalName.StartsWith("HIS_")));
 		}
+
+		[Fact]
+		public void AbgeschalteteHtmlMailBleibtNachDemSpeichernAus()
+		{
+			string strIni = Path.Combine(Ordner, "ELSTER.ini");
+			new AI_ELSTER_Settings(strIni) { EMailHinweis_HTML = false }.schreibeIni();
+			Assert.False(new AI_ELSTER_Settings(strIni).EMailHinweis_HTML);
+		}
 	}
 }

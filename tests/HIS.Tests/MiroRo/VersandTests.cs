@@ -847,5 +847,28 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal(0, vsKunden.HISSeek("0010000002"));
 			}
 		}
+
+		[Fact]
+		public void ZahlartBehaeltIhreKontenUndVersandartIhrGewicht()
+		{
+			// The revenue and cost accounts of a payment kind are saved and read back.
+			AI_VersandParam.Zahlart rechnung = AI_VersandParam.getZahlarten(false, false).First(z => z.m_iID == AI_VersandParam.Zahlart.RECHNUNG);
+			rechnung.m_strFibuErloes = "8400";
+			rechnung.m_strFibuKost = "100";
+			Assert.True(AI_VersandParam.setZahlarten(new[] { rechnung }));
+			rechnung = AI_VersandParam.getZahlarten(false, false).First(z => z.m_iID == AI_VersandParam.Zahlart.RECHNUNG);
+			Assert.Equal("8400", rechnung.m_strFibuErloes);
+			Assert.Equal("100", rechnung.m_strFibuKost);
+
+			// A default weight of 2.5 kg keeps its decimals for DPD.
+			using (DBDatei art = new DBDatei("VS_ARTEN"))
+			{
+				art.HISTop();
+				art.Put("DHLGEWICHT", 2.5);
+				art.flush();
+			}
+			Assert.Equal(2.5, AI_VersandParam.getVersandart(0).m_dDPDGewicht);
+			Assert.Equal(2.5, AI_VersandParam.getVersandarten(false, false).Single().m_dDPDGewicht);
+		}
 	}
 }

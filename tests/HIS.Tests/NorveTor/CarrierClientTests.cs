@@ -71,6 +71,8 @@ namespace HIS.Tests.NorveTorClients
             resultStructure l = DHLShipping.StartShipmentLabelRequest("user", "pw", r.Value, m_dir, "reprint.pdf");
             Assert.True(l.isOK, l.StatusText);
             AssertPdf(Path.Combine(m_dir, "reprint.pdf"), "Anna Meier");
+            // A label the 3.x client cannot save (its folder is missing) is not reported as saved.
+            Assert.False(DHLShipping3X.StartShipmentLabelRequest("user", "pw", r.Value, Path.Combine(m_dir, "fehlt"), "label.pdf").isOK);
 
             Assert.True(DHLShipping3X.StartShipmentDeleteRequest("user", "pw", r.Value).isOK);
             resultStructure again = DHLShipping3X.StartShipmentDeleteRequest("user", "pw", r.Value);

@@ -323,17 +323,15 @@ namespace NorveTor
                 string kundenRef1 = "";
                 string kundenRef2 = "";
 
-                // Texts longer than 35 characters are split at spaces. Words are added to
-                // Reference1 until its length exceeds 35, and the remaining words go to
-                // Reference2. Each word keeps a trailing space, so Reference1 can end up longer
-                // than 35. Example: with 34 characters in Reference1, a 10-character word is still
-                // appended.
+                // Texts longer than 35 characters are split at spaces. A word goes into
+                // Reference1 only while Reference1 stays within 35 characters; the remaining words
+                // go to Reference2.
                 if (kundenReferenzText.Length > 35)
                 {
                     //Referenzen jeweils an Leerzeichen umbrechen
                     foreach (string referenz in kundenReferenzText.Split(' '))
                     {
-                        if (kundenRef1.Length <= 35)
+                        if (kundenRef2 == "" && kundenRef1.Length + referenz.Length < 35)
                         {
                             kundenRef1 += referenz + " ";
                         }

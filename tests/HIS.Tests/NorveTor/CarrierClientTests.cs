@@ -115,6 +115,21 @@ namespace HIS.Tests.NorveTorClients
             else Assert.False(File.Exists(Path.Combine(m_dir, "dpd" + action + ".pdf")));
         }
 
+        /// <summary>A reference longer than 35 characters is split so that Reference1 fits DPD's field.</summary>
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void Dpd_LongReference_IsAccepted(bool shipmentService)
+        {
+            const string referenz = "Bestellung 4711 vom 05.03.2024 Kundin Anna Meier";
+            var login = new DPDZugangsdaten { BenutzerNummer = 4711 };
+            Adresse empf = Adr("", "Meier", "Lindenweg", "7", "50667", "Köln", "DE");
+            resultStructure r = shipmentService
+                ? DPDShipmentService.StartShipmentOrderRequest(ShipServiceType.Classic, login, empf, referenz, "R-2", 0, m_dir, "dpdref2")
+                : DPDShipping.StartShipmentOrderRequest(ShipServiceType.Classic, login, empf, referenz, "R-2", 0, m_dir, "dpdref1");
+            Assert.True(r.isOK, r.StatusText);
+        }
+
         /// <summary>The 4.4 storeOrders call reports its outcome (it returned null before).</summary>
         [Theory]
         [InlineData("token", true)]

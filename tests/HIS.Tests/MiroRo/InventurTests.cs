@@ -249,5 +249,30 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal(DateTime.MinValue, inv.getAbgleichDatum("001", true));
 			}
 		}
+		[Fact]
+		public void RuecknahmeStelltEinenAufNullGekapptenBestandWiederHer()
+		{
+			using (AI_Inventur inv = new AI_Inventur())
+			{
+				inv.setName("Jahresinventur", false);
+				inv.setStichtag(new DateTime(2024, 12, 31), false);
+				inv.setFilterId(1, false);
+				inv.insert();
+				AI_Filter.FILTER artikel = new AI_Filter.FILTER { m_rfStrIArtNr = "000101", m_rfStrArtikNr = "12345678901" };
+				Assert.True(inv.sichereBestand(new[] { "001" }, new[] { artikel }, new DateTime(2024, 12, 31), null));
+				Assert.True(inv.setAufnahmen("000101", new SortedList { { "001", new[] { 2, 1, 0, 1 } } }, true));
+				// Two of the three pieces of size 2 were sold after the snapshot.
+				using (DBDatei d = new DBDatei("ARTDAT"))
+				{
+					d.select("ARTDAT");
+					Assert.Equal(0, d.HISSeek("000101001"));
+					d.Put("BGR2", 1);
+				}
+				Assert.Equal(1, inv.macheSollIstAbgleich(new[] { "001" }, null));
+				Assert.Equal(new[] { 2, 0, 0, 1 }, Bestand());
+				Assert.True(inv.rollbackSollIstAbgleich(new[] { "001" }));
+				Assert.Equal(new[] { 2, 1, 0, 1 }, Bestand());
+			}
+		}
 	}
 }

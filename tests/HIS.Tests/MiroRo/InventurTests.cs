@@ -274,5 +274,25 @@ namespace HIS.Tests.MiroRo
 				Assert.Equal(new[] { 2, 1, 0, 1 }, Bestand());
 			}
 		}
+
+		[Fact]
+		public void SperreHaeltWennEineWeitereInventurAngelegtWird()
+		{
+			using (AI_Inventur inv = new AI_Inventur())
+			{
+				inv.setName("Jahresinventur", false);
+				inv.setStichtag(new DateTime(2024, 12, 31), false);
+				inv.setFilterId(1, false);
+				inv.insert();
+				Assert.True(inv.sperre());
+				string strSperre = Assert.Single(Directory.GetFiles(DBCode.GetUSER(), "INV*.LOCK"));
+				using (new AI_Inventur())
+				{
+				}
+				// The lock file is still held open, so no one else can open it for writing.
+				Assert.Throws<IOException>(() => new FileStream(strSperre, FileMode.Open, FileAccess.ReadWrite, FileShare.ReadWrite).Dispose());
+				inv.entsperre();
+			}
+		}
 	}
 }

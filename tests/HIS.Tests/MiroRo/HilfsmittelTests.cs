@@ -49,6 +49,35 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void ExcelDatenzeileWirdInDieZeileDesSchluesselsGeschrieben()
+		{
+			string strDatei = Path.Combine(Ordner, "zeilen.xlsx");
+			using (XLWorkbook wb = new XLWorkbook())
+			{
+				wb.AddWorksheet("Daten");
+				wb.SaveAs(strDatei);
+			}
+
+			AI_ExcelSSG excel = new AI_ExcelSSG();
+			Assert.True(excel.openFile(strDatei, ""));
+			excel.getWorksheets();
+			Assert.True(excel.findWorksheetByName("Daten"));
+			Assert.True(excel.setCellValue(1, 1, "Filiale"));
+			Assert.True(excel.setCellValue(2, 1, "Umsatz"));
+			Assert.True(excel.setzeDatenZeile("Filiale", "Köln"));
+			excel.SetzeDatenZeile("Umsatz", new[] { "100", "200" });
+
+			string s = null;
+			Assert.True(excel.getDatarowValue("Filiale", ref s));
+			Assert.Equal("Köln", s);
+			Assert.True(excel.getCellValue(2, 2, ref s));
+			Assert.Equal("100", s);
+			Assert.True(excel.getCellValue(2, 3, ref s));
+			Assert.Equal("200", s);
+			excel.closeFile(false);
+		}
+
+		[Fact]
 		public void ZipWirdGepacktUndEntpackt()
 		{
 			string a = Path.Combine(Ordner, "a.txt"), b = Path.Combine(Ordner, "DBF", "b.dbf");

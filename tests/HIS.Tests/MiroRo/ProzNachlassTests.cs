@@ -58,5 +58,30 @@ namespace HIS.Tests.MiroRo
 			}
 			Assert.Equal(1, Zaehle("PROZGUTP", p => p.GetTrim("REF_NR") == "0030000001" && p.GetTrim("POS") == "2" && p.GetDouble("EINLBETRAG") == 8.90 && p.GetTrim("EINLKUNDNR") == "004711"));
 		}
+
+		[Fact]
+		public void CouponUebernimmtReduzierungUndUmsatzgrenzen()
+		{
+			using (AI_ProzNachlass nachlass = new AI_ProzNachlass())
+			{
+				int iSaetze;
+				Assert.ThrowsAny<FormatException>(() => nachlass.schreibeKunden("01", "3", "", "Sommer", new[] { "4711" }, "", "20240601", "20240630",
+					false, true, false, true, 50, 200, 1, 2, new[] { 10.0 }, out iSaetze));
+				Assert.Equal(0, Zaehle("PROZGUTK", k => true));
+				Assert.Equal(1, nachlass.schreibeKunden("01", "3", "", "Sommer", new[] { "4711" }, "12", "20240601", "20240630",
+					false, true, false, true, 50, 200, 1, 2, new[] { 10.0 }, out iSaetze));
+			}
+
+			using (DBDatei k = new DBDatei("PROZGUTK"))
+			{
+				k.select("PROZGUTK");
+				k.HISTop();
+				Assert.Equal("0", k.GetTrim("HISREDUZ"));
+				Assert.Equal("1", k.GetTrim("KASSEREDU"));
+				Assert.Equal("002", k.GetTrim("RED_GRUND"));
+				Assert.Equal(50.0, k.GetDouble("MIN_VK"));
+				Assert.Equal(200.0, k.GetDouble("MAX_VK"));
+			}
+		}
 	}
 }

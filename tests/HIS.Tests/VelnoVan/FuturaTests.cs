@@ -52,5 +52,24 @@ namespace HIS.Tests.VelnoVan
                 Assert.Equal("4711", (string)futura.SalesReceipts[0].Element(ns + "CustomerId"));
             }
         }
+
+        [Fact]
+        public void AbgelehnteUndFehlerhafteUmsaetzeLegenDieDateiUnterFehlerAb()
+        {
+            using (FuturaServer futura = new FuturaServer())
+            {
+                futura.Load(new JObject(new JProperty("articles", new JArray(Artikel("A100", "4012345678901")))));
+                string strUmsatz = SchreibeUmsaetze(futura.Url,
+                    "1,X,V,001,005,4012345678901,1,89.95,20240501,1030,0,123",
+                    "1,X,V,001,005,4099999999999,1,49.95,20240501,1031,0,124",
+                    "1,X,V,001,,4012345678901,1,89.95,20240501,1032,0,125");
+
+                Assert.False(AI_FuturaImport.sendeUmsaetzeWebservice("7"));
+
+                Assert.Equal(new[] { "123" }, futura.SalesReceipts.Select(r => (string)r.Element(FuturaServer.Ns + "ReceiptNumber")).ToArray());
+                Assert.False(File.Exists(Path.Combine(strUmsatz, "umsatz.csv")));
+                Assert.Single(Directory.GetFiles(Path.Combine(strUmsatz, "Fehler")));
+            }
+        }
     }
 }

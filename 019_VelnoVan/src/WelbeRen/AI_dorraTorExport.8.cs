@@ -683,7 +683,7 @@ namespace WelbeRen
                                                 AI_RenbelorImport oRenbelorImport = new AI_RenbelorImport();
                                                 oRenbelorImport.setTestModus(true);
                                                 if (oRenbelorImport.ToAI_dorraTorDataExport(strImportDatei, strUebergabeFirma, m_strORProtokoll, out ORData,
-                                                        ref _waitForm) != 0)
+                                                        ref _waitForm) != 0 || ORData == null)
                                                 {
                                                     TaldeVik.DBCode.Write_Prot(String.Format("Datei {0} konnte nicht konvertiert werden! Die Datei wird unter \"sich_Fehler\" gesichert!",
                                                         strImportDatei), m_strORProtokoll, true);
@@ -697,7 +697,7 @@ namespace WelbeRen
                                                 AI_ValvizaImport oValvizaImport = new AI_ValvizaImport();
                                                 oValvizaImport.setTestModus(true);
                                                 if (oValvizaImport.ToAI_dorraTorDataExport(strImportDatei, strUebergabeFirma, m_strORProtokoll, out ORData,
-                                                        ref _waitForm) != 0)
+                                                        ref _waitForm) != 0 || ORData == null)
                                                 {
                                                     TaldeVik.DBCode.Write_Prot(String.Format("Datei {0} konnte nicht konvertiert werden! Die Datei wird unter \"sich_Fehler\" gesichert!",
                                                         strImportDatei), m_strORProtokoll, true);

@@ -388,10 +388,10 @@ namespace NortaLia
 								// and supplier colour add sizes or stock to that one object.
 								oArt = m_ModehausData.ListeZeilenNrShopArtikel[m_ModehausData.ListeArtikelNrFarbeZeilenNr[strHArtikelNr]];
 
-								// Once the fixed size capacity is reached, further rows for this
-								// article are dropped; the warning is written once per article
-								// key, tracked in listHArtikelNr_FehlerAnzGroessen.
-								if (oArt.AnzahlGroessen == AI_ModehausShopArtikel.AnzGroessenMax)
+								// Once the fixed size capacity is reached, further rows with a new
+								// EAN for this article are dropped; the warning is written once per
+								// article key, tracked in listHArtikelNr_FehlerAnzGroessen.
+								if (oArt.AnzahlGroessen == AI_ModehausShopArtikel.AnzGroessenMax && Array.IndexOf(oArt.EAN_GTIN, strEAN) == -1)
 								{
 									if (!listHArtikelNr_FehlerAnzGroessen.Contains(strHArtikelNr))
 									{

@@ -269,5 +269,62 @@ namespace HIS.Tests.VelnoVan
                     return t.recCount();
             }));
         }
+
+        /// <summary>
+        /// A Tradebyte catalogue of product 300 (articles 300-38 and 300-39, and 300-37 without any
+        /// tags) and the stock file beside it, imported through ImportXML type 7.
+        /// </summary>
+        private int TradebyteImport(string strBestand)
+        {
+            Marktplatz();
+            string strPricat = Importordner(7);
+            System.Func<string, string, string, string> artikel = (strId, strEan, strTags) =>
+                "<ARTICLE><A_ARTICLE_ID>" + strId + "</A_ARTICLE_ID><A_EAN>" + strEan + "</A_EAN>" +
+                "<A_COMPONENTDATA><A_COMPONENT key=\"Fab.Art.Nr.\"><VALUE xml:lang=\"de\">T-300</VALUE></A_COMPONENT></A_COMPONENTDATA>" + strTags +
+                "<A_PRICEDATA><A_PRICE channel=\"55\"><A_UVP>79.95</A_UVP></A_PRICE></A_PRICEDATA></ARTICLE>";
+            System.Func<string, string> tags = strGroesse => "<A_TAGS><A_TAG identifier=\"name\" key=\"Farbe\"><VALUE key=\"3\"/></A_TAG>" +
+                "<A_TAG identifier=\"name\" key=\"Schuhgrößen\"><VALUE key=\"" + strGroesse + "\"/></A_TAG></A_TAGS>";
+            File.WriteAllText(Path.Combine(strPricat, "TBCAT_20260101120000_FULL.xml"),
+                "<TBCATALOG><PRODUCTDATA type=\"full\"><PRODUCT><P_NR>300</P_NR><P_NR_EXTERNAL>TB-300</P_NR_EXTERNAL>" +
+                "<P_NAME><VALUE xml:lang=\"de\">Slipper</VALUE></P_NAME><P_BRAND identifier=\"key\" key=\"12\">Pumpen GmbH</P_BRAND>" +
+                "<P_ACTIVEDATA><P_ACTIVE channel=\"55\">1</P_ACTIVE></P_ACTIVEDATA>" +
+                "<P_CATEGORIES><P_CATEGORY type=\"cyvimex_structure\">0:1000</P_CATEGORY></P_CATEGORIES>" +
+                "<P_TAGS><P_TAG key=\"Saisons\"><VALUE key=\"5\"/></P_TAG></P_TAGS>" +
+                "<P_VARIANTFIELDS><P_VARIANTFIELD identifier=\"key\" key=\"Größe\">Größe</P_VARIANTFIELD></P_VARIANTFIELDS>" +
+                "<ARTICLEDATA>" + artikel("300-37", "4012345678920", "") + artikel("300-38", "4012345678921", tags("38")) + artikel("300-39", "4012345678922", tags("39")) +
+                "</ARTICLEDATA></PRODUCT></PRODUCTDATA></TBCATALOG>");
+            File.WriteAllText(Path.Combine(strPricat, "TBSTOCK_20260101120000_FULL.xml"), strBestand);
+            Ini(m_strDbf + "HisImport.ini", new Dictionary<string, Dictionary<string, string>> {
+                { "DORRATOR", new Dictionary<string, string> { { "DORRATOR_IMPORTVERZEICHNIS_FIRMA_07", Path.Combine(m_strOrdner, "imp") + "/" }, { "DORRATOR_IMPORTTYP_07", "7" },
+                    { "DORRATOR_BILDNUMMER_GLEICH_ARTIKELNUMMER_07", "1" } } },
+                { "TRADEBYTE", new Dictionary<string, string> { { "TRADEBYTE_SUBCHANNEL_XMLCHANNEL", "55" }, { "TRADEBYTE_SUBCHANNEL_XMLLANG", "de" } } } });
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                return export.ImportXML("7", false, false);
+        }
+
+        /// <summary>
+        /// An article without tags has no colour and is skipped; the product's other articles are
+        /// imported with their stock.
+        /// </summary>
+        [Fact]
+        public void TradebyteArtikelOhneTagsWirdUebersprungen()
+        {
+            Assert.True(TradebyteImport("<TBSTOCK><ARTICLE><A_NR>300-38</A_NR><A_STOCK>4</A_STOCK></ARTICLE><ARTICLE><A_NR>300-39</A_NR><A_STOCK>2</A_STOCK></ARTICLE></TBSTOCK>") >= 0, Protokoll());
+            Assert.True(NeueArtikel().SequenceEqual(new[] { "10000000001:T-300:12:1000" }), string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Assert.Equal(new[] { 0, 4, 2 }, a.getBestAll("701").Take(3));
+        }
+
+        /// <summary>
+        /// A stock file that cannot be read stops the catalogue: nothing is imported and the file
+        /// is kept under sich_Fehler, not backed up as imported.
+        /// </summary>
+        [Fact]
+        public void TradebyteUnlesbareBestandsdateiImportiertNichts()
+        {
+            Assert.True(TradebyteImport("<TBSTOCK><ARTICLE><A_NR>300-38</A_NR>") < 0, Protokoll());
+            Assert.True(NeueArtikel().Length == 0, string.Join(",", NeueArtikel()) + "\n" + Protokoll());
+            Assert.Single(Directory.GetFiles(Path.Combine(m_strOrdner, "imp", "Pricat", "sich_Fehler"), "*TBCAT_*"));
+        }
     }
 }

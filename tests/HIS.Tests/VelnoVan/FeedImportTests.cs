@@ -326,5 +326,27 @@ namespace HIS.Tests.VelnoVan
             Assert.True(NeueArtikel().Length == 0, string.Join(",", NeueArtikel()) + "\n" + Protokoll());
             Assert.Single(Directory.GetFiles(Path.Combine(m_strOrdner, "imp", "Pricat", "sich_Fehler"), "*TBCAT_*"));
         }
+
+        /// <summary>
+        /// A later import deletes the dealer's size record (OR_ARTGR) of a size the import no longer
+        /// names, here 37 (position 01), and keeps the others.
+        /// </summary>
+        [Fact]
+        public void TradebyteZweiterImportLoeschtDieNichtMehrImportierteGroesse()
+        {
+            Assert.True(TradebyteImport("<TBSTOCK><ARTICLE><A_NR>300-38</A_NR><A_STOCK>4</A_STOCK></ARTICLE></TBSTOCK>") >= 0, Protokoll());
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("10000000001", false))
+                Satz("OR_ARTGR", "IARTNR", a.getIArtNr(), "FIRMA", "007", "GROESSE", "01", "H_EAN", "4012345678920", "H_GROETXT", "37");
+            string strPricat = Path.Combine(m_strOrdner, "imp", "Pricat");
+            foreach (string f in Directory.GetFiles(Path.Combine(strPricat, "sich")))
+                File.Copy(f, Path.Combine(strPricat, Path.GetFileName(f).Substring(20)));
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                Assert.True(export.ImportXML("7", false, false) >= 0, Protokoll());
+            List<string> l = new List<string>();
+            using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei("OR_ARTGR"))
+                for (t.HISTop(); !t.eof(); t.HISSkip())
+                    if (!t.deleted()) l.Add(t.GetTrim("GROESSE"));
+            Assert.True(l.OrderBy(x => x).SequenceEqual(new[] { "02", "03" }), string.Join(",", l) + "\n" + Protokoll());
+        }
     }
 }

@@ -348,5 +348,20 @@ namespace HIS.Tests.VelnoVan
                     if (!t.deleted()) l.Add(t.GetTrim("GROESSE"));
             Assert.True(l.OrderBy(x => x).SequenceEqual(new[] { "02", "03" }), string.Join(",", l) + "\n" + Protokoll());
         }
+
+        /// <summary>
+        /// A Valviza file with a header but no data rows gives no article: the import keeps it
+        /// under sich_Fehler instead of backing it up as imported.
+        /// </summary>
+        [Fact]
+        public void ValvizaDateiOhneDatenzeilenWirdUnterSichFehlerGesichert()
+        {
+            Marktplatz();
+            string strPricat = Importordner(2);
+            File.WriteAllLines(Path.Combine(strPricat, "eShopExport_1.CSV"), new[] { "Artikel-Nummer;Lieferant-Nummer;Artikel-Löschen" }, Encoding.Default);
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+                export.ImportXML("7", false, false);
+            Assert.True(Directory.GetFiles(Path.Combine(strPricat, "sich_Fehler"), "*eShopExport_1.CSV").Length == 1, Protokoll());
+        }
     }
 }

@@ -126,6 +126,7 @@ namespace WelbeRen
             {
                 //auf Bestimmte Auflösungen prüfen
                 strSortBild = listBilderAll[nI2];
+                bool bKat1Geloescht = false;
                 // auf schon geliferte Bilder prüfen um doppelung zu vermeiden
                 if (strSortBild.IndexOf('O', 6, 1) != 6)
                 {
@@ -160,6 +161,7 @@ namespace WelbeRen
                                             // Category 1 in a name like "123456_1_A.jpg" loses
                                             // "1_" and becomes "123456_A.jpg".
                                             strSortBild = strSortBild.Remove(7, 2);
+                                            bKat1Geloescht = true;
                                         }
                                         else
                                         {
@@ -214,7 +216,7 @@ namespace WelbeRen
                             }
                             //wenn Bildkat 2 stellig sein muss _8. jetzt _08.
                             // aber nur den ersten die Bilder der 2. Auflösung nicht !!!
-                            if (m_Einstellungen.bBildKat2Stellig)
+                            if (m_Einstellungen.bBildKat2Stellig && !bKat1Geloescht)
                             {
                                 // Padding runs after renumbering, so it pads the renumbered value.
                                 // "123456_8.jpg" becomes "123456_08.jpg". A name that was turned

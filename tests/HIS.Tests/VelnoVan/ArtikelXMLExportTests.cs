@@ -43,6 +43,29 @@ namespace HIS.Tests.VelnoVan
             Assert.True(File.Exists(Path.Combine(m_strDbf, "XML", "000", "000001.xml")));
         }
 
+        /// <summary>
+        /// The article's delivery and order dates are written as year, month, day.
+        /// </summary>
+        [Fact]
+        public void HisXMLDatumAlsJahrMonatTag()
+        {
+            using (DBDatei t = new DBDatei("ARTIKEL"))
+            {
+                Assert.Equal(DBCode.__r4success, t.select("IARTNR"));
+                Assert.Equal(DBCode.__r4success, t.HISSeek("000002"));
+                t.Put("LIEFBARAB", "20260315");
+                t.Put("BESTBARBIS", "20261231");
+                t.flush();
+            }
+            string strFilter = Path.Combine(m_strOrdner, "FILTER");
+            Tabelle(strFilter, new[] { F("IARTNR", 'C', 6), F("ARTNR", 'C', 13) }, d => d.Put("IARTNR", "000002"));
+
+            Assert.Equal(1, new AI_VelnoVan().schreibeFilterToXML(strFilter + ".dbf"));
+
+            AI_HisXMLArtikel artikel = new AI_VelnoVan().getHisXMLArtikel(Path.Combine(m_strDbf, "XML", "000", "000002.xml"));
+            Assert.Equal("20260315:20261231", artikel.Lieferbar_ab_Datum + ":" + artikel.Bestellbar_bis_Datum);
+        }
+
         [Fact]
         public void NortaNorArtikeldatenMitKatalogfiliale()
         {

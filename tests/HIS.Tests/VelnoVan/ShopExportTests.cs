@@ -112,6 +112,43 @@ namespace HIS.Tests.VelnoVan
                 File.ReadAllLines(Path.Combine(m_strOrdner, "HisExport_001_Allgemein.csv")).Select(s => s.TrimEnd('\r')).ToArray());
         }
 
+        /// <summary>
+        /// A supplier blocked for another shop (ISHOPSPE of shop 002) does not keep shop 001's
+        /// articles out of its export.
+        /// </summary>
+        [Fact]
+        public void GesperrteLieferantenNurDesEigenenShops()
+        {
+            Shop(new Dictionary<string, string>());
+            Satz("ISHOPSPE", "ISHOPNR", "001", "LIEFERANT", "99");
+            Satz("ISHOPSPE", "ISHOPNR", "002", "LIEFERANT", "12");
+
+            Assert.Equal(1, Export(0));
+
+            Assert.Equal(new[] { "10000000001", "10000000002" }, XDocument.Load(Path.Combine(m_strNetz, "HisExport_001.xml")).Descendants("Artikel")
+                .Select(a => (string)a.Element("ArtikelNr")).ToArray());
+        }
+
+        /// <summary>
+        /// The general CSV export with a product group name in two languages and a column key of
+        /// two comma-separated parts.
+        /// </summary>
+        [Fact]
+        public void AllgemeinerCSVExportMitZweiSprachenUndMehrteiligerKennung()
+        {
+            Shop(new Dictionary<string, string> { { "CSV_Allgemein", "1" } });
+            Ini(Path.Combine(m_strOrdner, "HisIShopCSVAllgemein_001.ini"), new Dictionary<string, Dictionary<string, string>> {
+                { "Allgemein", new Dictionary<string, string> { { "Modus", "0" }, { "Anzahl", "3" } } },
+                { "Spalte1", new Dictionary<string, string> { { "Name", "Nr" }, { "Kennung", "artikelnr,warengruppennr" } } },
+                { "Spalte2", new Dictionary<string, string> { { "Name", "WG" }, { "Kennung", "warengruppenname" }, { "Parameter", "SPRACHE=00" } } },
+                { "Spalte3", new Dictionary<string, string> { { "Name", "WG EN" }, { "Kennung", "warengruppenname" }, { "Parameter", "SPRACHE=01" } } } });
+
+            Assert.Equal(1, Export(0));
+
+            Assert.Equal(new[] { "Nr;WG;WG EN;", "100000000010010;;;", "100000000020010;;;" },
+                File.ReadAllLines(Path.Combine(m_strOrdner, "HisExport_001_Allgemein.csv")).Select(s => s.TrimEnd('\r')).ToArray());
+        }
+
         [Fact]
         public void DorraTorExportAufDieNetzfreigabeRuftDenShopAuf()
         {

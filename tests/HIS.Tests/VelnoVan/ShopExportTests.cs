@@ -130,6 +130,23 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// Category 1 with a one-letter resolution suffix loses its category in the renaming mode
+        /// and is not padded to two digits: the XML names the file the share receives.
+        /// </summary>
+        [Fact]
+        public void BildDerKategorie1MitAufloesungHeisstInXMLUndFreigabeGleich()
+        {
+            Shop(new Dictionary<string, string> { { "NetzPfad", Path.Combine(m_strOrdner, "netz") + "/" }, { "BildKategorien", "1,2" } });
+            Directory.CreateDirectory(Path.Combine(m_strDbf, "000"));
+            File.WriteAllText(Path.Combine(m_strDbf, "000", "000001_1_x.jpg"), "jpg");
+
+            Assert.Equal(1, Export(0));
+
+            Assert.Equal(new[] { "000001_x.jpg" }, XDocument.Load(Path.Combine(m_strNetz, "HisExport_001.xml")).Descendants("Bild").Select(b => (string)b).ToArray());
+            Assert.Equal(new[] { "000001_x.jpg" }, Directory.GetFiles(m_strNetz, "*.jpg").Select(Path.GetFileName).ToArray());
+        }
+
+        /// <summary>
         /// The general CSV export with a product group name in two languages and a column key of
         /// two comma-separated parts.
         /// </summary>

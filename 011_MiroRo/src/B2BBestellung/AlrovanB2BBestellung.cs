@@ -37,8 +37,9 @@ namespace MiroRo.B2BBestellung
         //-------------------------------------------------------------------
         ~AlrovanB2BBestellung()
         {
-            // Passes true from the finalizer, so closeDateien is also reached during finalization.
-            Dispose(true);
+            // Passes false from the finalizer, so managed file objects are not touched on the
+            // finalizer thread.
+            Dispose(false);
         }
 
         //-------------------------------------------------------------------

@@ -21,7 +21,7 @@ namespace MiroRo.BrisaTia
         }
         ~AI_PDF()
         {
-            Dispose(true);
+            Dispose(false);
         }
 
         /// <summary>

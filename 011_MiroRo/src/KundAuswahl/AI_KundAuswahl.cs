@@ -44,7 +44,7 @@ namespace MiroRo.KundAuswahl
 		/// </summary>
 		~AI_KundAuswahl()
 		{
-			Dispose(true);
+			Dispose(false);
 		}
 		private bool load(string strNr)
 		{

@@ -36,7 +36,7 @@ namespace MiroRo.Umlagern
 
         ~AI_SaisonRuest()
         {
-            this.Dispose(true);
+            this.Dispose(false);
         }
 
         protected override void Dispose(bool disposing)

@@ -38,7 +38,7 @@ INI = {
     ("N_ARBPLATZ", "global.ini"): {"Einstellungen": {"Station": "1"}},
 }
 # the MDE import's folders in HISBackOfficeTool.INI [Server], which the batch runner reads with [Einstellungen]
-# Salamander=1 (/IMPORTMDESALA, issue 41), made and written absolute by main(): the job
+# Salamander=1 (/IMPORTMDESALA), made and written absolute by main(): the job
 # moves a file into "<folder>\<date_time>", whose backslash Mono maps only in an absolute path
 MDE_FOLDERS = {"PfadImportMDE": "XChange/MDE/Import", "PfadImportMDEOK": "XChange/MDE/OK",
                "PfadImportMDEFehler": "XChange/MDE/Fehler"}
@@ -50,7 +50,7 @@ UPDATE_FIELDS = [("DATEINAME", "C", 10, 0), ("FELDNAME", "C", 10, 0), ("FELDTYP"
                  ("ID", "C", 10, 0)]
 ATTRI_FIELDS = [("KENNUNG", "N", 6, 0), ("TEXT", "C", 60, 0), ("KURZ", "C", 10, 0)]
 
-# issue 21: the fields of a price group (PREISGRP, MANPRGR, DISPPREI)
+# the fields of a price group (PREISGRP, MANPRGR, DISPPREI)
 PREIS_FIELDS = ([("IARTNR", "C", 6, 0), ("GRUPPE", "C", 2, 0), ("GRANF", "N", 2, 0), ("GREND", "N", 2, 0),
                  ("GRVON", "N", 2, 0), ("GRBIS", "N", 2, 0), ("EK_PREIS", "N", 10, 2), ("RED_SKONTO", "N", 10, 2),
                  ("RABATT", "N", 6, 2)]
@@ -74,7 +74,7 @@ TABLES = {
                 ["DBUPCHEK", "DBUPCHEK", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
                 ["DBUPFLEN", "DBUPFLEN", "upper(dateiname)+upper(feldname)", "", False, False, 0, False, False, False],
                 ["HISTEXT", "HISTEXT", "STR(PROGNR,6)+STR(DLGNR,4)+STR(TXTNR,6)", "", False, False, 0, False, False, False],
-                # issue 25: the tags the cloud reports, POSXChange, the mobile app and the photo box select
+                # the tags the cloud reports, POSXChange, the mobile app and the photo box select
                 ["ARTIKEL", "ARTIKEL", "IARTNR", "", False, False, 0, False, False, False],
                 ["VERKAUF", "VERK_FID", "FILIALE+ID", "", False, False, 0, False, False, False],
                 ["VERKAUF", "VERK_ID", "ID", "", False, False, 0, False, False, False],
@@ -101,12 +101,12 @@ TABLES = {
                   ("REF_DATEI", "C", 10, 0), ("REF_FELD", "C", 10, 0), ("MOD_LAENGE", "N", 4, 0),
                   ("DEZ_AEND", "L", 1, 0), ("REF_DEZIMP", "N", 2, 0), ("DEZ_IMPLIZ", "N", 2, 0),
                   ("FKT_AEND", "C", 60, 0)], []),
-    # the factory article number (2001) switched on, so the attribute import (J39) may replace it
+    # the factory article number (2001) switched on, so the attribute import may replace it
     "ARTATTRI": (ATTRI_FIELDS + [("AKTIV", "L", 1, 0)], [(2001, "Fabrikartikelnummer", "FabArtNr", True)]),
     "KUNATTRI": (ATTRI_FIELDS, []),
     "ARTATNEU": (ATTRI_FIELDS, []),
     "KUNATNEU": (ATTRI_FIELDS, []),
-    # issue 20: master data, attribute catalogues, protocol (010's AI_Filiale ... AI_GlobalFnkt)
+    # master data, attribute catalogues, protocol (010's AI_Filiale ... AI_GlobalFnkt)
     "FILIALEN": ([("NUMMER", "C", 3, 0), ("KURZ", "C", 10, 0), ("NAME1", "C", 30, 0), ("NAME2", "C", 30, 0),
                   ("STRASSE", "C", 30, 0), ("LAND", "C", 3, 0), ("PLZ", "C", 8, 0), ("ORT", "C", 30, 0),
                   ("TELEFON", "C", 20, 0), ("EMAIL", "C", 60, 0), ("TYP", "N", 1, 0), ("KONTOLS", "N", 6, 0),
@@ -219,10 +219,10 @@ TABLES = {
     "ECKVK": ([("ART", "C", 2, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     "PROTOKOL": ([("DATUM", "D", 8, 0), ("ZEIT", "C", 8, 0), ("IARTNR", "C", 6, 0), ("ARTIKELNR", "C", 20, 0),
                   ("FILIALE", "C", 3, 0), ("ART", "C", 20, 0)] + [("INFO%d" % i, "C", 60, 0) for i in range(1, 5)], []),
-    # issue 22: the movements (dispositions ARTBEST, goods receipts ART_EING, transfers WV_KOPF/
+    # the movements (dispositions ARTBEST, goods receipts ART_EING, transfers WV_KOPF/
     # WV_POS/WV_ANFOR, sales VERKAUF, returns RCKNAHME, labels ETIKETT), the stock they book
     # (ARTDAT, size n in BGRn), picking (RUEST*), parcels (PKT_*) and the price protocol VKPROT;
-    # ARTIKEL and FILIALEN are the master data's (issues 20, 21)
+    # ARTIKEL and FILIALEN are the master data's
     "ARTBEST": ([("IARTNR", "C", 6, 0), ("FILIALE", "C", 3, 0), ("JAHR", "C", 4, 0), ("MONAT", "C", 2, 0),
                  ("DEKADE", "C", 1, 0), ("AUF_NRINT", "C", 8, 0), ("AUF_NR", "C", 15, 0), ("AUF_DATUM", "D", 8, 0),
                  ("AUF_NRLIEF", "C", 15, 0), ("ORDERTYP", "C", 2, 0), ("VORMERK", "C", 3, 0), ("LIEFERANT", "C", 5, 0),
@@ -278,7 +278,7 @@ TABLES = {
                  ("ARTIKEL_NR", "C", 20, 0), ("GROESSE", "C", 6, 0), ("AZ", "C", 4, 0)], []),
     "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
                 ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
-    # issue 21: the article master, prices, stock, storage places, custom property values,
+    # the article master, prices, stock, storage places, custom property values,
     # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
     # up to 40 (BGR/VGR/BEGR/GR1..40), fields as the article classes read and write them.
     "ARTIKEL": ([("IARTNR", "C", 6, 0), ("ARTIKEL_NR", "C", 11, 0), ("ART", "N", 2, 0), ("ARTIK_TYP", "C", 1, 0),
@@ -342,7 +342,7 @@ TABLES = {
     "FILTER": ([("ID", "N", 6, 0), ("ODER", "L", 1, 0)], []),
     "FILTELEM": ([("ID", "N", 6, 0), ("INFOTYP", "C", 3, 0), ("TYP", "C", 1, 0), ("KENNUNG", "C", 1, 0),
                   ("LFDNR", "N", 3, 0), ("ATTRIBUT", "C", 20, 0), ("PROPID", "C", 4, 0)], []),
-    # issue 25: the tables of the cloud reports (J26), POSXChange (J32), the mobile app (J30) and the photo box (J31)
+    # the tables of the cloud reports, POSXChange, the mobile app and the photo box
     "VSP_BVKA": ([("VERKID", "C", 12, 0), ("RCKID", "C", 12, 0), ("BESTNR", "C", 10, 0), ("POS", "C", 3, 0)], []),
     # the mobile app's sales per branch and day (hour), which UmsatzdatenAufbereiten writes and its month
     # and year queries read
@@ -377,8 +377,8 @@ TABLES = {
                   ("AF1_VERSNR", "C", 12, 0), ("ALT_FIL2", "C", 3, 0), ("AF2_MENGE", "N", 5, 0), ("AF2_VERSNR", "C", 12, 0),
                   ("ANZ_BUCH", "N", 3, 0), ("FEHLER", "N", 3, 0), ("GEBUCHT", "L", 1, 0), ("BUCHDAT", "C", 8, 0), ("BUCHZEIT", "C", 6, 0),
                   ("AZ", "C", 4, 0)], []),
-    # issue 28: tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
-    # stamp; the fields 019 reads in tables other issues define are added at the end of the tables
+    # tables of 019 VelnoVan (shop, marketplace and SPoCC exports, feed importers); AZ is the change
+    # stamp; the fields 019 reads in tables defined above are added at the end of the tables
     "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
     "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),
     "ISHOPAKA": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
@@ -415,12 +415,12 @@ TABLES = {
     "OR_STAT": ([("FIRMA", "C", 3, 0), ("IMPORT_DAT", "C", 14, 0), ("IMP_UPDATE", "L", 1, 0), ("IMP_ANZGES", "N", 8, 0), ("IMP_ANZNEU", "N", 8, 0), ("IMP_ANZUPD", "N", 8, 0), ("IMP_ANZBES", "N", 8, 0)], []),
 }
 
-# issue 20: index tags the master-data classes select
+# index tags the master-data classes select
 TABLES["DICTIO"][1].extend([
     ["PERSONAL", "PERSONAL", "NUMMER", "", False, False, 0, False, False, False],
 ])
 
-# issue 22: the index tags the movements' callers select
+# the index tags the movements' callers select
 DICTIO_22 = [
     ("ARTDAT", "ARTDAT", "IARTNR+FILIALE"),
     ("ARTBEST", "ARTBEST", "IARTNR+FILIALE"),
@@ -453,10 +453,10 @@ DICTIO_22 = [
     ("VKPROT", "VKPROT", "IARTNR+MANDANT+FILIALE+GRUPPE+VONDATUM"),
 ]
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in DICTIO_22)
-# issue 22: the client's prices in its own currency (MWAEHRUNG), as the price protocol reads them
+# the client's prices in its own currency (MWAEHRUNG), as the price protocol reads them
 TABLES["MANPRGR"][0].extend(("MVK%d" % i, "N", 10, 2) for i in (1, 2, 3))
 
-# issue 21: index tags the programs select on the article tables
+# index tags the programs select on the article tables
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
     ("ARTIKEL", "IARTNR", "IARTNR"), ("ARTIKEL", "ARTNR", "ARTIKEL_NR"), ("ARTIKEL", "ARTFAB", "FABTRIM(LIEF_NR)"),
     ("ARTIKEL", "ARTKAT", "FABTRIM(KAT_NR)"), ("EAN_CODE", "EAN_IART", "IARTNR+GROESSE"),
@@ -467,7 +467,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("ART_TXT2", "ART_TXT2", "IARTNR"), ("ISHOPART", "ISHOPART", "IARTNR+ISHOPNR"),
     ("ISHOPFIL", "ISHOPFIL", "IARTNR+ISHOPNR"), ("DEFPROPS", "DEFPROPS", "ID"), ("CUSTPROP", "CUSTPROP", "ID+KEY"),
     ("CUSTLANG", "CUSTLANG", "ID+KEY+SPRACHE")]])
-# issue 29: the tables of register 001 (005's Kasse.*XXX classes, XXX = register): its closings
+# the tables of register 001 (005's Kasse.*XXX classes, XXX = register): its closings
 # ABSCH001 (layout chosen after ABSCHLUS), the 23 DSFinV-K tables the export reads, the sales,
 # payment, return and withdrawal tables; FIRMEN's tax number; the FIRMEN and LAENDER tags
 BON, ZNR, UST = ("BON_ID", "C", 40, 0), ("Z_NR", "C", 6, 0), ("UST_SCHLUE", "C", 2, 0)
@@ -539,7 +539,7 @@ TABLES["DICTIO"][1].extend([
     ["LAENDER", "LAEN_LKZ", "LKZ", "", False, False, 0, False, False, False],
     ["LAENDER", "LAEN_A2", "ISO3166_A2", "", False, False, 0, False, False, False],
 ])
-    # issue 26: 012 (MiroRoVB): vouchers and their history, the customers, markers, staff and
+    # 012 (MiroRoVB): vouchers and their history, the customers, markers, staff and
     # clients they name, the branch groups and evaluation parameters the evaluation manager reads
 TABLES.update({
     "GUTSCHN": ([("MANDANT", "C", 2, 0), ("NUMMER", "C", 6, 0), ("KASSE", "C", 3, 0), ("NUMMER_EXT", "C", 20, 0),
@@ -563,7 +563,7 @@ TABLES.update({
                 ("FEDAS_EAS", "C", 1, 0), ("PAR_LAENGE", "N", 3, 0)], []),
 })
 
-# issue 26: the index tags 012 selects on these tables (KDMANR<client>: one per client)
+# the index tags 012 selects on these tables (KDMANR<client>: one per client)
 TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, False, False, False] for datei, name, expression, filt in [
     ("GUTSCHN", "GUTSCHN", "NUMMER+KASSE", ""), ("GUTSCHN", "GUTSCHNR", "KASSE+NUMMER", ""),
     ("GUTSCHN", "GUTARTM", "MANDANT+STR(ART,2)+NUMMER", ""), ("GUTSCHN", "GUTSNREX", "NUMMER_EXT", ""),
@@ -573,7 +573,7 @@ TABLES["DICTIO"][1].extend([[datei, name, expression, filt, False, False, 0, Fal
     ("KMERKELE", "KMERKELE", "ID+NUMMER", ""),
     ("FGRUPFIL", "FGRUPFIL", "NAME+FILIALE", ""), ("WPARAM", "WPARAM", "LIST_NR+PAR_NR", "")]])
 TABLES.update({
-    # issue 23: mail order (orders, invoices, delivery notes, credit notes, texts, marketplace ids,
+    # mail order (orders, invoices, delivery notes, credit notes, texts, marketplace ids,
     # shop customers, labels, sales of order lines, shops and their branches). Numbers are text
     # padded with zeros (BESTNR = shop number in three digits + running number, POS three digits).
     "VSK_BEST": ([("BESTNR", "C", 10, 0), ("REFSHOP", "C", 13, 0), ("ISHOPNR", "N", 3, 0), ("BESTDAT", "D", 8, 0),
@@ -723,7 +723,7 @@ TABLES.update({
     "ISHOPK2S": ([("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
 })
 
-# issue 23: the index tags of the mail-order tables.
+# the index tags of the mail-order tables.
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in (
     ("VSK_BEST", "VSK_BN", "BESTNR"), ("VSK_BEST", "VSK_BEST", "BESTNR"), ("VSK_BEST", "VSK_BREF", "REFSHOP"),
     ("VSK_BEST", "VSK_BDDA", "DTOS(BESTDAT)+BESTNR"), ("VSP_BEST", "VSP_BNP", "BESTNR+POS"),
@@ -752,7 +752,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("TXSTATUS", "TXSTATUS", "ISHOPNR+TRADEXID+EXPORTID"), ("ISHOPKAT", "ISHOPKAT", "NUMMER+SPRACHE"),
     ("ISHOPK2S", "ISHOPK2S", "ISHOPNR+KATEGORIE"))])
 
-# issue 24: the tables of 011's ELSTER, Kasse, Inventur, Mobile, BackOffice, ArtikelAttributeImport,
+# the tables of 011's ELSTER, Kasse, Inventur, Mobile, BackOffice, ArtikelAttributeImport,
 # ProzNachlass and KundAuswahl jobs and AI_dorraTor: ELSTER exports (ELSTMELD) and the dated copies of
 # companies, branches and tills (ELSTH*: the source's fields, DATUM_AB, PRUEFDAT); the tills' DSFinV-K
 # history collected from their reply files (DSH*SAM: register 001's layout and KASSE), TSE receipts
@@ -894,7 +894,7 @@ TABLES["KUNDEN"][0].append(("NEWSLETTER", "C", 1, 0))
 # the till's receipt number (VERKFEHL.NUMMER N8, as the registers' VERK_001.NUMMER) is booked into BELEGNR
 for t in ("VERKAUF", "RCKNAHME"):
     TABLES[t][0][:] = [("BELEGNR", "N", 8, 0) if f[0] == "BELEGNR" else f for f in TABLES[t][0]]
-# issue 24: the index tags these jobs select
+# the index tags these jobs select
 TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] for d, n, e in [
     ("ELSTMELD", "ELSTMELD", "ID"), ("ELSTHFIR", "ELSTHFIR", "NUMMER+DATUM_AB"), ("ELSTHFIL", "ELSTHFIL", "NUMMER+DATUM_AB"),
     ("ELSTHKAS", "ELSTHKAS", "KASSE+DATUM_AB"), ("FILSTAT", "FILSTAT", "KASSE"),
@@ -927,7 +927,7 @@ TABLES["DICTIO"][1].extend([d, n, e, "", False, False, 0, False, False, False] f
     ("CUSTPROP", "CUSTVAL2", "ID+VALUE2"),
 ])
 
-# issue 28: index tags 019 VelnoVan selects (OR_* mappings by company, feed number and name)
+# index tags 019 VelnoVan selects (OR_* mappings by company, feed number and name)
 TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] for t, n, e in [
     ("ISHOPSPR", "ISHOPSPR", "ISHOPNR+SPRACHE"),
     ("ISHOPF2S", "ISHOPF2S", "ISHOPNR+FILIALE"),
@@ -975,7 +975,7 @@ TABLES["DICTIO"][1].extend([[t, n, e, "", False, False, 0, False, False, False] 
     ("OR_STAT", "OR_STAT", "FIRMA+IMPORT_DAT")
 ]])
 
-# issue 28: the fields 019 VelnoVan reads in tables other issues define, added to their layouts
+# the fields 019 VelnoVan reads in tables defined above, added to their layouts
 for _t, _f in {
     "ISHOP": [("AZ", "C", 4, 0)],
     "ISHOPART": [("GESEXPORT", "L", 1, 0), ("GESEXAKTIV", "L", 1, 0), ("GESEXPOEXP", "L", 1, 0), ("LASTEXPORT", "C", 14, 0),
@@ -993,7 +993,7 @@ for _d in TABLES["DICTIO"][1]:
     if _d[0] == "ISHOP" and _d[1] == "ISHOP":
         _d[2] = "STRZERO(ISHOPNR,3)"
 
-# issue 27: what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017), a
+# what the screens of HisGui need to open from HIS (HIS /USER=1 ...): the users (017), a
 # client's branches (001 comes from make_update_data.py) and company to choose from, the texts the
 # back office's settings parse.
 TABLES.update({
@@ -1010,7 +1010,7 @@ TABLES["FIRMEN"][1].append([{"NUMMER": "001", "NAME1": "Schuhhaus Muster GmbH", 
 TABLES["FILIALEN"][1].extend([[{"NUMMER": nr, "KURZ": kurz, "NAME1": name, "FIRMA": "001"}.get(f[0]) for f in TABLES["FILIALEN"][0]]
                               for nr, kurz, name in (("002", "Nord", "Filiale Nord"), ("003", "Sued", "Filiale Sued"))])
 
-# issue 30 (004 LanlaZo): the handheld's records in PPCINV, stock-take counts (ID the stock-take, REGAL the
+# 004 LanlaZo: the handheld's records in PPCINV, stock-take counts (ID the stock-take, REGAL the
 # shelf) and transfers (ANFIL the receiving branch), with article, size position and designation, quantity,
 # capture date and time, the counting staff member and the booking date BUCHDAT
 TABLES["PPCINV"][0].extend(f for f in [("ANFIL", "C", 3, 0), ("REGAL", "C", 6, 0), ("IARTNR", "C", 6, 0),
@@ -1049,7 +1049,7 @@ TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
     (101, 8, 11, "Sollen die Warenverschiebungen über den Warenverschiebungs-Import eingelesen werden? (Nein: aus der Datei des Handhelds)"),
     (101, 8, 16, "Es liegen keine Warenverschiebungen zum Import vor."))])
 
-# issue 34: the texts the back office's jobs read by number: the booking settings' tab captions (117/3, as
+# the texts the back office's jobs read by number: the booking settings' tab captions (117/3, as
 # their designer texts), the batch runner's captions, status and log lines (117/10, 117/5/19) and job
 # names (117/6), and the till, MDE and VERKTEMP imports and bookings: their protocol files' names and
 # descriptions (117/9) and messages (117/2), worded from the code around each call
@@ -1144,7 +1144,7 @@ TABLES["HISTEXT"][1].extend([[117, d, n, t] for d, n, t in (
     (2, 121, "Der Filialtyp ist falsch."), (2, 122, "Die Kasse ist inaktiv."), (2, 123, "Die Filiale ist inaktiv."))])
 
 
-# issue 41: the texts the screens and programs of 002, 004, 006/007 and 009 read by number: the back office's window
+# the texts the screens and programs of 002, 004, 006/007 and 009 read by number: the back office's window
 # captions, tabs (as their designer texts), grid columns, wait, search and check messages (117/7), the custom
 # properties' and value lists' toolbars, columns and checks (2/66), the FTP settings' folder labels (25/48),
 # the confirmation by code (25/49), the selection filter's checks (116/1), the mobile app settings' tabs,
@@ -1198,11 +1198,11 @@ TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
     (0, 0, 872, "nicht zugeordnet"), (0, 0, 896, "Durchsuche"))])
 
 
-# issue 30: what 009's maintenance programs (HISMaintenance) open: the month and season totals MonBuch
+# what 009's maintenance programs (HISMaintenance) open: the month and season totals MonBuch
 # rebuilds (ART_MON, WG_MONAT, WG_SAIS) and the branch shares of WUMSVERT, the closings
 # loescheAbschlussdaten offers (MONABSCH) and the month tables it clears, the tables the reference
 # cleanups check against each other, the shop's HIS mappings (ISHOP?2H, OR_ISHOP), DEFPR2WG; the fields
-# and tags they read in tables other issues define are added to those below
+# and tags they read in tables defined above are added to those below
 SUMMEN = ([(f, "N", 8, 0) for f in ("EINGANG", "VERKAUF")]
           + [(f, "N", 12, 2) for f in ("UMSATZ", "VERK_EKB", "VERK_EKN", "EING_VK", "EING_EKB", "EING_EKN")])
 WG_SUMMEN = SUMMEN + [("REGVERK", "N", 8, 0), ("SOLL_UMS", "N", 12, 2)]
@@ -1279,7 +1279,7 @@ for _t, _f in {
 }.items():
     TABLES[_t][0].extend(f for f in _f if f[0] not in [g[0] for g in TABLES[_t][0]])
 
-# issue 41: the texts the library code reads by number (010, 011, 019), worded from the code around
+# the texts the library code reads by number (010, 011, 019), worded from the code around
 # each call: the stock-take's prints and waits (26/1, 26/2 as __TLADA), the picking orders (26/1-3), the
 # mail order's DZV messages and protocol lines (26/4), the stock-take valuation's waits (104/1), the
 # order positions' states (113/3, as the code's own defaults), the dorraTor FTP import (113/2), the shop
@@ -1338,7 +1338,7 @@ TABLES["HISTEXT"][1].extend([[p, d, n, t] for p, d, n, t in (
     (0, 0, 880, "Bestandssicherung, Artikel {0} ..."), (0, 0, 892, "Rücknahme der Bestandssicherung, Filiale {0} ..."),
     (0, 0, 884, "Differenzliste, Filiale {0} ..."), (0, 0, 100050, "Artikelabgleich wird abgebrochen ..."))])
 
-# issue 38: the print stand-in's lists and printers (README, stubs/WinDruck), so the print options have a
+# the print stand-in's lists and printers (README, stubs/WinDruck), so the print options have a
 # layout and a printer to choose: <N_SCHUH>LISTEN/<list>/<list>.lst (empty: not interpreted), <N_USER>DRUCKER/<printer>/
 LISTS = ["ProzentCoupon", "FehlerprotokollUmsatz"]
 PRINTERS = ["Buero"]

@@ -88,7 +88,7 @@ ROWS = {
 LINKS = {"dbupdate.dbf": "DBUPDATE.dbf", "DBUpdate.dbf": "DBUPDATE.dbf", "dictio.dbf": "DICTIO.dbf",
          "groessen.dbf": "GROESSEN.dbf", "artdat.dbf": "ARTDAT.dbf", "groesueb.dbf": "GROESUEB.dbf",
          "groezeig.dbf": "GROEZEIG.dbf",
-         "firmen.dbf": "FIRMEN.dbf", "laender.dbf": "LAENDER.dbf"}  # issue 29: as 005's CHISFirmen, CHISLaender name them
+         "firmen.dbf": "FIRMEN.dbf", "laender.dbf": "LAENDER.dbf"}  # as 005's CHISFirmen, CHISLaender name them
 
 # link name -> file (both in DBF/USER/)
 INI_LINKS = {"HISXChangeMaster.ini": "HISXChangeMaster.INI", "Global.ini": "global.ini", "GLOBAL.INI": "global.ini",

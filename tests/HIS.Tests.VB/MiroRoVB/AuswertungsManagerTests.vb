@@ -2,7 +2,7 @@ Imports MiroRo
 Imports MiroRo.LANVONO
 
 ''' <summary>
-''' The evaluation manager LANVONO (J10-J14) on MariaDB (start-servers.sh), in a database of its
+''' The evaluation manager LANVONO on MariaDB (start-servers.sh), in a database of its
 ''' own: the tables from data/sqlstatements/HisReportManager, then its objects through their own
 ''' classes. The data folder is HisSqlLib's (netz.ini, global INI), current directory while it runs.
 ''' </summary>

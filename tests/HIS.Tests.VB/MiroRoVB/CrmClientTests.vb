@@ -6,7 +6,7 @@ Imports MiroRo.Point4More
 Imports Newtonsoft.Json.Linq
 
 ''' <summary>
-''' 012's CRM clients (J17-J19) against their stand-ins in stubs/servers/CrmServers on 127.0.0.1;
+''' 012's CRM clients against their stand-ins in stubs/servers/CrmServers on 127.0.0.1;
 ''' the base URL is the clients' constructor argument. Errors go to a CTxtProtokoll in temp.
 ''' </summary>
 Public Class CrmClientTests
@@ -46,7 +46,7 @@ Public Class CrmClientTests
         Return port
     End Function
 
-    ''' <summary>J17: the users changed since a date, fetched page by page, and one user by customer id.</summary>
+    ''' <summary>The users changed since a date, fetched page by page, and one user by customer id.</summary>
     <Fact>
     Public Sub HelloAgain_holt_geaenderte_Kunden_seitenweise_und_einen_Kunden()
         Dim server = Starte(New HelloAgainServer(FreierPort()), "{ apiKey: 'ha-key', users: [
@@ -69,7 +69,7 @@ Public Class CrmClientTests
         Assert.Equal("7", oUser.m_strID)
     End Sub
 
-    ''' <summary>J18: the key codes changed since a date, then the details of one of them.</summary>
+    ''' <summary>The key codes changed since a date, then the details of one of them.</summary>
     <Fact>
     Public Sub Point4More_holt_geaenderte_Kundenkarten_und_ihre_Details()
         Dim server = Starte(New Point4MoreServer(FreierPort()), "{ apiKey: 'p4m-key', users: [
@@ -94,7 +94,7 @@ Public Class CrmClientTests
         Assert.Contains("KEY_CODE_DOES_NOT_EXIST", Protokoll())
     End Sub
 
-    ''' <summary>J19: login, the customers changed since a date, a purchase posted and its receipt uploaded, logout.</summary>
+    ''' <summary>Login, the customers changed since a date, a purchase posted and its receipt uploaded, logout.</summary>
     <Fact>
     Public Sub BRG_CRM_meldet_an_holt_Kunden_und_sendet_einen_Einkauf()
         Dim server = Starte(New BrgCrmServer(FreierPort()), "{ tenant: 'tenant-1', username: 'his', password: 'geheim', customers: [
@@ -128,7 +128,7 @@ Public Class CrmClientTests
         Assert.False(client.getCustomers(Date.Today, 0, listKunden, oResult))  ' the token is gone
     End Sub
 
-    ''' <summary>J19, error path: a refused login leaves no token, and nothing else is sent.</summary>
+    ''' <summary>Error path: a refused login leaves no token, and nothing else is sent.</summary>
     <Fact>
     Public Sub BRG_CRM_abgelehnte_Anmeldung()
         Dim server = Starte(New BrgCrmServer(FreierPort()), "{ tenant: 'tenant-1', username: 'his', password: 'geheim' }")

@@ -1,6 +1,6 @@
 Imports MiroRo
 
-''' <summary>Vouchers on DBF (J1-J7): 012's AI_Gutschein over GUTSCHN and GUTSCHNH of the data set.</summary>
+''' <summary>Vouchers on DBF: 012's AI_Gutschein over GUTSCHN and GUTSCHNH of the data set.</summary>
 <Collection("CurrentDirectory")>
 Public Class GutscheinTests
     Implements IDisposable

@@ -1,6 +1,6 @@
 Imports MiroRo.HISDatenbanken_TaldeVik_VB
 
-''' <summary>012's typed table classes (J20) over KUNDEN of the data set.</summary>
+''' <summary>012's typed table classes over KUNDEN of the data set.</summary>
 <Collection("CurrentDirectory")>
 Public Class KundenTabelleTests
     Implements IDisposable

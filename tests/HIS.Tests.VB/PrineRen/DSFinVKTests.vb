@@ -81,7 +81,7 @@ Public Class DSFinVKTests
     End Function
 
     ''' <summary>
-    ''' J1/J1b: per closing and zip mode 2, two closings on two days give one zip each in the target
+    ''' Per closing and zip mode 2, two closings on two days give one zip each in the target
     ''' folder (20 CSV files and index.xml), the TAR export of the first day is unpacked beside them,
     ''' and the info file counts bons, closings and TAR exports per day.
     ''' </summary>
@@ -121,7 +121,7 @@ Public Class DSFinVKTests
                      File.ReadAllLines(ziel & "ExportInfo_K001_20240301_bis_20240302.csv"))
     End Sub
 
-    ''' <summary>J1a: in agency mode the owner comes from HIS's company table, its country as ISO alpha-3, and pa.csv names agency 1.</summary>
+    ''' <summary>In agency mode the owner comes from HIS's company table, its country as ISO alpha-3, and pa.csv names agency 1.</summary>
     <Fact>
     Public Sub J1a_Agenturmodus_nimmt_den_Inhaber_aus_FIRMEN()
         Abschluss(7, "2024-03-01", 1, 1)
@@ -176,7 +176,7 @@ Public Class DSFinVKTests
     End Sub
 
     ''' <summary>
-    ''' J6/J8: the sample history appends a version only where a value changed (branch: 14 closings,
+    ''' The sample history appends a version only where a value changed (branch: 14 closings,
     ''' 6 changes), and the version valid at a closing is found.
     ''' </summary>
     <Fact>
@@ -196,7 +196,7 @@ Public Class DSFinVKTests
     End Sub
 
     ''' <summary>
-    ''' J7/J4: a signature of 1234 characters goes to TA_SIG (100) and 12 overflow records, and the
+    ''' A signature of 1234 characters goes to TA_SIG (100) and 12 overflow records, and the
     ''' receipt's QR-code data read it back whole, with the signing unit's history.
     ''' </summary>
     <Fact>

@@ -12,7 +12,7 @@ Public Class KasseTests
         LoescheOrdner(d)
     End Sub
 
-    ''' <summary>J5: the VAT key of the 2020 rate change follows booking and transaction date.</summary>
+    ''' <summary>The VAT key of the 2020 rate change follows booking and transaction date.</summary>
     <Fact>
     Public Sub J5_UStSchluessel_ueber_die_Aenderung_2020()
         ' booked in September 2020: 16 % is the current rate (1), 19 % from before July the historic one (11)
@@ -25,7 +25,7 @@ Public Class KasseTests
     End Sub
 
     ''' <summary>
-    ''' J13: a receipt with a logo is at least the minimum width (400 + margin 5 + 2), the logo
+    ''' A receipt with a logo is at least the minimum width (400 + margin 5 + 2), the logo
     ''' centred below the top margin, the text under it.
     ''' </summary>
     <Fact>
@@ -48,7 +48,7 @@ Public Class KasseTests
         End Using
     End Sub
 
-    ''' <summary>J12: the register settings written to HISKasseXCM_&lt;register&gt;.ini come back in a new instance.</summary>
+    ''' <summary>The register settings written to HISKasseXCM_&lt;register&gt;.ini come back in a new instance.</summary>
     <Fact>
     Public Sub J12_Kasseneinstellungen_INI_hin_und_zurueck()
         Dim e As New PrineRen.CKassenEinstellungen_FunktionenXCM("3", d)
@@ -75,7 +75,7 @@ Public Class KasseTests
         Assert.False(n.KassenSichV_BackupTARExport_FTPPassiv)
     End Sub
 
-    ''' <summary>J16: a text encrypted under a key decrypts under that key only.</summary>
+    ''' <summary>A text encrypted under a key decrypts under that key only.</summary>
     <Fact>
     Public Sub J16_AES_hin_und_zurueck()
         Dim strGeheim As String = "", strKlar As String = "", strFalsch As String = ""

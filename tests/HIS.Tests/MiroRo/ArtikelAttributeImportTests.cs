@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J39: article attributes imported from a CSV file, the rows that fail in the error protocol.
+	/// Article attributes imported from a CSV file, the rows that fail in the error protocol.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class ArtikelAttributeImportTests : JobDaten

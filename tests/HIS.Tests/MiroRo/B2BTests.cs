@@ -8,7 +8,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J38: the supplier's stock query (SOAP over HTTPS) against the B2B stand-in on 127.0.0.1,
+	/// The supplier's stock query (SOAP over HTTPS) against the B2B stand-in on 127.0.0.1,
 	/// whose address [AlrovanB2BBestellung] URL in the global INI names.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J21: till journals imported into VERKFEHL and booked as sales; their error paths.
+	/// Till journals imported into VERKFEHL and booked as sales; their error paths.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class BackOfficeTests : JobDaten

@@ -11,7 +11,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J29: the cloud connector's handler of the AI-intern services on the central database,
+	/// The cloud connector's handler of the AI-intern services on the central database,
 	/// MariaDB on 127.0.0.1 (tests/HIS.Tests.VB/HisSqlLib/start-servers.sh, the same HIS_MARIADB_*
 	/// settings), reached through 016 as the program reaches it: netz.ini -> INI -> server section.
 	/// </summary>

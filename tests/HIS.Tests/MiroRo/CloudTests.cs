@@ -18,7 +18,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J26-J28: the sales and storno reports, the install info and the ECC access key against the
+	/// The sales and storno reports, the install info and the ECC access key against the
 	/// cloud stand-in on 127.0.0.1, whose address [CloudConnector_AIIntern] URL in the global INI
 	/// names. The main client carries the AI customer key.
 	/// </summary>

@@ -8,7 +8,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J14/J15: the §146a notification XML of a company, its branch and its tills.
+	/// The §146a notification XML of a company, its branch and its tills.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class ElsterTests : JobDaten

@@ -10,7 +10,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J34: AI_FTP over the WinSCP stand-in against Debian's vsftpd (anonymous, uploads into
+	/// AI_FTP over the WinSCP stand-in against Debian's vsftpd (anonymous, uploads into
 	/// /upload) and OpenSSH's sshd (key login of the user the tests run as), both started here on
 	/// 127.0.0.1 and stopped by their process.
 	/// </summary>

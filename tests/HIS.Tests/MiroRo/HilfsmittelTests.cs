@@ -6,7 +6,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J46: the spreadsheet and zip utilities.
+	/// The spreadsheet and zip utilities.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class HilfsmittelTests : JobDaten

@@ -13,7 +13,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J17-J19: a stock-take over its tables, its valuation and its prints.
+	/// A stock-take over its tables, its valuation and its prints.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class InventurTests : JobDaten

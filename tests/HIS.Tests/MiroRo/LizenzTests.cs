@@ -8,7 +8,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J36: the licence checks stay in force; no key is made, so what is not licensed is refused.
+	/// The licence checks stay in force; no key is made, so what is not licensed is refused.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class LizenzTests : JobOrdner

@@ -9,7 +9,7 @@ using Xunit;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J35: HISMail's default route (the EASendMail stand-in) to the SMTP stand-in on 127.0.0.1,
+	/// HISMail's default route (the EASendMail stand-in) to the SMTP stand-in on 127.0.0.1,
 	/// with a log-on.
 	/// </summary>
 	public class MailTests

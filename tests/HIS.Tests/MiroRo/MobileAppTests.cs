@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J30: the mobile-app backend for one app user, configured in HISPellenoRetailMobile.ini: its
+	/// The mobile-app backend for one app user, configured in HISPellenoRetailMobile.ini: its
 	/// services, a photo taken by the app stored as the article's picture, the picture query
 	/// (the thumbnail comes from mkstamp.exe, a Windows program outside the repository), the QR
 	/// setup code; an article query by EAN and a transfer booked through the back office's till

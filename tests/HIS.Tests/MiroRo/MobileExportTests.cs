@@ -13,7 +13,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J20: the master data the MDE devices take to a stock-take, as gzip files, kept in a folder,
+	/// The master data the MDE devices take to a stock-take, as gzip files, kept in a folder,
 	/// mailed to the SMTP stand-in or put on vsftpd (both on 127.0.0.1), and the counts fetched back.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

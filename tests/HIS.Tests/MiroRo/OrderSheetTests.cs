@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J40: an order sheet (key/value lines, blocks of tab-separated entries) becomes an article
+	/// An order sheet (key/value lines, blocks of tab-separated entries) becomes an article
 	/// with its client's price group.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J32 and J33: till messages booked into VERKTEMP and GUTSTEMP by AI_POSXChange, directly and
+	/// Till messages booked into VERKTEMP and GUTSTEMP by AI_POSXChange, directly and
 	/// through the IPC server and client (NetTcp on 127.0.0.1: Mono's WCF has no named pipes).
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

@@ -7,7 +7,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J41: percentage coupons issued to customers and redeemed at the till.
+	/// Percentage coupons issued to customers and redeemed at the till.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class ProzNachlassTests : JobDaten

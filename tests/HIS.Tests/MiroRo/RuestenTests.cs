@@ -9,7 +9,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// J43: branch requests picked in the warehouse 001 for branch 002, as a transfer picking order
+	/// Branch requests picked in the warehouse 001 for branch 002, as a transfer picking order
 	/// (AI_UmlRuest) and as the season picking of workstation 5 (AI_SaisonRuest), each up to its
 	/// delivery note printed through the print stand-in.
 	/// </summary>

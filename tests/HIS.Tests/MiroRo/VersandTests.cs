@@ -20,7 +20,7 @@ namespace HIS.Tests.MiroRo
 	public class Arbeitsverzeichnis { }
 
 	/// <summary>
-	/// The mail order (issue 23) on the data set of data/make_data.py, made in temp and made the
+	/// The mail order on the data set of data/make_data.py, made in temp and made the
 	/// working directory, with a shop, a branch, a customer and a sale table added.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

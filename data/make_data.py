@@ -279,7 +279,7 @@ TABLES = {
     "VKPROT": ([("IARTNR", "C", 6, 0), ("MANDANT", "C", 2, 0), ("FILIALE", "C", 3, 0), ("GRUPPE", "C", 2, 0),
                 ("VONDATUM", "C", 8, 0), ("BISDATUM", "C", 8, 0), ("VK", "N", 10, 2), ("WAEHRUNG", "C", 3, 0)], []),
     # the article master, prices, stock, storage places, custom property values,
-    # fixed assortments, packing units, markers and saved filters (010 M3, M4); sizes per position
+    # fixed assortments, packing units, markers and saved filters; sizes per position
     # up to 40 (BGR/VGR/BEGR/GR1..40), fields as the article classes read and write them.
     "ARTIKEL": ([("IARTNR", "C", 6, 0), ("ARTIKEL_NR", "C", 11, 0), ("ART", "N", 2, 0), ("ARTIK_TYP", "C", 1, 0),
                  ("WARGRP", "C", 4, 0), ("EAS_WARGRP", "C", 6, 0), ("FED_KAT", "C", 1, 0), ("FED_ERLEB", "C", 2, 0),

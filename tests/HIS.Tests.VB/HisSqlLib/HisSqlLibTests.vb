@@ -1,4 +1,4 @@
-' HisSqlLib (016) jobs S1-S7 against MariaDB and PostgreSQL (start-servers.sh). The tests change
+' HisSqlLib (016) jobs against MariaDB and PostgreSQL (start-servers.sh). The tests change
 ' the current directory, as the program's netz.ini lookup needs: collection "CurrentDirectory".
 <Collection("CurrentDirectory")>
 Public Class HisSqlLibTests

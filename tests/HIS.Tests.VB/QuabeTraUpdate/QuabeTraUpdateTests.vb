@@ -12,7 +12,7 @@ Public Class QuabeTraUpdateTests
         LoescheOrdner(d)
     End Sub
 
-    ''' <summary>Q1: a field listed in DBUPDATE is added to its table, whose records stay.</summary>
+    ''' <summary>A field listed in DBUPDATE is added to its table, whose records stay.</summary>
     <Fact>
     Public Sub Q1_ergaenzt_ein_fehlendes_Feld_und_behaelt_die_Saetze()
         SchreibeNetzMem(d)
@@ -28,7 +28,7 @@ Public Class QuabeTraUpdateTests
     End Sub
 
     ''' <summary>
-    ''' Q3, Q4 on the README's data set, with the numbered copies UA_B2612 and UA_U26 written as it
+    ''' The update on the README's data set, with the numbered copies UA_B2612 and UA_U26 written as it
     ''' writes its tables (X.dbf, X.DBF a link): /UA_UPDATE adds UA_UMS.EKPREIS (a DBUPDATE row) to
     ''' UA_UMS and to UA_U26, once each, and every spelling shows the new table; /UA_INDEXCHECK builds
     ''' the index of UA_B2612 under its full 8-character name, and a second run builds nothing;
@@ -62,7 +62,7 @@ Public Class QuabeTraUpdateTests
         End Using
     End Sub
 
-    ''' <summary>Q6: /HISGR4 widens a size column listed in DBUPGRXX to 4 places, keeping the sizes.</summary>
+    ''' <summary>/HISGR4 widens a size column listed in DBUPGRXX to 4 places, keeping the sizes.</summary>
     <Fact>
     Public Sub Q6_HISGR4_verbreitert_die_Mengenspalte()
         SchreibeNetzMem(d)

@@ -11,7 +11,7 @@ Public Class SysaZoTests
         LoescheOrdner(d)
     End Sub
 
-    ''' <summary>A1: the table whose estimated size after the update passes 2,000,000,000 bytes is named and counted.</summary>
+    ''' <summary>The table whose estimated size after the update passes 2,000,000,000 bytes is named and counted.</summary>
     <Fact>
     Public Sub A1_findet_die_eine_zu_grosse_Tabelle()
         SchreibeNetzMem(d)
@@ -46,7 +46,7 @@ Public Class SysaZoTests
         End Using
     End Sub
 
-    ''' <summary>A4: without netz.mem in the working directory the start stops with -1 after its message.</summary>
+    ''' <summary>Without netz.mem in the working directory the start stops with -1 after its message.</summary>
     <Fact>
     Public Sub A4_ohne_netz_mem_endet_mit_minus_1()
 

@@ -12,9 +12,9 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HISMaintenance
 {
 	/// <summary>
-	/// 009's maintenance programs on a data folder in temp: M1 the head office's totals rebuilt from
-	/// the branches, M3 a branch renumbered in every table, M4 the customers anonymised from
-	/// Messedaten.txt, M5 the GTIN list as CSV; the start with an unknown program. Runs under Xvfb.
+	/// 009's maintenance programs on a data folder in temp: the head office's totals rebuilt from
+	/// the branches, a branch renumbered in every table, the customers anonymised from
+	/// Messedaten.txt, the GTIN list as CSV; the start with an unknown program. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class SonderprogrammeTests : global::HIS.Tests.MiroRo.JobOrdner

@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisAuswahl
 {
 	/// <summary>
-	/// A1: the customer-selection filter (002's frmFilter) keeps what was chosen in HISAUSWAHL.INI of
+	/// The customer-selection filter (002's frmFilter) keeps what was chosen in HISAUSWAHL.INI of
 	/// the user folder and shows it again when it is opened next; a stored customer that is not in
 	/// KUNDEN is not taken. Runs under Xvfb.
 	/// </summary>

@@ -9,7 +9,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// G10: the back office's settings edited on their screen are written to the INI and read back
+	/// The back office's settings edited on their screen are written to the INI and read back
 	/// from it (a client's own value only after "Übernehmen" for that client). Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

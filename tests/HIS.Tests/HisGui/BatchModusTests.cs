@@ -9,7 +9,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// G8/G9: the batch runner in auto mode (HIS Batch &lt;file&gt;) works the job file's switches on the
+	/// The batch runner in auto mode (HIS Batch &lt;file&gt;) works the job file's switches on the
 	/// till sales imported into VERKFEHL. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

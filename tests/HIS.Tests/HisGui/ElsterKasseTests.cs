@@ -8,7 +8,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// G12: a till's ELSTER data edited on its screen is written to the till's record. Runs under
+	/// A till's ELSTER data edited on its screen is written to the till's record. Runs under
 	/// Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

@@ -8,7 +8,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// G20: the percentage-discount screen keeps its entries in HISGUT.INI of the user folder and
+	/// The percentage-discount screen keeps its entries in HISGUT.INI of the user folder and
 	/// shows them again when it is opened next. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

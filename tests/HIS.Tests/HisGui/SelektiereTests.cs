@@ -7,7 +7,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// H1: the pick list over MiroRo's branches returns the key of the row chosen. Runs under Xvfb.
+	/// The pick list over MiroRo's branches returns the key of the row chosen. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class SelektiereTests : HisGuiOrdner

@@ -8,7 +8,7 @@ using Xunit;
 namespace HIS.Tests.HisGui
 {
 	/// <summary>
-	/// G18: releasing a mobile app's device is gated by system password 4; a wrong password keeps
+	/// Releasing a mobile app's device is gated by system password 4; a wrong password keeps
 	/// the device bound, the right one releases it. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

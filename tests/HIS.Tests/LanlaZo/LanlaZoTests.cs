@@ -22,7 +22,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.LanlaZo
 {
 	/// <summary>
-	/// L1, L2, L5 of the handheld exchange (004): the master data put on the device's folder, a
+	/// The handheld exchange (004): the master data put on the device's folder, a
 	/// stock-take count, the transfers the device leaves in its folder imported, checked and
 	/// booked. Branches 001 and 002, article 000100 (size run 7: 36-39) with 5 pieces of size 2 in
 	/// branch 001; user 1 logged on. Runs under Xvfb.
@@ -229,7 +229,7 @@ namespace HIS.Tests.LanlaZo
 		}
 
 		/// <summary>
-		/// The main form's folder-or-FTP dialog (L4, the button strKnopf): FTP chosen and its access
+		/// The main form's folder-or-FTP dialog (the button strKnopf): FTP chosen and its access
 		/// entered in the FTP settings: anonymous on 127.0.0.1, passive, remote folder /handheld/.
 		/// </summary>
 		private static void WaehleFtp(LanlaZoMainForm form, string strKnopf, int iPort)

@@ -11,7 +11,7 @@ using static HIS.Tests.TestDaten;
 namespace HIS.Tests.MiroRo
 {
 	/// <summary>
-	/// The article jobs of MiroRo (010 M3, M4) on tables in a temp data folder: articles with sizes
+	/// The article jobs of MiroRo on tables in a temp data folder: articles with sizes
 	/// and EAN codes, prices, stock corrections, the article filter and marker lists.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]

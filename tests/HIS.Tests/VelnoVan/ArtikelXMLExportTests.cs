@@ -14,7 +14,7 @@ using static HIS.Tests.VelnoVan.VelnoVanTabellen;
 namespace HIS.Tests.VelnoVan
 {
     /// <summary>
-    /// B1-B4: the article XML exports (HIS, NortaNor, Zenmevel, Cydetec) on the two pumps.
+    /// The article XML exports (HIS, NortaNor, Zenmevel, Cydetec) on the two pumps.
     /// </summary>
     [Collection("Arbeitsverzeichnis")]
     public class ArtikelXMLExportTests : VelnoVanDaten

@@ -37,11 +37,11 @@ namespace WelbeRen
             string strKonstante;
             // The three lists are filled by ImportXML_getFiliallisten. Only the list keyed by the
             // formatted dealer store number is read below.
-            SortedList<string, string> slistHaendlerFilialeNrToOrFirma = new SortedList<string, string>();
             SortedList<string, string> slistOrFirmaToHaendlerFilialeNr = new SortedList<string, string>();
+            SortedList<string, string> slistHaendlerFilialeNrToOrFirma = new SortedList<string, string>();
             SortedList<string, string> slistOrFirmaToICO = new SortedList<string, string>();
 
-            ImportXML_getFiliallisten(strHaendlerFirma, strShopFirma, ref slistHaendlerFilialeNrToOrFirma, ref slistOrFirmaToHaendlerFilialeNr, ref slistOrFirmaToICO);
+            ImportXML_getFiliallisten(strHaendlerFirma, strShopFirma, ref slistOrFirmaToHaendlerFilialeNr, ref slistHaendlerFilialeNrToOrFirma, ref slistOrFirmaToICO);
 
             // Maps a trimmed location number (GLN) to the dealer store number, for import type 8
             // only. If two stores share a GLN, the first one listed wins and later ones are
@@ -246,9 +246,9 @@ namespace WelbeRen
                                             // number. The empty catch below then drops the row
                                             // without a log entry.
                                             strFilialNr = string.Format(m_strFormatStringHaendlerFilialNr, Convert.ToInt32(strFilialNr));
-                                            if (slistOrFirmaToHaendlerFilialeNr.ContainsKey(strFilialNr))
+                                            if (slistHaendlerFilialeNrToOrFirma.ContainsKey(strFilialNr))
                                             {
-                                                strOR_Haendler_Filiale_Nr = slistOrFirmaToHaendlerFilialeNr[strFilialNr];
+                                                strOR_Haendler_Filiale_Nr = slistHaendlerFilialeNrToOrFirma[strFilialNr];
                                             }
                                             else
                                             {

@@ -128,9 +128,7 @@ namespace TorveRo
 
                 response = Execute(request, SPoCC_Endpunkt.globalStock);
                 oResult.iStatusCode = response.StatusCode;
-                // Response.Content of the empty RestResponse returned by Execute may be null,
-                // which makes this ToString throw inside the try. That exception is rethrown as a
-                // WebException.
+                // The empty RestResponse that Execute returns without a token has Content "", not null.
                 oResult.strContent = getGlobalStock_Result_Content(response.Content.ToString());
 
                 if (response.StatusCode == HttpStatusCode.OK)
@@ -1115,7 +1113,7 @@ namespace TorveRo
         /// Sends one request and returns the response. Picks the token for the endpoint, decodes it
         /// into Basic-auth user and password, and checks the per-method execute switches. An empty
         /// token or a switched-off method sends nothing and returns an empty RestResponse: status 0
-        /// and null content.
+        /// and empty content.
         /// </summary>
         private IRestResponse Execute(RestRequest request, SPoCC_Endpunkt EndPunkt)
         {

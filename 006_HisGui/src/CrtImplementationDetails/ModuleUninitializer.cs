@@ -6,7 +6,7 @@ using System.Security.Permissions;
 using System.Runtime.ConstrainedExecution;
 using System.Runtime.CompilerServices;
 
-namespace b
+namespace CrtImplementationDetails
 {
     /// <summary>
     /// Stack of shutdown handlers, run in reverse order of registration when the domain unloads or

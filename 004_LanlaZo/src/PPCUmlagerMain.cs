@@ -501,30 +501,30 @@ namespace LanlaZo
 				// The stored count is set to all children or none before the recursion, because
 				// every child below is forced to the same state.
 				rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value = num;
-				int num2 = 0;
+				int iChildBand = 0;
 				if (0 < rfCell.Row.ChildBands.Count)
 				{
 					do
 					{
-						UltraGridChildBand ultraGridChildBand = rfCell.Row.ChildBands[num2];
+						UltraGridChildBand ultraGridChildBand = rfCell.Row.ChildBands[iChildBand];
 						if (ultraGridChildBand.Rows != null)
 						{
 							Trace.WriteLine(string.Format("Anzahl Kindzeilen {0}", ultraGridChildBand.Rows.Count));
-							int num3 = 0;
+							int iChildRow = 0;
 							if (0 < ultraGridChildBand.Rows.Count)
 							{
 								do
 								{
-									UltraGridRow ultraGridRow = ultraGridChildBand.Rows[num3];
+									UltraGridRow ultraGridRow = ultraGridChildBand.Rows[iChildRow];
 									this.setCheckAuswahl(ultraGridRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl], bCheck);
-									num3++;
+									iChildRow++;
 								}
-								while (num3 < ultraGridChildBand.Rows.Count);
+								while (iChildRow < ultraGridChildBand.Rows.Count);
 							}
 						}
-						num2++;
+						iChildBand++;
 					}
-					while (num2 < rfCell.Row.ChildBands.Count);
+					while (iChildBand < rfCell.Row.ChildBands.Count);
 				}
 			}
 			rfCell.Value = bCheck;
@@ -543,33 +543,32 @@ namespace LanlaZo
 				do
 				{
 					int num = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColAnzAufnahmen].Value;
-					int num2 = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value;
-					int num3;
+					int iParentCheckedOld = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value;
+					int iDelta;
 					if (rfCell.Row.ChildBands == null)
 					{
 						// Leaf delta is +1 or -1 and is derived from lCheckedOld as returned by
 						// setCheckAuswahl: a value of 1 there means the leaf was just unchecked,
 						// so the count drops by one.
-						int num4 = -1;
+						iDelta = -1;
 						if (lCheckedOld != 1)
 						{
-							num4 = -num4;
+							iDelta = -iDelta;
 						}
-						num3 = num4;
 					}
 					else
 					{
 						// For a parent level the delta is its new stored count minus the old one.
 						// Example: a branch holding 5 entries with 2 checked becomes 5 when
 						// checked, giving a delta of +3 for the next level up.
-						num3 = (int)rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value - lCheckedOld;
+						iDelta = (int)rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value - lCheckedOld;
 					}
-					int num5 = num3 + num2;
-					if (num5 == 0)
+					int iParentCheckedNew = iDelta + iParentCheckedOld;
+					if (iParentCheckedNew == 0)
 					{
 						rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl].Value = false;
 					}
-					else if (num5 == num)
+					else if (iParentCheckedNew == num)
 					{
 						rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl].Value = true;
 					}
@@ -577,10 +576,10 @@ namespace LanlaZo
 					{
 						rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl].Value = null;
 					}
-					rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value = num5;
+					rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value = iParentCheckedNew;
 					// The ancestor's previous count becomes lCheckedOld for the next level, so the
 					// following iteration computes that ancestor's own delta from it.
-					lCheckedOld = num2;
+					lCheckedOld = iParentCheckedOld;
 					rfCell = rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl];
 				}
 				while (rfCell.Row.ParentRow != null);

@@ -20,8 +20,7 @@ namespace HisGui
 			}
 			finally
 			{
-				bool flag2 = !flag;
-				if (flag2)
+				if (!flag)
 				{
 					base.Dispose(true);
 				}

@@ -256,8 +256,8 @@ namespace LanlaZo
 		{
 			DialogResult dialogResult = default(DialogResult);
 			int iRet = 0;
-			bool flag = false;
-			string str = null;
+			bool bHisAsp = false;
+			string strOrdner = null;
 			int lWvImport = MiroRo.Misc.AI_Einstellungen.PPC_WvImport;
 			if (lWvImport > 0)
 			{
@@ -273,8 +273,8 @@ namespace LanlaZo
 			}
 			if (lWvImport == 0)
 			{
-				flag = this.istHisAsp();
-				if (!flag)
+				bHisAsp = this.istHisAsp();
+				if (!bHisAsp)
 				{
 					dialogResult = MessageBox.Show(TaldeVik.DBCode.DBGetText(101, 8, 12), this.Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 				}
@@ -288,8 +288,8 @@ namespace LanlaZo
 					Application.DoEvents();
 					// The path is read from the ini entry written under this key by the folder
 					// dialog, and an empty result ends the import silently.
-					str = MiroRo.MiroRoNET.GetIniArbGlobal(PPCUmlagerMain.m_rfStrSectionPPC, PPCUmlagerMain.m_rfStrKey_PPC_DVZ_ImpWV, "");
-					if (str.Length <= 0)
+					strOrdner = MiroRo.MiroRoNET.GetIniArbGlobal(PPCUmlagerMain.m_rfStrSectionPPC, PPCUmlagerMain.m_rfStrKey_PPC_DVZ_ImpWV, "");
+					if (strOrdner.Length <= 0)
 					{
 						return;
 					}
@@ -307,9 +307,9 @@ namespace LanlaZo
 			{
 				iRet = this.m_rfUmlager.importUmlagerdaten(this, lWvImport);
 			}
-			else if (flag)
+			else if (bHisAsp)
 			{
-				iRet = this.m_rfUmlager.importUmlagerdaten(this, str);
+				iRet = this.m_rfUmlager.importUmlagerdaten(this, strOrdner);
 			}
 			else
 			{
@@ -323,7 +323,7 @@ namespace LanlaZo
 			{
 				if (lWvImport == 0)
 				{
-					if (flag)
+					if (bHisAsp)
 					{
 						MessageBox.Show(TaldeVik.DBCode.DBGetText(101, 8, 14));
 					}
@@ -489,18 +489,18 @@ namespace LanlaZo
 				// These casts to int assume the hidden count columns always hold integers; a null
 				// or non-int value throws here.
 				returnValue = (int)rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value;
-				int num;
+				int iCheckedNew;
 				if (bCheck)
 				{
-					num = (int)rfCell.Row.Cells[this.m_rfUmlager.m_rfColAnzAufnahmen].Value;
+					iCheckedNew = (int)rfCell.Row.Cells[this.m_rfUmlager.m_rfColAnzAufnahmen].Value;
 				}
 				else
 				{
-					num = 0;
+					iCheckedNew = 0;
 				}
 				// The stored count is set to all children or none before the recursion, because
 				// every child below is forced to the same state.
-				rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value = num;
+				rfCell.Row.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value = iCheckedNew;
 				int iChildBand = 0;
 				if (0 < rfCell.Row.ChildBands.Count)
 				{
@@ -542,7 +542,7 @@ namespace LanlaZo
 			{
 				do
 				{
-					int num = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColAnzAufnahmen].Value;
+					int iParentAnzAufnahmen = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColAnzAufnahmen].Value;
 					int iParentCheckedOld = (int)rfCell.Row.ParentRow.Cells[this.m_rfUmlager.m_rfColCheckedAufnahmen].Value;
 					int iDelta;
 					if (rfCell.Row.ChildBands == null)
@@ -568,7 +568,7 @@ namespace LanlaZo
 					{
 						rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl].Value = false;
 					}
-					else if (iParentCheckedNew == num)
+					else if (iParentCheckedNew == iParentAnzAufnahmen)
 					{
 						rfCell.Row.ParentRow.Cells[Umlagern.PPCUmlager.s_rfColAuswahl].Value = true;
 					}
@@ -684,16 +684,16 @@ namespace LanlaZo
 		/// </summary>
 		private void OnSelAll([MarshalAs(UnmanagedType.U1)] bool bAlle)
 		{
-			int num = 0;
+			int iRow = 0;
 			if (0 < this.m_DataGrid.Rows.Count)
 			{
 				do
 				{
-					UltraGridCell cell = this.m_DataGrid.Rows[num].Cells[Umlagern.PPCUmlager.s_rfColAuswahl];
+					UltraGridCell cell = this.m_DataGrid.Rows[iRow].Cells[Umlagern.PPCUmlager.s_rfColAuswahl];
 					this.setCheckAuswahl(cell, bAlle);
-					num++;
+					iRow++;
 				}
-				while (num < this.m_DataGrid.Rows.Count);
+				while (iRow < this.m_DataGrid.Rows.Count);
 			}
 		}
 

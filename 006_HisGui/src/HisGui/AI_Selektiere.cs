@@ -8,19 +8,19 @@ namespace HisGui
 	{
 		public AI_Selektiere()
 		{
-			// If init throws, flag stays false and the finally block passes the half-built object
+			// If init throws, bInitOk stays false and the finally block passes the half-built object
 			// to base.Dispose(true) before the exception leaves the constructor. The caller never
-			// receives an instance, yet the base part is still released. Setting flag must stay
+			// receives an instance, yet the base part is still released. Setting bInitOk must stay
 			// the last statement in the try block, or a late failure would skip that cleanup.
-			bool flag = false;
+			bool bInitOk = false;
 			try
 			{
 				init();
-				flag = true;
+				bInitOk = true;
 			}
 			finally
 			{
-				if (!flag)
+				if (!bInitOk)
 				{
 					base.Dispose(true);
 				}
@@ -38,8 +38,7 @@ namespace HisGui
 			// Standard dispose pattern: true comes from an explicit Dispose call, false from the
 			// finalizer path. The base is always called with the matching value, so neither branch
 			// may call the other's base form.
-			bool flag = bDispose;
-			if (flag)
+			if (bDispose)
 			{
 				try
 				{

@@ -514,7 +514,7 @@ namespace HisGui.ArtikelAttributeImport
             {
                 string id = AI_ArtikelAttributeImport.getCustPropAttributID(kvp.Key);
                 string text = AI_ArtikelAttributeImport.getCustPropAttributTEXT(kvp.Key);
-                string text2 = AI_ArtikelAttributeImport.getCustPropAttributTEXT2(kvp.Key);
+                string strAttributTEXT2 = AI_ArtikelAttributeImport.getCustPropAttributTEXT2(kvp.Key);
                 // The value is how many fields of one customer-attribute group are assigned. One
                 // field is accepted. With two, the pair is queued for the ID/TEXT check below.
                 // With all three, each of the three columns gets a message naming the other two.
@@ -525,25 +525,25 @@ namespace HisGui.ArtikelAttributeImport
                         {
                             strPrueffelder.Add(id,text);
                         }
-                        else if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(text2))
+                        else if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
-                            strPrueffelder.Add(id, text2);
+                            strPrueffelder.Add(id, strAttributTEXT2);
                         }
-                        else if (slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(text2))
+                        else if (slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
-                            strPrueffelder.Add(text, text2);
+                            strPrueffelder.Add(text, strAttributTEXT2);
                         }
                         break;
                     case 3:
-                        if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(text2))
+                        if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
                             slistSpalteFehler.Add(slistAttributSpalte[id], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
                                 slistAttributSpalte[text], m_slistArtikelAttributeInfo[text],
-                                slistAttributSpalte[text2], m_slistArtikelAttributeInfo[text2]));
+                                slistAttributSpalte[strAttributTEXT2], m_slistArtikelAttributeInfo[strAttributTEXT2]));
                             slistSpalteFehler.Add(slistAttributSpalte[text], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
                                 slistAttributSpalte[id], m_slistArtikelAttributeInfo[id],
-                                slistAttributSpalte[text2], m_slistArtikelAttributeInfo[text2]));
-                            slistSpalteFehler.Add(slistAttributSpalte[text2], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
+                                slistAttributSpalte[strAttributTEXT2], m_slistArtikelAttributeInfo[strAttributTEXT2]));
+                            slistSpalteFehler.Add(slistAttributSpalte[strAttributTEXT2], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
                                 slistAttributSpalte[id], m_slistArtikelAttributeInfo[id],
                                 slistAttributSpalte[text], m_slistArtikelAttributeInfo[text]));
                         }

@@ -144,42 +144,42 @@ namespace HisGui.ELSTER
                     MiroRo.Kasse.Misc.getUebertragungsArtText(oKasse.getUebertragungsArt().Trim(), oKasse.getSonstigeKasseArt(), true)
                 });
                 this.txtKasseStammdaten.Text = text.TrimEnd(new char[0]);
-                string text2 = "";
-                text2 += (oKasse.getAbfragestation() ? "Abfrage-Station (KEINE Verbuchung)\r\n" : "");
-                text2 += ((oKasse.getAbfragestationFootFit() == "1") ? "Abfragestation (FootFit-Modus) \r\n" : "");
+                string strKasseOptionen = "";
+                strKasseOptionen += (oKasse.getAbfragestation() ? "Abfrage-Station (KEINE Verbuchung)\r\n" : "");
+                strKasseOptionen += ((oKasse.getAbfragestationFootFit() == "1") ? "Abfragestation (FootFit-Modus) \r\n" : "");
                 if (oKasse.getInaktiv())
                 {
-                    text2 += "Inaktiv";
+                    strKasseOptionen += "Inaktiv";
                     int inaktivGrund = oKasse.getInaktivGrund();
                     if (inaktivGrund != 1)
                     {
                         if (inaktivGrund == 2)
                         {
-                            text2 += " (nicht mehr nicht genutzt)";
+                            strKasseOptionen += " (nicht mehr nicht genutzt)";
                         }
                     }
                     else
                     {
-                        text2 += " (noch nicht genutzt)";
+                        strKasseOptionen += " (noch nicht genutzt)";
                     }
-                    text2 += "\r\n";
+                    strKasseOptionen += "\r\n";
                 }
-                this.txtKasseOptionen.Text = text2.TrimEnd(new char[0]);
-                string text3 = "";
+                this.txtKasseOptionen.Text = strKasseOptionen.TrimEnd();
+                string strSonstInfo = "";
                 // The field is filled only when the call returns true. Otherwise it stays at the
                 // empty string set above, and the date-proposal list leaves out entry "A".
                 if (MiroRo.Kasse.Misc.getLetzterAbschlussDatumISO(this.m_strKasseNr, out this.m_strLetzterAbschlussDatumISO, this.m_strFilialeNr))
                 {
-                    text3 = text3 + "Datum letzter Abschluß: " + MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(this.m_strLetzterAbschlussDatumISO) + "\r\n";
+                    strSonstInfo = strSonstInfo + "Datum letzter Abschluß: " + MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(this.m_strLetzterAbschlussDatumISO) + "\r\n";
                 }
                 // Year 1 is DateTime.MinValue, which stands for "never transferred". The ISO form
                 // yyyyMMdd is kept for the date-proposal list.
                 if (oKasse.getLetzteUebertragungDatum().Year > 1)
                 {
                     this.m_strLetzteUebertragungDatumISO = oKasse.getLetzteUebertragungDatum().ToString("yyyyMMdd");
-                    text3 = text3 + "Datum letzte \u00DCbertrag.: " + oKasse.getLetzteUebertragungDatum().ToString("dd.MM.yyyy") + "\r\n";
+                    strSonstInfo = strSonstInfo + "Datum letzte \u00DCbertrag.: " + oKasse.getLetzteUebertragungDatum().ToString("dd.MM.yyyy") + "\r\n";
                 }
-                this.txtSonstInfo.Text = text3.TrimEnd(new char[0]);
+                this.txtSonstInfo.Text = strSonstInfo.TrimEnd();
                 this.txtAnschaffungDatum.Text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(oKasse.getAnschaffungDatumISO().Trim());
                 this.txtInbetriebnahmeDatum.Text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(oKasse.getInbetriebnahmeDatumISO().Trim());
                 this.txtAusserbetriebnahmeDatum.Text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(oKasse.getAusserbetriebnahmeDatumISO().Trim());
@@ -502,8 +502,8 @@ namespace HisGui.ELSTER
             // comparison applies only if the other field is filled.
             if (this.txtAusserbetriebnahmeDatum.Text.Trim() != string.Empty)
             {
-                string text2 = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAusserbetriebnahmeDatum.Text.Trim());
-                if (this.txtAnschaffungDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAnschaffungDatum.Text.Trim()), text2) > 0)
+                string strAusserbetriebnahmeDatumISO = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAusserbetriebnahmeDatum.Text.Trim());
+                if (this.txtAnschaffungDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAnschaffungDatum.Text.Trim()), strAusserbetriebnahmeDatumISO) > 0)
                 {
                     MessageBox.Show(string.Concat(new string[]
                     {
@@ -518,7 +518,7 @@ namespace HisGui.ELSTER
                     this.txtAusserbetriebnahmeDatum.Focus();
                     return false;
                 }
-                if (this.txtInbetriebnahmeDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtInbetriebnahmeDatum.Text.Trim()), text2) > 0)
+                if (this.txtInbetriebnahmeDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtInbetriebnahmeDatum.Text.Trim()), strAusserbetriebnahmeDatumISO) > 0)
                 {
                     MessageBox.Show(string.Concat(new string[]
                     {
@@ -533,7 +533,7 @@ namespace HisGui.ELSTER
                     this.txtAusserbetriebnahmeDatum.Focus();
                     return false;
                 }
-                if (this.txtEinlagerungDatumVon.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtEinlagerungDatumVon.Text.Trim()), text2) > 0)
+                if (this.txtEinlagerungDatumVon.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtEinlagerungDatumVon.Text.Trim()), strAusserbetriebnahmeDatumISO) > 0)
                 {
                     MessageBox.Show(string.Concat(new string[]
                     {

@@ -68,17 +68,17 @@ namespace HisGui.Lagerverwaltung
 				}
 				// Width ratio used for font scaling, e.g. 1280 / 290 gives about 4.4, which is
 				// capped at 3.0; below 1.2 fonts stay unchanged.
-				double num2 = (double)width / (double)base.Size.Width;
+				double dFaktor = (double)width / base.Size.Width;
 				base.StartPosition = FormStartPosition.Manual;
 				// A positive Offset moves the form down and shrinks its height by the same amount,
 				// so it still ends at the bottom of the working area.
 				base.Location = new Point(0, (iniArbApp2 > 0) ? iniArbApp2 : 0);
 				base.Size = new Size(width, num);
-				if (num2 >= 1.2)
+				if (dFaktor >= 1.2)
 				{
 					foreach (Control control in base.Controls)
 					{
-						base.resizeFonts(control, (num2 > 3.0) ? 3.0 : num2, true);
+						base.resizeFonts(control, (dFaktor > 3.0) ? 3.0 : dFaktor, true);
 					}
 				}
 			}

@@ -512,8 +512,8 @@ namespace HisGui.ArtikelAttributeImport
             SortedList<string, string> strPrueffelder = new SortedList<string,string>();
             foreach (var kvp in slistCustPropGruppeProps)
             {
-                string id = AI_ArtikelAttributeImport.getCustPropAttributID(kvp.Key);
-                string text = AI_ArtikelAttributeImport.getCustPropAttributTEXT(kvp.Key);
+                string strAttributID = AI_ArtikelAttributeImport.getCustPropAttributID(kvp.Key);
+                string strAttributTEXT = AI_ArtikelAttributeImport.getCustPropAttributTEXT(kvp.Key);
                 string strAttributTEXT2 = AI_ArtikelAttributeImport.getCustPropAttributTEXT2(kvp.Key);
                 // The value is how many fields of one customer-attribute group are assigned. One
                 // field is accepted. With two, the pair is queued for the ID/TEXT check below.
@@ -521,31 +521,31 @@ namespace HisGui.ArtikelAttributeImport
                 switch (kvp.Value)
                 {
                     case 2:
-                        if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(text))
+                        if (slistAttributSpalte.ContainsKey(strAttributID) && slistAttributSpalte.ContainsKey(strAttributTEXT))
                         {
-                            strPrueffelder.Add(id,text);
+                            strPrueffelder.Add(strAttributID,strAttributTEXT);
                         }
-                        else if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
+                        else if (slistAttributSpalte.ContainsKey(strAttributID) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
-                            strPrueffelder.Add(id, strAttributTEXT2);
+                            strPrueffelder.Add(strAttributID, strAttributTEXT2);
                         }
-                        else if (slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
+                        else if (slistAttributSpalte.ContainsKey(strAttributTEXT) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
-                            strPrueffelder.Add(text, strAttributTEXT2);
+                            strPrueffelder.Add(strAttributTEXT, strAttributTEXT2);
                         }
                         break;
                     case 3:
-                        if (slistAttributSpalte.ContainsKey(id) && slistAttributSpalte.ContainsKey(text) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
+                        if (slistAttributSpalte.ContainsKey(strAttributID) && slistAttributSpalte.ContainsKey(strAttributTEXT) && slistAttributSpalte.ContainsKey(strAttributTEXT2))
                         {
-                            slistSpalteFehler.Add(slistAttributSpalte[id], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
-                                slistAttributSpalte[text], m_slistArtikelAttributeInfo[text],
+                            slistSpalteFehler.Add(slistAttributSpalte[strAttributID], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
+                                slistAttributSpalte[strAttributTEXT], m_slistArtikelAttributeInfo[strAttributTEXT],
                                 slistAttributSpalte[strAttributTEXT2], m_slistArtikelAttributeInfo[strAttributTEXT2]));
-                            slistSpalteFehler.Add(slistAttributSpalte[text], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
-                                slistAttributSpalte[id], m_slistArtikelAttributeInfo[id],
+                            slistSpalteFehler.Add(slistAttributSpalte[strAttributTEXT], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
+                                slistAttributSpalte[strAttributID], m_slistArtikelAttributeInfo[strAttributID],
                                 slistAttributSpalte[strAttributTEXT2], m_slistArtikelAttributeInfo[strAttributTEXT2]));
                             slistSpalteFehler.Add(slistAttributSpalte[strAttributTEXT2], string.Format("Konflikt mit Spalten {0} \"{1}\" und {2} \"{3}\"",
-                                slistAttributSpalte[id], m_slistArtikelAttributeInfo[id],
-                                slistAttributSpalte[text], m_slistArtikelAttributeInfo[text]));
+                                slistAttributSpalte[strAttributID], m_slistArtikelAttributeInfo[strAttributID],
+                                slistAttributSpalte[strAttributTEXT], m_slistArtikelAttributeInfo[strAttributTEXT]));
                         }
                         break;
                     default:

@@ -77,11 +77,11 @@ namespace HisGui.ELSTER
                 this.txtELSTERDaten.SelectionLength = 0;
             }
             
-            string text = "Datum im Format TT.MM.JJJJ, z.B. 03.05.2025";
-            this.ttDatum.SetToolTip(this.lblLabelAnschaffungDatum, text);
-            this.ttDatum.SetToolTip(this.lblLabelInbetriebnahmeDatum, text);
-            this.ttDatum.SetToolTip(this.lblLabelAusserbetriebnahmeDatum, text);
-            this.ttDatum.SetToolTip(this.lblLabelEinlagerungDatumVon, text);
+            string strTooltipDatum = "Datum im Format TT.MM.JJJJ, z.B. 03.05.2025";
+            this.ttDatum.SetToolTip(this.lblLabelAnschaffungDatum, strTooltipDatum);
+            this.ttDatum.SetToolTip(this.lblLabelInbetriebnahmeDatum, strTooltipDatum);
+            this.ttDatum.SetToolTip(this.lblLabelAusserbetriebnahmeDatum, strTooltipDatum);
+            this.ttDatum.SetToolTip(this.lblLabelEinlagerungDatumVon, strTooltipDatum);
             this.ttDatum.SetToolTip(this.lblLabelHardwareHerstellerModellManuell, "Kombination aus Hersteller/Marke und Modell des PCs, z.B. \"Dell Inspiron 1720\".");
 
             // Set only after every field has been filled. Until then txtTextBox_TextChanged
@@ -115,35 +115,35 @@ namespace HisGui.ELSTER
                 // Appends to the designer caption. This happens once per instance, because every
                 // till is shown in a new form.
                 this.Text += " " + this.m_strKasseNr;
-                string text = "";
+                string strKasseStammdaten = "";
                 string strKasseName = ((oKasse.getName().Trim() != string.Empty) ? oKasse.getName().Trim() : ("Kasse " + this.m_strKasseNr));
-                text = text + "Kasse: " + oKasse.getNummer().Trim() + " " + strKasseName + "\r\n";
+                strKasseStammdaten = strKasseStammdaten + "Kasse: " + oKasse.getNummer().Trim() + " " + strKasseName + "\r\n";
                 this.m_strFilialeNr = oKasse.getFiliale().Trim();
-                text = text + "Filiale: " + this.m_strFilialeNr;
+                strKasseStammdaten = strKasseStammdaten + "Filiale: " + this.m_strFilialeNr;
                 using (MiroRo.Basisdaten.AI_Filiale oFiliale = MiroRo.Basisdaten.AI_Filiale.getObject(this.m_strFilialeNr, true))
                 {
                     // If the branch is not valid, m_strFirmaNr stays empty. leseDaten_Firma is
                     // then called with an empty company number.
                     if (oFiliale.istGueltig())
                     {
-                        text = text + " " + oFiliale.getName1().Trim();
+                        strKasseStammdaten = strKasseStammdaten + " " + oFiliale.getName1().Trim();
                         this.m_strFirmaNr = oFiliale.getFirma().Trim();
                     }
                 }
-                text += "\r\n";
+                strKasseStammdaten += "\r\n";
                 this.m_strAISerienNrKasse = oKasse.getAISerienNrKasse().Trim();
-                text = text + "Seriennummer: " + this.m_strAISerienNrKasse + "\r\n";
+                strKasseStammdaten = strKasseStammdaten + "Seriennummer: " + this.m_strAISerienNrKasse + "\r\n";
                 if (this.m_strAISerienNrKasse != string.Empty)
                 {
                     this.Text = this.Text + " (" + this.m_strAISerienNrKasse + ")";
                 }
-                text = string.Concat(new string[]
+                strKasseStammdaten = string.Concat(new string[]
                 {
-                    text,
+                    strKasseStammdaten,
                     "\u00DCbertragungsArt: ",
                     MiroRo.Kasse.Misc.getUebertragungsArtText(oKasse.getUebertragungsArt().Trim(), oKasse.getSonstigeKasseArt(), true)
                 });
-                this.txtKasseStammdaten.Text = text.TrimEnd(new char[0]);
+                this.txtKasseStammdaten.Text = strKasseStammdaten.TrimEnd();
                 string strKasseOptionen = "";
                 strKasseOptionen += (oKasse.getAbfragestation() ? "Abfrage-Station (KEINE Verbuchung)\r\n" : "");
                 strKasseOptionen += ((oKasse.getAbfragestationFootFit() == "1") ? "Abfragestation (FootFit-Modus) \r\n" : "");

@@ -18,7 +18,7 @@ namespace WelbeRen
       int iLeer = 0;
       int iGG = 0;
       int iGGHalbe = 0;
-      string str = "";
+      string strGroesse = "";
       bool bHalbeGG = false;
       bool bHalbeNorm = false;
       // Grids with half sizes may be a fallback only for import types 1, 3 and 4.
@@ -27,8 +27,8 @@ namespace WelbeRen
       StringEnumerator enumerator = colstrGrNorm.GetEnumerator();
       while (enumerator.MoveNext())
       {
-        str = enumerator.Current;
-        if (str.Length == 0)
+        strGroesse = enumerator.Current;
+        if (strGroesse.Length == 0)
         {
           iLeer++;
         }
@@ -41,19 +41,19 @@ namespace WelbeRen
       enumerator.Reset();
       while (enumerator.MoveNext())
       {
-        str = enumerator.Current;
-        str = str.Trim().ToUpper();
+        strGroesse = enumerator.Current;
+        strGroesse = strGroesse.Trim().ToUpper();
         // A three-character value like "045" with "0" second and "5" last is the normalised form
         // of a half size.
-        if (str.Trim().Length == 3 && str.Substring(1, 1) == "0" && str.Trim().Substring(str.Trim().Length - 1) == "5")
+        if (strGroesse.Trim().Length == 3 && strGroesse.Substring(1, 1) == "0" && strGroesse.Trim().Substring(strGroesse.Trim().Length - 1) == "5")
         {
           bHalbeNorm = true;
           break;
         }
-        if (str.Trim().Length >= 2)
+        if (strGroesse.Trim().Length >= 2)
         {
           // The position must be > 0, so a half marker counts only after at least one digit.
-          if (str.LastIndexOf(",5") > 0 || str.LastIndexOf(".5") > 0 || str.LastIndexOf("½") > 0)
+          if (strGroesse.LastIndexOf(",5") > 0 || strGroesse.LastIndexOf(".5") > 0 || strGroesse.LastIndexOf("½") > 0)
           {
             bHalbeNorm = true;
             break;
@@ -106,16 +106,16 @@ namespace WelbeRen
             }
             for (int iGr = 1; iGr <= this.m_iMaxGroesse; iGr++)
             {
-              str = aGroessen[iIndex].getGroesse(iGr);
-              str = str.Trim().ToUpper();
-              if (str.Trim().Length == 3 && str.Substring(1, 1) == "0" && str.Trim().Substring(str.Trim().Length - 1) == "5")
+              strGroesse = aGroessen[iIndex].getGroesse(iGr);
+              strGroesse = strGroesse.Trim().ToUpper();
+              if (strGroesse.Trim().Length == 3 && strGroesse.Substring(1, 1) == "0" && strGroesse.Trim().Substring(strGroesse.Trim().Length - 1) == "5")
               {
                 bHalbeGG = true;
                 break;
               }
-              if (str.Trim().Length >= 2)
+              if (strGroesse.Trim().Length >= 2)
               {
-                if (str.LastIndexOf(",5") > 0 || str.LastIndexOf(".5") > 0 || str.LastIndexOf("½") > 0)
+                if (strGroesse.LastIndexOf(",5") > 0 || strGroesse.LastIndexOf(".5") > 0 || strGroesse.LastIndexOf("½") > 0)
                 {
                   bHalbeGG = true;
                   break;
@@ -126,11 +126,11 @@ namespace WelbeRen
             enumerator.Reset();
             while (enumerator.MoveNext())
             {
-              str = enumerator.Current;
-              str = str.Trim().ToUpper();
+              strGroesse = enumerator.Current;
+              strGroesse = strGroesse.Trim().ToUpper();
               for (int iGr = 1; iGr <= this.m_iMaxGroesse; iGr++)
               {
-                if (aGroessen[iIndex].getGroesse(iGr).Trim().ToUpper() == str && str.Length != 0)
+                if (aGroessen[iIndex].getGroesse(iGr).Trim().ToUpper() == strGroesse && strGroesse.Length != 0)
                 {
                   iTreffer++;
                   break;
@@ -145,12 +145,12 @@ namespace WelbeRen
               enumerator.Reset();
               while (enumerator.MoveNext())
               {
-                str = enumerator.Current;
-                str = str.Trim().ToUpper();
-                this.MakeNorm(ref str);
+                strGroesse = enumerator.Current;
+                strGroesse = strGroesse.Trim().ToUpper();
+                this.MakeNorm(ref strGroesse);
                 for (int iGr = 1; iGr <= this.m_iMaxGroesse; iGr++)
                 {
-                  if (aGroessen[iIndex].getGroesseNorm(iGr).Trim().ToUpper() == str && str.Length != 0)
+                  if (aGroessen[iIndex].getGroesseNorm(iGr).Trim().ToUpper() == strGroesse && strGroesse.Length != 0)
                   {
                     iTreffer++;
                     break;
@@ -238,13 +238,13 @@ namespace WelbeRen
     /// </summary>
     public bool MakeNorm(ref string strGroesse)
     {
-      int num;
-      bool flag = false;
-      strGroesse = strGroesse.TrimStart(new char[0]);
-      strGroesse = strGroesse.TrimEnd(new char[0]);
+      int iPos;
+      bool bNumerisch = false;
+      strGroesse = strGroesse.TrimStart();
+      strGroesse = strGroesse.TrimEnd();
       if (strGroesse.Length == 0)
       {
-        return flag;
+        return bNumerisch;
       }
       if (strGroesse.ToLower() == "ohne größe")
       {
@@ -253,21 +253,21 @@ namespace WelbeRen
       }
 
       char[] strArray = "0123456789,.-+½".ToCharArray();
-      flag = true;
-      num = 0;
-      while (num < strGroesse.Length)
+      bNumerisch = true;
+      iPos = 0;
+      while (iPos < strGroesse.Length)
       {
-        if (strGroesse.Substring(num).IndexOfAny(strArray) >= 0)
+        if (strGroesse.Substring(iPos).IndexOfAny(strArray) >= 0)
         {
-          num++;
+          iPos++;
         }
         else
         {
-          flag = false;
+          bNumerisch = false;
           break;
         }
       }
-      if (flag)
+      if (bNumerisch)
       {
         int length = strGroesse.Length;
         if (length == 1)
@@ -289,19 +289,19 @@ namespace WelbeRen
             // For "42½", the two digits are kept and the half becomes "5", giving "425".
             if (strGroesse.Substring(strGroesse.Length - 1, 1) == "½")
             {
-              string str = strGroesse.Substring(0, 2);
-              strGroesse = (str + "5");
+              string strGanzzahl = strGroesse.Substring(0, 2);
+              strGroesse = (strGanzzahl + "5");
             }
             // For "4½x", the result is "0" + digit + "50", e.g. "4½0" -> "0450".
             if (strGroesse.Substring(1, 1) == "½")
             {
-              string str1 = strGroesse.Substring(0, 1);
-              strGroesse = ("0" + str1 + "50");
+              string strGanzzahl = strGroesse.Substring(0, 1);
+              strGroesse = ("0" + strGanzzahl + "50");
             }
             if (strGroesse.Substring(1, 2) == ".5" || strGroesse.Substring(1, 2) == ",5")
             {
-              string str2 = strGroesse.Substring(0, 1);
-              strGroesse = ("0" + str2 + "5");
+              string strGanzzahl = strGroesse.Substring(0, 1);
+              strGroesse = ("0" + strGanzzahl + "5");
             }
           }
           else if (length == 4)
@@ -310,39 +310,39 @@ namespace WelbeRen
             // "5".
             if (strGroesse.Substring(1, 1) == "½")
             {
-              string str3 = strGroesse.Substring(0, 1);
-              string str4 = strGroesse.Substring(2, 1);
-              strGroesse = ("0" + str3 + "5" + str4);
+              string strGanzzahl = strGroesse.Substring(0, 1);
+              string strNachHalb = strGroesse.Substring(2, 1);
+              strGroesse = ("0" + strGanzzahl + "5" + strNachHalb);
             }
             if (strGroesse.Substring(2, 1) == "½")
             {
-              string str5 = strGroesse.Substring(0, 2);
-              string str6 = strGroesse.Substring(3, 1);
-              strGroesse = (str5 + "5" + str6);
+              string strGanzzahl = strGroesse.Substring(0, 2);
+              string strNachHalb = strGroesse.Substring(3, 1);
+              strGroesse = (strGanzzahl + "5" + strNachHalb);
             }
             if (strGroesse.Substring(2, 2) == ".5")
             {
-              string str7 = strGroesse.Substring(0, 2);
-              strGroesse = (str7 + "5");
+              string strGanzzahl = strGroesse.Substring(0, 2);
+              strGroesse = (strGanzzahl + "5");
             }
             else if (strGroesse.Substring(2, 2) == ",5")
             {
-              string str8 = strGroesse.Substring(0, 2);
-              strGroesse = (str8 + "5");
+              string strGanzzahl = strGroesse.Substring(0, 2);
+              strGroesse = (strGanzzahl + "5");
             }
           }
         }
         else if (strGroesse.Substring(1, 1) == "½")
         {
-          string str9 = strGroesse.Substring(0, 1);
-          strGroesse = ("0" + str9 + "5");
+          string strGanzzahl = strGroesse.Substring(0, 1);
+          strGroesse = ("0" + strGanzzahl + "5");
         }
         else
         {
           strGroesse = (strGroesse + "0");
         }
       }
-      return flag;
+      return bNumerisch;
     }
     public string MakeSpezialGr(string strGroesse)
     {

@@ -211,8 +211,8 @@ namespace HisGui.ELSTER
         {
             MiroRo.ELSTER.Aufzeichnung146aAufzeichnung146aAngabenAufzeichnungssystem oAufzeichnungssystem = null;
             MiroRo.ELSTER.Aufzeichnung146aAufzeichnung146aAngabenAufzeichnungssystem oAufzeichnungssystem2 = null;
-            string text = "";
-            string infoTextELSTERDatenAS = MiroRo.ELSTER.Misc.getInfoTextELSTERDatenAS(oKasse, out oAufzeichnungssystem, out oAufzeichnungssystem2, out this.m_bMeldungJN, out text);
+            string strGruendeFehlerText = "";
+            string infoTextELSTERDatenAS = MiroRo.ELSTER.Misc.getInfoTextELSTERDatenAS(oKasse, out oAufzeichnungssystem, out oAufzeichnungssystem2, out this.m_bMeldungJN, out strGruendeFehlerText);
             this.txtELSTERDaten.Text = infoTextELSTERDatenAS.TrimEnd(new char[0]);
             // The same out text means two things. When no report is due it holds the reasons. When
             // a report is due it holds the errors. The colour tells the user which one they are
@@ -220,9 +220,9 @@ namespace HisGui.ELSTER
             if (!this.m_bMeldungJN)
             {
                 this.txtMeldungN_GruendeText_MeldungJ_FehlerText.BackColor = MiroRo.ELSTER.Misc.s_Farbe_MeldungN;
-                this.txtMeldungN_GruendeText_MeldungJ_FehlerText.Text = text.TrimEnd(new char[0]);
+                this.txtMeldungN_GruendeText_MeldungJ_FehlerText.Text = strGruendeFehlerText.TrimEnd();
                 this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.BackColor = MiroRo.ELSTER.Misc.s_Farbe_MeldungN;
-                this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.Text = text.TrimEnd(new char[0]);
+                this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.Text = strGruendeFehlerText.TrimEnd();
             }
             else
             {
@@ -239,22 +239,22 @@ namespace HisGui.ELSTER
                 this.txtDatenTSE.Text = oAufzeichnungssystem.getInfoTextTSE().TrimEnd(new char[0]);
                 if (this.m_bMeldungJN)
                 {
-                    this.m_bMeldungJ_Fehler = (text != string.Empty);
+                    this.m_bMeldungJ_Fehler = (strGruendeFehlerText != string.Empty);
                     if (this.m_bMeldungJ_Fehler)
                     {
                         this.txtMeldungN_GruendeText_MeldungJ_FehlerText.BackColor = MiroRo.ELSTER.Misc.s_Farbe_MeldungJ_Fehler;
-                        this.txtMeldungN_GruendeText_MeldungJ_FehlerText.Text = text;
+                        this.txtMeldungN_GruendeText_MeldungJ_FehlerText.Text = strGruendeFehlerText;
                         this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.BackColor = MiroRo.ELSTER.Misc.s_Farbe_MeldungJ_Fehler;
-                        this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.Text = text;
+                        this.txtMeldungN_GruendeText_MeldungJ_FehlerText2.Text = strGruendeFehlerText;
                     }
                 }
                 this.lblHardwareHerstellerSysteminfo.Text = oAufzeichnungssystem.HIS_HardwareHerstellerSysteminfo;
-                // flag becomes false as soon as any of the three system-info values is missing or
-                // rejected. That is what forces the manual model field to be shown.
-                bool flag = true;
+                // bSysteminfoOK becomes false as soon as any of the three system-info values is
+                // missing or rejected. That is what forces the manual model field to be shown.
+                bool bSysteminfoOK = true;
                 if (!MiroRo.Kasse.Misc.HardwareInfoOK(this.lblHardwareHerstellerSysteminfo.Text))
                 {
-                    flag = false;
+                    bSysteminfoOK = false;
                     // Missing hardware data is marked pink only when a report is due. Otherwise it
                     // is shown without warning.
                     this.lblHardwareHerstellerSysteminfo.BackColor = (this.m_bMeldungJN ? Color.LightPink : Color.Transparent);
@@ -266,7 +266,7 @@ namespace HisGui.ELSTER
                 this.lblHardwareModellSysteminfo.Text = oAufzeichnungssystem.HIS_HardwareModellSysteminfo;
                 if (!MiroRo.Kasse.Misc.HardwareInfoOK(this.lblHardwareModellSysteminfo.Text))
                 {
-                    flag = false;
+                    bSysteminfoOK = false;
                     this.lblHardwareModellSysteminfo.BackColor = (this.m_bMeldungJN ? Color.LightPink : Color.Transparent);
                 }
                 else
@@ -276,7 +276,7 @@ namespace HisGui.ELSTER
                 this.lblHardwareHerstellerModellSysteminfo.Text = MiroRo.Kasse.Misc.getHardwareHerstellerModell4Export(this.lblHardwareHerstellerSysteminfo.Text, this.lblHardwareModellSysteminfo.Text, "");
                 if (this.lblHardwareHerstellerModellSysteminfo.Text == string.Empty)
                 {
-                    flag = false;
+                    bSysteminfoOK = false;
                     this.lblHardwareHerstellerModellSysteminfo.BackColor = (this.m_bMeldungJN ? Color.LightPink : Color.Transparent);
                 }
                 else
@@ -286,7 +286,7 @@ namespace HisGui.ELSTER
                 this.txtHardwareHerstellerModellManuell.Text = oKasse.getHardwareHerstellerModellManuell().Trim();
                 // The manual field stays visible if it already holds text, even when the system
                 // info is complete. This way an existing entry can still be seen and removed.
-                this.txtHardwareHerstellerModellManuell.Visible = (!flag || this.txtHardwareHerstellerModellManuell.Text != string.Empty);
+                this.txtHardwareHerstellerModellManuell.Visible = (!bSysteminfoOK || this.txtHardwareHerstellerModellManuell.Text != string.Empty);
                 this.setLabelHardwareHerstellerModellELSTER();
                 if (!this.txtHardwareHerstellerModellManuell.Visible)
                 {
@@ -466,8 +466,8 @@ namespace HisGui.ELSTER
                 // ISO dates (yyyyMMdd) compare correctly as strings. For example, "20240131" <
                 // "20240201". Compare > 0 rejects only a later reference date, so equal dates
                 // pass. An empty reference date skips its check.
-                string text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtEinlagerungDatumVon.Text.Trim());
-                if (this.txtAnschaffungDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAnschaffungDatum.Text.Trim()), text) > 0)
+                string strEinlagerungDatumVonISO = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtEinlagerungDatumVon.Text.Trim());
+                if (this.txtAnschaffungDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtAnschaffungDatum.Text.Trim()), strEinlagerungDatumVonISO) > 0)
                 {
                     MessageBox.Show(string.Concat(new string[]
                     {
@@ -482,7 +482,7 @@ namespace HisGui.ELSTER
                     this.txtEinlagerungDatumVon.Focus();
                     return false;
                 }
-                if (this.txtInbetriebnahmeDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtInbetriebnahmeDatum.Text.Trim()), text) > 0)
+                if (this.txtInbetriebnahmeDatum.Text.Trim() != string.Empty && string.Compare(MiroRo.Misc.AI_GlobaleFunktionenCS.DatumDE2ISO(this.txtInbetriebnahmeDatum.Text.Trim()), strEinlagerungDatumVonISO) > 0)
                 {
                     MessageBox.Show(string.Concat(new string[]
                     {
@@ -576,8 +576,8 @@ namespace HisGui.ELSTER
         {
             if (txtTextBox.Text.Trim() != string.Empty)
             {
-                string text = MiroRo.Misc.AI_GlobaleFunktionenCS.checkDatumDE(txtTextBox.Text.Trim());
-                if (text == string.Empty)
+                string strDatumDE = MiroRo.Misc.AI_GlobaleFunktionenCS.checkDatumDE(txtTextBox.Text.Trim());
+                if (strDatumDE == string.Empty)
                 {
                     MessageBox.Show("Eingabe f\u00fcr \"" + lblLabel.Text + "\" ist ung\u00fcltig.\r\nBitte geben Sie ein g\u00fcltiges Datum im Format TT.MM.JJJJ ein!");
                     if (this.tabControl1.SelectedIndex != 0)
@@ -587,9 +587,9 @@ namespace HisGui.ELSTER
                     txtTextBox.Focus();
                     return false;
                 }
-                if (text != txtTextBox.Text)
+                if (strDatumDE != txtTextBox.Text)
                 {
-                    txtTextBox.Text = text;
+                    txtTextBox.Text = strDatumDE;
                 }
             }
             return true;
@@ -741,10 +741,10 @@ namespace HisGui.ELSTER
         }
         private void btnAusserbetriebnahmeDatumVorschlag_Click(object sender, EventArgs e)
         {
-            string text;
-            if (this.AuswahlAusserbetriebnahmeDatumVorschlag(out text))
+            string strAusserbetriebnahmeDatumISO;
+            if (this.AuswahlAusserbetriebnahmeDatumVorschlag(out strAusserbetriebnahmeDatumISO))
             {
-                this.txtAusserbetriebnahmeDatum.Text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(text);
+                this.txtAusserbetriebnahmeDatum.Text = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(strAusserbetriebnahmeDatumISO);
             }
         }
         /// <summary>
@@ -776,18 +776,18 @@ namespace HisGui.ELSTER
             if (sortedList.Count > 0)
             {
                 // Count - 1 + 1 is simply Count rows. Each row holds key, DE date and description.
-                string[,] array = new string[sortedList.Count - 1 + 1, 3];
+                string[,] strAuswahlliste = new string[sortedList.Count - 1 + 1, 3];
                 string[] spalte_Headertexte_TXT = new string[]
                 {
                     "Datum",
                     "Text"
                 };
-                int num = -1;
+                int iZeile = -1;
                 foreach (KeyValuePair<string, string> current in sortedList)
                 {
-                    num++;
-                    array[num, 0] = current.Key;
-                    array[num, 1] = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(current.Value);
+                    iZeile++;
+                    strAuswahlliste[iZeile, 0] = current.Key;
+                    strAuswahlliste[iZeile, 1] = MiroRo.Misc.AI_GlobaleFunktionenCS.DatumISO2DE(current.Value);
                     string key = current.Key;
                     if (key != null)
                     {
@@ -799,39 +799,39 @@ namespace HisGui.ELSTER
                                 {
                                     if (key == "D")
                                     {
-                                        array[num, 2] = "Datum letzte \u00dcbertragung";
+                                        strAuswahlliste[iZeile, 2] = "Datum letzte \u00dcbertragung";
                                     }
                                     else
                                     {
-                                        array[num, 2] = "";
+                                        strAuswahlliste[iZeile, 2] = "";
                                     }
                                 }
                                 else
                                 {
-                                    array[num, 2] = "Datum letzter Abschluss";
+                                    strAuswahlliste[iZeile, 2] = "Datum letzter Abschluss";
                                 }
                             }
                             else
                             {
-                                array[num, 2] = "Schlie\u00dfungsdatum Einlagerung-Filiale";
+                                strAuswahlliste[iZeile, 2] = "Schlie\u00dfungsdatum Einlagerung-Filiale";
                             }
                         }
                         else
                         {
-                            array[num, 2] = "Schlie\u00dfungsdatum Filiale";
+                            strAuswahlliste[iZeile, 2] = "Schlie\u00dfungsdatum Filiale";
                         }
                     }
                     else
                     {
-                        array[num, 2] = "";
+                        strAuswahlliste[iZeile, 2] = "";
                     }
                 }
-                string text;
-                if (AI_Selektiere.SelektiereObj(out text, array, "Datum", spalte_Headertexte_TXT, false, 0, 2))
+                string strAuswahlKey;
+                if (AI_Selektiere.SelektiereObj(out strAuswahlKey, strAuswahlliste, "Datum", spalte_Headertexte_TXT, false, 0, 2))
                 {
                     // The picker returns the key column, which maps back to the ISO date in the
                     // list.
-                    strAusserbetriebnahmeDatumISO = sortedList[text];
+                    strAusserbetriebnahmeDatumISO = sortedList[strAuswahlKey];
                     result = true;
                 }
             }
@@ -883,13 +883,13 @@ namespace HisGui.ELSTER
         }
         private void btnEinlagerungFiliale_Click(object sender, EventArgs e)
         {
-            string text = this.txtEinlagerungFiliale.Text;
+            string strEinlagerungFilialeNr = this.txtEinlagerungFiliale.Text;
             // The own branch is rejected as storage branch, and the field is then left unchanged.
             // Branches are offered for the alternative company when one is set, otherwise for the
             // till's company.
-            if (globaleFunktionen.AuswahlFiliale(ref text, true, (this.m_strELSTER_AbwFirmaNr != string.Empty) ? this.m_strELSTER_AbwFirmaNr : this.m_strFirmaNr) && text != this.m_strFilialeNr)
+            if (globaleFunktionen.AuswahlFiliale(ref strEinlagerungFilialeNr, true, (this.m_strELSTER_AbwFirmaNr != string.Empty) ? this.m_strELSTER_AbwFirmaNr : this.m_strFirmaNr) && strEinlagerungFilialeNr != this.m_strFilialeNr)
             {
-                this.m_strEinlagerungFilialeNr = text;
+                this.m_strEinlagerungFilialeNr = strEinlagerungFilialeNr;
                 this.txtEinlagerungFiliale.Text = this.m_strEinlagerungFilialeNr;
             }
         }
@@ -898,10 +898,10 @@ namespace HisGui.ELSTER
         {
             // When the field is empty, the customer's default owner company is preselected. The
             // till's own company is rejected as alternative.
-            string text = (this.txtELSTER_AbwFirma.Text != string.Empty) ? this.txtELSTER_AbwFirma.Text : this.m_strAgenturverkaufInhaberFirmaStandard;
-            if (globaleFunktionen.AuswahlFirma(ref text, true) && text != this.m_strFirmaNr)
+            string strELSTER_AbwFirmaNr = (this.txtELSTER_AbwFirma.Text != string.Empty) ? this.txtELSTER_AbwFirma.Text : this.m_strAgenturverkaufInhaberFirmaStandard;
+            if (globaleFunktionen.AuswahlFirma(ref strELSTER_AbwFirmaNr, true) && strELSTER_AbwFirmaNr != this.m_strFirmaNr)
             {
-                this.m_strELSTER_AbwFirmaNr = text;
+                this.m_strELSTER_AbwFirmaNr = strELSTER_AbwFirmaNr;
                 this.txtELSTER_AbwFirma.Text = this.m_strELSTER_AbwFirmaNr;
             }
         }

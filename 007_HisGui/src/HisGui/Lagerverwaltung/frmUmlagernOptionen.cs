@@ -60,11 +60,11 @@ namespace HisGui.Lagerverwaltung
 			if (!this.m_bNoResize)
 			{
 				int width = Screen.PrimaryScreen.WorkingArea.Width;
-				int num = Screen.PrimaryScreen.WorkingArea.Height;
+				int iHoehe = Screen.PrimaryScreen.WorkingArea.Height;
 				int iniArbApp2 = MiroRo.MiroRoNET.GetIniArbApp("Global", "Offset", 0);
 				if (iniArbApp2 > 0)
 				{
-					num -= iniArbApp2;
+					iHoehe -= iniArbApp2;
 				}
 				// Width ratio used for font scaling, e.g. 1280 / 290 gives about 4.4, which is
 				// capped at 3.0; below 1.2 fonts stay unchanged.
@@ -73,7 +73,7 @@ namespace HisGui.Lagerverwaltung
 				// A positive Offset moves the form down and shrinks its height by the same amount,
 				// so it still ends at the bottom of the working area.
 				base.Location = new Point(0, (iniArbApp2 > 0) ? iniArbApp2 : 0);
-				base.Size = new Size(width, num);
+				base.Size = new Size(width, iHoehe);
 				if (dFaktor >= 1.2)
 				{
 					foreach (Control control in base.Controls)
@@ -112,10 +112,9 @@ namespace HisGui.Lagerverwaltung
 			}
 			AI_Filiale[] objList = AI_Filiale.getObjList();
 			this.m_CBAnFil.Items.Clear();
-			AI_Filiale[] array = objList;
-			for (int i = 0; i < array.Length; i++)
+			for (int i = 0; i < objList.Length; i++)
 			{
-				AI_Filiale filiale = array[i];
+				AI_Filiale filiale = objList[i];
 				this.m_CBAnFil.Items.Add(filiale.getNummer().Trim());
 			}
 			if (this.m_CBAnFil.Items.Count == 0)
@@ -136,10 +135,9 @@ namespace HisGui.Lagerverwaltung
 			this.m_CBVonFil.Items.Clear();
 			if (this.m_bUmlagern && frmUmlagern.SelVonFil)
 			{
-				array = objList;
-				for (int i = 0; i < array.Length; i++)
+				for (int i = 0; i < objList.Length; i++)
 				{
-					AI_Filiale filiale2 = array[i];
+					AI_Filiale filiale2 = objList[i];
 					this.m_CBVonFil.Items.Add(filiale2.getNummer().Trim());
 				}
 				this.m_CBVonFil.Enabled = true;

@@ -165,11 +165,11 @@ namespace MiroRo.Umlagern
             }
             this.m_WV_KOPF.select("WV_KOPF");
             int num = 0;
-            int num2 = 1;
+            int iGroesse = 1;
             try
             {
                 num = Convert.ToInt32(strIArtNr);
-                num2 = Convert.ToInt32(strGroesse);
+                iGroesse = Convert.ToInt32(strGroesse);
                 Convert.ToInt32(strLager);
             }
             catch (Exception)
@@ -188,16 +188,16 @@ namespace MiroRo.Umlagern
             // Result codes: 0 = booked (and printed, if printing is on), 1 = no matching open
             // request, 2 = scan record not appended, 3 = label print failed, 5 = stock booking
             // failed, 99 = bad input.
-            int num3 = 1;
+            int iErgebnis = 1;
             bool flag = false;
             string format = string.Format("{{0:D0{0}}}{{1:D0{1}}}", this.m_WV_POS.GetFeldLen("IARTNR"), this.m_WV_POS.GetFeldLen("GROESSE"));
             // The key is article number then size, each zero-padded to its field width in WV_POS.
             // For example, widths 6 and 2 with article 123 and size 4 give "00012304".
-            this.m_WV_POS.HISSeek(string.Format(format, num, num2));
+            this.m_WV_POS.HISSeek(string.Format(format, num, iGroesse));
             // Walks every position with this article and size, starting from the seek above. It
             // stops at the first position whose ERLEDIGT date is filled, so any open positions
             // after it are never reached.
-            while (!(this.m_WV_POS.eof() || ((num != this.m_WV_POS.GetInt("IARTNR")) || (num2 != this.m_WV_POS.GetInt("Groesse")))))
+            while (!(this.m_WV_POS.eof() || ((num != this.m_WV_POS.GetInt("IARTNR")) || (iGroesse != this.m_WV_POS.GetInt("Groesse")))))
             {
                 if (this.m_WV_POS.GetDatum2("ERLEDIGT").Trim().Length >= 8)
                 {
@@ -207,24 +207,24 @@ namespace MiroRo.Umlagern
                 {
                     if ((str == null) || (str != this.m_WV_KOPF.GetStr("ANFIL")))
                     {
-                        string str2 = this.m_WV_KOPF.GetStr("VONFIL");
-                        string str3 = this.m_WV_KOPF.GetStr("ART");
+                        string strVonFil = this.m_WV_KOPF.GetStr("VONFIL");
+                        string strArt = this.m_WV_KOPF.GetStr("ART");
                         // Only requests of type ArtAnforder whose source branch is the scanned
                         // store are taken. The position must also be lockable, so a position
                         // locked elsewhere is skipped, not waited for.
-                        if ((str2 == strLager) && (str3 == AI_Umlager.ArtAnforder) && this.m_WV_POS.HISLock())
+                        if ((strVonFil == strLager) && (strArt == AI_Umlager.ArtAnforder) && this.m_WV_POS.HISLock())
                         {
                             // A position already at its target quantity is unlocked unchanged, and
                             // the search goes on to the next one.
                             if (this.m_WV_POS.GetInt("MENGE_SOLL") > this.m_WV_POS.GetInt("MENGE_IST"))
                             {
                                 flag = true;
-                                int num4 = this.m_WV_POS.GetInt("MENGE_IST") + 1;
-                                this.m_WV_POS.Put("MENGE_IST", num4);
+                                int iMengeIst = this.m_WV_POS.GetInt("MENGE_IST") + 1;
+                                this.m_WV_POS.Put("MENGE_IST", iMengeIst);
                                 // The position is marked done with today's date once the actual
                                 // quantity reaches the target. Such positions then end the loop
                                 // above on later scans.
-                                if (num4 >= this.m_WV_POS.GetInt("MENGE_SOLL"))
+                                if (iMengeIst >= this.m_WV_POS.GetInt("MENGE_SOLL"))
                                 {
                                     this.m_WV_POS.PutDatum("ERLEDIGT");
                                 }
@@ -245,9 +245,9 @@ namespace MiroRo.Umlagern
                                     // size-1. For example, MaxGroesse 10 and size 3 give
                                     // 0,0,1,0,0,0,0,0,0,0. A size above MaxGroesse gives all
                                     // zeros.
-                                    for (int num5 = 0; num5 < maxGroesse; num5++)
+                                    for (int iGroessenIndex = 0; iGroessenIndex < maxGroesse; iGroessenIndex++)
                                     {
-                                        if (num5 == (num2 - 1))
+                                        if (iGroessenIndex == (iGroesse - 1))
                                         {
                                             alMenge.Add(1);
                                         }
@@ -256,33 +256,33 @@ namespace MiroRo.Umlagern
                                             alMenge.Add(0);
                                         }
                                     }
-                                    if (!umlager.VerbuchArtdat(strIArtNr, str2, strAnFil, alMenge, false))
+                                    if (!umlager.VerbuchArtdat(strIArtNr, strVonFil, strAnFil, alMenge, false))
                                     {
                                         return 5;
                                     }
                                 }
-                                int num6 = 1;
+                                int iLfdNr = 1;
                                 string format2 = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
-                                int num7 = this.getId();
+                                int iId = this.getId();
                                 // Seeking id+1 and stepping back one record lands on the last
                                 // record of this id, which holds the highest LFD_NR so far. If no
                                 // record for this id exists, the sequence starts at 1.
-                                this.m_RUESTANF.HISSeek(string.Format(format2, num7 + 1));
+                                this.m_RUESTANF.HISSeek(string.Format(format2, iId + 1));
                                 // Guards against stepping back onto a record that belongs to a
                                 // lower id.
-                                if ((this.m_RUESTANF.HISSkip(-1) == DBDatei.SUCCESS) && (num7 == this.m_RUESTANF.GetInt("ID")))
+                                if ((this.m_RUESTANF.HISSkip(-1) == DBDatei.SUCCESS) && (iId == this.m_RUESTANF.GetInt("ID")))
                                 {
-                                    num6 = this.m_RUESTANF.GetInt("LFD_NR") + 1;
+                                    iLfdNr = this.m_RUESTANF.GetInt("LFD_NR") + 1;
                                 }
                                 if (this.m_RUESTANF.NeuAppend() != DBDatei.SUCCESS)
                                 {
                                     return 2;
                                 }
-                                this.m_RUESTANF.PutZero("ID", num7);
-                                this.m_RUESTANF.PutZero("LFD_NR", num6);
+                                this.m_RUESTANF.PutZero("ID", iId);
+                                this.m_RUESTANF.PutZero("LFD_NR", iLfdNr);
                                 this.m_RUESTANF.PutZero("IARTNR", num);
                                 this.m_RUESTANF.Put("VERSCHI_NR", this.m_WV_POS.GetStr("VERSCHI_NR"));
-                                this.m_RUESTANF.PutZero("GROESSE", num2);
+                                this.m_RUESTANF.PutZero("GROESSE", iGroesse);
                                 DateTime now = DateTime.Now;
                                 this.m_RUESTANF.PutDatum("ERF_DAT", now);
                                 this.m_RUESTANF.Put("ERF_ZEIT", string.Format("{0:D02}{1:D02}", now.Hour, now.Minute));
@@ -291,10 +291,10 @@ namespace MiroRo.Umlagern
                                 // success without printing a label.
                                 if (this.m_bOhneEtikett)
                                 {
-                                    num3 = 0;
+                                    iErgebnis = 0;
                                     break;
                                 }
-                                num3 = this.druckeEti() ? 0 : 3;
+                                iErgebnis = this.druckeEti() ? 0 : 3;
                                 break;
                             }
                         }
@@ -302,7 +302,7 @@ namespace MiroRo.Umlagern
                 }
                 this.m_WV_POS.HISSkip();
             }
-            return num3;
+            return iErgebnis;
         }
 
         public int getAnzahlAufnahmen()
@@ -368,10 +368,10 @@ namespace MiroRo.Umlagern
             {
                 ArrayList alMengen = new ArrayList();
                 int maxGroesse = AI_Einstellungen.MaxGroesse;
-                int num3 = 0;
-                while (num3 < maxGroesse)
+                int iGroessenIndex = 0;
+                while (iGroessenIndex < maxGroesse)
                 {
-                    if (num3 == (this.m_RUESTANF.GetInt("GROESSE") - 1))
+                    if (iGroessenIndex == (this.m_RUESTANF.GetInt("GROESSE") - 1))
                     {
                         alMengen.Add(1);
                     }
@@ -379,7 +379,7 @@ namespace MiroRo.Umlagern
                     {
                         alMengen.Add(0);
                     }
-                    num3++;
+                    iGroessenIndex++;
                 }
                 // Returns true only if at least one temporary label was created.
                 return (etiketten.ErzeugeTempEtiketten(this.m_RUESTANF.GetStr("IARTNR"), this.m_WV_KOPF.GetStr("ANFIL"), alMengen, 0x4e, true, true) > 0);
@@ -404,25 +404,25 @@ namespace MiroRo.Umlagern
             {
                 string iArtNr = this.m_RUESTANF.GetStr("IARTNR");
                 string strVerschiNr = this.m_RUESTANF.GetStr("VERSCHI_NR");
-                string str3 = iArtNr + strVerschiNr;
-                if (list.ContainsKey(str3))
+                string strSchluessel = iArtNr + strVerschiNr;
+                if (list.ContainsKey(strSchluessel))
                 {
-                    ArrayList alVorhanden = (ArrayList)list[str3];
+                    ArrayList alVorhanden = (ArrayList)list[strSchluessel];
                     // Assumes GROESSE lies between 1 and MaxGroesse. Any other value makes the
                     // list index go out of range.
-                    int num3 = (int)alVorhanden[this.m_RUESTANF.GetInt("GROESSE") - 1];
-                    alVorhanden[this.m_RUESTANF.GetInt("GROESSE") - 1] = ++num3;
+                    int iMenge = (int)alVorhanden[this.m_RUESTANF.GetInt("GROESSE") - 1];
+                    alVorhanden[this.m_RUESTANF.GetInt("GROESSE") - 1] = ++iMenge;
                 }
                 else
                 {
                     ArrayList alMenge = new ArrayList();
                     int maxGroesse = AI_Einstellungen.MaxGroesse;
-                    int num7 = this.m_RUESTANF.GetInt("GROESSE") - 1;
+                    int iGroessenIndex = this.m_RUESTANF.GetInt("GROESSE") - 1;
                     for (int i = 0; i < maxGroesse; i++)
                     {
-                        alMenge.Add((num7 == i) ? 1 : 0);
+                        alMenge.Add((iGroessenIndex == i) ? 1 : 0);
                     }
-                    list.Add(str3, alMenge);
+                    list.Add(strSchluessel, alMenge);
                 }
                 this.m_RUESTANF.HISSkip();
             }
@@ -447,19 +447,19 @@ namespace MiroRo.Umlagern
             SortedList list2 = new SortedList();
             for (int j = 0; j < list.Count; j++)
             {
-                string str4 = (string)list.GetKey(j);
+                string strSchluessel = (string)list.GetKey(j);
                 // Keys without a matching request header are dropped, so delivery notes are
                 // printed only for keys copied into list2.
-                if (this.m_WV_KOPF.HISSeek(str4) == DBDatei.SUCCESS)
+                if (this.m_WV_KOPF.HISSeek(strSchluessel) == DBDatei.SUCCESS)
                 {
                     list2.Add(list.GetKey(j), list[list.GetKey(j)]);
                     bool flag = true;
-                    this.m_WV_POS.HISSeek(str4);
+                    this.m_WV_POS.HISSeek(strSchluessel);
                     // The request counts as fully done only if every position under this key has
                     // an ERLEDIGT date. One open position marks it partly done.
                     while (!this.m_WV_POS.eof())
                     {
-                        if (str4 != this.m_WV_POS.GetStr("IARTNR") + this.m_WV_POS.GetStr("VERSCHI_NR"))
+                        if (strSchluessel != this.m_WV_POS.GetStr("IARTNR") + this.m_WV_POS.GetStr("VERSCHI_NR"))
                         {
                             break;
                         }
@@ -520,13 +520,13 @@ namespace MiroRo.Umlagern
                     // The next record number is read before deleting, because the cursor cannot
                     // step on from a deleted record. A value of 0 means the end was reached.
                     int iRecNr = 0;
-                    int num2 = this.m_RUESTANF.recNo();
+                    int iAktRecNr = this.m_RUESTANF.recNo();
                     this.m_RUESTANF.HISSkip();
                     if (!this.m_RUESTANF.eof())
                     {
                         iRecNr = this.m_RUESTANF.recNo();
                     }
-                    this.m_RUESTANF.go(num2);
+                    this.m_RUESTANF.go(iAktRecNr);
                     this.m_RUESTANF.HISLock();
                     this.m_RUESTANF.LoeschSatz();
                     this.m_RUESTANF.unlock();

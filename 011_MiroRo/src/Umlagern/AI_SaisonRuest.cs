@@ -126,12 +126,12 @@ namespace MiroRo.Umlagern
             // The first pass skips requests whose target branch equals the configured location
             // store. Only when that pass returns 1 (no matching open request) is the scan retried
             // with every target branch allowed.
-            int num = this.addAufnahme(strLager, strIArtNr, strGroesse, false, ref strAnFil);
-            if (num == 1)
+            int iErgebnis = this.addAufnahme(strLager, strIArtNr, strGroesse, false, ref strAnFil);
+            if (iErgebnis == 1)
             {
-                num = this.addAufnahme(strLager, strIArtNr, strGroesse, true, ref strAnFil);
+                iErgebnis = this.addAufnahme(strLager, strIArtNr, strGroesse, true, ref strAnFil);
             }
-            return num;
+            return iErgebnis;
         }
 
         private int addAufnahme(string strLager, string strIArtNr, string strGroesse, bool bMitLager, ref string strAnFil)
@@ -164,11 +164,11 @@ namespace MiroRo.Umlagern
                 this.m_WV_KOPF.OpenDatei("WV_KOPF");
             }
             this.m_WV_KOPF.select("WV_KOPF");
-            int num = 0;
+            int iIArtNr = 0;
             int iGroesse = 1;
             try
             {
-                num = Convert.ToInt32(strIArtNr);
+                iIArtNr = Convert.ToInt32(strIArtNr);
                 iGroesse = Convert.ToInt32(strGroesse);
                 Convert.ToInt32(strLager);
             }
@@ -178,26 +178,26 @@ namespace MiroRo.Umlagern
                 // booked or recorded at this point.
                 return 0x63;
             }
-            string str = null;
-            // A null str means the location store filter is off. With it off, a request is taken
-            // whatever its ANFIL.
+            string strStandortLager = null;
+            // A null strStandortLager means the location store filter is off. With it off, a
+            // request is taken whatever its ANFIL.
             if (!bMitLager)
             {
-                str = this.getStandortLager();
+                strStandortLager = this.getStandortLager();
             }
             // Result codes: 0 = booked (and printed, if printing is on), 1 = no matching open
             // request, 2 = scan record not appended, 3 = label print failed, 5 = stock booking
             // failed, 99 = bad input.
             int iErgebnis = 1;
-            bool flag = false;
-            string format = string.Format("{{0:D0{0}}}{{1:D0{1}}}", this.m_WV_POS.GetFeldLen("IARTNR"), this.m_WV_POS.GetFeldLen("GROESSE"));
+            bool bMengeErhoeht = false;
+            string strFormatPos = string.Format("{{0:D0{0}}}{{1:D0{1}}}", this.m_WV_POS.GetFeldLen("IARTNR"), this.m_WV_POS.GetFeldLen("GROESSE"));
             // The key is article number then size, each zero-padded to its field width in WV_POS.
             // For example, widths 6 and 2 with article 123 and size 4 give "00012304".
-            this.m_WV_POS.HISSeek(string.Format(format, num, iGroesse));
+            this.m_WV_POS.HISSeek(string.Format(strFormatPos, iIArtNr, iGroesse));
             // Walks every position with this article and size, starting from the seek above. It
             // stops at the first position whose ERLEDIGT date is filled, so any open positions
             // after it are never reached.
-            while (!(this.m_WV_POS.eof() || ((num != this.m_WV_POS.GetInt("IARTNR")) || (iGroesse != this.m_WV_POS.GetInt("Groesse")))))
+            while (!(this.m_WV_POS.eof() || ((iIArtNr != this.m_WV_POS.GetInt("IARTNR")) || (iGroesse != this.m_WV_POS.GetInt("Groesse")))))
             {
                 if (this.m_WV_POS.GetDatum2("ERLEDIGT").Trim().Length >= 8)
                 {
@@ -205,7 +205,7 @@ namespace MiroRo.Umlagern
                 }
                 if (this.m_WV_KOPF.HISSeek(this.m_WV_POS.GetStr("IARTNR") + this.m_WV_POS.GetStr("VERSCHI_NR")) == DBDatei.SUCCESS)
                 {
-                    if ((str == null) || (str != this.m_WV_KOPF.GetStr("ANFIL")))
+                    if ((strStandortLager == null) || (strStandortLager != this.m_WV_KOPF.GetStr("ANFIL")))
                     {
                         string strVonFil = this.m_WV_KOPF.GetStr("VONFIL");
                         string strArt = this.m_WV_KOPF.GetStr("ART");
@@ -218,7 +218,7 @@ namespace MiroRo.Umlagern
                             // the search goes on to the next one.
                             if (this.m_WV_POS.GetInt("MENGE_SOLL") > this.m_WV_POS.GetInt("MENGE_IST"))
                             {
-                                flag = true;
+                                bMengeErhoeht = true;
                                 int iMengeIst = this.m_WV_POS.GetInt("MENGE_IST") + 1;
                                 this.m_WV_POS.Put("MENGE_IST", iMengeIst);
                                 // The position is marked done with today's date once the actual
@@ -234,7 +234,7 @@ namespace MiroRo.Umlagern
                             // record is written.
                             this.m_WV_POS.flush();
                             this.m_WV_POS.unlock();
-                            if (flag)
+                            if (bMengeErhoeht)
                             {
                                 strAnFil = this.m_WV_KOPF.GetStr("ANFIL");
                                 using (AI_Umlager umlager = new AI_Umlager())
@@ -262,12 +262,12 @@ namespace MiroRo.Umlagern
                                     }
                                 }
                                 int iLfdNr = 1;
-                                string format2 = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
+                                string strFormatId = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
                                 int iId = this.getId();
                                 // Seeking id+1 and stepping back one record lands on the last
                                 // record of this id, which holds the highest LFD_NR so far. If no
                                 // record for this id exists, the sequence starts at 1.
-                                this.m_RUESTANF.HISSeek(string.Format(format2, iId + 1));
+                                this.m_RUESTANF.HISSeek(string.Format(strFormatId, iId + 1));
                                 // Guards against stepping back onto a record that belongs to a
                                 // lower id.
                                 if ((this.m_RUESTANF.HISSkip(-1) == DBDatei.SUCCESS) && (iId == this.m_RUESTANF.GetInt("ID")))
@@ -280,7 +280,7 @@ namespace MiroRo.Umlagern
                                 }
                                 this.m_RUESTANF.PutZero("ID", iId);
                                 this.m_RUESTANF.PutZero("LFD_NR", iLfdNr);
-                                this.m_RUESTANF.PutZero("IARTNR", num);
+                                this.m_RUESTANF.PutZero("IARTNR", iIArtNr);
                                 this.m_RUESTANF.Put("VERSCHI_NR", this.m_WV_POS.GetStr("VERSCHI_NR"));
                                 this.m_RUESTANF.PutZero("GROESSE", iGroesse);
                                 DateTime now = DateTime.Now;
@@ -307,17 +307,17 @@ namespace MiroRo.Umlagern
 
         public int getAnzahlAufnahmen()
         {
-            int num = 0;
+            int iAnzahl = 0;
             if ((this.m_iId > 0) && (this.seekIt(true) == DBCode.__r4success))
             {
                 this.m_bIstPersistent = true;
                 while (!this.m_RUESTANF.eof() && (this.m_iId == this.m_RUESTANF.GetInt("ID")))
                 {
-                    num++;
+                    iAnzahl++;
                     this.m_RUESTANF.HISSkip();
                 }
             }
-            return num;
+            return iAnzahl;
         }
 
         public bool nachdruckenEti()
@@ -331,9 +331,9 @@ namespace MiroRo.Umlagern
                 this.m_RUESTANF.OpenDatei("RUESTANF");
             }
             this.m_RUESTANF.select("RUESTANF");
-            string format = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
+            string strFormatId = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
             int id = this.getId();
-            this.m_RUESTANF.HISSeek(string.Format(format, id + 1));
+            this.m_RUESTANF.HISSeek(string.Format(strFormatId, id + 1));
             // Reprints a label only for the most recent scan of this id, found by the same
             // seek-next-id-and-step-back pattern used in addAufnahme.
             return (this.m_RUESTANF.HISSkip(-1) == DBDatei.SUCCESS) && (id == this.m_RUESTANF.GetInt("ID")) && this.druckeEti(true);
@@ -399,15 +399,15 @@ namespace MiroRo.Umlagern
             }
             // Groups all scans of this id by article + shift number and counts pieces per size.
             // For example, two scans of size 2 and one of size 5 give 0,2,0,0,1,… for that key.
-            SortedList list = new SortedList();
+            SortedList listMengen = new SortedList();
             while (!this.m_RUESTANF.eof() && (this.m_iId == this.m_RUESTANF.GetInt("ID")))
             {
                 string iArtNr = this.m_RUESTANF.GetStr("IARTNR");
                 string strVerschiNr = this.m_RUESTANF.GetStr("VERSCHI_NR");
                 string strSchluessel = iArtNr + strVerschiNr;
-                if (list.ContainsKey(strSchluessel))
+                if (listMengen.ContainsKey(strSchluessel))
                 {
-                    ArrayList alVorhanden = (ArrayList)list[strSchluessel];
+                    ArrayList alVorhanden = (ArrayList)listMengen[strSchluessel];
                     // Assumes GROESSE lies between 1 and MaxGroesse. Any other value makes the
                     // list index go out of range.
                     int iMenge = (int)alVorhanden[this.m_RUESTANF.GetInt("GROESSE") - 1];
@@ -422,7 +422,7 @@ namespace MiroRo.Umlagern
                     {
                         alMenge.Add((iGroessenIndex == i) ? 1 : 0);
                     }
-                    list.Add(strSchluessel, alMenge);
+                    listMengen.Add(strSchluessel, alMenge);
                 }
                 this.m_RUESTANF.HISSkip();
             }
@@ -444,16 +444,16 @@ namespace MiroRo.Umlagern
                 this.m_WV_POS.OpenDatei("WV_POS");
             }
             this.m_WV_POS.select("WV_POS");
-            SortedList list2 = new SortedList();
-            for (int j = 0; j < list.Count; j++)
+            SortedList listLieferscheine = new SortedList();
+            for (int j = 0; j < listMengen.Count; j++)
             {
-                string strSchluessel = (string)list.GetKey(j);
+                string strSchluessel = (string)listMengen.GetKey(j);
                 // Keys without a matching request header are dropped, so delivery notes are
-                // printed only for keys copied into list2.
+                // printed only for keys copied into listLieferscheine.
                 if (this.m_WV_KOPF.HISSeek(strSchluessel) == DBDatei.SUCCESS)
                 {
-                    list2.Add(list.GetKey(j), list[list.GetKey(j)]);
-                    bool flag = true;
+                    listLieferscheine.Add(listMengen.GetKey(j), listMengen[listMengen.GetKey(j)]);
+                    bool bErledigt = true;
                     this.m_WV_POS.HISSeek(strSchluessel);
                     // The request counts as fully done only if every position under this key has
                     // an ERLEDIGT date. One open position marks it partly done.
@@ -465,7 +465,7 @@ namespace MiroRo.Umlagern
                         }
                         if (this.m_WV_POS.GetDatum2("ERLEDIGT").Trim().Length < 8)
                         {
-                            flag = false;
+                            bErledigt = false;
                             break;
                         }
                         this.m_WV_POS.HISSkip();
@@ -474,7 +474,7 @@ namespace MiroRo.Umlagern
                     // note is still printed.
                     if (this.m_WV_KOPF.HISLock())
                     {
-                        this.m_WV_KOPF.Put("STATUS", flag ? AI_Umlager.StatErldigt : AI_Umlager.StatTeilErl);
+                        this.m_WV_KOPF.Put("STATUS", bErledigt ? AI_Umlager.StatErldigt : AI_Umlager.StatTeilErl);
                         this.m_WV_KOPF.unlock();
                     }
                 }
@@ -493,7 +493,7 @@ namespace MiroRo.Umlagern
                         return (umlager.werSperrtLiefDru(strLager) * -1);
                     }
                 }
-                if (!AI_Umlager.druckeLieferscheine(strLayout, strDrucker, strFormat, list2, "Ruest", bSofort ? 1 : 0))
+                if (!AI_Umlager.druckeLieferscheine(strLayout, strDrucker, strFormat, listLieferscheine, "Ruest", bSofort ? 1 : 0))
                 {
                     throw new ApplicationException(DBCode.DBGetText(0x1a, 1, 0x1a));
                 }
@@ -507,12 +507,11 @@ namespace MiroRo.Umlagern
                 }
             }
             // Returns the number of delivery notes passed to printing, one per request header.
-            return list2.Count;
+            return listLieferscheine.Count;
         }
 
         public bool loescheAufnahmen()
         {
-            bool flag = true;
             if (this.seekIt(true) == DBCode.__r4success)
             {
                 while (!this.m_RUESTANF.eof() && (this.m_iId == this.m_RUESTANF.GetInt("ID")))
@@ -537,12 +536,12 @@ namespace MiroRo.Umlagern
                     this.m_RUESTANF.go(iRecNr);
                 }
             }
-            return flag;
+            return true;
         }
 
         protected int seekIt(bool bForceIt)
         {
-            bool flag = false;
+            bool bGeoeffnet = false;
             int dBCode = DBCode.__r4success;
             // Ids of zero or below never address scan records. The method returns -1 without
             // opening the table.
@@ -559,7 +558,7 @@ namespace MiroRo.Umlagern
                 dBCode = this.m_RUESTANF.OpenDatei("RUESTANF");
                 if (dBCode == DBCode.__r4success)
                 {
-                    flag = true;
+                    bGeoeffnet = true;
                 }
                 else
                 {
@@ -572,15 +571,15 @@ namespace MiroRo.Umlagern
             }
             // The id seek is repeated only when the table was just opened or the caller forces it.
             // Otherwise the current position is kept.
-            if (flag || bForceIt)
+            if (bGeoeffnet || bForceIt)
             {
                 dBCode = this.m_RUESTANF.select("RUESTANF");
                 if (dBCode != DBCode.__r4success)
                 {
                     return dBCode;
                 }
-                string format = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
-                dBCode = this.m_RUESTANF.HISSeek(string.Format(format, this.m_iId));
+                string strFormatId = string.Format("{{0:D0{0}}}", this.m_RUESTANF.GetFeldLen("ID"));
+                dBCode = this.m_RUESTANF.HISSeek(string.Format(strFormatId, this.m_iId));
             }
             return dBCode;
         }
@@ -589,12 +588,12 @@ namespace MiroRo.Umlagern
         {
             // The workstation ini setting takes precedence. The global application setting is used
             // only when the workstation value is blank.
-            string str = this.getStandortLager(false).Trim();
-            if (str.Length == 0)
+            string strStandortLager = this.getStandortLager(false).Trim();
+            if (strStandortLager.Length == 0)
             {
-                str = this.getStandortLager(true);
+                strStandortLager = this.getStandortLager(true);
             }
-            return str;
+            return strStandortLager;
         }
 
         private string getStandortLager(bool bGlobal)

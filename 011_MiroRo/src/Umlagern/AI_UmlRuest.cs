@@ -621,7 +621,7 @@ namespace MiroRo.Umlagern
             {
                 return new structRuestPos[0];
             }
-            ArrayList list = new ArrayList();
+            ArrayList listPos = new ArrayList();
             int id = this.getId();
             string strFiliale = this.getFiliale();
             structRuestPos item = new structRuestPos {
@@ -650,7 +650,7 @@ namespace MiroRo.Umlagern
                 this.m_RUESTPOS.HISSkip();
                 if (this.m_RUESTPOS.eof() || (id != this.m_RUESTPOS.GetInt("ID")))
                 {
-                    list.Add(item);
+                    listPos.Add(item);
                     break;
                 }
                 if ((item.m_strFil == this.m_RUESTPOS.GetStr("LAGR_FIL")) && (item.m_strEtage == this.m_RUESTPOS.GetStr("LAGR_ETAGE")) && (item.m_strGang == this.m_RUESTPOS.GetStr("LAGR_GANG")) && (item.m_strRegal == this.m_RUESTPOS.GetStr("LAGR_REGAL")) && (item.m_strFach == this.m_RUESTPOS.GetStr("LAGR_FACH")) && (item.m_strIArtNr == this.m_RUESTPOS.GetStr("IARTNR")) && (item.m_iGr == this.m_RUESTPOS.GetInt("GROESSE")))
@@ -668,7 +668,7 @@ namespace MiroRo.Umlagern
                 }
                 else
                 {
-                    list.Add(item);
+                    listPos.Add(item);
                     item.m_strFil = this.m_RUESTPOS.GetStr("LAGR_FIL");
                     item.m_strEtage = this.m_RUESTPOS.GetStr("LAGR_ETAGE");
                     item.m_strGang = this.m_RUESTPOS.GetStr("LAGR_GANG");
@@ -687,7 +687,7 @@ namespace MiroRo.Umlagern
                     item.m_iContainer = 0;
                 }
             }
-            if (list.Count > 0)
+            if (listPos.Count > 0)
             {
                 SortComparerForStructRuestPos comparer;
                 // The sort order depends on the system flag behind istKundeRennenorn, read once
@@ -700,12 +700,12 @@ namespace MiroRo.Umlagern
                 {
                     comparer = new SortComparerForStructRuestPos();
                 }
-                list.Sort(comparer);
+                listPos.Sort(comparer);
             }
-            structRuestPos[] posArray = new structRuestPos[list.Count];
-            for (int i = 0; i < list.Count; i++)
+            structRuestPos[] posArray = new structRuestPos[listPos.Count];
+            for (int i = 0; i < listPos.Count; i++)
             {
-                posArray[i] = (structRuestPos) list[i];
+                posArray[i] = (structRuestPos) listPos[i];
             }
             return posArray;
         }
@@ -2346,7 +2346,7 @@ namespace MiroRo.Umlagern
         /// </summary>
         public static AI_UmlRuest[] getRuestAuftraege(string strLager)
         {
-            ArrayList list = new ArrayList();
+            ArrayList listAuftraege = new ArrayList();
             using (DBDatei datei = new DBDatei("RUESTKOP"))
             {
                 if (datei.isValid())
@@ -2359,17 +2359,17 @@ namespace MiroRo.Umlagern
                         {
                             break;
                         }
-                        list.Add(new AI_UmlRuest(datei));
+                        listAuftraege.Add(new AI_UmlRuest(datei));
                         datei.HISSkip();
                     }
                     datei.close();
                 }
             }
-            list.Sort();
-            AI_UmlRuest[] ruestArray = new AI_UmlRuest[list.Count];
-            for (int i = 0; i < list.Count; i++)
+            listAuftraege.Sort();
+            AI_UmlRuest[] ruestArray = new AI_UmlRuest[listAuftraege.Count];
+            for (int i = 0; i < listAuftraege.Count; i++)
             {
-                ruestArray[i] = (AI_UmlRuest) list[i];
+                ruestArray[i] = (AI_UmlRuest) listAuftraege[i];
             }
             return ruestArray;
         }
@@ -2385,7 +2385,7 @@ namespace MiroRo.Umlagern
             DBDatei ruestKop = null;
             DBDatei ruestPos = null;
             DBDatei wvKopf = null;
-            SortedList list = new SortedList();
+            SortedList listPos = new SortedList();
             try
             {
                 ruestKop = new DBDatei("RUESTKOP");
@@ -2473,18 +2473,18 @@ namespace MiroRo.Umlagern
                                             // unpadded, so size 10 sorts before size 2 for
                                             // otherwise equal keys.
                                             strKey = strKey + pos.m_strFil + pos.m_strEtage + pos.m_strGang + pos.m_strRegal + pos.m_strFach + pos.m_iGr.ToString();
-                                            if (list.ContainsKey(strKey))
+                                            if (listPos.ContainsKey(strKey))
                                             {
-                                                pos = (structRuestPos) list[strKey];
+                                                pos = (structRuestPos) listPos[strKey];
                                                 pos.m_iSoll += (iSoll - iIst) - iFertig;
-                                                list[strKey] = pos;
+                                                listPos[strKey] = pos;
                                             }
                                             else
                                             {
                                                 pos.m_strArtikNr = ruestPos.GetStr("ARTIKEL_NR");
                                                 pos.m_strGrBez = ruestPos.GetStr("GROESS_BEZ");
                                                 pos.m_iSoll = (iSoll - iIst) - iFertig;
-                                                list.Add(strKey, pos);
+                                                listPos.Add(strKey, pos);
                                             }
                                         }
                                     }
@@ -2526,8 +2526,8 @@ namespace MiroRo.Umlagern
                     wvKopf.Dispose();
                 }
             }
-            structRuestPos[] posArray = new structRuestPos[list.Count];
-            IList values = list.GetValueList();
+            structRuestPos[] posArray = new structRuestPos[listPos.Count];
+            IList values = listPos.GetValueList();
             for (int i = 0; i < values.Count; i++)
             {
                 posArray[i] = (structRuestPos) values[i];
@@ -2560,7 +2560,7 @@ namespace MiroRo.Umlagern
                     wvKopf = new DBDatei("WV_KOPF");
                     wvKopf.select("WV_KOPF");
                 }
-                List<string> list = new List<string>();
+                List<string> listFertigeIds = new List<string>();
                 string strFormat = string.Format("{{0:D0{0}}}", ruestPos.GetFeldLen("GROESSE"));
                 if (ruestPos.HISSeek(elem.m_strIArtNr + string.Format(strFormat, elem.m_iGr) + elem.m_strFil + elem.m_strEtage + elem.m_strGang + elem.m_strRegal + elem.m_strFach) == 0)
                 {
@@ -2649,9 +2649,9 @@ namespace MiroRo.Umlagern
                                     ruestPos.unlock();
                                     // Orders whose row is now complete are remembered once each,
                                     // so their other rows are checked after the loop.
-                                    if ((ruestPos.GetInt("FERTIG") >= (iSoll - iIst)) && !list.Contains(ruestPos.GetStr("ID")))
+                                    if ((ruestPos.GetInt("FERTIG") >= (iSoll - iIst)) && !listFertigeIds.Contains(ruestPos.GetStr("ID")))
                                     {
-                                        list.Add(ruestPos.GetStr("ID"));
+                                        listFertigeIds.Add(ruestPos.GetStr("ID"));
                                     }
                                     iGebucht += iMenge;
                                 }
@@ -2709,9 +2709,9 @@ namespace MiroRo.Umlagern
                             }
                         }
                     }
-                    if ((list != null) && (list.Count > 0))
+                    if ((listFertigeIds != null) && (listFertigeIds.Count > 0))
                     {
-                        foreach (string strId in list)
+                        foreach (string strId in listFertigeIds)
                         {
                             ruestPos.select("RUESTPOS");
                             bool bAlleFertig = true;
@@ -2852,16 +2852,16 @@ namespace MiroRo.Umlagern
 
         private int entferneMarkierung(string strIArtNr, string strVerschieNr, bool bMitID)
         {
-            int num = 0;
+            int iRet = 0;
             if (this.m_WV_KOPF == null)
             {
                 this.m_WV_KOPF = new DBDatei();
             }
             if (!this.m_WV_KOPF.isValid())
             {
-                num = this.m_WV_KOPF.OpenDatei("WV_KOPF");
+                iRet = this.m_WV_KOPF.OpenDatei("WV_KOPF");
             }
-            if (num == 0)
+            if (iRet == 0)
             {
                 this.m_WV_KOPF.select("WV_KOPF");
                 if (this.m_WV_KOPF.HISSeek(strIArtNr + strVerschieNr) == 0)
@@ -2869,7 +2869,7 @@ namespace MiroRo.Umlagern
                     this.entferneMarkierung(bMitID);
                 }
             }
-            return num;
+            return iRet;
         }
 
         private int entferneMarkierung()
@@ -2903,16 +2903,16 @@ namespace MiroRo.Umlagern
 
         private int entferneID(string strVerschieNr)
         {
-            int num = 0;
+            int iRet = 0;
             if (this.m_WV_KOPF == null)
             {
                 this.m_WV_KOPF = new DBDatei();
             }
             if (!this.m_WV_KOPF.isValid())
             {
-                num = this.m_WV_KOPF.OpenDatei("WV_KOPF");
+                iRet = this.m_WV_KOPF.OpenDatei("WV_KOPF");
             }
-            if (num == 0)
+            if (iRet == 0)
             {
                 this.m_WV_KOPF.select("WV_KOPF");
                 if (this.m_WV_KOPF.HISSeek(strVerschieNr) == 0)
@@ -2920,7 +2920,7 @@ namespace MiroRo.Umlagern
                     this.entferneID();
                 }
             }
-            return num;
+            return iRet;
         }
 
         /// <summary>

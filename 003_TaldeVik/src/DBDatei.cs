@@ -360,12 +360,12 @@ namespace TaldeVik
 		public unsafe int @remove()
 		{
 			int* pDat = &this.m_pDateiObject->dat;
-			int num = Module1.d4remove(*pDat);
-			if (num == 0)
+			int iResult = Module1.d4remove(*pDat);
+			if (iResult == 0)
 			{
 				*pDat = 0;
 			}
-			return num;
+			return iResult;
 		}
 		public unsafe int seek(double d)
 		{

@@ -63,13 +63,13 @@ namespace MiroRo.DrareFen
             // The payment types are loaded before the search because the binary search needs
             // s_vZahlarten to be filled and sorted by ID.
             AI_VersandBestellung.einlesenZahlarten();
-            int num;
+            int iIndex;
             AI_VersandParam.Zahlart zahlart;
 
             // A negative result means the ID is not in the table.
-            num = Array.BinarySearch(s_vZahlarten, (object)iID);
+            iIndex = Array.BinarySearch(s_vZahlarten, (object)iID);
 
-            if (num < 0)
+            if (iIndex < 0)
             {
                 // An unknown ID yields an empty Zahlart rather than null, so callers can read its
                 // fields without a null check.
@@ -77,7 +77,7 @@ namespace MiroRo.DrareFen
                 return zahlart;
             }
 
-            zahlart = s_vZahlarten[num];
+            zahlart = s_vZahlarten[iIndex];
             return zahlart;
         }
 

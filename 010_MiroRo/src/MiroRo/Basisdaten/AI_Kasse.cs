@@ -23,10 +23,10 @@ namespace MiroRo.Basisdaten
         /// </summary>
         private unsafe AI_Kasse(CAI_Kasse* pKasse)
         {
-            // The flag stays false only if init throws. The finally block then hands the
+            // bConstructed stays false only if init throws. The finally block then hands the
             // half-built object to base.Dispose(true), so it is never left registered and
             // undisposed.
-            bool flag = false;
+            bool bConstructed = false;
             try
             {
                 // init must run first. It resets m_pKasse to null and m_bPtrToDelete to true, and
@@ -38,16 +38,16 @@ namespace MiroRo.Basisdaten
                 {
                     this.m_pKasse = pKasse;
                     this.m_bPtrToDelete = false;
-                    flag = true;
+                    bConstructed = true;
                 }
                 else
                 {
-                    flag = true;
+                    bConstructed = true;
                 }
             }
             finally
             {
-                if (!flag)
+                if (!bConstructed)
                 {
                     base.Dispose(true);
                 }

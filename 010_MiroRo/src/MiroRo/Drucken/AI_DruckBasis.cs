@@ -13,23 +13,23 @@ namespace MiroRo.Drucken
 
         /// <summary>
         /// Constructor runs init before initPtr so both fields start in a known state; if either
-        /// step throws, flag stays false and the finally block disposes the base, so a half-built
+        /// step throws, bConstructed stays false and the finally block disposes the base, so a half-built
         /// instance does not keep anything it already acquired.
         /// </summary>
         public AI_DruckBasis()
         {
-            bool flag = false;
+            bool bConstructed = false;
             try
             {
                 this.init();
                 this.initPtr();
-                flag = true;
+                bConstructed = true;
             }
             finally
             {
                 // Only the failure path disposes here; on success the instance lives on and
                 // disposal is left to the caller or the finalizer.
-                if (!flag)
+                if (!bConstructed)
                 {
                     base.Dispose(true);
                 }
@@ -57,8 +57,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName, [MarshalAs(UnmanagedType.U1)] bool bOnlyOne)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, bOnlyOne, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, bOnlyOne, null);
         }
 
         /// <summary>
@@ -67,8 +66,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, false, null);
         }
 
         /// <summary>
@@ -78,36 +76,31 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, string.Empty, false, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, string.Empty, string.Empty, false, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, string.Empty, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, string.Empty, string.Empty, string.Empty, false, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, rfStrTitel, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
         }
 
         /// <summary>
@@ -116,8 +109,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, bVorschau, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
         }
 
         /// <summary>
@@ -127,8 +119,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrReport, string rfStrDrucker, string rfStrAusrichtung, string rfStrTempVerz)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, true, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrReport, rfStrDrucker, rfStrAusrichtung, rfStrTempVerz, true, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, false, null);
         }
 
         /// <summary>
@@ -138,8 +129,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4, string rfStrPDFDokuName)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, rfStrPDFDokuName, null);
         }
 
         /// <summary>
@@ -148,43 +138,37 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3, string rfStrUnterTitel4)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, rfStrUnterTitel4, string.Empty, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2, string rfStrUnterTitel3)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, rfStrUnterTitel3, string.Empty, string.Empty, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1, string rfStrUnterTitel2)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, string.Empty, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, rfStrUnterTitel2, string.Empty, string.Empty, string.Empty, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel, string rfStrUnterTitel1)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, string.Empty, string.Empty, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, rfStrUnterTitel1, string.Empty, string.Empty, string.Empty, string.Empty, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau, string rfStrTitel)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, rfStrTitel, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz, [MarshalAs(UnmanagedType.U1)] bool bVorschau)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, bVorschau, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
         }
 
         /// <summary>
@@ -193,8 +177,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckeListe(string rfStrListenVerz, string rfStrTempVerz)
         {
-            bool flag = druckeListe(rfStrListenVerz, rfStrTempVerz, true, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
-            return flag;
+            return druckeListe(rfStrListenVerz, rfStrTempVerz, true, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, string.Empty, null);
         }
 
         /// <summary>
@@ -203,8 +186,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool setWINDRUCKData(string[] vstrDaten)
         {
-            bool flag = setWINDRUCKData(vstrDaten, false);
-            return flag;
+            return setWINDRUCKData(vstrDaten, false);
         }
 
         [return: MarshalAs(UnmanagedType.U1)]
@@ -242,8 +224,7 @@ namespace MiroRo.Drucken
             // Orientation is passed as a single letter: "Q" for landscape, "H" otherwise. Slot 3
             // is always set, so the array never holds null there.
             vstrDaten[3] = bLandscape ? "Q" : "H";
-            bool flag = setWINDRUCKData(vstrDaten, bOnlyOne);
-            return flag;
+            return setWINDRUCKData(vstrDaten, bOnlyOne);
         }
 
         /// <summary>
@@ -252,8 +233,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool setWINDRUCKData(string strListenUnterverzeichnis, string strLayout, string strDrucker, [MarshalAs(UnmanagedType.U1)] bool bLandscape)
         {
-            bool flag = setWINDRUCKData(strListenUnterverzeichnis, strLayout, strDrucker, bLandscape, false);
-            return flag;
+            return setWINDRUCKData(strListenUnterverzeichnis, strLayout, strDrucker, bLandscape, false);
         }
 
         /// <summary>
@@ -262,8 +242,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckePDF(string strPDF, string strDrucker)
         {
-            bool flag = druckePDF(strPDF, strDrucker, false);
-            return flag;
+            return druckePDF(strPDF, strDrucker, false);
         }
 
         /// <summary>
@@ -272,8 +251,7 @@ namespace MiroRo.Drucken
         [return: MarshalAs(UnmanagedType.U1)]
         public static bool druckePDF(string strPDF)
         {
-            bool flag = druckePDF(strPDF, string.Empty);
-            return flag;
+            return druckePDF(strPDF, string.Empty);
         }
 
         /// <summary>

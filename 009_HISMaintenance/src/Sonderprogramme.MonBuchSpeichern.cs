@@ -297,7 +297,7 @@ namespace HISMaintenance
                 waitMsg.m_LbText.Text = string.Format("Datei {0}/{1}: {2}", ic, ifcount, fn);
                 waitMsg.m_ProgressBar.Value = waitMsg.m_ProgressBar.Minimum;
                 waitMsg.Refresh();
-                bool flag = false;
+                bool bGeaendert = false;
                 // These files are skipped only in exclusive mode. In shared mode they are scanned
                 // like any other file.
                 if (bExclusive && (fn == "BENULOCK" || fn == "LANG049" || fn == "DICTIO"))
@@ -376,7 +376,7 @@ namespace HISMaintenance
                                     {
                                         if (bKassenNrAendern && ddbf2.GetTrim(tmpfeld2) == strAlteKassenNr)
                                         {
-                                            flag = true;
+                                            bGeaendert = true;
                                             if (ddbf2.HISLock())
                                             {
                                                 ddbf2.Put(tmpfeld2, strNeueKassenNr);
@@ -389,7 +389,7 @@ namespace HISMaintenance
                                     {
                                         if (bKassenNrAendern && ddbf2.GetTrim(tmpfeld2) == strAlteKassenNr)
                                         {
-                                            flag = true;
+                                            bGeaendert = true;
                                             if (ddbf2.HISLock())
                                             {
                                                 ddbf2.Put(tmpfeld2, strNeueKassenNr);
@@ -399,7 +399,7 @@ namespace HISMaintenance
                                     }
                                     else if (ddbf2.GetTrim(tmpfeld2) == strAlteFilialNr)
                                     {
-                                        flag = true;
+                                        bGeaendert = true;
                                         if (ddbf2.HISLock())
                                         {
                                             ddbf2.Put(tmpfeld2, strNeueFilialNr);
@@ -416,14 +416,14 @@ namespace HISMaintenance
                                 }
                                 ddbf2.HISSkip();
                             }
-                            if (flag)
+                            if (bGeaendert)
                             {
                                 ddbf2.flush();
                             }
                             ddbf2.close();
                             // Reindexing runs only after changes, and only in exclusive mode. In
                             // shared mode the indexes are left as they are.
-                            if (flag & bExclusive)
+                            if (bGeaendert & bExclusive)
                             {
                                 reindexDatei(fn, false);
                             }
@@ -557,7 +557,7 @@ namespace HISMaintenance
                 fn = Path.GetFileNameWithoutExtension(datbanken[ic]).ToUpper();
                 waitMsg.MeldText = string.Format("Datei {0}/{1}: {2}", ic, ifcount, fn);
                 waitMsg.Refresh();
-                bool flag = false;
+                bool bGeaendert = false;
                 // The && binds before ||, so LANG049 and DICTIO are skipped even when Loeschen is
                 // false. Only BENULOCK depends on Loeschen.
                 if (Loeschen
@@ -647,7 +647,7 @@ namespace HISMaintenance
                             {
                                 if (kassenNrn.Contains(ddbf2.GetTrim(tmpfeld)))
                                 {
-                                    flag = true;
+                                    bGeaendert = true;
                                     if (ddbf2.HISLock())
                                     {
                                         ddbf2.LoeschSatz();
@@ -670,7 +670,7 @@ namespace HISMaintenance
                                     }
                                     // The record is marked changed whenever its list is non-empty,
                                     // even if no branch was removed from it.
-                                    flag = true;
+                                    bGeaendert = true;
                                     if (ddbf2.HISLock())
                                     {
                                         ddbf2.Put(tmpfeld, tmp);
@@ -680,7 +680,7 @@ namespace HISMaintenance
                             }
                             else if (listFilialen.Contains(ddbf2.GetTrim(tmpfeld)))
                             {
-                                flag = true;
+                                bGeaendert = true;
                                 if (ddbf2.HISLock())
                                 {
                                     // In these fields the reference is cleared rather than the
@@ -728,16 +728,16 @@ namespace HISMaintenance
                     }
                     // Deleted records are packed out before flushing and closing, and this happens
                     // only when something changed in a file that is open exclusively.
-                    if (flag && Packen && dbExklusiv)
+                    if (bGeaendert && Packen && dbExklusiv)
                     {
                         ddbf2.pack();
                     }
-                    if (flag)
+                    if (bGeaendert)
                     {
                         ddbf2.flush();
                     }
                     ddbf2.close();
-                    if (flag && Loeschen && dbExklusiv)
+                    if (bGeaendert && Loeschen && dbExklusiv)
                     {
                         reindexDatei(fn, false);
                     }

@@ -13,16 +13,16 @@ namespace HisGui.FTP
 		/// </summary>
 		public AI_InternetSession()
 		{
-			bool flag = false;
+			bool bConstructed = false;
 			try
 			{
 				init();
 				// Set only after init() returns, so the finally block disposes only on failure.
-				flag = true;
+				bConstructed = true;
 			}
 			finally
 			{
-				if (!flag)
+				if (!bConstructed)
 				{
 					base.Dispose(true);
 				}

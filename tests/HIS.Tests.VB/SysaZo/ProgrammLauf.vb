@@ -24,6 +24,9 @@ Public Module ProgrammLauf
         Dim p As Process = Nothing
         Dim n As Integer
         Dim zufall As New Random()
+        ' A window of the program can close between listing and reading it (BadWindow); Xlib's own
+        ' handler would end the test host then.
+        XSetErrorHandler(IgnoriereXFehler)
         Try
             ' A free display of its own: another number when that server cannot start.
             For versuch As Integer = 1 To 11
@@ -117,6 +120,11 @@ Public Module ProgrammLauf
         XFlush(dpy)
     End Sub
 
+    Private Delegate Function XFehlerBehandlung(ByVal dpy As IntPtr, ByVal fehler As IntPtr) As Integer
+    Private ReadOnly IgnoriereXFehler As XFehlerBehandlung = Function(dpy, fehler) 0
+
+    <DllImport("libX11.so.6")> Private Function XSetErrorHandler(ByVal behandlung As XFehlerBehandlung) As IntPtr
+    End Function
     <DllImport("libX11.so.6")> Private Function XOpenDisplay(ByVal name As String) As IntPtr
     End Function
     <DllImport("libX11.so.6")> Private Function XCloseDisplay(ByVal dpy As IntPtr) As Integer

@@ -86,6 +86,7 @@ Public Class CHISDatenbank
         Dim sW As StreamWriter
         Dim iVorigerDSBehandlung As Short
         Dim iFehler As Short
+        Dim lNeuErzeugt(m_iMaxIndexAnzahl) As Boolean
 
         lNurLesen = NurLesen
         lExclusive = Exclusive
@@ -158,7 +159,7 @@ Public Class CHISDatenbank
                         sW.Flush()
                         sW.Close()
                     End If
-                    Select Case iFehler
+                    Select Case If(lNeuErzeugt(iTagLoop), CShort(0), iFehler)
                         Case -330, -310, -210
                             sW = SrcInfo_RC.AppendText()
                             ' Clears the stored error code before the index file is deleted and
@@ -191,9 +192,14 @@ Public Class CHISDatenbank
                             ' Setting the counter one below the lower bound makes Next restart at
                             ' the first slot. The table was closed and reopened under a new
                             ' handle, so every index has to be opened again on it.
+                            lNeuErzeugt(iTagLoop) = True
                             iTagLoop = LBound(cIndexName) - 1
                             sW.Flush()
                             sW.Close()
+                        Case Else
+                            ' Any other error, and one that a rebuild did not cure, stays in the
+                            ' log above and is cleared, so that later calls do not see it.
+                            Call code4errorCode(cb, 0)
                     End Select
                 End If
             Next iTagLoop
@@ -981,7 +987,7 @@ Public Class CHISDatenbank
             Next
         End If
 
-        While iIndexZaehler < m_iMaxIndexAnzahl
+        While iIndexZaehler <= m_iMaxIndexAnzahl
             cIndexName(iIndexZaehler) = ""
             cIndexAusdruck(iIndexZaehler) = ""
             lIndexRecNoOpt(iIndexZaehler) = False

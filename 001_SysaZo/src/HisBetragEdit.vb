@@ -231,7 +231,7 @@ Public Class HISBetragEdit
             If (Value < 0) And Not lMinusErlaubt Then Value = 0
             If Value < 0 Then lIstNegativ = True Else lIstNegativ = False
             If nStellen = 2 Then
-                ptrTmp = LTrim$(Str(Value))
+                ptrTmp = LTrim$(Str(Value)).TrimStart("-"c)
                 Select Case Len(ptrTmp)
                     Case 1
                         Text = "0,0" & ptrTmp
@@ -244,10 +244,10 @@ Public Class HISBetragEdit
                 If (lFuehrendeNullenErlaubt) And (Value = 0) Then
                     Text = ""
                 Else
-                    Text = LTrim$(Str(Value / 100))
+                    Text = LTrim$(Str(Value \ 100)).TrimStart("-"c)
                 End If
             End If
-            If lIstNegativ Then ptrTmp = "-" & ptrTmp
+            If lIstNegativ Then Text = "-" & Text
             ' Selecting everything makes the next typed digit replace the value.
             SelectionStart = 0
             SelectionLength = Len(Text)

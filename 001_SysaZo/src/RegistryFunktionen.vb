@@ -39,7 +39,7 @@ Public Module RegistryFunktionen
     End Function
 
 
-    Function QueryValueEx(ByVal lhKey As Long, ByVal szValueName As String, ByVal vValue As Object) As Long
+    Function QueryValueEx(ByVal lhKey As Long, ByVal szValueName As String, ByRef vValue As Object) As Long
         Dim cch As Long
         Dim lrc As Long
         Dim lType As Long
@@ -57,7 +57,7 @@ Public Module RegistryFunktionen
         ' Only types 1 (REG_SZ) and 4 (REG_DWORD) are read; any other type returns -1.
         Select Case lType
             Case 1
-                sValue = CStr(cch)
+                sValue = Space(CInt(cch))
                 lrc = dll_declare.RegQueryValueExString(lhKey, szValueName, 0&, lType, sValue, cch)
                 If lrc = 0 Then
                     ' cch counts the terminating null, so a three-character value reports 4.
@@ -121,7 +121,7 @@ QueryValueExError:
     Public Function RegValue(ByVal Hive As Microsoft.Win32.RegistryHive, ByVal Key As String, ByVal ValueName As String, Optional ByRef ErrInfo As String = "") As String
 
         Dim RKey As Microsoft.Win32.RegistryKey
-        Dim RSubKey As Microsoft.Win32.RegistryKey
+        Dim RSubKey As Microsoft.Win32.RegistryKey = Nothing
         Dim result As String = ""
 
         ' Unlisted hives leave RKey Nothing; the exception from OpenSubKey then ends up in
@@ -156,6 +156,7 @@ QueryValueExError:
             ' Nothing equals "" in VB, so a missing or empty value sets this message unless
             ' ErrInfo already held text.
             If (ErrInfo = "") And (result = "") Then ErrInfo = "No value found for requested registry key"
+            If Not RSubKey Is Nothing Then RSubKey.Close()
 
         End Try
 

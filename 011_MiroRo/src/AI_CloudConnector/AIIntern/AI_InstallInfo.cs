@@ -890,7 +890,7 @@ namespace MiroRo.AI_CloudConnector.AIIntern
         private static string RegValue(Microsoft.Win32.RegistryHive oRegistryHive, string Key, string ValueName, ref string strErrorInfo)
         {
             Microsoft.Win32.RegistryKey objRegistry_Basis;
-            Microsoft.Win32.RegistryKey objRegistry_SubKey;
+            Microsoft.Win32.RegistryKey objRegistry_SubKey = null;
             string strRetValue = "";
 
             switch (oRegistryHive)
@@ -941,6 +941,7 @@ namespace MiroRo.AI_CloudConnector.AIIntern
                 {
                     strErrorInfo = "No value found for requested registry key";
                 }
+                if (objRegistry_SubKey != null) objRegistry_SubKey.Close();
             }
 
             return strRetValue;

@@ -80,12 +80,12 @@ Public Module dll_declare
     ''' <summary>
     ''' The A aliases marshal strings as ANSI, so characters outside the system code page are lost.
     ''' </summary>
-    Public Declare Function SetDefaultPrinter Lib "winspool.drv" Alias "SetDefaultPrinterA" (ByVal lpDruckerName As String, Optional ByVal SetLastError As Boolean = True) As Boolean
+    Public Declare Function SetDefaultPrinter Lib "winspool.drv" Alias "SetDefaultPrinterA" (ByVal lpDruckerName As String) As Boolean
     ''' <summary>
     ''' lpDruckerName must be pre-filled to at least nBuffLen characters, because the name is
     ''' written into that buffer.
     ''' </summary>
-    Public Declare Function GetDefaultPrinter Lib "winspool.drv" Alias "GetDefaultPrinterA" (ByVal lpDruckerName As String, ByVal nBuffLen As Integer) As Integer
+    Public Declare Function GetDefaultPrinter Lib "winspool.drv" Alias "GetDefaultPrinterA" (ByVal lpDruckerName As String, ByRef nBuffLen As Integer) As Integer
     ''' <summary>
     ''' lpReturnedString must be pre-filled to nSize characters. The return value is the number of
     ''' characters copied, without the terminating null.
@@ -106,7 +106,7 @@ Public Module dll_declare
     ''' dwTimeout is in seconds. A nonzero bForceAppsClosed closes applications without asking them
     ''' to save.
     ''' </summary>
-    Public Declare Function InitiateSystemShutdown Lib "advapi32.dll" Alias "InitiateSystemShutdownA" (ByVal lpMachineName As String, ByVal lpMessage As String, ByVal dwTimeout As Long, ByVal bForceAppsClosed As Long, ByVal bRebootAfterShutdown As Long) As Long
+    Public Declare Function InitiateSystemShutdown Lib "advapi32.dll" Alias "InitiateSystemShutdownA" (ByVal lpMachineName As String, ByVal lpMessage As String, ByVal dwTimeout As Integer, ByVal bForceAppsClosed As Integer, ByVal bRebootAfterShutdown As Integer) As Long
     Public Declare Function GetDesktopWindow Lib "user32" () As Integer
 #End Region
 
@@ -151,7 +151,7 @@ Public Module dll_declare
         ByVal dwOptions As Long, _
         ByVal samDesired As Long, _
         ByVal lpSecurityAttributes As Long, _
-        ByVal phkResult As Long, _
+        ByRef phkResult As Long, _
         ByVal lpdwDisposition As Long) As Long
 
     ''' <summary>
@@ -162,7 +162,7 @@ Public Module dll_declare
         ByVal lpSubKey As String, _
         ByVal ulOptions As Long, _
         ByVal samDesired As Long, _
-        ByVal phkResult As Long) As Long
+        ByRef phkResult As Long) As Long
 
     '------------------------------------------------------------------------------------
     '   Lesen in einen STRING-Datentyp, z.B.: REG_SZ, d.h. regulärer Umgang
@@ -171,17 +171,17 @@ Public Module dll_declare
                             (ByVal hKey As Long, _
                             ByVal lpValueName As String, _
                             ByVal lpReserved As Long, _
-                            ByVal lpType As Long, _
+                            ByRef lpType As Long, _
                             ByVal lpData As String, _
-                            ByVal lpcbData As Long) As Long
+                            ByRef lpcbData As Long) As Long
 
     '------------------------------------------------------------------------------------
     '   Lesen in einen LONG-Datentyp, z.B.: REG_DWORD, d.h. 
     '------------------------------------------------------------------------------------
     Declare Function RegQueryValueExLong Lib "advapi32.dll" Alias "RegQueryValueExA" _
                     (ByVal hKey As Long, ByVal lpValueName As String, _
-                     ByVal lpReserved As Long, ByVal lpType As Long, _
-                     ByVal lpData As Long, ByVal lpcbData As Long) As Long
+                     ByVal lpReserved As Long, ByRef lpType As Long, _
+                     ByRef lpData As Long, ByRef lpcbData As Long) As Long
 
 
     '------------------------------------------------------------------------------------
@@ -189,8 +189,8 @@ Public Module dll_declare
     '------------------------------------------------------------------------------------
     Declare Function RegQueryValueExNULL Lib "advapi32.dll" Alias "RegQueryValueExA" _
                     (ByVal hKey As Long, ByVal lpValueName As String, _
-                     ByVal lpReserved As Long, ByVal lpType As Long, _
-                     ByVal lpData As Long, ByVal lpcbData As Long) As Long
+                     ByVal lpReserved As Long, ByRef lpType As Long, _
+                     ByVal lpData As Long, ByRef lpcbData As Long) As Long
 
     '------------------------------------------------------------------------------------
     '   Schreiben in einen STRING-Datentyp, z.B.: REG_SZ, d.h. regulärer Umgang
@@ -210,7 +210,7 @@ Public Module dll_declare
         ByVal lpValueName As String, _
         ByVal Reserved As Long, _
         ByVal dwType As Long, _
-        ByVal lpValue As Long, _
+        ByRef lpValue As Long, _
         ByVal cbData As Long) As Long
 #End Region
 

@@ -543,6 +543,7 @@
             Abbruch = frmDateiGesperrt.bAbbruch
             frmDateiGesperrt.Close()
             frmDateiGesperrt.Dispose()
+            code4errorCode(cb, 0)
             Datei = d4open(cb, cPfad & cDateiName)
         End While
         ' 0 means not opened: cancelled, still locked, or open failed.

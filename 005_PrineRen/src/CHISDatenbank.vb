@@ -103,6 +103,7 @@ Public Class CHISDatenbank
         Dim iErr As Integer
         Dim i4 As Integer
         Dim dRcAccess(m_iMaxIndexAnzahl) As Integer
+        Dim lNeuErzeugt(m_iMaxIndexAnzahl) As Boolean
         Dim StartIndex As Integer
         Dim iRc2 As Short
         Dim tInfo As System.IO.FileInfo
@@ -192,6 +193,13 @@ Public Class CHISDatenbank
                     ' the table is reopened under a new handle.
                     Select Case iErr
                         Case -330, -310, -210
+                            ' Each slot is rebuilt at most once per open, so a rebuild that still
+                            ' fails does not start the loop over again.
+                            If lNeuErzeugt(StartIndex) Then
+                                code4errorCode(cb, 0)
+                                Exit Select
+                            End If
+                            lNeuErzeugt(StartIndex) = True
                             tLog = tInfo2.AppendText
 
                             ' The error code is cleared first so the stored error does not carry
@@ -230,6 +238,8 @@ Public Class CHISDatenbank
                             tLog.Flush()
                             tLog.Close()
 
+                        Case Is < 0
+                            code4errorCode(cb, 0)
                     End Select
 
 
@@ -961,7 +971,7 @@ Public Class CHISDatenbank
         End If
 
         'alle weiteren Indices als INDEX='' deklarieren, da globales Array diese noch enthalten kann
-        While iAnzahlIndices < m_iMaxIndexAnzahl
+        While iAnzahlIndices <= m_iMaxIndexAnzahl
             cIndexName(iAnzahlIndices) = ""
             cIndexAusdruck(iAnzahlIndices) = ""
             lIndexRecNoOpt(iAnzahlIndices) = False '1203480

@@ -110,7 +110,12 @@ Namespace Crypto
             strmDecrypt = New CryptoStream(decrypt, DeCryptoObj.CreateDecryptor(), CryptoStreamMode.Read)
             'lesen der decodierten Daten
             ReDim bytesLesenAusDaten(CType(decrypt.Length - iAnzahlLesenAusDaten - 1, Integer))
-            iLaenge = strmDecrypt.Read(bytesLesenAusDaten, 0, bytesLesenAusDaten.Length)
+            iLaenge = 0
+            Dim iGelesen As Integer = strmDecrypt.Read(bytesLesenAusDaten, 0, bytesLesenAusDaten.Length)
+            Do While iGelesen > 0
+               iLaenge += iGelesen
+               iGelesen = strmDecrypt.Read(bytesLesenAusDaten, iLaenge, bytesLesenAusDaten.Length - iLaenge)
+            Loop
             'return klartext
             strTextUnverschluesselt = Encoding.UTF8.GetString(bytesLesenAusDaten, 0, iLaenge)
             strmDecrypt.Close()

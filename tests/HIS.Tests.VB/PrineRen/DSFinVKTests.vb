@@ -196,6 +196,28 @@ Public Class DSFinVKTests
     End Sub
 
     ''' <summary>
+    ''' A VAT rate changed again within the same closing replaces that closing's version, so the
+    ''' closing finds the new rate and the table holds one record for it.
+    ''' </summary>
+    <Fact>
+    Public Sub J8_Umsatzsteuer_zweimal_in_einem_Abschluss_gilt_die_letzte()
+        Dim oUSt As New CHISDSFinVK_Historie_UmsatzsteuerXXX(K)
+        oUSt.OeffneDatei(True, dbf)
+        oUSt.CheckAppendUmsatzsteuer(4, 1, 19.0, "Allgemeiner Steuersatz")
+        oUSt.CheckAppendUmsatzsteuer(5, 1, 16.0, "Gesenkter allgemeiner Steuersatz")
+        oUSt.CheckAppendUmsatzsteuer(5, 1, 19.0, "Allgemeiner Steuersatz")
+        oUSt.SchliesseDatei()
+
+        oUSt.OeffneDatei(True, dbf)
+        Assert.True(oUSt.SucheHistorieUmsatzsteuer(5, 1))
+        Assert.Equal(19.0, oUSt.FeldSatz)
+        Assert.Equal("Allgemeiner Steuersatz", oUSt.FeldBeschreibung.TrimEnd())
+        oUSt.SchliesseDatei()
+        Dim felder As List(Of String) = Nothing, laengen As List(Of Integer) = Nothing
+        Assert.Equal(2, LiesDbf(dbf & "DSHUS001.DBF", felder, laengen).Count)
+    End Sub
+
+    ''' <summary>
     ''' A signature of 1234 characters goes to TA_SIG (100) and 12 overflow records, and the
     ''' receipt's QR-code data read it back whole, with the signing unit's history.
     ''' </summary>

@@ -114,7 +114,9 @@ Public Class CHISDSFinVK_Historie_UmsatzsteuerXXX
     '
     Public Sub CheckAppendUmsatzsteuer(ByVal iZNr As Integer, ByVal iUStSchluessel As Integer, ByVal dSatz As Double, ByVal strBeschreibung As String)
         Dim bHatSichGeaendert As Boolean = False
+        Dim bGleicheZNr As Boolean = False
         If SucheHistorieUmsatzsteuer(iZNr, iUStSchluessel) Then
+            bGleicheZNr = (FeldZNrAbInt = iZNr)
             ' Eintrag in der Datenbank vorhanden
             ' Editiere den aktuellen Datensatz, falls sich die Daten geaendert haben!
             bHatSichGeaendert = (FeldSatz() <> dSatz) OrElse (FeldBeschreibung <> strBeschreibung.PadRight(FeldBeschreibung.Length).Substring(0, FeldBeschreibung.Length))
@@ -124,7 +126,9 @@ Public Class CHISDSFinVK_Historie_UmsatzsteuerXXX
             bHatSichGeaendert = True
         End If
         If bHatSichGeaendert Then
-            AppendBlank(True)
+            If Not bGleicheZNr Then
+                AppendBlank(True)
+            End If
             Me.FeldZNrAbInt = iZNr
             Me.FeldUStSchluesselInt = iUStSchluessel
             Me.FeldSatz = dSatz

@@ -331,7 +331,7 @@ Public Module MDSFinVK_TEST
 		strKundenId = "101/111114" ' NEUER strKundenId
 		obKunden.CheckAppendKunde(strKundenId, strKundenNummer, strName, strTyp, strStrasse, strPostleitzahl, strOrt, strLand, strUmsatzsteuerId)
 		strKundenId = "101/111115" ' NEUER strKundenId
-		strName = "Typ 102" ' GEÄNDERT
+		strTyp = "Typ 102" ' GEÄNDERT
 		obKunden.CheckAppendKunde(strKundenId, strKundenNummer, strName, strTyp, strStrasse, strPostleitzahl, strOrt, strLand, strUmsatzsteuerId)
 		strKundenId = "101/111116" ' NEUER strKundenId
 		obKunden.CheckAppendKunde(strKundenId, strKundenNummer, strName, strTyp, strStrasse, strPostleitzahl, strOrt, strLand, strUmsatzsteuerId)

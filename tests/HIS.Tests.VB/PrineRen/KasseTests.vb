@@ -1,7 +1,7 @@
 Imports System.Drawing
 Imports PrineRen.Kasse.KassenSichV
 
-''' <summary>005's register helpers that need no tables: VAT keys, receipt picture, register settings, encryption.</summary>
+''' <summary>005's register helpers that need no tables: VAT keys, receipt picture, register settings, download, encryption.</summary>
 <Collection("CurrentDirectory")>
 Public Class KasseTests
     Implements IDisposable
@@ -73,6 +73,49 @@ Public Class KasseTests
         Assert.Equal("geheim", n.KassenSichV_BackupTARExport_FTPPasswort)
         Assert.Equal(2121, n.KassenSichV_BackupTARExport_FTPPort)
         Assert.False(n.KassenSichV_BackupTARExport_FTPPassiv)
+    End Sub
+
+    ''' <summary>
+    ''' Downloads that fail on writing (target folder missing) return False and hand their
+    ''' connection back, so a later download from the same host still gets one and succeeds.
+    ''' </summary>
+    <Fact>
+    Public Sub J14_Download_nach_fehlgeschlagenen_Downloads()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim iPort As Integer = CType(listener.LocalEndpoint, Net.IPEndPoint).Port
+        listener.Stop()
+        Dim server As New Net.HttpListener()
+        server.Prefixes.Add("http://127.0.0.1:" & iPort & "/")
+        server.Start()
+        Dim inhalt As Byte() = System.Text.Encoding.ASCII.GetBytes(New String("x"c, 200000))
+        Dim bedienen As New Threading.Thread(
+            Sub()
+                Try
+                    Do
+                        Dim ctx As Net.HttpListenerContext = server.GetContext()
+                        ctx.Response.ContentLength64 = inhalt.Length
+                        Try
+                            ctx.Response.OutputStream.Write(inhalt, 0, inhalt.Length)
+                            ctx.Response.Close()
+                        Catch
+                        End Try
+                    Loop
+                Catch
+                End Try
+            End Sub)
+        bedienen.IsBackground = True
+        bedienen.Start()
+        Try
+            Dim strURL As String = "http://127.0.0.1:" & iPort & "/beleg.txt"
+            For i As Integer = 1 To 2
+                Assert.False(PrineRen.Kasse.Misc.Misc.downloadHTTP(strURL, d & "fehlt/beleg.txt", "", "", Nothing, 0, ""))
+            Next
+            Assert.True(PrineRen.Kasse.Misc.Misc.downloadHTTP(strURL, d & "beleg.txt", "", "", Nothing, 0, ""))
+            Assert.Equal(inhalt.Length, New FileInfo(d & "beleg.txt").Length)
+        Finally
+            server.Close()
+        End Try
     End Sub
 
     ''' <summary>A text encrypted under a key decrypts under that key only.</summary>

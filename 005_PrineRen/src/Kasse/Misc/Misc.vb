@@ -199,8 +199,8 @@ Public Module Misc
 				' Credentials are set only when a user name is given.
 				webRequest.Credentials = New System.Net.NetworkCredential(strUser, strPassword)
 			End If
-			Dim response As System.Net.HttpWebResponse = webRequest.GetResponse()
-			Dim objStream As Stream = response.GetResponseStream()
+			Using response As System.Net.HttpWebResponse = webRequest.GetResponse()
+			Using objStream As Stream = response.GetResponseStream()
 		
 			Dim chunkSize, bytesRead as Integer
 			chunkSize = 1024
@@ -236,6 +236,8 @@ Public Module Misc
 					End If
 				Loop
 				fileStream.Close()
+			End Using
+			End Using
 			End Using
 			blnReturn = True
 		Catch exc As Exception

@@ -859,6 +859,7 @@ A75:
                 frmGesperrt.Close()
                 frmGesperrt.Dispose()
 
+                code4errorCode(cb, 0)
                 iHandle = d4open(cb, cPfad + cDateiName)
 
             Loop

@@ -883,6 +883,7 @@ Public Class AI_Gutschein
         End If
 
         If db_GU_Head.select("GUTARTM") <> DBCode.__r4success Then
+            db_GU_Head.Dispose()
             Return 0
         End If
 
@@ -1414,6 +1415,8 @@ Public Class AI_Gutschein
             Return False
         End If
 
+        db_GUTSCHN.close()
+        db_GUTSCHN.Dispose()
         Return True
     End Function
 
@@ -1585,6 +1588,7 @@ Public Class AI_Gutschein
 
         ' Gutscheinsatz anspringen
         If db_GUTSCHN.go(iSatzNr) <> DBCode.__r4success Then
+            db_GUTSCHN.Dispose()
             Return 0
         End If
 
@@ -2278,12 +2282,18 @@ Public Class AI_Gutschein
             Return 0
         End If
         If db_GU_Hist.OpenDatei("GUTSCHNH") <> DBCode.__r4success Then
+            db_GU_Head.Dispose()
+            db_GU_Hist.Dispose()
             Return 0
         End If
         If db_GU_Head.select("GUTARTM") <> DBCode.__r4success Then
+            db_GU_Head.Dispose()
+            db_GU_Hist.Dispose()
             Return 0
         End If
         If db_GU_Hist.select("GUTSCHNH") <> DBCode.__r4success Then
+            db_GU_Head.Dispose()
+            db_GU_Hist.Dispose()
             Return 0
         End If
 
@@ -2400,6 +2410,7 @@ Public Class AI_Gutschein
         Next
 
         db_PERS.Dispose()
+        db_GU_Hist.Dispose()
 
         Dim entry As KeyValuePair(Of String, TaldeVik.DBDatei)
         For Each entry In slistKunden
@@ -2741,6 +2752,9 @@ Public Class AI_Gutschein
         Dim strValueBefore As String
         Dim strValueAfter As String
         Dim bAZChanged As Boolean = False
+        Dim bAlleOK As Boolean = False
+        Dim bGesperrt As Boolean = False
+        Dim bAutoAZAus As Boolean = False
 
         Dim iMitarbeiterNummer As Integer = 0
 
@@ -2764,10 +2778,13 @@ Public Class AI_Gutschein
                 ' SchreibeAZ, only when a field actually changed. AutoAZ is switched back on
                 ' after the lock block.
                 .SetAutoAZ(False)
+                bAutoAZAus = True
 
                 ' All fields are changed under one lock. If the lock cannot be taken, no field
                 ' is touched and no history is written.
                 If .HISLock() Then
+                    bGesperrt = True
+                    bAlleOK = True
 
                     ' Art ändern
                     If oStapelSettings.ArtSetzen Then
@@ -2777,6 +2794,7 @@ Public Class AI_Gutschein
                         ' setting a field to its current value leaves no trace.
                         strValueBefore = m_GUTSCHN.GetInt("ART").ToString
                         bRetVal = (.Put("ART", oStapelSettings.Art) = DBCode.__r4success)
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetInt("ART").ToString
                             ' Each real change sets bAZChanged and writes its own AENDERUNG
@@ -2800,6 +2818,7 @@ Public Class AI_Gutschein
                         ' if the type itself did not change.
                         strValueBefore = m_GUTSCHN.GetInt("MWSTCODE").ToString
                         bRetVal = (.Put("MWSTCODE", iTemp) = DBCode.__r4success)
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetInt("MWSTCODE").ToString
                             If strValueBefore <> strValueAfter Then
@@ -2840,6 +2859,7 @@ Public Class AI_Gutschein
                         Else
                             bRetVal = (.Put("KUNDE", "") = DBCode.__r4success)
                         End If
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetTrim("KUNDE")
                             If strValueBefore <> strValueAfter Then
@@ -2862,6 +2882,7 @@ Public Class AI_Gutschein
                         Else
                             bRetVal = (.Put("PERSNR", "") = DBCode.__r4success)
                         End If
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetTrim("PERSNR")
                             If strValueBefore <> strValueAfter Then
@@ -2890,6 +2911,7 @@ Public Class AI_Gutschein
                         Else
                             bRetVal = (.PutDatum("GUELT_AB", oStapelSettings.GueltigAb.Day, oStapelSettings.GueltigAb.Month, oStapelSettings.GueltigAb.Year) = DBCode.__r4success)
                         End If
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             If m_GUTSCHN.GetDatum("GUELT_AB").Year > 1 Then
                                 strValueAfter = m_GUTSCHN.GetDatum("GUELT_AB").ToString("yyyyMMdd")
@@ -2919,6 +2941,7 @@ Public Class AI_Gutschein
                         Else
                             bRetVal = (.PutDatum("GUELT_BIS", oStapelSettings.GueltigBis.Day, oStapelSettings.GueltigBis.Month, oStapelSettings.GueltigBis.Year) = DBCode.__r4success)
                         End If
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             If m_GUTSCHN.GetDatum("GUELT_BIS").Year > 1 Then
                                 strValueAfter = m_GUTSCHN.GetDatum("GUELT_BIS").ToString("yyyyMMdd")
@@ -2942,6 +2965,7 @@ Public Class AI_Gutschein
                         ' and after are read untrimmed with GetStr, which is the same form on
                         ' both sides.
                         bRetVal = (.Put("TEILEINLOE", If(oStapelSettings.Teileinloesbar > 0, "1", "0")) = DBCode.__r4success)
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetStr("TEILEINLOE")
                             If strValueBefore <> strValueAfter Then
@@ -2959,6 +2983,7 @@ Public Class AI_Gutschein
 
                         strValueBefore = m_GUTSCHN.GetStr("AUFLADBAR")
                         bRetVal = (.Put("AUFLADBAR", If(oStapelSettings.Wiederaufladbar > 0, "1", "0")) = DBCode.__r4success)
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetStr("AUFLADBAR")
                             If strValueBefore <> strValueAfter Then
@@ -2976,6 +3001,7 @@ Public Class AI_Gutschein
 
                         strValueBefore = m_GUTSCHN.GetStr("BARAUS")
                         bRetVal = (.Put("BARAUS", If(oStapelSettings.Barauszahlbar > 0, "1", "0")) = DBCode.__r4success)
+                        bAlleOK = bAlleOK AndAlso bRetVal
                         If bRetVal Then
                             strValueAfter = .GetStr("BARAUS")
                             If strValueBefore <> strValueAfter Then
@@ -2995,18 +3021,22 @@ Public Class AI_Gutschein
                     End If
 
                     .unlock()
+                    bGesperrt = False
 
                 End If
 
-                ' Returns True whenever no HISException was raised. A False from an individual
-                ' Put is overwritten here.
+                ' Returns True only when the lock was taken and every checked Put succeeded.
                 .SetAutoAZ(True)
-                bRetVal = True
+                bAutoAZAus = False
+                bRetVal = bAlleOK
 
             End With
 
         Catch ex As HisExc.HISException
             ex.DoMessageBox()
+        Finally
+            If bGesperrt Then m_GUTSCHN.unlock()
+            If bAutoAZAus Then m_GUTSCHN.SetAutoAZ(True)
         End Try
 
         Return bRetVal

@@ -217,7 +217,7 @@ Public Class Gutschein_KundenFilter
         ' DB-Dateien
         Dim db_KUNDEN As TaldeVik.DBDatei = Nothing, db_KMERKER As TaldeVik.DBDatei = Nothing
         Dim db_KMERKELE As TaldeVik.DBDatei = Nothing, dbCurrent As TaldeVik.DBDatei = Nothing
-        Dim Wait As New AI_WaitForm
+        Dim Wait As AI_WaitForm = Nothing
 
         Try
             ' KUNDEN
@@ -340,9 +340,12 @@ Public Class Gutschein_KundenFilter
                 If (bOK AndAlso Me.m_bKundenNr) Then
                     ' In the plain scan the index is ordered, so the first number past the bound
                     ' ends the loop. In marker mode records follow marker order, so only this
-                    ' record is skipped. The lower bound is applied only by the initial seek of
-                    ' the plain scan.
+                    ' record is skipped. In the plain scan the lower bound is applied by the
+                    ' initial seek.
                     bOK = (String.Compare(strKundenNummer, strKundenNummerBis) <= 0)
+                    If (bOK AndAlso Me.m_bMerker) Then
+                        bOK = (String.Compare(strKundenNummer, String.Format(strFormatKundenNummer, Me.m_iKundenNrVon)) >= 0)
+                    End If
                     ' kompletter Kundennummernbereich geprueft
                     If ((Not bOK) AndAlso (Not Me.m_bMerker)) Then
                         ' EOF
@@ -402,7 +405,7 @@ Public Class Gutschein_KundenFilter
             End If
             ' WaitForm schliessen
             If (Wait IsNot Nothing) Then
-                ' The wait form is also closed on the early returns inside Try.
+                ' The wait form, once created, is also closed on the early returns inside Try.
                 Wait.Close()
                 Wait.Dispose()
             End If

@@ -60,6 +60,23 @@ Public Class GutscheinTests
         Assert.Equal(2, iNummer)
     End Sub
 
+    ''' <summary>The customer filter with a number range and a marker lists only the marked customers inside the range.</summary>
+    <Fact>
+    Public Sub Kundenfilter_mit_Merker_haelt_den_Nummernbereich_ein()
+        NeuerSatz("KUNDEN", "MANDANT", "01", "NUMMER", "000010", "NAME1", "Eva", "NAME2", "Aigner")
+        NeuerSatz("KUNDEN", "MANDANT", "01", "NUMMER", "000100", "NAME1", "Franz", "NAME2", "Wagner")
+        NeuerSatz("KMERKER", "ID", "0001", "MANDANT", "01", "NAME", "Newsletter", "ANZ_KUNDEN", "3")
+        For Each strNummer In {"000010", "000042", "000100"}
+            NeuerSatz("KMERKELE", "ID", "0001", "NUMMER", strNummer)
+        Next
+        Dim oFilter As New Gutschein_KundenFilter("01", "") With {.KundenNr = True, .KundenNrVon = 20, .KundenNrBis = 99, .Merker = True}
+        oFilter.MerkerOK.Add(1)
+
+        Dim slistKunden As SortedList(Of String, String) = Nothing
+        Assert.Equal(1, oFilter.sucheKunden(slistKunden))
+        Assert.Equal("Berger, Anna", slistKunden("000042"))
+    End Sub
+
     ''' <summary>Error path: a number (or external number) already given is reported taken.</summary>
     <Fact>
     Public Sub Vergebene_Gutscheinnummer_ist_nicht_frei()

@@ -120,9 +120,9 @@ Namespace HISDatenbanken_TaldeVik_VB
             ' Several articles can share one factory number. The loop walks every record whose
             ' Fabtrim'd key matches and stops at the first record with a different key or at EOF.
             While Fabtrim(FeldFabrikartikelNummer) = Fabtrim(strFabArtNr) AndAlso Not EOF()
-                ' Suppliers are compared as integers, so "007" matches "7". Both values must
-                ' convert with CInt, otherwise an InvalidCastException is raised.
-                If CInt(FeldLieferant) = CInt(strLieferant) Then
+                ' Suppliers are compared as integers, so "007" matches "7". A record whose
+                ' supplier is blank or not numeric is skipped.
+                If IsNumeric(FeldLieferant) AndAlso CInt(FeldLieferant) = CInt(strLieferant) Then
                     boGef = True
                     Exit While
                 End If
@@ -913,7 +913,8 @@ Namespace HISDatenbanken_TaldeVik_VB
 
         Public Property FeldNOS As Boolean
             Get
-                Return (GetStringFeld("nosartikel").Trim() <> String.Empty)
+                Dim strNos As String = GetStringFeld("nosartikel").Trim()
+                Return (strNos <> String.Empty AndAlso strNos <> "0")
             End Get
             Set(value As Boolean)
                 If value = True Then

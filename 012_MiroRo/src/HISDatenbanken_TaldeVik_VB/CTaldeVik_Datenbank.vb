@@ -380,7 +380,6 @@ Namespace HISDatenbanken_TaldeVik_VB
 
 			If m_bGeoeffnet AndAlso m_bLocked Then
 				If bAutoLocked OrElse bForceLock Then
-					m_DBDatei.unlock()
 					AutoUnlock = m_DBDatei.unlock() = DBCode.__r4success
 
 					If AutoUnlock Then

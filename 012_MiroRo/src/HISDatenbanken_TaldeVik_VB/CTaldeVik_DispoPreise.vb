@@ -26,9 +26,9 @@ Public Class CTaldeVik_DispoPreise
                              ByVal strMonat As String, ByVal strDekade As String, _
                              Optional ByVal strFiliale As String = "") As Boolean
 
-        ' No index is set here, so the seek runs on whatever index is currently active. The caller
-        ' must activate an index whose key is article, year, month, decade and optionally branch.
-        ' After SuchePreis or SucheInterneAuftragsNr that is dispprei or dispprid.
+        ' The dispprei index keys on article, year, month, decade and optionally branch.
+        Call SetzeIndex("dispprei")
+
         Return (HISSeek(strIArtNr & strJahr & strMonat & strDekade & strFiliale) = TaldeVik.DBCode.__r4success)
 
     End Function

@@ -2471,12 +2471,12 @@ Public Class AI_Gutschein
         End If
 
         ' Status des Gutscheins
-        If filter.bStatusEing AndAlso data.dBetrag <= data.dEingBetrag Then
-            ' Status here is judged on BETRAG and EINGBETRAG alone, without top-ups. A blocked
-            ' voucher passes only as the last alternative, when none of the redemption states
-            ' matched.
+        If filter.bStatusEing AndAlso (data.dBetrag + data.dAufladungBetrag <= data.dEingBetrag) Then
+            ' Status here is judged on BETRAG plus top-ups against EINGBETRAG, as in IstSatzImFilter.
+            ' A blocked voucher passes only as the last alternative, when none of the redemption
+            ' states matched.
             bStatusOK = True
-        ElseIf filter.bStatusTeilEing AndAlso (data.dEingBetrag > 0 AndAlso data.dEingBetrag < data.dBetrag) Then
+        ElseIf filter.bStatusTeilEing AndAlso (data.dEingBetrag > 0 AndAlso data.dEingBetrag < data.dBetrag + data.dAufladungBetrag) Then
             bStatusOK = True
         ElseIf filter.bStatusOffen AndAlso (data.dEingBetrag = 0) Then
             bStatusOK = True

@@ -204,8 +204,8 @@ Public Class CTaldeVik_Gutschein
 
                 Eingeloest = (FeldEingeloestFiliale.Trim <> String.Empty)
 
-            ' Only the issued amount is the threshold here; top-ups do not raise it.
-            Case Is >= FeldAusgestelltBetrag
+            ' The issued amount plus top-ups is the threshold here.
+            Case Is >= FeldAusgestelltBetrag + FeldAufladungBetrag
 
                 Eingeloest = True
 

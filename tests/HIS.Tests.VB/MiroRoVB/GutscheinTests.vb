@@ -60,6 +60,31 @@ Public Class GutscheinTests
         Assert.Equal(2, iNummer)
     End Sub
 
+    ''' <summary>A voucher of 50 topped up by 20 and redeemed for 60 is partly redeemed, with 10 left.</summary>
+    <Fact>
+    Public Sub Aufgeladener_Gutschein_ueber_dem_Ausgabebetrag_eingeloest_ist_teilweise_eingeloest()
+        Dim iSatzNr, iHistorie As Integer
+        Assert.True(AI_Gutschein.erstelleGutschein("1", 3, 1, 50, 0, 0, False, True, True, Date.MaxValue, Date.MaxValue, 0, 0, iSatzNr))
+        Assert.True(AI_Gutschein.erstelleGutscheinHistorie(3, "000", AI_Gutschein.BEW_ART.AUSGESTELLT, 50, "000", "000", "", 7, iHistorie))
+        Assert.True(AI_Gutschein.aufladenGutschein(iSatzNr, 20, Date.MaxValue, Date.MaxValue))
+
+        Dim oGutschein As New HISDatenbanken_TaldeVik_VB.CTaldeVik_Gutschein
+        oGutschein.OeffneDatei()
+        Assert.True(oGutschein.SucheGutschein("000", "3"))
+        oGutschein.Einloesen(Date.Today, "001", 7, 60)
+        Assert.Equal(10.0, oGutschein.Restbetrag())
+        Assert.False(oGutschein.Eingeloest())
+        oGutschein.SchliesseDatei()
+
+        Dim filter As New Gutschein_DataFilter With {.bStatusEing = True}
+        filter.listArt.Add(Gutschein_DataFilter.GutscheinArt.Alle)
+        Dim listDaten As New ArrayList
+        Assert.Equal(0, AI_Gutschein.getFilterDataHistorie("01", filter, listDaten))
+        filter = New Gutschein_DataFilter With {.bStatusTeilEing = True}
+        filter.listArt.Add(Gutschein_DataFilter.GutscheinArt.Alle)
+        Assert.Equal(1, AI_Gutschein.getFilterDataHistorie("01", filter, listDaten))
+    End Sub
+
     ''' <summary>The customer filter with a number range and a marker lists only the marked customers inside the range.</summary>
     <Fact>
     Public Sub Kundenfilter_mit_Merker_haelt_den_Nummernbereich_ein()

@@ -67,9 +67,9 @@ Public Class CTaldeVik_GutscheinHistorie
             ' compare equal to the field.
             strNummer = FeldNummer
             While (FeldNummer = strNummer) AndAlso (FeldKasse = strKasse) AndAlso (Not EOF())
-                ' The receipt number is compared in the same zero-padded form that NeuerEintrag
-                ' writes.
-                If (FeldBewegungArt = strBewegungArt) AndAlso (FeldBewegungKasse = strBewegungKasse) AndAlso (FeldBewegungBelegNr = StrZero(iBewegungBelegNr, FeldBewegungBelegNr.Length)) Then
+                ' The receipt number is compared in the same form that NeuerEintrag writes:
+                ' zero-padded when greater than zero, otherwise blank.
+                If (FeldBewegungArt = strBewegungArt) AndAlso (FeldBewegungKasse = strBewegungKasse) AndAlso (FeldBewegungBelegNr.Trim() = If(iBewegungBelegNr > 0, StrZero(iBewegungBelegNr, FeldBewegungBelegNr.Length), "")) Then
                     SucheEintrag = True
                     Exit While
                 End If

@@ -100,7 +100,8 @@ Namespace HISDatenbanken_TaldeVik_VB
         Public Function SucheVerschiebung(strBarcode As String) As Boolean
             ' Drops the first two barcode characters and searches the next 19. A barcode shorter
             ' than 21 characters raises ArgumentOutOfRangeException. Whichever index is currently
-            ' selected is used.
+            ' selected is switched to the wv_kopf index first.
+            SetzeIndex("wv_kopf")
             Return (HISSeek(strBarcode.Substring(2, 19)) = TaldeVik.DBCode.__r4success)
         End Function
 
@@ -116,17 +117,17 @@ Namespace HISDatenbanken_TaldeVik_VB
             ' Hundredths of a second since midnight. For example, 10:15:30.250 gives 3600000 +
             ' 90000 + 3000 + 25 = 3693025. The largest value is 8640000, which is seven digits.
             ' Millisecond / 10 is a Double and is rounded when stored as Integer.
-            Dim lSerial As Integer = (Now.Hour * 360000) + (Now.Minute * 6000) + (Now.Second * 100) + (Now.Millisecond / 10)
+            Dim lSerial As Integer = (dtNow.Hour * 360000) + (dtNow.Minute * 6000) + (dtNow.Second * 100) + (dtNow.Millisecond / 10)
             ' Layout is a two-digit station, a three-digit day of the year, then the serial
             ' zero-padded to the length of verschi_nr minus 5. For example, with a length of 12,
             ' station 7, day 45 and serial 3693025 give "070453693025".
-            Dim strVerschiebeNr As String = StrZero(iStationsNr, 2) & StrZero(Now.DayOfYear, 3) & StrZero(lSerial, FeldVerschiebeNr.Length - 5)
+            Dim strVerschiebeNr As String = StrZero(iStationsNr, 2) & StrZero(dtNow.DayOfYear, 3) & StrZero(lSerial, FeldVerschiebeNr.Length - 5)
             ' The station prefix keeps numbers from different stations apart. Within one station,
             ' the serial steps up by one until the pair of article and number is not in this file.
             ' Uniqueness is checked only per article and only against headers.
             While SucheIartNrVerschiebeNr(strIArtNr, strVerschiebeNr)
                 lSerial = lSerial + 1
-                strVerschiebeNr = StrZero(iStationsNr, 2) & StrZero(Now.DayOfYear, 3) & StrZero(lSerial, FeldVerschiebeNr.Length - 5)
+                strVerschiebeNr = StrZero(iStationsNr, 2) & StrZero(dtNow.DayOfYear, 3) & StrZero(lSerial, FeldVerschiebeNr.Length - 5)
             End While
 
             Return strVerschiebeNr

@@ -135,7 +135,7 @@ Namespace HelloAgain
                     ' GetResponse throws a WebException for error status codes. That lands in the
                     ' outer Catch, which drops any pages already collected and leaves listUsers as
                     ' Nothing.
-                    Dim oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
+                    Using oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
                     ' Other success codes are not read. Since the URL is already cleared, the loop
                     ' then ends.
                     If oResponse.StatusCode = HttpStatusCode.OK OrElse oResponse.StatusCode = HttpStatusCode.Created Then
@@ -188,8 +188,8 @@ Namespace HelloAgain
                                         Call schreibeFehlerProtokoll(strFehler1, "Doppelter Key fuer LastUpdated " & oHelloAgainKunde.m_strLastUpdated & "_" & oHelloAgainKunde.m_strID, ex.ToString())
                                     End Try
                                 Next
-                                ' Once one page yields a list, bOK stays True. A later page that
-                                ' fails to parse is only logged.
+                                ' Once one page yields a list, bOK stays True unless a later
+                                ' request fails. A later page that fails to parse is only logged.
                                 bOK = True
                             Else
                                 Call schreibeFehlerProtokoll(strFehler1, strFehler2, "")
@@ -201,12 +201,14 @@ Namespace HelloAgain
                             Call schreibeFehlerProtokoll(strFehler1, strFehler2, strException)
                         End Try
                     End If
+                    End Using
                 Loop
                 ' Only reached when every pass finished without an exception escaping the loop.
                 listUsers = New List(Of CHelloAgain_User)(listCHelloAgain_User.Values)
                 ' ok und keine Exception -> OK
 
             Catch ex As Exception
+                bOK = False
                 strException = ex.ToString
                 Call schreibeFehlerProtokoll(strFehler1, strFehler2, strException)
             Finally
@@ -244,7 +246,7 @@ Namespace HelloAgain
                 oRequest.ContentType = "application/x-www-form-urlencoded"
                 oRequest.Headers.Add("helloagain-api-key", m_strAPIKey)
 
-                Dim oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
+                Using oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
                 If oResponse.StatusCode = HttpStatusCode.OK OrElse oResponse.StatusCode = HttpStatusCode.Created Then
                     Dim ResponseStream As Stream
                     ResponseStream = oResponse.GetResponseStream()
@@ -275,6 +277,7 @@ Namespace HelloAgain
                         Call schreibeFehlerProtokoll(strFehler1, strFehler2, strException)
                     End Try
                 End If
+                End Using
                 ' ok und keine Exception -> OK
 
             Catch ex As Exception

@@ -69,6 +69,38 @@ Public Class CrmClientTests
         Assert.Equal("7", oUser.m_strID)
     End Sub
 
+    ''' <summary>The stand-in that answers the first page of a paged lookup and fails every later one.</summary>
+    Private Class HelloAgainServerNurErsteSeite
+        Inherits HelloAgainServer
+
+        Public Sub New(port As Integer)
+            MyBase.New(port)
+        End Sub
+
+        Protected Overrides Function Answer(request As Received, ByRef status As Integer) As JToken
+            If request.Query("offset") IsNot Nothing Then
+                Throw New ApiError(500, New JObject From {{"detail", "Server error."}})
+            End If
+            Return MyBase.Answer(request, status)
+        End Function
+    End Class
+
+    ''' <summary>Error path: a later page that fails makes the paged lookup fail, with no list.</summary>
+    <Fact>
+    Public Sub HelloAgain_Fehler_auf_spaeterer_Seite_meldet_Misserfolg()
+        Dim server = Starte(New HelloAgainServerNurErsteSeite(FreierPort()), "{ apiKey: 'ha-key', users: [
+            { id: 7, customer_id: '1007', last_name: 'Berger', last_updated: '2024-03-02T10:00:00Z' },
+            { id: 8, customer_id: '1008', last_name: 'Huber', last_updated: '2024-03-01T09:00:00Z' } ] }")
+        Dim client As New CHelloAgain(server.BaseUrl, "ha-key", "", m_Protokoll, False)
+        Dim listUsers As List(Of CHelloAgain_User) = Nothing
+        Dim strException As String = ""
+
+        Assert.False(client.getUsers(New Date(2024, 1, 1, 0, 0, 0, DateTimeKind.Utc), 1, listUsers, strException))
+
+        Assert.Null(listUsers)
+        Assert.Equal(2, server.Requests.Count)
+    End Sub
+
     ''' <summary>The key codes changed since a date, then the details of one of them.</summary>
     <Fact>
     Public Sub Point4More_holt_geaenderte_Kundenkarten_und_ihre_Details()

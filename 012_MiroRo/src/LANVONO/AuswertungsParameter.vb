@@ -81,8 +81,7 @@ Public Class AuswertungsParameter
     ''' </summary>
     Public Shared Function AnpassungsartTyp2Beschreibung(ByVal iAnpassungsart As AnpassungsartTyp) As String
 
-        ' GleicherAbstandVonMonat (4) and GleicherAbstandVonJahr (5) have no case of their own, so
-        ' they also fall through to "UNBEKANNT". A new enum member needs a case added here as
+        ' Every enum member has a case of its own. A new enum member needs a case added here as
         ' well.
         Select Case iAnpassungsart
             Case AnpassungsartTyp.NichtAnpassen
@@ -95,6 +94,10 @@ Public Class AuswertungsParameter
                 AnpassungsartTyp2Beschreibung = "gleicher Abstand zum Von-Datum"
             Case AnpassungsartTyp.GleicherAbstandSaison1
                 AnpassungsartTyp2Beschreibung = "gleicher Abstand zu Saison 1"
+            Case AnpassungsartTyp.GleicherAbstandVonMonat
+                AnpassungsartTyp2Beschreibung = "gleicher Abstand zum Von-Monat"
+            Case AnpassungsartTyp.GleicherAbstandVonJahr
+                AnpassungsartTyp2Beschreibung = "gleicher Abstand zum Von-Jahr"
             Case AnpassungsartTyp.ErsterTagDerWoche
                 AnpassungsartTyp2Beschreibung = "erster Tag der Woche"
             Case AnpassungsartTyp.ErsterTagDesMonats
@@ -151,7 +154,7 @@ Public Class AuswertungsParameter
                 AnpassungsartTyp2Beschreibung = "letzter Tag des Vormonats Vorjahr"
             Case AnpassungsartTyp.LetzterTagDerVorSaisonVorjahr
                 AnpassungsartTyp2Beschreibung = "letzter Tag der Vorsaison Vorjahr"
-            ' This catches every unmatched value, for example (AnpassungsartTyp)99 or 4, so
+            ' This catches every unmatched value, for example (AnpassungsartTyp)99, so
             ' callers always get a string.
             Case Else
                 AnpassungsartTyp2Beschreibung = "UNBEKANNT"

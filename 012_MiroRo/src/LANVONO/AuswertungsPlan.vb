@@ -598,6 +598,7 @@ Public Class AuswertungsPlan
                 Dim pFrühesterAusfuehrungstermin As New DateTime(9999, 12, 31)
                 Dim pAufgabenTypFuerFrühestenTermin As AuswertungsTermin.TerminStartzeitpunkt = AuswertungsTermin.TerminStartzeitpunkt.Manuell
                 Dim pStattfindenderTerminID As Long
+                Dim pStattfindenderTermin As AuswertungsTermin = Nothing
 
                 For Each oTermin As AuswertungsTermin In oPlan.Termine
 
@@ -608,6 +609,7 @@ Public Class AuswertungsPlan
                         If pNaechsterTermin < pFrühesterAusfuehrungstermin Then
                             pFrühesterAusfuehrungstermin = pNaechsterTermin
                             pStattfindenderTerminID = oTermin.TerminID
+                            pStattfindenderTermin = oTermin
                             pAufgabenTypFuerFrühestenTermin = oTermin.Startzeitpunkt
                         End If
                     Catch ex As Exception
@@ -627,9 +629,9 @@ Public Class AuswertungsPlan
                         pAktuelleAufgabe.TerminID = pStattfindenderTerminID
                         pAktuelleAufgabe.NaechsterTermin = pFrühesterAusfuehrungstermin
                         ' This point is reached only if at least one entry produced a date, so
-                        ' Termine(0) exists.
-                        pAktuelleAufgabe.Prioritaet = oPlan.Termine(0).Prioritaet
-                        pAktuelleAufgabe.StartzeitpunktTyp = oPlan.Termine(0).Startzeitpunkt
+                        ' pStattfindenderTermin is set.
+                        pAktuelleAufgabe.Prioritaet = pStattfindenderTermin.Prioritaet
+                        pAktuelleAufgabe.StartzeitpunktTyp = pStattfindenderTermin.Startzeitpunkt
 
                         If AuchManuellePlaeneEintragen Then
                             pAktuelleAufgabe.Status = AuswertungsAufgabe.AufgabenStatus.WartetAufWorker
@@ -706,10 +708,10 @@ Public Class AuswertungsPlan
                 Dim pMonatstage As New List(Of String)(Termin.Monatstage.Split(Char.Parse(",")))
                 pMonatstage.Sort()
 
-                ' Scans at most 31 days from the start date. Example: Monatstage "1,15,99" with
-                ' start 16 Mar finds 31 Mar through "99". With only "31" and start 1 Apr, no day
-                ' matches up to 1 May, and the no-date value is kept.
-                For i As Integer = 1 To 31
+                ' Scans at most 62 days from the start date. Example: Monatstage "1,15,99" with
+                ' start 16 Mar finds 31 Mar through "99". With only "31" and start 1 Apr, 31 May
+                ' is found.
+                For i As Integer = 1 To 62
                     If pMonatstage.Contains(pDatum.Day.ToString) Then
                         pNaechsterTermin = pDatum
                         Exit For
@@ -729,9 +731,8 @@ Public Class AuswertungsPlan
                 'Relativ
             ElseIf Termin.WiederholungTage <> 0 OrElse Termin.WiederholungWochen <> 0 OrElse Termin.WiederholungMonate <> 0 OrElse Termin.WiederholungJahre <> 0 Then
                 'Startzeitpunkt-Prüfung
-                If Termin.Datum = Nothing Then
-                    ' Without a start date, a relative rule always gives today, whatever the last
-                    ' run was.
+                If Termin.Datum = Nothing AndAlso Termin.LetzteAusfuehrung = Nothing Then
+                    ' Without a start date and without a last run, a relative rule gives today.
                     pNaechsterTermin = Now.Date
                 Else
                     If Termin.LetzteAusfuehrung = Nothing Then
@@ -794,12 +795,17 @@ Public Class AuswertungsPlan
                 Throw New Exception("Kein Termin gefunden!")
             End If
 
+            If Termin.WiederholenBis <> Nothing AndAlso pNaechsterTermin.Date >= Termin.WiederholenBis Then
+                pNaechsterTermin = New DateTime(9999, 12, 31)
+            End If
+
             'Prüfung durch Uhrzeit
             If Termin.Uhrzeit <> Nothing Then
-                ' Adds the full tick count of Uhrzeit, so this only gives the time of day when
-                ' Uhrzeit carries no date part. It also applies to the no-date value, which then
-                ' no longer equals 31 Dec 9999 at midnight.
-                pNaechsterTermin = pNaechsterTermin.AddTicks(Termin.Uhrzeit.Ticks)
+                ' The date's own time (for example that of the last run) is dropped and the full
+                ' tick count of Uhrzeit added to its midnight, so this only gives the time of day
+                ' when Uhrzeit is shorter than a day. It also applies to the no-date value, which
+                ' then no longer equals 31 Dec 9999 at midnight.
+                pNaechsterTermin = pNaechsterTermin.Date.AddTicks(Termin.Uhrzeit.Ticks)
             End If
 
         End If

@@ -75,4 +75,51 @@ Public Class AuswertungsManagerTests
         Assert.Equal(0L, AuswertungsAufgabe.WartendeAufgabeHolen(lWorker))  ' nothing else waits
     End Sub
 
+    ''' <summary>A plan whose due entry is its second one: the task takes that entry's start type, so releasing the timed tasks makes it wait for a worker.</summary>
+    <Fact>
+    Public Sub Aufgabe_nimmt_Startzeitpunkt_des_faelligen_Termins()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Auswertung.Speichern(New Auswertung With {.AuswertungID = 4712, .Bezeichnung = "Lagerliste", .Pfad = "lager", .Typ = 0})
+        Dim oPlan As New AuswertungsPlan With {.PlanID = -1, .Bezeichnung = "Lager", .ListeNr = 4712, .Aktiv = True, .LayoutName = "lager", .Drucker = ""}
+        oPlan.Termine.Add(New AuswertungsTermin With {.TerminID = -1, .Startzeitpunkt = AuswertungsTermin.TerminStartzeitpunkt.Manuell, .Prioritaet = 1,
+            .Datum = Date.Today.AddDays(10), .WiederholungTage = 1})
+        oPlan.Termine.Add(New AuswertungsTermin With {.TerminID = -1, .Startzeitpunkt = AuswertungsTermin.TerminStartzeitpunkt.Uhrzeit, .Prioritaet = 5,
+            .Datum = Date.Today, .WiederholungTage = 1})
+        oPlan.Ziele.Add(New AuswertungsZiel With {.Pfad = "/tmp", .DateiName = "lager.pdf"})
+        Dim lPlan = AuswertungsPlan.SpeicherePlan(oPlan)
+        AuswertungsPlan.SpeichereZiele(oPlan)
+
+        AuswertungsPlan.AuftragsWarteschlangeErneuern(lPlan, False, False)
+        Assert.Equal(AuswertungsAufgabe.AufgabenStatus.WartetAufStartzeitpunkt, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
+        AuswertungsAufgabe.AufgabenFreigeben(AuswertungsTermin.TerminStartzeitpunkt.Uhrzeit)
+        Assert.Equal(AuswertungsAufgabe.AufgabenStatus.WartetAufWorker, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
+    End Sub
+
+End Class
+
+''' <summary>The next run of a schedule entry, computed by AuswertungsPlan.PruefeTermin without a database.</summary>
+Public Class AuswertungsTerminTests
+
+    ''' <summary>A weekly entry without a start date, run at its time of day: the next run is a week later at the same time.</summary>
+    <Fact>
+    Public Sub Woechentlich_ohne_Startdatum_eine_Woche_nach_der_letzten_Ausfuehrung()
+        Dim oTermin As New AuswertungsTermin With {.WiederholungWochen = 1, .Uhrzeit = New TimeSpan(10, 0, 0), .LetzteAusfuehrung = New Date(2024, 3, 14, 10, 0, 0)}
+        Assert.Equal(New Date(2024, 3, 21, 10, 0, 0), AuswertungsPlan.PruefeTermin(oTermin))
+    End Sub
+
+    ''' <summary>Day 31 after a run on 31 March: April has no 31st, so the next run is 31 May.</summary>
+    <Fact>
+    Public Sub Monatstag_31_findet_den_naechsten_Monat_mit_31_Tagen()
+        Dim oTermin As New AuswertungsTermin With {.Monatstage = "31", .LetzteAusfuehrung = New Date(2024, 3, 31)}
+        Assert.Equal(New Date(2024, 5, 31), AuswertungsPlan.PruefeTermin(oTermin))
+    End Sub
+
+    ''' <summary>A weekly entry whose next run would fall after its repeat-until date: no further run.</summary>
+    <Fact>
+    Public Sub Keine_Ausfuehrung_nach_WiederholenBis()
+        Dim oTermin As New AuswertungsTermin With {.WiederholungWochen = 1, .LetzteAusfuehrung = New Date(2024, 3, 1), .WiederholenBis = New Date(2024, 3, 5)}
+        Assert.Equal(New Date(9999, 12, 31), AuswertungsPlan.PruefeTermin(oTermin))
+    End Sub
+
 End Class

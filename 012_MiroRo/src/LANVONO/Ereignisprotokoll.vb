@@ -168,9 +168,9 @@ Public Class Ereignisprotokoll
         LogEvent.ProgrammName = Application.ExecutablePath
         LogEvent.WindowsUserName = System.Environment.UserName
 
-        ' Frame 0 is this method itself, so only one frame is kept. SchreibeFehler stores the
-        ' whole trace instead.
-        Dim objST As New System.Diagnostics.StackTrace(True)
+        ' This method's own frame is skipped, so the one frame kept is the caller's. SchreibeFehler
+        ' stores the whole trace instead.
+        Dim objST As New System.Diagnostics.StackTrace(1, True)
         LogEvent.StackTrace = objST.GetFrame(0).ToString()
 
         Dim Protokoll As New SQL_Ereignisprotokolle(HIS_SQL)
@@ -219,7 +219,11 @@ Public Class Ereignisprotokoll
             LogEvent.ScreenShotFileName = ScreenShotFileName
 
             Dim objST As New System.Diagnostics.StackTrace(True)
-            LogEvent.StackTrace = objST.ToString()
+            If ex IsNot Nothing Then
+                LogEvent.StackTrace = ex.ToString()
+            Else
+                LogEvent.StackTrace = objST.ToString()
+            End If
 
             Dim Protokoll As New SQL_Ereignisprotokolle(HIS_SQL)
 
@@ -320,6 +324,7 @@ Public Class Ereignisprotokoll
         ' Both device contexts are returned before the bitmap is saved.
         g.ReleaseHdc(dc1)
         ReleaseDC(0, dc2)
+        g.Dispose()
 
         Dim strExt As String = _ScreenshotImageFormat.ToString().ToLower()
         Dim strExt2 As String = System.IO.Path.GetExtension(strFilename)
@@ -332,10 +337,12 @@ Public Class Ereignisprotokoll
         ' 80.
         If (strExt = "jpeg") Then
             BitmapToJPEG(myImage, strFilename, 80)
+            myImage.Dispose()
             Return
         End If
 
         myImage.Save(strFilename, _ScreenshotImageFormat)
+        myImage.Dispose()
 
     End Sub
 

@@ -77,8 +77,10 @@ Public Class HISSQL
 
         ' Without a command, an empty one is used, so the entry has no command text and no
         ' parameters.
+        Dim bEigenerCmd As Boolean = False
         If SQLCmd Is Nothing Then
             SQLCmd = New HisSqlLib.HisCommand(sqlConnectionErr, "")
+            bEigenerCmd = True
         End If
 
         Dim SQLDebugInfo As String
@@ -107,8 +109,13 @@ Public Class HISSQL
         LogEvent.SQLParameter = strParameters
         LogEvent.EreignisTyp = Ereignisprotokoll.EventTyp.SQLFehler
         LogEvent.FehlerCode = FehlerCode
+        LogEvent.FehlerBeschreibung = Fehlermeldung
         ' SchreibeLog adds host, program, user and stack trace.
         Ereignisprotokoll.SchreibeLog(LogEvent)
+
+        If bEigenerCmd Then
+            SQLCmd.Dispose()
+        End If
 
     End Sub
 

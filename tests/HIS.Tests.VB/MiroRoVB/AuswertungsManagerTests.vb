@@ -96,6 +96,17 @@ Public Class AuswertungsManagerTests
         Assert.Equal(AuswertungsAufgabe.AufgabenStatus.WartetAufWorker, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
     End Sub
 
+    ''' <summary>An SQL error reported without a command: the event log holds its message.</summary>
+    <Fact>
+    Public Sub SQL_Fehler_wird_mit_Meldung_protokolliert()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        HIS_SQL.ZeigeSQLFehler("Table 'auswertungen' doesn't exist")
+        Using cmd As New HisSqlLib.HisCommand(HIS_SQL.sqlConnectionErr, "SELECT fehlerbeschreibung FROM ereignisprotokoll WHERE ereignistyp = 100")
+            Assert.Equal("Table 'auswertungen' doesn't exist", cmd.ExecuteScalar())
+        End Using
+    End Sub
+
 End Class
 
 ''' <summary>The next run of a schedule entry, computed by AuswertungsPlan.PruefeTermin without a database.</summary>

@@ -30,7 +30,7 @@ Public Class ProgrammVariable
     Public Shared Function LöscheBearbeiten(ByVal WorkerName As String) As Boolean
 
         Dim PV As New SQL_ProgrammVariablen(HIS_SQL)
-        PV.LöscheBearbeiten(WorkerName)
+        Return PV.LöscheBearbeiten(WorkerName)
 
     End Function
 

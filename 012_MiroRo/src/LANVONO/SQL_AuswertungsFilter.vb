@@ -119,11 +119,12 @@ Namespace LANVONO
                     _HISSQL.sqlCommand1.Parameters.Add("@Beschreibung", Filter.Beschreibung)
                 End If
                 _HISSQL.sqlCommand1.Parameters.Add("@SpracheID", SpracheID)
-                ' A failure here is not reported, and the elements are still saved.
+                ' A failure here is reported, and 0 is returned without saving the elements.
                 Try
                     _HISSQL.sqlCommand1.ExecuteNonQuery()
                 Catch ex As Exception
-
+                    _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand1, "Fehler", 0)
+                    Return 0
                 End Try
 
                 ' Elements are only inserted or updated, never removed here. Rows for elements no
@@ -139,7 +140,7 @@ Namespace LANVONO
 
         Catch ex As Exception
             _HISSQL.ZeigeSQLFehler(ex.Message, Nothing, "Fehler", 0)
-            ' 0 means the save failed outside the individual statements.
+            ' 0 means the save failed.
             Return 0
         Finally
             If Connect = ConnectionState.Closed Then
@@ -299,6 +300,7 @@ Namespace LANVONO
                 End While
             End If
             DataReader.close()
+            DataReader = Nothing
 
             _HISSQL.sqlCommand2.CommandText = "SELECT elementid, infotyp, kennung, lfdnr, attribut, custpropid, anpassungsart" & _
              " FROM dbo.auswertungsfilterelemente " & _
@@ -323,6 +325,7 @@ Namespace LANVONO
                 End While
             End If
             DataReader.close()
+            DataReader = Nothing
 
             ' The lookups run after the element reader is closed, because they reuse sqlCommand2.
             For Each FilterElement As AuswertungsFilter.FilterElement In Filter.FilterElemente
@@ -374,6 +377,8 @@ Namespace LANVONO
                         ' rather than by a key.
                         _HISSQL.sqlCommand2.CommandText = "select * from dbo.groesges"
                     Case 103
+                        FilterElement.AttributText = ""
+                        Continue For
                     Case Else
                         ' Other types get an empty text and run no query.
                         FilterElement.AttributText = ""
@@ -419,6 +424,7 @@ Namespace LANVONO
                     FilterElement.AttributText = "-"
                 End If
                 DataReader.close()
+                DataReader = Nothing
             Next
 
             Return Filter
@@ -427,6 +433,9 @@ Namespace LANVONO
             ' Callers get Nothing, not a partly filled filter, on any error during the load.
             Return Nothing
         Finally
+            If DataReader IsNot Nothing Then
+                DataReader.close()
+            End If
             If Connect = ConnectionState.Closed Then
                 _HISSQL.sqlConnection2.close()
             End If

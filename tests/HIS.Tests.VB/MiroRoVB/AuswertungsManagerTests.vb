@@ -96,6 +96,23 @@ Public Class AuswertungsManagerTests
         Assert.Equal(AuswertungsAufgabe.AufgabenStatus.WartetAufWorker, AuswertungsPlan.HoleAusfuehrungsStatus(lPlan))
     End Sub
 
+    ''' <summary>A filter with an element of info type 103 is saved and loaded again with its name and the element.</summary>
+    <Fact>
+    Public Sub Filter_mit_Element_103_wird_geladen()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim oFilter As New AuswertungsFilter With {.FilterID = -1, .Bezeichnung = "Saison Sommer"}
+        oFilter.FilterElemente.Add(New AuswertungsFilter.FilterElement With {.InfoTyp = 103, .Kennung = 1, .LfdNr = 1, .Attribut = "S"})
+        Dim lFilter = AuswertungsFilter.SpeichereFilterMitElementen(oFilter)
+        Assert.True(lFilter > 0)
+
+        Dim oGelesen = AuswertungsFilter.HoleFilter(lFilter)
+        Assert.NotNull(oGelesen)
+        Assert.Equal("Saison Sommer", oGelesen.Bezeichnung)
+        Assert.Equal("S", oGelesen.FilterElemente.Single().Attribut)
+        Assert.Equal("", oGelesen.FilterElemente.Single().AttributText)
+    End Sub
+
     ''' <summary>An SQL error reported without a command: the event log holds its message.</summary>
     <Fact>
     Public Sub SQL_Fehler_wird_mit_Meldung_protokolliert()

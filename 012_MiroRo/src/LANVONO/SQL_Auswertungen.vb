@@ -33,7 +33,7 @@ Namespace LANVONO
         Dim Auswertungen As New List(Of Auswertung)
         Auswertungen = _HoleAuswertungen(AuswertungsID, SpracheID)
 
-        If Auswertungen.Count > 0 Then
+        If Auswertungen IsNot Nothing AndAlso Auswertungen.Count > 0 Then
             Return Auswertungen.Item(0)
         Else
             Return Nothing
@@ -103,6 +103,7 @@ Namespace LANVONO
             Ereignisprotokoll.ZeigeFehler(0, "Ein Fehler beim Laden der Auswertungen ist aufgetreten.", fb, "Fehler")
             Return Nothing
         Finally
+            If lDr IsNot Nothing Then lDr.close()
             If vormZust = System.Data.ConnectionState.Closed Then
                 Me._HISSQL.sqlConnection1.close()
             End If
@@ -455,6 +456,7 @@ End Class
             Me._HISSQL.ZeigeSQLFehler(fb.Message, Nothing, "Fehler", 0)
             Return New List(Of AuswertungenParameter)
         Finally
+            If lDr IsNot Nothing Then lDr.close()
             If vormZust = System.Data.ConnectionState.Closed Then
                 Me._HISSQL.sqlConnection1.close()
             End If

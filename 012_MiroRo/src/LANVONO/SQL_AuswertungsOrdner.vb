@@ -38,7 +38,7 @@ Namespace LANVONO
             Dim OrdnerList As New List(Of AuswertungsOrdner)
             OrdnerList = _HoleOrdner(OrdnerID, SpracheID)
 
-            If OrdnerList.Count > 0 Then Return OrdnerList(0)
+            If OrdnerList IsNot Nothing AndAlso OrdnerList.Count > 0 Then Return OrdnerList(0)
 
             Return Nothing
 
@@ -114,6 +114,8 @@ Namespace LANVONO
                 Return Nothing
 
             Finally
+
+                If DataReader IsNot Nothing Then DataReader.close()
 
                 If OldState = ConnectionState.Closed Then _HISSQL.sqlConnection1.close()
 

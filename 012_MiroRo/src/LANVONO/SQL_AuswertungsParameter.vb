@@ -116,6 +116,8 @@ Namespace LANVONO
 
             Finally
 
+                If DataReader IsNot Nothing Then DataReader.close()
+
                 If OldState = ConnectionState.Closed Then _HISSQL.sqlConnection2.close()
 
             End Try

@@ -29,7 +29,7 @@ Namespace LANVONO
 
             ParameterList = _HoleParameter(PlanID, ParameterID)
 
-            If ParameterList.Count > 0 Then Return ParameterList(0)
+            If ParameterList IsNot Nothing AndAlso ParameterList.Count > 0 Then Return ParameterList(0)
 
             Return Nothing
 

@@ -32,7 +32,7 @@ Public Class SQL_AuswertungsPlaene
 
     PlanListe = _HolePlaene(PlanID, -1, SpracheID)
 
-    If PlanListe.Count > 0 Then
+    If PlanListe IsNot Nothing AndAlso PlanListe.Count > 0 Then
       Return PlanListe(0)
     Else
       Return Nothing
@@ -125,6 +125,7 @@ Public Class SQL_AuswertungsPlaene
         End While
       End If
       sqlReader.close()
+      sqlReader = Nothing
 
       Return PlanListe
 
@@ -133,6 +134,7 @@ Public Class SQL_AuswertungsPlaene
       Call Ereignisprotokoll.ZeigeFehler(0, "Ein Fehler beim Laden der AuswertungsPläne ist aufgetreten.", ex)
       Return Nothing
     Finally
+      If sqlReader IsNot Nothing Then sqlReader.close()
       If ConState = ConnectionState.Closed Then _HISSQL.sqlConnection1.close()
     End Try
   End Function
@@ -144,7 +146,7 @@ Public Class SQL_AuswertungsPlaene
   Public Function HoleLetzteAusfuehrungAllerTermine(ByVal PlanID As Long) As Date
     Dim LetzteAusfuehrung As Date = New Date(1, 1, 1)
 
-    For Each Termin As AuswertungsTermin In AuswertungsTermin.HoleAlleTermineVonPlan(PlanID)
+    For Each Termin As AuswertungsTermin In If(AuswertungsTermin.HoleAlleTermineVonPlan(PlanID), New List(Of AuswertungsTermin))
       Dim TerminLetzteAusfuehrung As Date = AuswertungsTermin.Hole_LetzteAusfuehrung(Termin.TerminID)
 
       If TerminLetzteAusfuehrung > LetzteAusfuehrung Then
@@ -349,6 +351,7 @@ Public Class SQL_AuswertungsPlaene
       Return Plan.PlanID
 
     Catch ex As Exception
+      _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2)
       Return 0
     Finally
       If ConState = ConnectionState.Closed Then _HISSQL.sqlConnection2.close()

@@ -124,6 +124,37 @@ Public Class AuswertungsManagerTests
         End Using
     End Sub
 
+    ''' <summary>A plan that cannot be loaded (no layout stored) is reported, and the next plan still loads.</summary>
+    <Fact>
+    Public Sub Nach_einem_Plan_der_nicht_geladen_wird_laedt_der_naechste()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim lPlan = AuswertungsPlan.SpeicherePlan(New AuswertungsPlan With {.PlanID = -1, .Bezeichnung = "Umsatz", .LayoutName = "umsatz", .Drucker = ""})
+        Dim lOhneLayout = AuswertungsPlan.SpeicherePlan(New AuswertungsPlan With {.PlanID = -1, .Bezeichnung = "Ohne Layout", .Drucker = ""})
+        Assert.True(lPlan > 0 AndAlso lOhneLayout > 0)
+
+        Dim oGelesen As AuswertungsPlan = Nothing
+        Assert.True(MeldungenGeschlossen(Sub() Assert.Null(AuswertungsPlan.HolePlan(lOhneLayout))) > 0)
+        Assert.Equal(0, MeldungenGeschlossen(Sub() oGelesen = AuswertungsPlan.HolePlan(lPlan)))
+        Assert.Equal("Umsatz", oGelesen.Bezeichnung)
+    End Sub
+
+    ''' <summary>Runs aktion, closing each message box it opens; gives how many it closed.</summary>
+    Private Shared Function MeldungenGeschlossen(aktion As Action) As Integer
+        Dim iAnzahl = 0
+        Using t As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToList()
+                                       iAnzahl += 1
+                                       f.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            aktion()
+        End Using
+        Return iAnzahl
+    End Function
+
 End Class
 
 ''' <summary>The next run of a schedule entry, computed by AuswertungsPlan.PruefeTermin without a database.</summary>

@@ -157,9 +157,11 @@ Namespace LANVONO
             'Alle Selektionsfilter löschen
             LoescheAlleFilterVonSelektion(SelektionID)
 
-            For Each fID As Long In FilterListe
-                AuswertungsFilter.LoescheFilter(fID)
-            Next
+            If FilterListe IsNot Nothing Then
+                For Each fID As Long In FilterListe
+                    AuswertungsFilter.LoescheFilter(fID)
+                Next
+            End If
 
         End Sub
 
@@ -192,6 +194,7 @@ Namespace LANVONO
 
                 HoleAlleFilterVonSelektion = FilterListe
             Catch ex As Exception
+                If objReader IsNot Nothing Then objReader.close()
                 _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2, "Fehler", 0)
                 HoleAlleFilterVonSelektion = Nothing
             Finally
@@ -324,6 +327,7 @@ Namespace LANVONO
                     End While
                 End If
                 objReader.close()
+                objReader = Nothing
 
                 ' Filters are only loaded once the header row was found.
                 If Selektion.SelektionID > 0 Then
@@ -348,6 +352,7 @@ Namespace LANVONO
                         End While
                     End If
                     objReader.close()
+                    objReader = Nothing
 
                     ' This second pass runs after the reader is closed, so no reader is open on
                     ' the shared connection when each HoleFilter call runs.
@@ -361,6 +366,7 @@ Namespace LANVONO
 
                 HoleSelektion = Selektion
             Catch ex As Exception
+                If objReader IsNot Nothing Then objReader.close()
                 _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2, "Fehler", 0)
                 HoleSelektion = Nothing
             Finally

@@ -39,7 +39,7 @@ Public Class SQL_AuswertungsTermine
         Dim Ergebnis As List(Of AuswertungsTermin) = New Generic.List(Of AuswertungsTermin)
         Ergebnis = _HoleTermine(PlanID:=-1, TerminID:=TerminID)
 
-        If (Ergebnis.Count > 0) Then
+        If (Ergebnis IsNot Nothing AndAlso Ergebnis.Count > 0) Then
             Return Ergebnis(0)
         Else
             Return Nothing
@@ -201,6 +201,7 @@ Public Class SQL_AuswertungsTermine
             End If
 
             Reader.close()
+            Reader = Nothing
 
             Return Ergebnis
 
@@ -213,6 +214,10 @@ Public Class SQL_AuswertungsTermine
             Return Nothing
 
         Finally
+
+            If Reader IsNot Nothing Then
+                Reader.close()
+            End If
 
             If vorigerStatus = ConnectionState.Closed Then
                 _HISSQL.sqlConnection2.close()

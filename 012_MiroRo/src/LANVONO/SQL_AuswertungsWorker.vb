@@ -126,10 +126,12 @@ Namespace LANVONO
                 If _ConState = ConnectionState.Closed Then
                     _HISSQL.sqlConnection2.open()
                 End If
-                ' The cutoff is this machine's local time minus Minuten. At 12:30:00 with Minuten
-                ' = 10 it is "…12:20:00". Heartbeats are written with the server's SYSDATETIME(),
-                ' so the comparison assumes both clocks agree.
-                Dim Jetzt As String = DateAdd(DateInterval.Minute, Minuten * -1, Now).ToString("yyyy-MM-dd HH:mm:ss")
+                ' The cutoff is the server's time minus Minuten. At 12:30:00 with Minuten
+                ' = 10 it is 12:20:00. Heartbeats are written with the server's SYSDATETIME(),
+                ' so both sides use the same clock.
+                _HISSQL.sqlCommand2.CommandText = "SELECT SYSDATETIME();"
+                _HISSQL.sqlCommand2.Parameters.Clear()
+                Dim Jetzt As Date = DateAdd(DateInterval.Minute, Minuten * -1, CDate(_HISSQL.sqlCommand2.ExecuteScalar()))
 
                 ' A worker with a NULL heartbeat never matches "<" and is therefore never ended
                 ' here.
@@ -149,7 +151,7 @@ Namespace LANVONO
                 ' The reader must be closed before the same command runs the UPDATE.
                 _Reader.close()
 
-                ' The UPDATE uses the same status and the same cutoff string as the SELECT, so it
+                ' The UPDATE uses the same status and the same cutoff value as the SELECT, so it
                 ' targets the rows whose IDs were just collected.
                 _HISSQL.sqlCommand2.CommandText =
                     " UPDATE dbo.auswertungsworker SET [status] = @NeuerStatus " &

@@ -27,7 +27,7 @@ Namespace LANVONO
         ' The ZielID filter takes precedence over the plan filter, so at most the row with that ID
         ' comes back.
         Liste = _HoleZiele(-1, ZielID)
-        If Liste.Count > 0 Then
+        If Liste IsNot Nothing AndAlso Liste.Count > 0 Then
             Return Liste(0)
         Else
             Return Nothing
@@ -113,6 +113,7 @@ Namespace LANVONO
             Return Liste
         Catch ex As Exception
             _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2)
+            If Reader IsNot Nothing Then Reader.close()
             Return Nothing
         Finally
             If Status = ConnectionState.Closed Then
@@ -190,6 +191,7 @@ Namespace LANVONO
                 DBZielID = _HISSQL.sqlCommand2.ExecuteScalar
             Catch ex As Exception
                 _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2)
+                Return 0
             End Try
             If DBZielID = 0 Then
                 _HISSQL.sqlCommand2.CommandText = "INSERT INTO dbo.auswertungsziele" & _
@@ -245,6 +247,7 @@ Namespace LANVONO
                     DBPlanID = _HISSQL.sqlCommand2.ExecuteScalar
                 Catch ex As Exception
                     _HISSQL.ZeigeSQLFehler(ex.Message, _HISSQL.sqlCommand2)
+                    Return 0
                 End Try
 
                 If DBPlanID = 0 Then

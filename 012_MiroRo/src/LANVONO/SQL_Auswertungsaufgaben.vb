@@ -214,16 +214,19 @@ Namespace LANVONO
                 AufgabeID = CLng(_HISSQL.sqlCommand2.ExecuteScalar())
 
                 If AufgabeID > 0 Then
+                    ' The update claims the job only while it still waits: a worker that claimed it
+                    ' in between has changed the status, so no row changes and 0 is returned.
                     _HISSQL.sqlCommand2.CommandText = "UPDATE dbo.auswertungsaufgaben " & _
                                                         " SET [status] = @Status, " & _
                                                         "     workerid = @WorkerID, " & _
                                                         "     gestartetum = SYSDATETIME() " & _
-                                                        " WHERE aufgabeid = @AufgabeID"
+                                                        " WHERE aufgabeid = @AufgabeID AND [status] = @AlterStatus"
                     _HISSQL.sqlCommand2.Parameters.Clear()
                     _HISSQL.sqlCommand2.Parameters.Add("@AufgabeID", AufgabeID)
                     _HISSQL.sqlCommand2.Parameters.Add("@WorkerID", WorkerID)
                     _HISSQL.sqlCommand2.Parameters.Add("@Status", AuswertungsAufgabe.AufgabenStatus.Laeuft)
-                    _HISSQL.sqlCommand2.ExecuteNonQuery()
+                    _HISSQL.sqlCommand2.Parameters.Add("@AlterStatus", AuswertungsAufgabe.AufgabenStatus.WartetAufWorker)
+                    If _HISSQL.sqlCommand2.ExecuteNonQuery() = 0 Then AufgabeID = 0
                 End If
 
                 ' Commits even when nothing was claimed, so the transaction is always ended.
@@ -395,8 +398,9 @@ Namespace LANVONO
                                                       "WHERE aufgabeid = @AufgabeID"
                     _HISSQL.sqlCommand2.Parameters.Clear()
                     _HISSQL.sqlCommand2.Parameters.Add("@AufgabeID", AufgabeID)
-                    ' A missing row yields Nothing, which CStr turns into an empty string.
-                    strEintrag = CStr(_HISSQL.sqlCommand2.ExecuteScalar())
+                    ' A missing row yields Nothing and a NULL column yields DBNull; Convert.ToString
+                    ' turns both into an empty string.
+                    strEintrag = Convert.ToString(_HISSQL.sqlCommand2.ExecuteScalar())
                     ' Adds no line break before the first note, so the notes never start with an
                     ' empty line.
                     If strEintrag <> String.Empty Then

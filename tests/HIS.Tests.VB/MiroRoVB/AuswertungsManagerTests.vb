@@ -11,6 +11,7 @@ Public Class AuswertungsManagerTests
     Implements IDisposable
     Const MariaDB = HisSqlLib.HisConnection.DBType.MariaDB
     Private ReadOnly m_strDatenbank As String = "hisreport_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Private ReadOnly m_strIni As String
 
     Public Sub New()
         Dim strOrdner = NewDataFolder(MariaDB)
@@ -20,7 +21,8 @@ Public Class AuswertungsManagerTests
         Dim strGlobal = Path.Combine(strOrdner, "global.ini")
         File.WriteAllText(strGlobal, File.ReadAllText(strGlobal).Replace("Database=" & ServerOf(MariaDB)(2), "Database=" & m_strDatenbank))
         File.WriteAllText(Path.Combine(strOrdner, "auswertung.ini"), "[SQL]" & vbCrLf & "Server=HISDB" & vbCrLf)
-        HIS_SQL = New HISSQL(Path.Combine(strOrdner, "auswertung.ini"), False)
+        m_strIni = Path.Combine(strOrdner, "auswertung.ini")
+        HIS_SQL = New HISSQL(m_strIni, False)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -121,6 +123,50 @@ Public Class AuswertungsManagerTests
         HIS_SQL.ZeigeSQLFehler("Table 'auswertungen' doesn't exist")
         Using cmd As New HisSqlLib.HisCommand(HIS_SQL.sqlConnectionErr, "SELECT fehlerbeschreibung FROM ereignisprotokoll WHERE ereignistyp = 100")
             Assert.Equal("Table 'auswertungen' doesn't exist", cmd.ExecuteScalar())
+        End Using
+    End Sub
+
+    ''' <summary>Two workers ask at once for the one waiting task: one of them gets it, the other nothing.</summary>
+    <Fact>
+    Public Sub Zwei_Worker_holen_eine_wartende_Aufgabe_nur_einer_bekommt_sie()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim lAufgabe = AuswertungsAufgabe.ErzeugeAktuelleAufgabe(New AuswertungsAufgabe With {.TerminID = 1, .NaechsterTermin = Date.Now,
+            .Status = AuswertungsAufgabe.AufgabenStatus.WartetAufWorker})
+        Dim oZweiterWorker As New HISSQL(m_strIni, False)
+        Dim lErgebnisse(1) As Long
+        ' A third connection holds the task's row until both workers have read it and wait to claim it.
+        Using con As New HisSqlLib.HisConnection(True, True), trans = con.BeginTransaction(), cmd As New HisSqlLib.HisCommand(con, "UPDATE auswertungsaufgaben SET prioritaet = prioritaet WHERE aufgabeid = " & lAufgabe)
+            cmd.Transaction = trans
+            cmd.ExecuteNonQuery()
+            Dim oWorker = {New Threading.Thread(Sub() lErgebnisse(0) = New SQL_AuswertungsAufgaben(HIS_SQL).WartendeAufgabeHolen(1)),
+                           New Threading.Thread(Sub() lErgebnisse(1) = New SQL_AuswertungsAufgaben(oZweiterWorker).WartendeAufgabeHolen(2))}
+            Array.ForEach(oWorker, Sub(t) t.Start())
+            Dim dtBis = Date.Now.AddSeconds(20)
+            While CInt(Scalar(con, "SELECT COUNT(*) FROM information_schema.processlist WHERE db = '" & m_strDatenbank & "' AND info LIKE 'UPDATE auswertungsaufgaben%workerid%'")) < 2 AndAlso Date.Now < dtBis
+                Threading.Thread.Sleep(50)
+            End While
+            trans.Commit()
+            Array.ForEach(oWorker, Sub(t) t.Join())
+        End Using
+        oZweiterWorker.Close()
+        Assert.Equal({0L, lAufgabe}, lErgebnisse.OrderBy(Function(l) l).ToArray())
+    End Sub
+
+    ''' <summary>Notes appended to a new task, whose notes are still empty (NULL), are kept one per line.</summary>
+    <Fact>
+    Public Sub Hinweise_an_neue_Aufgabe_werden_angehaengt()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim lAufgabe = AuswertungsAufgabe.ErzeugeAktuelleAufgabe(New AuswertungsAufgabe With {.TerminID = 1, .NaechsterTermin = Date.Now,
+            .Status = AuswertungsAufgabe.AufgabenStatus.WartetAufWorker})
+
+        Assert.Equal(0, MeldungenGeschlossen(Sub()
+                                                 AuswertungsAufgabe.Setze_Hinweise(lAufgabe, "Drucker fehlt", True)
+                                                 AuswertungsAufgabe.Setze_Hinweise(lAufgabe, "Datei geschrieben", True)
+                                             End Sub))
+        Using con As New HisSqlLib.HisConnection(True, True)
+            Assert.Equal("Drucker fehlt" & vbCrLf & "Datei geschrieben", Scalar(con, "SELECT hinweise FROM auswertungsaufgaben WHERE aufgabeid = " & lAufgabe))
         End Using
     End Sub
 

@@ -285,10 +285,10 @@ Namespace LANVONO
 
         Dim vormZust As System.Data.ConnectionState
 
-        vormZust = Me._HISSQL.sqlConnection1.State
+        vormZust = Me._HISSQL.sqlConnection2.State
         Try
             If vormZust = System.Data.ConnectionState.Closed Then
-                Me._HISSQL.sqlConnection1.open()
+                Me._HISSQL.sqlConnection2.open()
             End If
 
             Me._HISSQL.sqlCommand2.CommandText = "SELECT ISNULL(typ, 0)" & _
@@ -306,7 +306,7 @@ Namespace LANVONO
             Return Auswertung.AuswertungsTyp.Allgemein
         Finally
             If vormZust = System.Data.ConnectionState.Closed Then
-                Me._HISSQL.sqlConnection1.close()
+                Me._HISSQL.sqlConnection2.close()
             End If
         End Try
 

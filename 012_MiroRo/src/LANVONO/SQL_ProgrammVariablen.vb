@@ -121,10 +121,10 @@ Namespace LANVONO
     End Function
 
     Public Function HoleVariableGanzzahl(VariableName As String, BenutzerID As Integer) As Long
-        Dim ez As ConnectionState = _HISSQL.sqlConnection2.State
+        Dim ez As ConnectionState = _HISSQL.sqlConnection1.State
 
         Try
-            If ez = ConnectionState.Closed Then _HISSQL.sqlConnection2.open()
+            If ez = ConnectionState.Closed Then _HISSQL.sqlConnection1.open()
 
             _HISSQL.sqlCommand1.CommandText =
                 "SELECT variablewert FROM dbo.programmvariablen  WHERE variablename = @VariableName AND benutzerid = @BenutzerID and variabletyp = @VariableTyp"
@@ -139,7 +139,7 @@ Namespace LANVONO
             _HISSQL.ZeigeSQLFehler(ex.Message, Nothing, "Fehler", 0)
             Return 0
         Finally
-            If ez = ConnectionState.Closed Then _HISSQL.sqlConnection2.close()
+            If ez = ConnectionState.Closed Then _HISSQL.sqlConnection1.close()
         End Try
     End Function
 

@@ -82,6 +82,7 @@ Namespace LANVONO
                 _HISSQL.ZeigeSQLFehler("Datum: " & Datum.ToString, Nothing, "Fehler", 0)
                 _HISSQL.ZeigeSQLFehler("Command: " & _HISSQL.sqlCommand1.CommandText, Nothing, "Fehler", 0)
                 _HISSQL.ZeigeSQLFehler(ex.Message, Nothing, "Fehler", 0)
+                Return liste
             End Try
 
             Try
@@ -128,7 +129,8 @@ Namespace LANVONO
 
 
         Catch ex As Exception
-            Return Nothing
+            _HISSQL.ZeigeSQLFehler(ex.Message, Nothing, "Fehler", 0)
+            Return liste
         Finally
             ' Closes the connection only if this method opened it, so a connection the caller had
             ' already opened stays open.

@@ -279,7 +279,7 @@ Namespace Point4More
             oResult = "CashCardDetails: " + vbCrLf
             If Not m_strTransactionUuid Is Nothing Then oResult = oResult + "   TransactionUuid:" + m_strTransactionUuid + vbCrLf
             oResult = oResult + "   Check: " + m_bCheck.ToString + vbCrLf
-            If Not m_strTransactionUuid Is Nothing Then oResult = oResult + "   TransactionUuid:" + m_strTransactionUuid + vbCrLf
+            If Not m_strCashCardStatusCode Is Nothing Then oResult = oResult + "   CashCardStatusCode:" + m_strCashCardStatusCode + vbCrLf
             If Not m_strCashCardCode2d Is Nothing Then oResult = oResult + "   CashCardCode2d:" + m_strCashCardCode2d + vbCrLf
             If Not m_strCashCardCode1d Is Nothing Then oResult = oResult + "   CashCardCode1d:" + m_strCashCardCode1d + vbCrLf
             If m_iCashCardBalance <> Integer.MinValue Then oResult = oResult + "   CashCardBalance:" + m_iCashCardBalance.ToString + vbCrLf

@@ -55,19 +55,18 @@ Namespace Point4More
                 Dim bytes As Byte() = Encoding.UTF8.GetBytes(s)
                 oRequest.ContentLength = bytes.Length
 
-                Dim RequestStream As Stream
-                RequestStream = oRequest.GetRequestStream()
-                RequestStream.Write(bytes, 0, bytes.Length)
-                RequestStream.Close()
+                Using RequestStream As Stream = oRequest.GetRequestStream()
+                    RequestStream.Write(bytes, 0, bytes.Length)
+                End Using
 
-                Dim oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
-                Dim ResponseStream As Stream
-                ResponseStream = oResponse.GetResponseStream()
-                Dim Reader As StreamReader = New StreamReader(ResponseStream, System.Text.Encoding.UTF8)
-                strResponse = Reader.ReadToEnd()
+                Using oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
+                    Using ResponseStream As Stream = oResponse.GetResponseStream()
+                        Using Reader As StreamReader = New StreamReader(ResponseStream, System.Text.Encoding.UTF8)
+                            strResponse = Reader.ReadToEnd()
+                        End Using
+                    End Using
+                End Using
                 Dim bytesAhBin As Byte() = System.Text.Encoding.ASCII.GetBytes(strResponse)
-                ResponseStream.Close()
-                oResponse.Close()
 
                 Dim oointApiResponse_UserDetails As New Converter(Of CPoint4More_APIResponse_GetUsers)
                 Try
@@ -100,6 +99,8 @@ Namespace Point4More
             Catch ex As Exception
                 strException = ex.ToString
                 Call schreibeFehlerProtokoll(Me.m_oFehlerProtokoll, "Fehler beim Holen der Liste der geänderten Kundenkarten-Nummern von Point4More:", "Datum/Zeit ab: " & dtDatumZeit.ToString("yyyy-MM-dd HH:mm:ss"), strException)
+                Dim oWebEx As WebException = TryCast(ex, WebException)
+                If oWebEx IsNot Nothing AndAlso oWebEx.Response IsNot Nothing Then oWebEx.Response.Close()
             End Try
 
             ' von getUserDetails waere auch dieser return-wert ermittelbar
@@ -130,19 +131,18 @@ Namespace Point4More
                 Dim bytes As Byte() = Encoding.UTF8.GetBytes(s)
                 oRequest.ContentLength = bytes.Length
 
-                Dim RequestStream As Stream
-                RequestStream = oRequest.GetRequestStream()
-                RequestStream.Write(bytes, 0, bytes.Length)
-                RequestStream.Close()
+                Using RequestStream As Stream = oRequest.GetRequestStream()
+                    RequestStream.Write(bytes, 0, bytes.Length)
+                End Using
 
-                Dim oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
-                Dim ResponseStream As Stream
-                ResponseStream = oResponse.GetResponseStream()
-                Dim Reader As StreamReader = New StreamReader(ResponseStream, System.Text.Encoding.UTF8)
-                strResponse = Reader.ReadToEnd()
+                Using oResponse As HttpWebResponse = CType(oRequest.GetResponse(), HttpWebResponse)
+                    Using ResponseStream As Stream = oResponse.GetResponseStream()
+                        Using Reader As StreamReader = New StreamReader(ResponseStream, System.Text.Encoding.UTF8)
+                            strResponse = Reader.ReadToEnd()
+                        End Using
+                    End Using
+                End Using
                 Dim bytesAhBin As Byte() = System.Text.Encoding.ASCII.GetBytes(strResponse)
-                ResponseStream.Close()
-                oResponse.Close()
 
                 Dim oointApiResponse_UserDetails As New Converter(Of CPoint4More_APIResponse_UserDetails)
                 Try
@@ -172,6 +172,8 @@ Namespace Point4More
             Catch ex As Exception
                 strException = ex.ToString
                 Call schreibeFehlerProtokoll(Me.m_oFehlerProtokoll, "Fehler beim Holen der Kundendaten Point4More:", "KundenkartenNr: " & strKeyCode, strException)
+                Dim oWebEx As WebException = TryCast(ex, WebException)
+                If oWebEx IsNot Nothing AndAlso oWebEx.Response IsNot Nothing Then oWebEx.Response.Close()
             End Try
             ' ok und keine Exception -> OK
             Return bOK

@@ -222,7 +222,7 @@ Partial Public Class HisConnection
                         Select Case If(drLine.IsDBNull(i), "", drLine.GetDataTypeName(i).ToUpper)
                             Case "DATE"
                                 strLine &= drLine.GetDateTime(i).ToString("yyyy-MM-dd")
-                            Case "DATETIME", "DATETIME2", "SMALLDATETIME", "TIMESTAMP"
+                            Case "DATETIME", "DATETIME2", "SMALLDATETIME"
                                 strLine &= drLine.GetDateTime(i).ToString("yyyy-MM-dd HH:mm:ss")
                             Case "TIME"
                                 strLine &= drLine.GetTimeSpan(i).ToString("hh\:mm\:ss")
@@ -470,7 +470,7 @@ Partial Public Class HisConnection
         ' A NULL i.oid makes this test not true, so columns that the LEFT JOINs matched to no
         ' index are dropped.
         strSelect &= " and i.oid<>0"
-        strSelect &= " ORDER BY COLUMN_NAME;"
+        strSelect &= " ORDER BY INDEX_NAME, COLUMN_NAME;"
 
         Dim sqlCommand As New NpgsqlCommand(strSelect, CType(_aidbConnection, NpgsqlConnection))
         sqlCommand.Parameters.AddWithValue("@schema", If(Schema, String.Empty))

@@ -155,9 +155,9 @@ Public Class HisSqlLibTests
             If typ = MariaDB Then
                 Assert.True(con.createPrimaryKey(New List(Of String) From {"id"}, "s6"), CStr(con.lastException?.ToString()))
                 Assert.True(con.createIndex("ix_a", New List(Of String) From {"a"}, "s6"), CStr(con.lastException?.ToString()))
-                Exec(con, "alter table s6 add constraint uq_b unique (b), add constraint uq_c unique (c)")
+                Exec(con, "alter table s6 add constraint uq_b unique (b), add constraint uq_c unique (c); create index ix_ac on s6 (a, c)")
             Else
-                Exec(con, "alter table his.s6 add primary key (id); create index ix_a on his.s6 (a)")
+                Exec(con, "alter table his.s6 add primary key (id); create index ix_a on his.s6 (a); create index ix_ac on his.s6 (a, c); create index ix_b on his.s6 (b)")
             End If
             Exec(con, "create table " & s & "s6c (id int, pid int, constraint fk_s6 foreign key (pid) references " & s & "s6 (id))")
 
@@ -170,6 +170,7 @@ Public Class HisSqlLibTests
             Assert.Equal({"id:int", "pid:int"}, felder.Select(Function(f) f.Name & ":" & f.Typ.Replace("integer", "int")))
             Assert.True(con.getIndices("s6", indices, If(typ = MariaDB, "", "his")))
             Assert.Contains(indices, Function(i) i.Name = "ix_a" AndAlso i.Felder.SequenceEqual({"a"}))
+            Assert.Equal({"a", "c"}, Assert.Single(indices, Function(i) i.Name = "ix_ac").Felder)
             Assert.True(con.getConstraints("s6c", constraints))
             Assert.Equal({"fk_s6"}, constraints)
             If typ = Postgres Then Return

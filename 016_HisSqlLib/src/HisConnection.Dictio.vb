@@ -261,8 +261,8 @@ Partial Public Class HisConnection
         Dim dictio As New DotNetDBF.DBFReader(dictioFile)
         Dim ergebnis As New List(Of String)
         Dim datensatz As Object()
-        datensatz = dictio.NextRecord()
         Try
+            datensatz = dictio.NextRecord()
             While Not datensatz Is Nothing
                 ' Column 0 holds the table name and column 2 the key expression. Unlike the SQL
                 ' lookup, ".DBF" is not removed from the name here.
@@ -300,6 +300,7 @@ Partial Public Class HisConnection
             End While
             Return ergebnis
         Catch ex As Exception
+            _lastException = ex
             MessageBox.Show(ex.ToString)
             ' The caller receives Nothing after the message box, not an empty list.
             Return Nothing
@@ -325,6 +326,7 @@ Partial Public Class HisConnection
             ' These names are uppercased, and the Contains check below matches DBF field names
             ' case-sensitively.
             Dictiofelder = getDictioFelder(Tabelle)
+            If Dictiofelder Is Nothing Then Return False
             cmdDBase.Connection = _aidbConnection
             cmdDBasecheck.Connection = _aidbConnection
             Dbasedatei = New DotNetDBF.DBFReader(dbaseFile)
@@ -368,6 +370,8 @@ Partial Public Class HisConnection
                 Else
                     Select Case Datentyp
                         Case NativeDbType.Double
+                            Command &= " double null default null"
+                            Command &= " COMMENT '" & Laenge.ToString & "'"
                         Case NativeDbType.Char
                             ' Fields used in a dictio index expression stay fixed-width Char even
                             ' when CharAsVarchar is set.

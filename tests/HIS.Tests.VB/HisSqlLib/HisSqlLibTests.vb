@@ -105,9 +105,11 @@ Public Class HisSqlLibTests
                      {"A1", "Rohr 1\2", "Zeile 1" & vbCrLf & "C:\Temp", "12.50", "3", "20240105", "T", "x"},
                      {"A2", "Mutter", "", "", "", "", "F", ""})
             WriteDbf(Path.Combine(dir, "benutzer.dbf"), {"NAME C 10 0", "PASSWORT C 10 0"}, {"hisuser1", "geheim1"})
+            WriteDbf(Path.Combine(dir, "mass.dbf"), {"NR C 4 0", "WERT O 8 0"})
             Assert.True(con.prüfeFunktionen(), CStr(con.lastException?.ToString()))
             Assert.True(con.loadDBaseFileIntoTemp("dictio.dbf", "dictio", ""), CStr(con.lastException?.ToString()))
             Assert.True(con.createTableFromDBaseFile("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
+            Assert.True(con.createTableFromDBaseFile("mass.dbf", "mass"), CStr(con.lastException?.ToString()))
             Assert.True(con.loadDBaseFile("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
             Assert.True(con.addFields("artikel"), CStr(con.lastException?.ToString()))
             Assert.True(con.createDictioIndices("artikel"), CStr(con.lastException?.ToString()))

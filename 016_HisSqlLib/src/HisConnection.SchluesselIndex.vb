@@ -259,10 +259,14 @@ Partial Public Class HisConnection
                             Dim dez As Integer = dbfr.Fields(i).decimalCount
                             Select Case dez
                                 Case 0
-                                    ' Numeric fields without decimals become int here, which holds
-                                    ' values up to 2,147,483,647. The PostgreSQL path uses bigint
-                                    ' for the same fields.
-                                    sqlCmd &= " [int]"
+                                    ' Numeric fields without decimals and fewer than ten positions
+                                    ' become int here, which holds values up to 2,147,483,647.
+                                    ' Longer fields become bigint, as on the PostgreSQL path.
+                                    If dataLen >= 10 Then
+                                        sqlCmd &= " [bigint]"
+                                    Else
+                                        sqlCmd &= " [int]"
+                                    End If
                                 Case 2
                                     ' Any numeric field with exactly two decimals becomes money,
                                     ' whatever its length. money always stores four decimal
@@ -388,7 +392,7 @@ Partial Public Class HisConnection
                 _aidbConnection.ChangeDatabase(Datenbank)
             End If
             dbcommand.Connection = _aidbConnection
-            dbcommand.CommandText = "alter table [" & Schema & "].[" & Tabelle & "]"
+            dbcommand.CommandText = "alter table " & If(Schema = String.Empty, "", "[" & Schema & "].") & "[" & Tabelle & "]"
             ' The constraint name is PK_ plus the table name, without the schema.
             dbcommand.CommandText &= " add constraint [PK_" & Tabelle & "]"
             dbcommand.CommandText &= " PRIMARY KEY CLUSTERED"
@@ -505,7 +509,7 @@ Partial Public Class HisConnection
             End If
             dbcommand.Connection = _aidbConnection
             ' The index name is not bracketed, so it must be a valid regular identifier.
-            dbcommand.CommandText = "create index " & Index2Create & " on [" & Schema & "].[" & Tabelle & "]"
+            dbcommand.CommandText = "create index " & Index2Create & " on " & If(Schema = String.Empty, "", "[" & Schema & "].") & "[" & Tabelle & "]"
             ' prepare fieldlist
             Dim sFieldList As String = String.Empty
             For Each Feld As String In fields
@@ -616,11 +620,15 @@ Partial Public Class HisConnection
             If Not lTabelle.StartsWith(Schema) Then
                 lTabelle = Schema & "." & lTabelle
             End If
-            dbCmd.CommandText = "SELECT CONSTRAINT_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS"
+            dbCmd.CommandText = "SELECT DISTINCT INDEX_NAME FROM INFORMATION_SCHEMA.STATISTICS"
             dbCmd.CommandText &= " WHERE table_schema = @schema"
             dbCmd.CommandText &= " AND table_name = @table"
             ' MariaDB names the primary key PRIMARY, so it stays in place.
-            dbCmd.CommandText &= " AND CONSTRAINT_NAME != 'PRIMARY'"
+            dbCmd.CommandText &= " AND INDEX_NAME != 'PRIMARY'"
+            ' The index MariaDB made for a foreign key carries its name and cannot be dropped
+            ' while the key exists, so it stays too.
+            dbCmd.CommandText &= " AND INDEX_NAME NOT IN (SELECT CONSTRAINT_NAME FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS"
+            dbCmd.CommandText &= " WHERE CONSTRAINT_SCHEMA = @schema AND TABLE_NAME = @table AND CONSTRAINT_TYPE = 'FOREIGN KEY')"
             ' The current database, which is Datenbank when a switch took place.
             dbCmd.Parameters.AddWithValue("@schema", _aidbConnection.Database)
             dbCmd.Parameters.AddWithValue("@table", lTabelle)
@@ -629,7 +637,7 @@ Partial Public Class HisConnection
             Dim reader As MySql.Data.MySqlClient.MySqlDataReader = dbCmd.ExecuteReader
             If reader.HasRows Then
                 While reader.Read()
-                    indicesCollected.Add("`" & reader.GetString("CONSTRAINT_NAME") & "`")
+                    indicesCollected.Add("`" & reader.GetString("INDEX_NAME") & "`")
                 End While
             End If
             reader.Close()

@@ -72,7 +72,8 @@ namespace MiroRo
 				CryptoStream csEncryptedPW = new CryptoStream(msEncryptedPW, rijndaelManaged.CreateDecryptor(), CryptoStreamMode.Read);
 
 				Byte[] bytPassword = new Byte[msEncryptedPW.Length - intIVLEN];
-				int bytlen = csEncryptedPW.Read(bytPassword, 0, bytPassword.Length);
+				int bytlen = 0, n;
+				while ((n = csEncryptedPW.Read(bytPassword, bytlen, bytPassword.Length - bytlen)) > 0) bytlen += n;
 				String strPassword = System.Text.Encoding.UTF8.GetString(bytPassword, 0, bytlen);
 				csEncryptedPW.Close();
 				rijndaelManaged.Clear();
@@ -108,7 +109,8 @@ namespace MiroRo
 				CryptoStream csEncryptedPW = new CryptoStream(msEncryptedPW, rijndaelManaged.CreateDecryptor(), CryptoStreamMode.Read);
 
 				Byte[] bytPassword = new Byte[msEncryptedPW.Length - intIVLEN];
-				int bytlen = csEncryptedPW.Read(bytPassword, 0, bytPassword.Length);
+				int bytlen = 0, n;
+				while ((n = csEncryptedPW.Read(bytPassword, bytlen, bytPassword.Length - bytlen)) > 0) bytlen += n;
 				String strPassword = System.Text.Encoding.UTF8.GetString(bytPassword, 0, bytlen);
 				csEncryptedPW.Close();
 				rijndaelManaged.Clear();

@@ -52,7 +52,7 @@ Partial Public Class HisConnection
             ' Prüfen: gibt es den Index.
             '
             c.Connection = _aidbConnection
-            c.CommandText = "SELECT count(*) FROM INFORMATION_SCHEMA.TABLE_CONSTRAINTS"
+            c.CommandText = "SELECT count(DISTINCT INDEX_NAME) FROM INFORMATION_SCHEMA.STATISTICS"
             c.CommandText &= " WHERE table_schema = @schema"
             c.Parameters.AddWithValue("@schema", _aidbConnection.Database)
             If Schema = String.Empty Then
@@ -62,7 +62,7 @@ Partial Public Class HisConnection
                 c.CommandText &= " AND table_name = @table"
                 c.Parameters.AddWithValue("@table", Schema & "." & Tabelle)
             End If
-            c.CommandText &= " AND CONSTRAINT_NAME = @index"
+            c.CommandText &= " AND INDEX_NAME = @index"
             c.Parameters.AddWithValue("@index", Index2Drop)
 
             If CInt(c.ExecuteScalar) = 1 Then
@@ -119,8 +119,14 @@ Partial Public Class HisConnection
 
 
             If CInt(c.ExecuteScalar) = 1 Then
+                c.CommandText &= " and (is_primary_key = 1 or is_unique_constraint = 1)"
+                Dim isConstraint As Boolean = CInt(c.ExecuteScalar) = 1
                 c.Parameters.Clear()
-                c.CommandText = "alter table " & "[" & Schema & "].[" & Tabelle & "] drop constraint [" & Index2Drop & "]"
+                If isConstraint Then
+                    c.CommandText = "alter table " & "[" & Schema & "].[" & Tabelle & "] drop constraint [" & Index2Drop & "]"
+                Else
+                    c.CommandText = "drop index [" & Index2Drop & "] on [" & Schema & "].[" & Tabelle & "]"
+                End If
                 c.ExecuteNonQuery()
             Else
                 Return False
@@ -621,7 +627,12 @@ Public Class QuaneNex
 
             ' tmp array to store our decrypted result in
             Dim tmp As Byte() = New Byte(CInt(ms.Length - ivLen - 1)) {}
-            Dim len As Integer = csDecrypt.Read(tmp, 0, tmp.Length)
+            Dim len As Integer = 0
+            Dim n As Integer = csDecrypt.Read(tmp, 0, tmp.Length)
+            Do While n > 0
+                len += n
+                n = csDecrypt.Read(tmp, len, tmp.Length - len)
+            Loop
 
             ' read into the reader to convert to string
             Dim sr As String = System.Text.Encoding.UTF8.GetString(tmp, 0, len)
@@ -673,7 +684,12 @@ Public Class QuaneNex
 
             ' tmp array to store our decrypted result in
             Dim tmp As Byte() = New Byte(CInt(ms.Length - ivLen - 1)) {}
-            Dim len As Integer = csDecrypt.Read(tmp, 0, tmp.Length)
+            Dim len As Integer = 0
+            Dim n As Integer = csDecrypt.Read(tmp, 0, tmp.Length)
+            Do While n > 0
+                len += n
+                n = csDecrypt.Read(tmp, len, tmp.Length - len)
+            Loop
 
             ' read into the reader to convert to string
             Dim sr As String = System.Text.Encoding.UTF8.GetString(tmp, 0, len)

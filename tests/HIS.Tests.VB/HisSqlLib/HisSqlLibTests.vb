@@ -181,6 +181,7 @@ Public Class HisSqlLibTests
             Assert.False(con.TableExists("gibtsnicht"))
             Assert.True(con.dropIndex("uq_b", "s6"), CStr(con.lastException?.ToString()))
             Assert.False(con.dropIndex("uq_b", "s6"))
+            Assert.True(con.dropIndex("ix_ac", "s6"), CStr(con.lastException?.ToString()))
             Assert.True(con.dropAllIndices("s6"), CStr(con.lastException?.ToString()))
             con.getIndices("s6", indices)
             Assert.Equal({"PRIMARY"}, indices.Select(Function(i) i.Name).OrderBy(Function(n) n, StringComparer.Ordinal))

@@ -96,7 +96,7 @@ Partial Public Class HisConnection
                                 If Not ist.Felder.Item(na).Feld.ToLower.Contains("descend(") = False Then
                                     ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.Replace("descend(", "")
                                     ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.Replace("DESCEND(", "")
-                                    ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.TrimEnd(")")
+                                    If ist.Felder.Item(na).Feld.EndsWith(")") Then ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.Substring(0, ist.Felder.Item(na).Feld.Length - 1)
                                 End If
                                 'Ich habe immer nur rohe Spaltennamen anzugeben !!
                                 For Each fName In ist.Felder.Item(na).Feldnamen
@@ -207,10 +207,13 @@ Partial Public Class HisConnection
                     End If
                 Next
                 switchSqlModeMariaDB(True)
-                query = query.TrimEnd(",")
-                cmd.CommandText = query
-                cmd.ExecuteNonQuery()
-                switchSqlModeMariaDB(False)
+                Try
+                    query = query.TrimEnd(",")
+                    cmd.CommandText = query
+                    cmd.ExecuteNonQuery()
+                Finally
+                    switchSqlModeMariaDB(False)
+                End Try
                 cmd.CommandText = "ALTER TABLE `" & Tabelle & "` DROP COLUMN IF EXISTS `upd`"
                 cmd.ExecuteNonQuery()
                 cmd.CommandText = "ALTER TABLE `" & Tabelle & "` ADD COLUMN IF Not EXISTS `upd` BIT NULL DEFAULT NULL"
@@ -224,6 +227,8 @@ Partial Public Class HisConnection
         Catch ex As Exception
             Me._lastException = ex
             Return False
+        Finally
+            cmd.Dispose()
         End Try
     End Function
 
@@ -314,6 +319,7 @@ Partial Public Class HisConnection
             query = "If (Select COUNT(*) from INFORMATION_SCHEMA.COLUMNS where"
             query = query & " TABLE_CATALOG = '" & cmd.Connection.Database & "'"
             query = query & " And TABLE_NAME = '" & Tabelle & "'"
+            query = query & " AND TABLE_SCHEMA = '" & Schema & "'"
             query = query & " and COLUMN_NAME = 'AZ') > 0"
             query = query & " begin"
             query = query & " alter table [" & Schema & "].[" & Tabelle & "] drop column [AZ]"

@@ -473,7 +473,7 @@ Partial Public Class HisConnection
                     If index.Felder(i).Feld.ToLower.Contains("descend(") Then
                         index.Felder(i).Feld = index.Felder(i).Feld.Replace("descend(", "")
                         index.Felder(i).Feld = index.Felder(i).Feld.Replace("DESCEND(", "")
-                        index.Felder(i).Feld = index.Felder(i).Feld.TrimEnd(")"c)
+                        If index.Felder(i).Feld.EndsWith(")") Then index.Felder(i).Feld = index.Felder(i).Feld.Substring(0, index.Felder(i).Feld.Length - 1)
                     End If
                     For Each feldname As String In index.Felder(i).Feldnamen
                         index.Felder(i).Feld = index.Felder(i).Feld.Replace(feldname.ToLower(), "new.""" + feldname.ToLower() + """")

@@ -15,12 +15,13 @@ Public Class HisDataReader
     End Sub
 
     ''' <summary>
-    ''' Dispose only drops the reader reference without closing it; close() is what closes the
+    ''' Dispose closes the reader and drops the reader reference; close() only closes the
     ''' reader. Any later member call throws NullReferenceException.
     ''' </summary>
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not disposed Then
             disposed = True
+            If disposing AndAlso _reader IsNot Nothing Then _reader.Dispose()
             _reader = Nothing
         End If
     End Sub

@@ -69,7 +69,11 @@ Public Class HisSqlLibTests
                 Assert.Equal(2, r.getInt("nr"))
                 Assert.True(r.IsDBNull(r.getOrdinal("datum")))
                 r.close()
+                Using r2 = cmd.ExecuteReader()
+                    Assert.True(r2.read())
+                End Using
             End Using
+            Assert.Equal(1L, CLng(Scalar(con, "select count(*) from s2")))
         End Using
     End Sub
 

@@ -183,7 +183,7 @@ Public Class HisServer
             globalIni(m_strName)("DBTyp") = Me.Typ
             globalIni(m_strName)("Server") = m_strServer
             globalIni(m_strName)("Database") = m_strDatabase
-            globalIni(m_strName)("Login") = Me.Login
+            globalIni(m_strName)("Login") = If(Me.Login, "1", "0")
             globalIni(m_strName)("User") = m_strUser
             Dim _Password As String
             ' An empty Crypto stores the password as plain text.
@@ -233,7 +233,7 @@ Public Class HisServer
                 ' call.
                 Dim iDBTyp As Integer = Convert.ToInt32(GlobalINIDatei(DBS.Name)("DBTyp"))
                 Try
-                    DBS.Typ = CType(iDBTyp, HisConnection.DBType)
+                    DBS.Typ = If([Enum].IsDefined(GetType(HisConnection.DBType), iDBTyp), CType(iDBTyp, HisConnection.DBType), HisConnection.DBType.UNBEKANNT)
                 Catch
                     DBS.Typ = HisConnection.DBType.UNBEKANNT
                 End Try
@@ -280,7 +280,7 @@ Public Class HisServer
                 ' means true.
                 Dim iDBTyp As Integer = oIni(DBS.Name)("DBTyp")
                 Try
-                    DBS.Typ = CType(iDBTyp, HisConnection.DBType)
+                    DBS.Typ = If([Enum].IsDefined(GetType(HisConnection.DBType), iDBTyp), CType(iDBTyp, HisConnection.DBType), HisConnection.DBType.UNBEKANNT)
                 Catch
                     DBS.Typ = HisConnection.DBType.UNBEKANNT
                 End Try

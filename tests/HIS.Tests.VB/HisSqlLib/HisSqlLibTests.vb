@@ -217,6 +217,7 @@ Public Class HisSqlLibTests
         Assert.Equal(Postgres, zwei.Typ)
         Assert.Equal(3307, zwei.Port)
         Assert.True(zwei.Login)
+        Assert.True(HisSqlLib.HisServer.getServerList().Single(Function(x) x.Name = "ZWEI").Login)
         Dim his = HisSqlLib.HisServer.getServerList().First()
         Assert.Equal({"HISDB", ServerOf(MariaDB)(4)}, {his.Name, his.Password})
     End Sub

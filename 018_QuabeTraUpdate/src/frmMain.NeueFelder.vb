@@ -307,6 +307,7 @@ Partial Public Class frmMain
         Dim dbUPFLEN As New CHISDBUpdateFeldlaenge(strDateiDBUPFLEN)
         Dim iAnzFeldProDatei As Integer = 0
         dbUPFLEN.OeffneDatei(False, cgDateiPfad, True, "", False)
+        Try
         If m_bDBUpdateFeldlaenge_Reindex Then
             dbUPFLEN.Reindex(True)
             m_bDBUpdateFeldlaenge_Reindex = False
@@ -342,6 +343,7 @@ Partial Public Class frmMain
                     CodeBase.d4close(lFeld)
                 End If
 
+                If frmArray Is Nothing OrElse frmRefArray Is Nothing Then Continue For
                 ' Only fields with the same name in both files get a row. The comparison is exact,
                 ' including case.
                 For Each rFeldInfo As CodeBase.FIELD4INFO In frmRefArray
@@ -430,7 +432,7 @@ Partial Public Class frmMain
 
                 For Each db4Datei As DB4Update In db4UpdateDateien
                     'Datei öffnen
-                    If File.Exists(cgDateiPfad & strDateiname & ".DBF") Then
+                    If File.Exists(cgDateiPfad & db4Datei.m_strDateiname & ".DBF") Then
                         lFeld = Oeffne(CodeBaseHandle, db4Datei.m_strDateiname, cgDateiPfad, True)
                         If lFeld > 0 Then
                             Call LeseFelder(lFeld, db4Datei.m_fieldinfo)
@@ -572,6 +574,10 @@ Partial Public Class frmMain
                                                     End If
                                                     If dbUPFLEN.FeldID.Trim <> String.Empty Then
                                                         strFunktionsID = dbUPFLEN.FeldID.Trim
+                                                        ' Each expanded field of a "*" row gets its own key. The space sorts
+                                                        ' before digits and letters, so these keys keep the row's place among
+                                                        ' the other IDs ("1 GR1" before "10"), the order the rules run in.
+                                                        If strFeldname.EndsWith("*") Then strFunktionsID &= " " & strFeld
                                                     Else
                                                         ' Used when the row has no ID. The key starts with
                                                         ' "X", and the counter restarts for each group.
@@ -678,7 +684,9 @@ Partial Public Class frmMain
         End While
 
 
+        Finally
         dbUPFLEN.SchliesseDatei(True)
+        End Try
 
         ' Zero means no field in any target needed a change.
         Return iAnzFeldProDatei

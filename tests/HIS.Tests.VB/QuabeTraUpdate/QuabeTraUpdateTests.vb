@@ -78,6 +78,48 @@ Public Class QuabeTraUpdateTests
         Assert.Equal({"   5", "  12"}, zeilen.Select(Function(z) z(felder.IndexOf("MENGE"))).ToArray())
     End Sub
 
+    ''' <summary>Fields of DBUPFLEN (as data/make_data.py writes it).</summary>
+    Private Shared ReadOnly DbupflenFelder As String() = {"ID C 10 0", "DATEINAME C 10 0", "FELDNAME C 10 0", "REF_DATEI C 10 0", "REF_FELD C 10 0",
+        "MOD_LAENGE N 4 0", "DEZ_AEND L 1 0", "REF_DEZIMP N 2 0", "DEZ_IMPLIZ N 2 0", "FKT_AEND C 60 0"}
+
+    ''' <summary>
+    ''' /CHECKFLEN with a DBUPFLEN row for GR* that has an ID and a change function: both expanded
+    ''' fields GR1 and GR2 are widened to the reference field, and the function right-aligns both.
+    ''' </summary>
+    <Fact>
+    Public Sub CHECKFLEN_Platzhalterzeile_mit_ID_passt_jedes_Feld_an()
+        SchreibeNetzMem(d)
+        SchreibeDbf(d & "DBUPFLEN.dbf", DbupflenFelder, {New String() {"1", "ARTIKEL", "GR*", "REFGR", "GR", "0", "F", "0", "0", "PUTGR()"}})
+        SchreibeDbf(d & "ARTIKEL.dbf", {"NR C 5 0", "GR1 C 2 0", "GR2 C 2 0"}, {New String() {"1", "5", "12"}}, "ARTIKEL.DBF")
+        SchreibeDbf(d & "REFGR.dbf", {"GR C 4 0"}, New List(Of String()), "REFGR.DBF")
+
+        Starte(Exe, d, 300, "/CHECKFLEN")
+
+        Dim felder As List(Of String) = Nothing, laengen As List(Of Integer) = Nothing
+        Dim zeilen As List(Of String()) = LiesDbf(d & "ARTIKEL.dbf", felder, laengen)
+        Assert.Equal({4, 4}, {laengen(felder.IndexOf("GR1")), laengen(felder.IndexOf("GR2"))})
+        Assert.Equal({"   5", "  12"}, {zeilen(0)(felder.IndexOf("GR1")), zeilen(0)(felder.IndexOf("GR2"))})
+    End Sub
+
+    ''' <summary>
+    ''' /CHECKFLEN with a DBUPFLEN row for UA_BEST where only the numbered copy UA_B2612 exists: the
+    ''' copy's field is widened to the reference field.
+    ''' </summary>
+    <Fact>
+    Public Sub CHECKFLEN_passt_die_nummerierte_Kopie_ohne_Grunddatei_an()
+        SchreibeNetzMem(d)
+        SchreibeDbf(d & "DBUPFLEN.dbf", DbupflenFelder, {New String() {"1", "UA_BEST", "FARBE", "REFGR", "GR", "0", "F", "0", "0", ""}})
+        SchreibeDbf(d & "UA_B2612.dbf", {"FARBE C 2 0"}, {New String() {"7"}}, "UA_B2612.DBF")
+        SchreibeDbf(d & "REFGR.dbf", {"GR C 4 0"}, New List(Of String()), "REFGR.DBF")
+
+        Starte(Exe, d, 300, "/CHECKFLEN")
+
+        Dim felder As List(Of String) = Nothing, laengen As List(Of Integer) = Nothing
+        Dim zeilen As List(Of String()) = LiesDbf(d & "UA_B2612.dbf", felder, laengen)
+        Assert.Equal(4, laengen(felder.IndexOf("FARBE")))
+        Assert.Equal("7   ", zeilen(0)(felder.IndexOf("FARBE")))
+    End Sub
+
     <Fact>
     Public Sub Unbekannter_Schalter_meldet_sich_und_tut_nichts()
         SchreibeNetzMem(d)

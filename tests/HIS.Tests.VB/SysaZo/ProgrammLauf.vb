@@ -15,8 +15,8 @@ Public Module ProgrammLauf
         Public Ausgabe As New StringBuilder
     End Class
 
-    ''' <summary>Titles of the message boxes the tests meet: none, and the /HISGR* questions.</summary>
-    Private ReadOnly DialogTitel As String() = {"", "Frage"}
+    ''' <summary>Titles of the message boxes the tests meet: none, the /HISGR* questions and the /CHECKFLEN question.</summary>
+    Private ReadOnly DialogTitel As String() = {"", "Frage", "ACHTUNG"}
 
     Public Function Starte(ByVal exe As String, ByVal ordner As String, ByVal timeoutSek As Integer, ByVal ParamArray args As String()) As Lauf
         Dim xvfb As Process = Nothing

@@ -258,6 +258,7 @@ Partial Public Class frmMain
                              Optional ByVal slistFunktionenAenderung As SortedList(Of String, FeldFunktion) = Nothing)
 
         Dim iCodeBaseError As Short
+        Dim iFeldnameFehler As Short
         Dim iDat1 As Integer
         Dim iDat2 As Integer
         Dim iRet As Short
@@ -293,6 +294,10 @@ Partial Public Class frmMain
             MsgBox("Fehler beim Löschen von Tempdat.dbt " & ex.Message)
         End Try
         iDat2 = d4createData(CodeBaseHandle, strPfad & "tempdat", fieldinfo)
+        If iDat2 = 0 Then
+            SchreibeProtokoll("Datei " & strPfad & "tempdat konnte nicht erzeugt werden !", True)
+            Exit Sub
+        End If
         iDat1 = globale_HIS_Funktionen.Oeffne(CodeBaseHandle, strDateiName, strPfad, True)
 
         ' The record number of the last record is used as the progress maximum.
@@ -474,9 +479,9 @@ Partial Public Class frmMain
                             ElseIf strNeueFelder.Contains(strTemp) Then
                                 iFDat1 = d4field(iDat2, strTemp)
                             Else
-                                iCodeBaseError = code4errFieldName(CodeBaseHandle, 0)
+                                iFeldnameFehler = code4errFieldName(CodeBaseHandle, 0)
                                 iFDat1 = d4field(iDat1, strTemp)
-                                code4errFieldName(CodeBaseHandle, iCodeBaseError)
+                                code4errFieldName(CodeBaseHandle, iFeldnameFehler)
                                 If iFDat1 > 0 Then
                                     strAlteFelder.Add(strTemp)
                                 Else
@@ -519,9 +524,9 @@ Partial Public Class frmMain
                             ElseIf strNeueFelder.Contains(strTemp) Then
                                 iFDat1 = d4field(iDat2, strTemp)
                             Else
-                                iCodeBaseError = code4errFieldName(CodeBaseHandle, 0)
+                                iFeldnameFehler = code4errFieldName(CodeBaseHandle, 0)
                                 iFDat1 = d4field(iDat1, strTemp)
-                                code4errFieldName(CodeBaseHandle, iCodeBaseError)
+                                code4errFieldName(CodeBaseHandle, iFeldnameFehler)
                                 If iFDat1 > 0 Then
                                     strAlteFelder.Add(strTemp)
                                 Else
@@ -621,13 +626,14 @@ Partial Public Class frmMain
                 ElseIf File.Exists(strPfad & "tempdat.dbt") Then
                     Try
                         ' Only a new table that has a memo when the old one had none comes here;
-                        ' the copy rule matches 578, and errors are ignored.
+                        ' the copy rule matches 578, and errors are reported.
                         If New FileInfo(strPfad & "tempdat.dbt").Length = 4 Then
                             File.Copy(cgDateiPfad & "DUMMY.dbt", strPfad & strDateiName & ".dbt")
                         Else
                             File.Move(strPfad & "tempdat.dbt", strPfad & strDateiName & ".dbt")
                         End If
                     Catch ex As Exception
+                        SchreibeProtokoll("Die Memodatei zu " & strDateiName & " konnte nicht erzeugt werden. " & ex.Message, True)
                     End Try
                 End If
             Catch ex3 As Exception

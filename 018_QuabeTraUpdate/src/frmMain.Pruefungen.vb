@@ -537,7 +537,6 @@ Partial Public Class frmMain
 
                         nrows = d4skip(nrPREISGRP, 1)
                     Loop
-                End If
 
                 nrows = d4bottom(nrMANPRGR)
                 ds = d4recNo(nrMANPRGR)
@@ -598,6 +597,7 @@ Partial Public Class frmMain
 
                     SchreibeProtokoll("   Preisdaten für folgende Artikel konnten nicht korrigiert werden und müssen daher neu im HIS::Win eingetragen werden:" & vbNewLine & strListNurMANPRGR, True)
                     MessageBox.Show("Preisdaten für folgende Artikel konnten nicht korrigiert werden und müssen daher neu im HIS::Win eingetragen werden:" & vbNewLine & strListNurMANPRGR)
+                End If
                 End If
             End If
 

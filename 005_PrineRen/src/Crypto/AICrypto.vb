@@ -12,7 +12,7 @@ Namespace Crypto
       End Sub
 
       Public Shared Function Verschluesselung(ByVal strTextUnverschluesselt As String, ByVal strKey As String, ByRef strTextVerschluesselt As String) As Boolean
-         Dim bError As Boolean = True
+         Dim bErfolg As Boolean = True
          strTextVerschluesselt = String.Empty
 
          Try
@@ -69,14 +69,14 @@ Namespace Crypto
             rijndael.Clear()
 
          Catch 'Verschlüsselungsfehler
-            bError = False
+            bErfolg = False
          End Try
 
-         Return bError
+         Return bErfolg
       End Function
 
       Public Shared Function Entschluesselung(ByVal strTextVerschluesselt As String, ByVal strKey As String, ByRef strTextUnverschluesselt As String) As Boolean
-         Dim bError As Boolean = True
+         Dim bErfolg As Boolean = True
          strTextUnverschluesselt = String.Empty
 
          Dim strmDecrypt As CryptoStream
@@ -121,10 +121,10 @@ Namespace Crypto
             strmDecrypt.Close()
             DeCryptoObj.Clear()
          Catch
-            bError = False
+            bErfolg = False
          End Try
 
-         Return bError
+         Return bErfolg
       End Function
 
    End Class

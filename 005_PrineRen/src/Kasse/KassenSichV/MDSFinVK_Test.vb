@@ -50,10 +50,10 @@ Public Module MDSFinVK_TEST
 	''' </summary>
 	Public Sub TestHistorie_Personal_Append(ByVal strKasse As String, _
 									ByVal strQuellVerzeichnis As String)
-		Dim obPersoneal As New CHISDSFinVK_Historie_PersonalXXX(strKasse)
+		Dim obPersonal As New CHISDSFinVK_Historie_PersonalXXX(strKasse)
 		' All seven routines open their table with the same argument set. Only the directory
 		' varies.
-		obPersoneal.OeffneDatei(True, strQuellVerzeichnis, False, "", False)
+		obPersonal.OeffneDatei(True, strQuellVerzeichnis, False, "", False)
 
 		Dim strKennung As String
 		Dim lngID As Integer
@@ -62,27 +62,27 @@ Public Module MDSFinVK_TEST
 		strKennung = "101/11111"
 		lngID = 10
 		strName = "Test 10"
-		obPersoneal.CheckAppendPersonal(strKennung, lngID, strName)
+		obPersonal.CheckAppendPersonal(strKennung, lngID, strName)
 		' Same Kennung as the first call, but with a different ID and name.
 		strKennung = "101/11111"
 		lngID = 20 ' GEÄNDERT
 		strName = "Test 20" ' GEÄNDERT
-		obPersoneal.CheckAppendPersonal(strKennung, lngID, strName)
+		obPersonal.CheckAppendPersonal(strKennung, lngID, strName)
 		' New Kennung, while ID 20 and "Test 20" are carried over unchanged from the previous
 		' call.
 		strKennung = "101/11112" ' "101/11111" -> NEUER S_AccOwnerId
-		obPersoneal.CheckAppendPersonal(strKennung, lngID, strName)
+		obPersonal.CheckAppendPersonal(strKennung, lngID, strName)
 		' lngID stays 20 here. Only the Kennung and the name differ from the previous call.
 		strKennung = "101/11113" ' NEUER lngID
 		strName = "Test 21" ' GEÄNDERT
-		obPersoneal.CheckAppendPersonal(strKennung, lngID, strName)
+		obPersonal.CheckAppendPersonal(strKennung, lngID, strName)
 		' Kennung 101/11114 is never sent. ID 20 and "Test 21" are reused from the previous call.
 		strKennung = "101/11115" ' NEUER lngID
-		obPersoneal.CheckAppendPersonal(strKennung, lngID, strName)
+		obPersonal.CheckAppendPersonal(strKennung, lngID, strName)
 
 		' There is no Try/Finally around the calls, so an exception from an append call leaves the
 		' table open.
-		obPersoneal.SchliesseDatei(True)
+		obPersonal.SchliesseDatei(True)
 	End Sub
 
 	''' <summary>

@@ -66,7 +66,6 @@ Namespace Point4More
                         End Using
                     End Using
                 End Using
-                Dim bytesAhBin As Byte() = System.Text.Encoding.ASCII.GetBytes(strResponse)
 
                 Dim oointApiResponse_UserDetails As New Converter(Of CPoint4More_APIResponse_GetUsers)
                 Try
@@ -142,7 +141,6 @@ Namespace Point4More
                         End Using
                     End Using
                 End Using
-                Dim bytesAhBin As Byte() = System.Text.Encoding.ASCII.GetBytes(strResponse)
 
                 Dim oointApiResponse_UserDetails As New Converter(Of CPoint4More_APIResponse_UserDetails)
                 Try

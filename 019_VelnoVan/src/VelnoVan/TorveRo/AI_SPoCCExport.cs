@@ -2031,7 +2031,9 @@ namespace VelnoVan.TorveRo
                 else
                     slistMaterialNr_MaterialName[iMaterialNr] = "";
 
-                using (AI_Material oMaterial = AI_Material.getObject(iMaterialNr))
+                // The material record is fetched with the material number plus one, as the colour
+                // record above. The cache key stays the unshifted number.
+                using (AI_Material oMaterial = AI_Material.getObject(iMaterialNr + 1))
                 {
                     slistMaterialNr_MaterialName[iMaterialNr] = oMaterial.getText().Trim();
                 }

@@ -319,12 +319,13 @@ Partial Public Class HisConnection
             query = "If (Select COUNT(*) from INFORMATION_SCHEMA.COLUMNS where"
             query = query & " TABLE_CATALOG = '" & cmd.Connection.Database & "'"
             query = query & " And TABLE_NAME = '" & Tabelle & "'"
-            query = query & " AND TABLE_SCHEMA = '" & Schema & "'"
+            query = query & " AND TABLE_SCHEMA = @Schema"
             query = query & " and COLUMN_NAME = 'AZ') > 0"
             query = query & " begin"
             query = query & " alter table [" & Schema & "].[" & Tabelle & "] drop column [AZ]"
             query = query & " end"
             cmd.CommandText = query
+            cmd.Parameters.AddWithValue("@Schema", Schema)
             cmd.ExecuteNonQuery()
 
             query = "if (select COUNT(*) from INFORMATION_SCHEMA.COLUMNS where"

@@ -250,4 +250,34 @@ Public Class DSFinVKTests
         Assert.Equal(12, LiesDbf(dbf & "DSKTS001.DBF", felder, laengen).Count)
     End Sub
 
+    ''' <summary>
+    ''' The split width is TA_SIG's own (100), also when a run's first signature goes to a receipt
+    ''' whose signature already has overflow records: a later long signature is still read whole.
+    ''' </summary>
+    <Fact>
+    Public Sub J7_Breite_der_Teilung_kommt_aus_dem_Feld_nicht_aus_den_Zusatzsaetzen()
+        Dim strSignatur As String = String.Concat(Enumerable.Range(0, 1234).Select(Function(i) ChrW(AscW("A"c) + i Mod 26)))
+        Dim oTA As New CHISDSFinVK_Bonkopf_TransaktionXXX(K)
+        oTA.OeffneDatei(True, dbf)
+        oTA.AppendBlank()
+        oTA.FeldBonID = "001/000005"
+        oTA.FeldSignatur = strSignatur
+        oTA.SchliesseDatei()
+        ' a new run: the shared width is not known yet
+        GetType(CHISDSFinVK_Bonkopf_TransaktionXXX).GetField("m_iLaenge_TA_SIG", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).SetValue(Nothing, 0)
+
+        oTA.OeffneDatei(True, dbf)
+        Assert.True(oTA.SucheBonID("001/000005"))
+        oTA.FeldSignatur = strSignatur
+        oTA.AppendBlank()
+        oTA.FeldBonID = "001/000006"
+        oTA.FeldSignatur = strSignatur
+        oTA.SchliesseDatei()
+
+        oTA.OeffneDatei(True, dbf)
+        Assert.True(oTA.SucheBonID("001/000006"))
+        Assert.Equal(strSignatur, oTA.FeldSignatur.TrimEnd())
+        oTA.SchliesseDatei()
+    End Sub
+
 End Class

@@ -76,14 +76,14 @@ Namespace Kasse.KassenSichV
         Private Sub holeLaengeFeld_TA_SIG()
             ' Laenge Feld TA_SIG
             If m_iLaenge_TA_SIG = 0 Then
-                m_iLaenge_TA_SIG = Me.FeldSignatur.Length
+                m_iLaenge_TA_SIG = GetStringFeld(db, "TA_SIG").Length
             End If
         End Sub
 
         Private Sub holeLaengeFeld_TSE_VDATEN()
             ' Laenge Feld TSE_VDATEN
             If m_iLaenge_TSE_VDATEN = 0 Then
-                m_iLaenge_TSE_VDATEN = Me.FeldProcessData.Length
+                m_iLaenge_TSE_VDATEN = GetStringFeld(db, "TSE_VDATEN").Length
             End If
         End Sub
 

@@ -292,7 +292,7 @@ Public Module SelviNo
     ''' <summary>
     ''' Umsatz nach Stunden
     ''' </summary>
-    StatistikUmsatzNachStunden = 84
+    StatistikUmsatzNachStunden = 85
     ''' <summary>
     ''' Umsatz nach Wochentagen
     ''' </summary>

@@ -48,6 +48,13 @@ Public Class KasseTests
         End Using
     End Sub
 
+    ''' <summary>Each statistics receipt code names its own receipt type: 84 the sales staff's groups, 85 the hourly sales.</summary>
+    <Fact>
+    Public Sub J13_Belegtyp_Statistik_je_Code_ein_Typ()
+        Assert.Equal("StatistikVerkäuferWarengruppen", CType(84, PrineRen.SelviNo.Belegtyp).ToString())
+        Assert.Equal("StatistikUmsatzNachStunden", CType(85, PrineRen.SelviNo.Belegtyp).ToString())
+    End Sub
+
     ''' <summary>The register settings written to HISKasseXCM_&lt;register&gt;.ini come back in a new instance.</summary>
     <Fact>
     Public Sub J12_Kasseneinstellungen_INI_hin_und_zurueck()

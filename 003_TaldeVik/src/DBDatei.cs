@@ -25,12 +25,11 @@ namespace TaldeVik
 			this.pe();
 		}
 		/// <summary>
-		/// The fifth argument repeats bPfadVorgabe, while the shorter overloads pass true and then
-		/// false.
+		/// Opens for writing (bNurLesen false), as the shorter overloads do.
 		/// </summary>
 		public int OpenDatei(string strDatei, int iMode, [MarshalAs(UnmanagedType.U1)] bool bIndex, [MarshalAs(UnmanagedType.U1)] bool bPfadVorgabe)
 		{
-			return this.OpenDatei(strDatei, iMode, bIndex, bPfadVorgabe, bPfadVorgabe);
+			return this.OpenDatei(strDatei, iMode, bIndex, bPfadVorgabe, false);
 		}
 		public int OpenDatei(string strDatei, int iMode, [MarshalAs(UnmanagedType.U1)] bool bIndex)
 		{

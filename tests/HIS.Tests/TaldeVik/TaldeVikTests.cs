@@ -68,6 +68,31 @@ namespace HIS.Tests.TaldeVik
 			Assert.Contains((byte)0x81, File.ReadAllBytes(Directory.GetFiles(m_strDbf, "ARTIKEL.*", SearchOption.TopDirectoryOnly).First(f => f.EndsWith(".dbf", StringComparison.OrdinalIgnoreCase))));
 		}
 
+		/// <summary>
+		/// The four-argument OpenDatei with the DBF folder put in front opens for writing, as the
+		/// shorter overloads do.
+		/// </summary>
+		[Fact]
+		public void OpenDateiMitPfadvorgabeOeffnetZumSchreiben()
+		{
+			using (DBDatei a = new DBDatei())
+			{
+				Assert.Equal(0, a.OpenDatei("ARTIKEL", DBDatei.SHARED, false, true));
+				a.HISTop();
+				Assert.True(a.HISLock());
+				a.Put("NAME", "geschrieben");
+				a.unlock();
+				a.flush();
+				a.close();
+			}
+			using (DBDatei a = new DBDatei("ARTIKEL"))
+			{
+				a.HISTop();
+				Assert.Equal("geschrieben", a.GetTrim("NAME"));
+				a.close();
+			}
+		}
+
 		[Fact]
 		public void SeekUndSkipGehenUeberGeloeschteSaetze()
 		{

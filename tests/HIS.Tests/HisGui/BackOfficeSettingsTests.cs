@@ -70,6 +70,40 @@ namespace HIS.Tests.HisGui
 			Assert.Equal(5, (int)gelesen.WE_ModusUeberlieferung);
 		}
 
+		/// <summary>
+		/// In the sales posting options (with write allowed) the posting-limit box alone clears
+		/// the stored limit; unchecking the faulty-sales box keeps it.
+		/// </summary>
+		[Fact]
+		public void BuchungsgrenzeWirdNurMitIhremKaestchenGeloescht()
+		{
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("NAME", 'C', 30) }, t => t.Put("NUMMER", "01"));
+			string strIni = Path.Combine(m_strDbf, "HISXChangeMaster.INI");
+			File.WriteAllText(strIni, "[Verkauf]\r\nFehlerBuchen=30\r\nFehlerhafteVerkaeufeBuchen=1\r\n");
+			AI_BackOfficeSettings gelesen = new AI_BackOfficeSettings(strIni);
+
+			using (frmVerbuchungOptionenVK frm = new frmVerbuchungOptionenVK(strIni, true, true, true, true))
+			{
+				frm.Show();
+				Bediener.Control<CheckBox>(frm, "chkFehlerhafteVerkaeufeBuchen").Checked = false;
+				Bediener.Control<Button>(frm, "btnOK").PerformClick();
+			}
+			gelesen.leseINI();
+			Assert.False(gelesen.VK_FehlerhafteVerkaeufeBuchen);
+			Assert.Equal(30, gelesen.VK_FehlerBuchen);
+
+			File.WriteAllText(strIni, "[Verkauf]\r\nFehlerBuchen=30\r\nFehlerhafteVerkaeufeBuchen=1\r\n");
+			using (frmVerbuchungOptionenVK frm = new frmVerbuchungOptionenVK(strIni, true, true, true, true))
+			{
+				frm.Show();
+				Bediener.Control<CheckBox>(frm, "chkBuchungsgrenzeBeachten").Checked = false;
+				Bediener.Control<Button>(frm, "btnOK").PerformClick();
+			}
+			gelesen.leseINI();
+			Assert.True(gelesen.VK_FehlerhafteVerkaeufeBuchen);
+			Assert.Equal(0, gelesen.VK_FehlerBuchen);
+		}
+
 		[Fact]
 		public void GlobalesAutoErlAnfMitAusgangDatumGiltAuchFuerDenMandantenOhneEigenenWert()
 		{

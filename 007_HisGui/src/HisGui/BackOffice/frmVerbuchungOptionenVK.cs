@@ -51,9 +51,9 @@ namespace HisGui.BackOffice {
 				m_BackOfficeSettings.VK_FehlerhafteReklamationenBuchen = chkFehlerhafteReklamationenBuchen.Checked;
 				m_BackOfficeSettings.VK_MonatsabschlussBeachten = chkMonatsabschlussBeachten.Checked;
 				
-				// Unchecking fehlerhafte Verkäufe clears VK_FehlerBuchen, so on the next load the
+				// Unchecking Buchungsgrenze clears VK_FehlerBuchen, so on the next load the
 				// Buchungsgrenze box comes up unchecked and disabled.
-				if (!chkFehlerhafteVerkaeufeBuchen.Checked) {
+				if (!chkBuchungsgrenzeBeachten.Checked) {
 					m_BackOfficeSettings.VK_FehlerBuchen = 0;
 				}
 				

@@ -117,7 +117,7 @@ namespace HISMaintenance
                     List<string> lDateien = new List<string>();
                     lDateien.Add("WV_POS");
                     lDateien.Add("WV_TRANS");
-                    lDateien.Add("WV_TRANS");
+                    lDateien.Add("RUESTANF");
 
 
                     foreach (string sDatei in lDateien)

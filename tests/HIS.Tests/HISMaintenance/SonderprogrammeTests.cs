@@ -13,8 +13,9 @@ namespace HIS.Tests.HISMaintenance
 {
 	/// <summary>
 	/// 009's maintenance programs on a data folder in temp: the head office's totals rebuilt from
-	/// the branches, a branch renumbered in every table, the customers anonymised from
-	/// Messedaten.txt, the GTIN list as CSV; the start with an unknown program. Runs under Xvfb.
+	/// the branches, a branch renumbered in every table, the transfers' records without a header
+	/// cleaned, the customers anonymised from Messedaten.txt, the GTIN list as CSV; the start with
+	/// an unknown program. Runs under Xvfb.
 	/// </summary>
 	[Collection("Arbeitsverzeichnis")]
 	public class SonderprogrammeTests : global::HIS.Tests.MiroRo.JobOrdner
@@ -23,7 +24,9 @@ namespace HIS.Tests.HISMaintenance
 		{
 			Dictio("ARTDAT", "ARTDAT", "IARTNR+FILIALE", "ARTBEST", "ARTBEST", "IARTNR+FILIALE", "ARTIKEL", "ARTIKEL", "IARTNR",
 				"FILIALEN", "FILIALEN", "NUMMER", "EAN_CODE", "EAN_IART", "IARTNR+GROESSE", "ARTIKEL", "IARTNR", "IARTNR",
-				"PREISGRP", "PREISGRP", "IARTNR+GRUPPE", "MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE");
+				"PREISGRP", "PREISGRP", "IARTNR+GRUPPE", "MANPRGR", "MANPRGR", "MANDANT+IARTNR+GRUPPE",
+				"WV_KOPF", "WV_KOPF", "IARTNR+VERSCHI_NR", "WV_POS", "WV_POS", "IARTNR+VERSCHI_NR+GROESSE",
+				"WV_TRANS", "WV_TRANS", "ID", "RUESTANF", "RUESTANF", "ID+LFD_NR");
 			// the head office's totals are the branch "000"; two sizes
 			File.WriteAllText(m_strDbf + "global.ini", "[Einstellungen]\r\nSumZeiFIL=000\r\n");
 			Tabelle(m_strDbf + "GROESSEN", new[] { F("GG", 'N', 4), F("GR1", 'C', 4), F("GR2", 'C', 4) });
@@ -100,6 +103,29 @@ namespace HIS.Tests.HISMaintenance
 			Assert.Equal(new[] { "001|004" }, Zeilen("WV_KOPF", "VONFIL", "ANFIL"));
 			// a field that holds no branch keeps its value
 			Assert.Equal(new[] { "000002" }, Zeilen("KUNDEN", "NUMMER"));
+		}
+
+		[Fact]
+		public void BereinigeReferenzenWVLoeschtDieSaetzeOhneWarenverschiebung()
+		{
+			Tabelle(m_strDbf + "WV_KOPF", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("RUEST_ID", 'C', 6) },
+				t => { t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "1"); });
+			Tabelle(m_strDbf + "WV_POS", new[] { F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("GROESSE", 'C', 2) },
+				t => { t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "1"); t.Put("GROESSE", "01"); });
+			Tabelle(m_strDbf + "WV_TRANS", new[] { F("ID", 'C', 20), F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12) },
+				t => { t.Put("ID", "T1"); t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "1"); },
+				t => { t.Put("ID", "T2"); t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "2"); });
+			// the season picking's scans of transfer 1 and of transfer 2, which is gone
+			Tabelle(m_strDbf + "RUESTANF", new[] { F("ID", 'C', 6), F("LFD_NR", 'C', 5), F("IARTNR", 'C', 6), F("VERSCHI_NR", 'C', 12), F("GROESSE", 'C', 2) },
+				t => { t.Put("ID", "000001"); t.Put("LFD_NR", "00001"); t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "1"); t.Put("GROESSE", "01"); },
+				t => { t.Put("ID", "000001"); t.Put("LFD_NR", "00002"); t.Put("IARTNR", "000101"); t.Put("VERSCHI_NR", "2"); t.Put("GROESSE", "01"); });
+			global::HISForm.Tools.AI_WaitForm wait = null;
+
+			Assert.Equal(0, Sonderprogramme.bereinigeReferenzen_WV(ref wait, true));
+
+			Assert.Equal(new[] { "T1" }, Zeilen("WV_TRANS", "ID"));
+			Assert.Equal(new[] { "00001" }, Zeilen("RUESTANF", "LFD_NR"));
+			Assert.Equal(new[] { "000101|1|01" }, Zeilen("WV_POS", "IARTNR", "VERSCHI_NR", "GROESSE"));
 		}
 
 		[Fact]

@@ -67,6 +67,7 @@ internal static unsafe partial class Module1
 	public static bool ffb(CAI_Verkauf* m_pVerkauf) => ffc(m_pVerkauf) && B(m_pVerkauf).Satz.GetBool("gebucht", false);
 	public static bool ffa(CAI_Verkauf* m_pVerkauf) => ffc(m_pVerkauf) && B(m_pVerkauf).Satz.GetBool("umtausch", false);
 	public static bool fez(CAI_Verkauf* m_pVerkauf) => ffc(m_pVerkauf) && B(m_pVerkauf).Satz.GetBool("reklamiert", false);
+	public static bool fex(CAI_Verkauf* m_pVerkauf) => ffc(m_pVerkauf) && !B(m_pVerkauf).Satz.GetBool("storno", false);
 	public static NativeChar* fey(CAI_Verkauf* m_pVerkauf) => (NativeChar*)Nativ.Text(B(m_pVerkauf) == null ? "" : B(m_pVerkauf).Satz.GetTrim("filiale", false));
 	public static int few(CAI_Verkauf* m_pVerkauf) => B(m_pVerkauf) == null ? 0 : B(m_pVerkauf).Satz.SatzNr;
 

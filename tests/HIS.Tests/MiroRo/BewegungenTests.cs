@@ -173,6 +173,26 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void StornoGebuchterVerkaufBleibtGespeichertIstAberNichtGueltig()
+		{
+			Verkaeufe();
+			Tabelle(m_strDbf + "RCKNAHME", Felder(Beleg + " RUECKFIL:C3 V_DATUM:D8 VERK_ID:C10 REKLAM_NR:C10 VKSTORNO:N1"));
+			using (AI_Verkauf verkauf = new AI_Verkauf())
+			using (AI_Umtausch umtausch = new AI_Umtausch())
+			{
+				verkauf.durchfuehren(Verkauf(49.95));
+				Assert.True(verkauf.istGueltig());
+				Assert.True(verkauf.storno_buchen());
+				Assert.True(verkauf.IstPersistent());
+				Assert.False(verkauf.istGueltig());
+				Assert.False(umtausch.durchfuehren("12.03.2025", "2", verkauf));
+			}
+			Assert.Equal(new List<string> { "T" }, Saetze("VERKAUF", "STORNO"));
+			Assert.Empty(Saetze("RCKNAHME", "ID"));
+			Assert.Equal(5, Bestand("001", 2));
+		}
+
+		[Fact]
 		public void UmtauschNimmtDenVerkaufInDerAnderenFilialeZurueck()
 		{
 			Verkaeufe();

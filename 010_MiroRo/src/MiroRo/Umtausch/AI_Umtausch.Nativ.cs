@@ -77,7 +77,7 @@ namespace MiroRo.Umtausch
 		/// <summary>
 		/// Takes back the stored sale at the branch on the day (yyyyMMdd or dd.MM.yyyy; the time is
 		/// now): a booked return of the same piece, prices and people, and the sale is marked
-		/// exchanged. False for a sale not stored or exchanged already, or an unknown branch.
+		/// exchanged. False for a sale not stored, cancelled or exchanged already, or an unknown branch.
 		/// </summary>
 		public unsafe bool durchfuehren(string rfStrDatum, string rfStrFiliale, MiroRo.Verkauf.AI_Verkauf rVerkauf, bool bRefresh)
 		{

@@ -174,7 +174,7 @@ namespace MiroRo.Verkauf
             unsafe
             {
                 checkPtr();
-                bool bIstGueltig = global::Module1.ffc(m_pVerkauf);
+                bool bIstGueltig = global::Module1.fex(m_pVerkauf);
                 return bIstGueltig;
             }
         }

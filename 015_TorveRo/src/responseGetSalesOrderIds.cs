@@ -7,7 +7,7 @@ namespace TorveRo
     {
     public int consumerId { get; set; }
     public int salesOrderHeadId { get; set; }
-    public int salesOrderNumber { get; set; }
+    public long salesOrderNumber { get; set; }
     public string salesOrderDate { get; set; }
     public responseGetSalesOrderIdsLines[] lines { get; set; }
     }

@@ -6,7 +6,7 @@ namespace TorveRo
     /// </summary>
     public class responseGetStatusChannel
     {
-        public int salesOrderNumber { get; set; }
+        public long salesOrderNumber { get; set; }
         public int salesOrderLineNumber { get; set; }
         public int salesOrderHeadId { get; set; }
         public int salesOrderLineId { get; set; }

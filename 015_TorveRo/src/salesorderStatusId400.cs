@@ -7,7 +7,7 @@ namespace TorveRo
     {
         public int salesOrderHeadId { get; set; }
         public int salesOrderLineId { get; set; }
-        public int salesOrderNumber { get; set; }
+        public long salesOrderNumber { get; set; }
         public int salesOrderLineNumber { get; set; }
         public int actualStatusId { get; set; }
         public int statusId { get; set; }

@@ -71,6 +71,39 @@ namespace HIS.Tests.TorveRo
             public void Dispose() { m_Listener.Close(); }
         }
 
+        // Answers every request with one status and JSON body, as the transaction service does.
+        private sealed class FixedServer : IDisposable
+        {
+            private readonly HttpListener m_Listener = new HttpListener();
+            public readonly string BaseUrl;
+
+            public FixedServer(int status, string body)
+            {
+                var probe = new TcpListener(IPAddress.Loopback, 0);
+                probe.Start();
+                int port = ((IPEndPoint)probe.LocalEndpoint).Port;
+                probe.Stop();
+                BaseUrl = "http://127.0.0.1:" + port + "/";
+                m_Listener.Prefixes.Add(BaseUrl);
+                m_Listener.Start();
+                new Thread(() =>
+                {
+                    while (m_Listener.IsListening)
+                    {
+                        HttpListenerContext ctx;
+                        try { ctx = m_Listener.GetContext(); } catch { return; }
+                        ctx.Response.StatusCode = status;
+                        ctx.Response.ContentType = "application/json";
+                        byte[] bytes = Encoding.UTF8.GetBytes(body);
+                        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                        ctx.Response.Close();
+                    }
+                }) { IsBackground = true }.Start();
+            }
+
+            public void Dispose() { m_Listener.Close(); }
+        }
+
         [Fact]
         public void PostedStoresAreReadBack()
         {
@@ -106,6 +139,41 @@ namespace HIS.Tests.TorveRo
                 Assert.Null(ws.SPoCC_GlobalStock_storeData_GET(ref result));
                 Assert.False(result.bSuccess);
                 Assert.Equal(HttpStatusCode.NotFound, result.iStatusCode);
+            }
+        }
+
+        // Order numbers are the retailer's own and may pass the int range (salesOrderDataReqBody).
+        [Fact]
+        public void RejectedStatusUpdateNamesAnOrderNumberBeyondTheIntRange()
+        {
+            string body = "{\"toBook\":1,\"found\":1,\"updated\":0,\"statusToOld\":0,\"noRequiredReason\":0,\"notAllowedToSet\":1,"
+                + "\"notAllowedToSetValues\":{\"salesOrderHeadId\":379217,\"salesOrderLineId\":11,\"salesOrderNumber\":4294967301,"
+                + "\"salesOrderLineNumber\":1,\"actualStatusId\":4,\"statusId\":2},\"unknownStatus\":0}";
+            using (var server = new FixedServer(400, body))
+            {
+                var ws = new SPoCCWebService("", "aHM6Z2VoZWlt", server.BaseUrl, "4711");
+                var req = new statusChannelReqBodyList { statusChannelReqBody = new[] { new statusChannelReqBody { salesOrderLineNumber = 1, statusId = 2 } } };
+                responsePatchStatus400 reply = ws.SPoCC_PATCHsalesOrderStatusChannel(req, "4056759000008", 1, 379217);
+                Assert.Equal(1, reply.notAllowedToSet);
+                Assert.Equal(4294967301L, reply.notAllowedToSetValues.salesOrderNumber);
+                Assert.Equal(4, reply.notAllowedToSetValues.actualStatusId);
+            }
+        }
+
+        [Fact]
+        public void StatusAndOrderListNameAnOrderNumberBeyondTheIntRange()
+        {
+            string status = "{\"ResponseStatusChannel\":[{\"salesOrderNumber\":4294967301,\"salesOrderLineNumber\":1,\"salesOrderHeadId\":379217,\"statusId\":4}]}";
+            using (var server = new FixedServer(200, status))
+            {
+                var ws = new SPoCCWebService("", "aHM6Z2VoZWlt", server.BaseUrl, "4711");
+                Assert.Equal(4294967301L, ws.SPOCC_GETsalesOrderStatusChannel("4056759000008", 1, 379217).ResponseStatusChannel[0].salesOrderNumber);
+            }
+            string orders = "{\"consumerId\":5,\"salesOrderHeadId\":379217,\"salesOrderNumber\":4294967301,\"salesOrderDate\":\"2025-03-10\"}";
+            using (var server = new FixedServer(200, orders))
+            {
+                var ws = new SPoCCWebService("", "aHM6Z2VoZWlt", server.BaseUrl, "4711");
+                Assert.Equal(4294967301L, ws.SPOCC_GETsalesOrderIds("4056759000008", 1, 1).salesOrderNumber);
             }
         }
     }

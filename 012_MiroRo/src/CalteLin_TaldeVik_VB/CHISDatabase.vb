@@ -46,8 +46,9 @@ Public Class CTaldeVik_Ruecknahme : Inherits CTaldeVik_Datenbank
   End Function
 
   Public Function SucheRueckDat(ByVal dtDatum As DateTime) As Boolean
-    ' Unlike SucheVerkDat in CTaldeVik_Verkauf, no index is chosen here, so the date key is matched
-    ' against whichever index is currently active.
+    ' As SucheVerkDat in CTaldeVik_Verkauf, switches to the rckdat index before seeking. It stays
+    ' active for any later search on this object that does not choose its own index.
+    SetzeIndex("rckdat")
     Return SucheSoft(StrZero(dtDatum.Year, 4) & StrZero(dtDatum.Month, 2) & StrZero(dtDatum.Day, 2))
 
   End Function

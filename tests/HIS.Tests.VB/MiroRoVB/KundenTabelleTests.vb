@@ -1,6 +1,6 @@
 Imports MiroRo.HISDatenbanken_TaldeVik_VB
 
-''' <summary>012's typed table classes over KUNDEN of the data set.</summary>
+''' <summary>012's typed table classes over KUNDEN and RCKNAHME of the data set.</summary>
 <Collection("CurrentDirectory")>
 Public Class KundenTabelleTests
     Implements IDisposable
@@ -32,6 +32,19 @@ Public Class KundenTabelleTests
         Assert.False(oGelesen.SucheMandantKundenNr("02", 42))
         Assert.True(oGelesen.SucheKundenNr(42))
         oGelesen.SchliesseDatei()
+    End Sub
+
+    ''' <summary>The return-date search on a freshly opened RCKNAHME finds the return of that day, whatever its article.</summary>
+    <Fact>
+    Public Sub Ruecknahme_wird_nach_Datum_gefunden()
+        NeuerSatz("RCKNAHME", "ID", "0000000001", "IARTNR", "000001", "JAHR", "2024", "MONAT", "05", "TAG", "02")
+        NeuerSatz("RCKNAHME", "ID", "0000000002", "IARTNR", "000002", "JAHR", "2024", "MONAT", "03", "TAG", "15")
+
+        Dim oRuecknahme As New MiroRo.CalteLin_TaldeVik_VB.CTaldeVik_Ruecknahme
+        oRuecknahme.OeffneDatei()
+        Assert.True(oRuecknahme.SucheRueckDat(New Date(2024, 3, 15)))
+        Assert.Equal("0000000002", oRuecknahme.FeldID)
+        oRuecknahme.SchliesseDatei()
     End Sub
 
 End Class

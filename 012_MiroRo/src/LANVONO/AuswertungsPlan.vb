@@ -476,9 +476,9 @@ Public Class AuswertungsPlan
         oNeuePlan.BenutzerID = nUser
         oNeuePlan.ListenBenutzerID = oNeuePlan.BenutzerID
         ' Drops the last four characters of the layout name, for example "Umsatz.lst" becomes
-        ' "Umsatz". A layout shorter than four characters, including the empty default left when
-        ' the settings were not found, makes Remove throw ArgumentOutOfRangeException.
-        oNeuePlan.LayoutName = pListenLayout.Remove(pListenLayout.Length - 4)
+        ' "Umsatz". A layout shorter than four characters, such as the empty default left when
+        ' the settings were not found, is taken as it is.
+        oNeuePlan.LayoutName = If(pListenLayout.Length < 4, pListenLayout, pListenLayout.Remove(pListenLayout.Length - 4))
         oNeuePlan.Drucker = pListenDrucker
         If pListenAusrichtung = "H" Then
             oNeuePlan.Ausrichtung = AuswertungsPlan.AuswertungsAusrichtung.Hochformat

@@ -185,6 +185,35 @@ Public Class AuswertungsManagerTests
         Assert.Equal("Umsatz", oGelesen.Bezeichnung)
     End Sub
 
+    ''' <summary>A new plan for a list whose settings record is not found: the message is shown, and the plan is still created, with an empty layout.</summary>
+    <Fact>
+    Public Sub Neuer_Plan_ohne_Listeneinstellungen_wird_angelegt()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim strOrdner = Directory.GetCurrentDirectory()
+        Dim p = Process.Start(New ProcessStartInfo("python3", """" & MakeData() & """ " & strOrdner) With {.UseShellExecute = False})
+        p.WaitForExit()
+        Assert.Equal(0, p.ExitCode)
+        Dim strListen = Path.Combine(strOrdner, "LISTTEMP")
+        Directory.CreateDirectory(strListen)
+        WriteDbf(Path.Combine(strListen, "wlistdef.dbf"), {"LIST_NR C 4 0", "BENUTZER C 3 0", "STATION C 2 0", "DRUCKER C 40 0", "LAYOUT C 40 0", "AUSRICHT C 1 0", "PRO_FIL C 1 0"},
+                 {"0002", "001", "01", "", "lager.lst", "H", "N"})
+        WriteDbf(Path.Combine(strListen, "wpardef.dbf"), {"LIST_NR C 4 0", "BENUTZER C 3 0", "PAR_NR C 3 0", "PAR_WERT C 40 0"})
+        WriteDbf(Path.Combine(strListen, "wfilter.dbf"), {"LIST_NR C 4 0", "BENUTZER C 3 0", "INFOTYP C 3 0", "KENNUNG C 3 0", "LFDNR C 3 0", "ATTRIBUT C 20 0", "CUSTPROPID C 6 0"})
+
+        Assert.Equal(1, MeldungenGeschlossen(Sub() AuswertungsPlan.NeuenPlanAnlegen(4713, "001", 1, strListen, 1, 0)))
+        Dim lPlan = AuswertungsPlan.SuchePlanName("* * neu * *")
+        Assert.True(lPlan > 0)
+        Dim oGelesen = AuswertungsPlan.HolePlan(lPlan)
+        Assert.Equal(4713, oGelesen.ListeNr)
+        Assert.Equal("", oGelesen.LayoutName)
+    End Sub
+
+    ''' <summary>The data set's script data/make_data.py.</summary>
+    Private Shared Function MakeData(<Runtime.CompilerServices.CallerFilePath> Optional src As String = "") As String
+        Return Path.Combine(Path.GetDirectoryName(src), "..", "..", "..", "data", "make_data.py")
+    End Function
+
     ''' <summary>Runs aktion, closing each message box it opens; gives how many it closed.</summary>
     Private Shared Function MeldungenGeschlossen(aktion As Action) As Integer
         Dim iAnzahl = 0

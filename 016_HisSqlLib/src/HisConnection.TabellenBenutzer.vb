@@ -312,17 +312,18 @@ Partial Public Class HisConnection
                 Dim r As Object()
                 r = myDBF.NextRecord
                 Do Until r Is Nothing
-                    Dim MyStatement = Statement
+                    ' Name and password go to the statement as the parameters @myuser and @pwd.
+                    myCommand.Parameters.Clear()
                     For c As Integer = 0 To myDBF.Fields.Count - 1
                         Dim field As DotNetDBF.DBFField = (myDBF.Fields(c))
-                        If field.Name.ToLower = "name" Then
-                            MyStatement = MyStatement.Replace("{myuser}", r(c).ToString)
-                        End If
-                        If field.Name.ToLower = "passwort" Then
-                            MyStatement = MyStatement.Replace("{pwd}", r(c).ToString)
+                        If field.Name.ToLower = "name" OrElse field.Name.ToLower = "passwort" Then
+                            Dim par As Data.Common.DbParameter = myCommand.CreateParameter()
+                            par.ParameterName = If(field.Name.ToLower = "name", "@myuser", "@pwd")
+                            par.Value = r(c).ToString
+                            myCommand.Parameters.Add(par)
                         End If
                     Next
-                    myCommand.CommandText = MyStatement
+                    myCommand.CommandText = Statement
                     myCommand.ExecuteNonQuery()
                     r = myDBF.NextRecord
                 Loop
@@ -375,17 +376,17 @@ Partial Public Class HisConnection
                 Dim r As Object()
                 r = myDBF.NextRecord
                 Do Until r Is Nothing
-                    Dim MyStatement = Statement
+                    myCommand.Parameters.Clear()
                     For c As Integer = 0 To myDBF.Fields.Count - 1
                         Dim field As DotNetDBF.DBFField = (myDBF.Fields(c))
                         If field.Name.ToLower = "name" Then
-                            MyStatement = MyStatement.Replace("{myuser}", r(c).ToString)
+                            myCommand.Parameters.AddWithValue("@myuser", r(c).ToString)
                         End If
                         If field.Name.ToLower = "passwort" Then
-                            MyStatement = MyStatement.Replace("{pwd}", r(c).ToString)
+                            myCommand.Parameters.AddWithValue("@pwd", r(c).ToString)
                         End If
                     Next
-                    myCommand.CommandText = MyStatement
+                    myCommand.CommandText = Statement
                     myCommand.ExecuteNonQuery()
                     r = myDBF.NextRecord
                 Loop

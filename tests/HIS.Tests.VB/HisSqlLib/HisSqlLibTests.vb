@@ -108,7 +108,7 @@ Public Class HisSqlLibTests
             WriteDbf(Path.Combine(dir, "artikel.dbf"), {"ARTNR C 10 0", "NAME C 20 0", "TEXT M 10 0", "PREIS N 10 2", "MENGE N 5 0", "DATUM D 8 0", "AKTIV L 1 0", "BEM C 10 0"},
                      {"A1", "Rohr 1\2", "Zeile 1" & vbCrLf & "C:\Temp", "12.50", "3", "20240105", "T", "x"},
                      {"A2", "Mutter", "", "", "", "", "F", ""})
-            WriteDbf(Path.Combine(dir, "benutzer.dbf"), {"NAME C 10 0", "PASSWORT C 10 0"}, {"hisuser1", "geheim1"})
+            WriteDbf(Path.Combine(dir, "benutzer.dbf"), {"NAME C 10 0", "PASSWORT C 10 0"}, {"hisuser1", "geheim1"}, {"o'neil", "ge'heim"})
             WriteDbf(Path.Combine(dir, "mass.dbf"), {"NR C 4 0", "WERT O 8 0"})
             Assert.True(con.prüfeFunktionen(), CStr(con.lastException?.ToString()))
             Assert.True(con.loadDBaseFileIntoTemp("dictio.dbf", "dictio", ""), CStr(con.lastException?.ToString()))
@@ -130,6 +130,10 @@ Public Class HisSqlLibTests
             Assert.False(CBool(Scalar(con, "select aktiv from artikel where artnr = 'A2'")))
             Assert.StartsWith("A1", CStr(Scalar(con, "select ix_artnr from artikel where artnr = 'A1'")))
             Assert.Equal(1L, CLng(Scalar(con, If(typ = MariaDB, "select count(*) from mysql.user where user = 'hisuser1'", "select count(*) from pg_roles where rolname = 'hisuser1'"))))
+            Assert.Equal(1L, CLng(Scalar(con, If(typ = MariaDB, "select count(*) from mysql.user where user = 'o''neil'", "select count(*) from pg_roles where rolname = 'o''neil'"))))
+            Using neu As New HisSqlLib.HisConnection(typ, String.Format("Server={0};Port={1};Database={2};User ID=o'neil;Password=ge'heim", ServerOf(typ)), True)
+                Assert.Equal(ConnectionState.Open, neu.State)
+            End Using
         End Using
     End Sub
 

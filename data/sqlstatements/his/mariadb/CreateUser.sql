@@ -1,2 +1,2 @@
-CREATE USER IF NOT EXISTS '{myuser}'@'%' IDENTIFIED BY '{pwd}';
-GRANT ALL PRIVILEGES ON `{db}`.* TO '{myuser}'@'%';
+CREATE USER IF NOT EXISTS @myuser IDENTIFIED BY @pwd;
+GRANT ALL PRIVILEGES ON `{db}`.* TO @myuser;

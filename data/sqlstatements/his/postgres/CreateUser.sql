@@ -1,6 +1,7 @@
+SELECT set_config('his.myuser', @myuser, true), set_config('his.pwd', @pwd, true);
 DO $$ BEGIN
-  IF NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = '{myuser}') THEN
-    CREATE ROLE "{myuser}" LOGIN PASSWORD '{pwd}';
+  IF NOT EXISTS (SELECT 1 FROM pg_roles WHERE rolname = current_setting('his.myuser')) THEN
+    EXECUTE format('CREATE ROLE %I LOGIN PASSWORD %L', current_setting('his.myuser'), current_setting('his.pwd'));
   END IF;
+  EXECUTE format('GRANT ALL PRIVILEGES ON DATABASE %I TO %I', current_database(), current_setting('his.myuser'));
 END $$;
-GRANT ALL PRIVILEGES ON DATABASE "{db}" TO "{myuser}";

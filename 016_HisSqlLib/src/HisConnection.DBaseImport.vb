@@ -53,8 +53,8 @@ Partial Public Class HisConnection
 
         Try
             ' Builds isnumeric(myString). It drops at most one leading sign, returns 0 when a
-            ' second dot follows the first, and otherwise returns 1 only if no non-digit character
-            ' remains.
+            ' second dot follows the first, and otherwise returns 1 only if nothing but digits and
+            ' that one dot remains.
             cmd.CommandText = "CREATE DEFINER=`root`@`127.0.0.1` FUNCTION isnumeric(myString varchar(255))"
             cmd.CommandText += vbCrLf + "RETURNS bit"
             cmd.CommandText += vbCrLf + "LANGUAGE Sql"
@@ -84,9 +84,9 @@ Partial Public Class HisConnection
             cmd.CommandText += vbCrLf + "if posPunkt > 0 then"
             cmd.CommandText += vbCrLf + vbTab + "return 0;"
             cmd.CommandText += vbCrLf + "else"
-            ' The doubled backslash is the SQL string-literal escape, so the pattern that reaches
-            ' regexp_instr is \D. An empty input contains no non-digit and therefore yields 1.
-            cmd.CommandText += vbCrLf + vbTab + "return not regexp_instr(aString,'\\D');"
+            ' The pattern finds any character other than a digit or the dot, of which at most one
+            ' is left here. An empty input contains no such character and therefore yields 1.
+            cmd.CommandText += vbCrLf + vbTab + "return not regexp_instr(aString,'[^0-9.]');"
             cmd.CommandText += vbCrLf + "end if;"
             cmd.CommandText += vbCrLf + "END;"
 

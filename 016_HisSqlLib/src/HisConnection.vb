@@ -566,7 +566,7 @@ Partial Public Class HisConnection
         _lastException = Nothing
         Dim cmd As New MySqlCommand
         Dim reader As MySqlDataReader = Nothing
-        Dim dbVersionIsN As Integer = 5
+        Dim dbVersionIsN As Integer = 6
         Dim dbVersionStrZero As Integer = 1
         Dim Funktionen As New Dictionary(Of String, Integer)
 

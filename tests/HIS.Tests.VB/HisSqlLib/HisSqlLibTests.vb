@@ -97,6 +97,14 @@ Public Class HisSqlLibTests
             Assert.Equal("20240105", Scalar(con, "select dtos(date '2024-01-05')"))
             Assert.Equal(If(typ = MariaDB, "00012.50", "00042"), Scalar(con, If(typ = MariaDB, "select strzero(12.5, 5, 2)", "select strzero(42::bigint, 5)")))
             Assert.Equal("AB123  ", Scalar(con, "select fabtrim('AB-12/3')"))
+            If typ = MariaDB Then
+                Assert.Equal({1L, 1L, 0L, 0L}, {"12.5", "-3", "1.2.5", "12a"}.Select(Function(w) CLng(Scalar(con, "select isnumeric('" & w & "')"))))
+                ' A database with an outdated isnumeric gets the current one and its version row.
+                Exec(con, "update `his.routinen` set version = 5 where routine = 'isnumeric'; drop function isnumeric;" &
+                          "create function isnumeric(myString varchar(255)) returns bit deterministic no sql return 0")
+                Assert.True(con.prüfeFunktionen(), CStr(con.lastException?.ToString()))
+                Assert.Equal(1L, CLng(Scalar(con, "select isnumeric('12.5')")))
+            End If
         End Using
     End Sub
 

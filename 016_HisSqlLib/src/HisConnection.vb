@@ -610,7 +610,7 @@ Partial Public Class HisConnection
                                     Return False
                                 End If
 
-                                If Not insertFunctionIsNumericMariaDB(cmd, dbVersionIsN, False) Then
+                                If Not insertFunctionIsNumericMariaDB(cmd, dbVersionIsN, True) Then
                                     Return False
                                 End If
                             End If
@@ -621,7 +621,7 @@ Partial Public Class HisConnection
                                     Return False
                                 End If
 
-                                If Not insertFunctionStrZeroMariaDB(cmd, dbVersionStrZero, False) Then
+                                If Not insertFunctionStrZeroMariaDB(cmd, dbVersionStrZero, True) Then
                                     Return False
                                 End If
                             End If

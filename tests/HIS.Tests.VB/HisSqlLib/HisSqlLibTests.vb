@@ -104,6 +104,7 @@ Public Class HisSqlLibTests
                           "create function isnumeric(myString varchar(255)) returns bit deterministic no sql return 0")
                 Assert.True(con.prüfeFunktionen(), CStr(con.lastException?.ToString()))
                 Assert.Equal(1L, CLng(Scalar(con, "select isnumeric('12.5')")))
+                Assert.Equal(6L, CLng(Scalar(con, "select ifnull(max(version), 0) from `his.routinen` where routine = 'isnumeric'")))
             End If
         End Using
     End Sub

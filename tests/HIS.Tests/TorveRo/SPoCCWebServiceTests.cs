@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Net;
-using System.Net.Sockets;
 using System.Text;
 using System.Threading;
 using Newtonsoft.Json;
@@ -26,11 +25,7 @@ namespace HIS.Tests.TorveRo
 
             public StoreServer()
             {
-                var probe = new TcpListener(IPAddress.Loopback, 0);
-                probe.Start();
-                int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-                probe.Stop();
-                BaseUrl = "http://127.0.0.1:" + port + "/";
+                BaseUrl = "http://127.0.0.1:" + global::HIS.Tests.MiroRo.JobOrdner.FreierPort() + "/";
                 m_Listener.Prefixes.Add(BaseUrl);
                 m_Listener.Start();
                 new Thread(Serve) { IsBackground = true }.Start();
@@ -79,11 +74,7 @@ namespace HIS.Tests.TorveRo
 
             public FixedServer(int status, string body)
             {
-                var probe = new TcpListener(IPAddress.Loopback, 0);
-                probe.Start();
-                int port = ((IPEndPoint)probe.LocalEndpoint).Port;
-                probe.Stop();
-                BaseUrl = "http://127.0.0.1:" + port + "/";
+                BaseUrl = "http://127.0.0.1:" + global::HIS.Tests.MiroRo.JobOrdner.FreierPort() + "/";
                 m_Listener.Prefixes.Add(BaseUrl);
                 m_Listener.Start();
                 new Thread(() =>

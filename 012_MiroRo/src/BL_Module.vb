@@ -43,7 +43,7 @@ Public Module BL_Module
                     ' configured.
                     If strBefehl <> "tbl_sprachen.sql" Then
                         If HIS_SQL.Schema <> "dbo" Then
-                            strSql = strSql.Replace("[dbo].", HIS_SQL.Schema)
+                            strSql = strSql.Replace("[dbo].", "[" & HIS_SQL.Schema & "].")
                         End If
                     End If
 

@@ -126,6 +126,22 @@ Public Class AuswertungsManagerTests
         End Using
     End Sub
 
+    ''' <summary>A script whose names carry the "[dbo]." prefix, run with another schema set in the INI: the table is created in that schema.</summary>
+    <Fact>
+    Public Sub Skript_mit_dbo_Praefix_legt_Tabelle_im_eingestellten_Schema_an()
+        Dim strSkripte = Path.Combine(Directory.GetCurrentDirectory(), "sqlstatements", "HisReportManager")
+        File.WriteAllText(Path.Combine(strSkripte, "Reihenfolge.txt"), "tbl_schematest.sql" & vbCrLf)
+        File.WriteAllText(Path.Combine(strSkripte, "MariaDB", "tbl_schematest.sql"), "CREATE TABLE [dbo].[schematest] ([id] INT)")
+        File.AppendAllText(m_strIni, "Schema=" & m_strDatenbank & vbCrLf)
+        HIS_SQL.Close()
+        HIS_SQL = New HISSQL(m_strIni, False)
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Using con As New HisSqlLib.HisConnection(True, True)
+            Assert.Equal(0L, CLng(Scalar(con, "SELECT COUNT(*) FROM " & m_strDatenbank & ".schematest")))
+        End Using
+    End Sub
+
     ''' <summary>Two workers ask at once for the one waiting task: one of them gets it, the other nothing.</summary>
     <Fact>
     Public Sub Zwei_Worker_holen_eine_wartende_Aufgabe_nur_einer_bekommt_sie()

@@ -101,6 +101,7 @@ Partial Public Class HisConnection
         Dim c = New SqlClient.SqlCommand()
         Dim SaveDatabase As String
         SaveDatabase = _aidbConnection.Database
+        If Schema = "" Then Schema = "dbo"
         Try
             If Datenbank <> "" AndAlso
                                 Datenbank <> SaveDatabase Then

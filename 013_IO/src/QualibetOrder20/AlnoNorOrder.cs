@@ -397,6 +397,7 @@ namespace QualibetOrder20 {
         /// </summary>
         public static bool downloadHTTP(string strURL, string strZiel, string strUser, string strPassword) {
             System.IO.FileStream fileStream = null;
+            Net.HttpWebResponse response = null;
             Net.SecurityProtocolType oldSecurityProtocol = Net.ServicePointManager.SecurityProtocol;
             try {
                 AI_GlobaleFunktionenCS.setSecurityProtocolTlsMax();
@@ -406,7 +407,7 @@ namespace QualibetOrder20 {
                 if (strUser != string.Empty)
                     req.Credentials = new Net.NetworkCredential(strUser, strPassword);
 
-                Net.HttpWebResponse response = (Net.HttpWebResponse)req.GetResponse();
+                response = (Net.HttpWebResponse)req.GetResponse();
                 System.IO.Stream stream = response.GetResponseStream();
 
                 Int32 iSize = 1024;
@@ -433,6 +434,9 @@ namespace QualibetOrder20 {
                     fileStream.Close();
                     fileStream.Dispose();
                 }
+                // hands the connection back to later requests to the host
+                if (response != null)
+                    response.Close();
             }
         }
     }

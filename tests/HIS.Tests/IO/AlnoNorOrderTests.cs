@@ -107,5 +107,18 @@ namespace HIS.Tests.IO
             Assert.NotEqual("", err);
             Assert.Equal("", tracking);
         }
+
+        /// <summary>Failed downloads give their connection back: the host's two connections stay usable.</summary>
+        [Fact]
+        public void FailedDocumentDownloads_LeaveTheServerReachable()
+        {
+            int? shippingId = m_Client.OrderShippingFromStore(out string err, 1, new ShipParcel());
+            string missing = Path.Combine(m_Dir, "missing", "docs.pdf"), docs = Path.Combine(m_Dir, "docs.pdf"), label = Path.Combine(m_Dir, "label.pdf");
+            for (int i = 0; i < 2; i++)
+                Assert.Null(m_Client.OrderDokumenteAbholen(out err, shippingId.Value, missing, label, out _, out _));
+            var again = System.Threading.Tasks.Task.Run(() => m_Client.OrderDokumenteAbholen(out err, shippingId.Value, docs, label, out _, out _));
+            Assert.True(again.Wait(TimeSpan.FromSeconds(20)), "the server is no longer reachable");
+            Assert.Equal(ShippingStatus.StatusEnum.Success, again.Result);
+        }
     }
 }

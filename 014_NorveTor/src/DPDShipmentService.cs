@@ -44,8 +44,8 @@ namespace NorveTor
             #region Variabeln
 
 
-            // theResult reports whether storeOrders went through; the response content is not
-            // read.
+            // theResult reports whether DPD accepted the order: the parcel number in Value, or the
+            // first fault code in Value and all fault messages in StatusMessage.
             resultStructure theResult = new resultStructure();
             //DPD.4.0
             storeOrders DPD_StoreOrders = new storeOrders();
@@ -109,9 +109,20 @@ namespace NorveTor
             {
                 ShipmentService_4_4Client DPD_SSClient = new ShipmentService_4_4Client();
                 //Dies ist der Aufruf zu DPD aktuell 20.06.2014
-                DPD_SSClient.storeOrders(auth,
+                storeOrdersResponseType DPD_Response = DPD_SSClient.storeOrders(auth,
                     DPD_StoreOrders);
-                theResult.isOK = true;
+                shipmentResponse DPD_ShipmentResponse = DPD_Response.shipmentResponses[0];
+                if (DPD_ShipmentResponse.faults == null)
+                {
+                    theResult.Value = DPD_ShipmentResponse.parcelInformation[0].parcelLabelNumber;
+                    theResult.isOK = true;
+                }
+                else
+                {
+                    theResult.Value = DPD_ShipmentResponse.faults[0].faultCode;
+                    theResult.StatusText = "Paket nicht akzeptiert";
+                    theResult.StatusMessage = Array.ConvertAll(DPD_ShipmentResponse.faults, f => f.message);
+                }
             }
             catch (Exception Ex)
             {

@@ -1,5 +1,6 @@
 namespace NorveTor.DPDShipmentServiceV4_4 {
     using System.ServiceModel;
+    using System.Xml.Schema;
     using System.Xml.Serialization;
 
     // Service reference of the DPD ShipmentService 4.4 (only what DPDShipmentService uses).
@@ -110,6 +111,30 @@ namespace NorveTor.DPDShipmentServiceV4_4 {
 
     [XmlType(Namespace = "http://dpd.com/common/service/types/ShipmentService/4.4")]
     public class storeOrdersResponseType {
+        [XmlElement("shipmentResponses", Form = XmlSchemaForm.Unqualified)]
+        public shipmentResponse[] shipmentResponses;
+    }
+
+    [XmlType(Namespace = "http://dpd.com/common/service/types/ShipmentService/4.4")]
+    public class shipmentResponse {
+        [XmlElement("parcelInformation", Form = XmlSchemaForm.Unqualified)]
+        public parcelInformationType[] parcelInformation;
+        [XmlElement("faults", Form = XmlSchemaForm.Unqualified)]
+        public faultCodeType[] faults;
+    }
+
+    [XmlType(Namespace = "http://dpd.com/common/service/types/ShipmentService/4.4")]
+    public class parcelInformationType {
+        [XmlElement(Form = XmlSchemaForm.Unqualified)]
+        public string parcelLabelNumber;
+    }
+
+    [XmlType(Namespace = "http://dpd.com/common/service/types/ShipmentService/4.4")]
+    public class faultCodeType {
+        [XmlElement(Form = XmlSchemaForm.Unqualified)]
+        public string faultCode;
+        [XmlElement(Form = XmlSchemaForm.Unqualified)]
+        public string message;
     }
 
     [MessageContract(IsWrapped = false)]
@@ -124,6 +149,7 @@ namespace NorveTor.DPDShipmentServiceV4_4 {
     [MessageContract(WrapperName = "storeOrdersResponse", WrapperNamespace = "http://dpd.com/common/service/types/ShipmentService/4.4", IsWrapped = true)]
     public class storeOrdersResponse {
         [MessageBodyMember(Namespace = "", Order = 0)]
+        [XmlElement(Form = XmlSchemaForm.Unqualified)]
         public storeOrdersResponseType orderResult;
     }
 

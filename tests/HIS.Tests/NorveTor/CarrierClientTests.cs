@@ -130,18 +130,24 @@ namespace HIS.Tests.NorveTorClients
             Assert.True(r.isOK, r.StatusText);
         }
 
-        /// <summary>The 4.4 storeOrders call reports its outcome (it returned null before).</summary>
+        static resultStructure Dpd44(string token, Adresse empf)
+        {
+            var auth = new global::NorveTor.DPDShipmentServiceV4_4.authentication { delisId = "delis", authToken = token, messageLanguage = "de_DE" };
+            return DPDShipmentService.StartShipmentOrderRequest(auth, "0163", global::NorveTor.DPDShipmentServiceV4_4.generalShipmentDataProduct.CL,
+                global::NorveTor.DPDShipmentServiceV4_4.printOptionPaperFormat.Lbl_Format_A6, global::NorveTor.DPDShipmentServiceV4_4.startPosition.UpperLeft,
+                "R-1", null, 1234, Sender, empf);
+        }
+
+        /// <summary>The 4.4 storeOrders call reports its outcome (it returned null before) and the parcel number.</summary>
         [Theory]
         [InlineData("token", true)]
         [InlineData("", false)]
         public void Dpd44_StoreOrder_ReportsOutcome(string token, bool ok)
         {
-            var auth = new global::NorveTor.DPDShipmentServiceV4_4.authentication { delisId = "delis", authToken = token, messageLanguage = "de_DE" };
-            resultStructure r = DPDShipmentService.StartShipmentOrderRequest(auth, "0163", global::NorveTor.DPDShipmentServiceV4_4.generalShipmentDataProduct.CL,
-                global::NorveTor.DPDShipmentServiceV4_4.printOptionPaperFormat.Lbl_Format_A6, global::NorveTor.DPDShipmentServiceV4_4.startPosition.UpperLeft,
-                "R-1", null, 1234, Sender, Adr("", "Meier", "Lindenweg", "7", "50667", "Köln", "DE"));
+            resultStructure r = Dpd44(token, Adr("", "Meier", "Lindenweg", "7", "50667", "Köln", "DE"));
             Assert.Equal(ok, r.isOK);
             if (!ok) Assert.Contains("LOGIN_8", r.StatusText);
+            else Assert.Matches("^[0-9]{14}$", r.Value);
         }
 
         [Fact]
@@ -167,6 +173,7 @@ namespace HIS.Tests.NorveTorClients
         [InlineData("DHL")]
         [InlineData("DHLRetoure")]
         [InlineData("DPD")]
+        [InlineData("DPD44")]
         [InlineData("PostAT")]
         public void InvalidAddress_AnsweredWithCarrierError(string carrier)
         {
@@ -185,6 +192,10 @@ namespace HIS.Tests.NorveTorClients
                 case "DPD":
                     r = DPDShipping.StartShipmentOrderRequest(ShipServiceType.Classic, new DPDZugangsdaten(), bad, "", "", 0, m_dir);
                     Assert.Equal("INVALID_ZIPCODE", r.Value);
+                    break;
+                case "DPD44":
+                    r = Dpd44("token", bad);
+                    Assert.Equal("COMMON_7", r.Value);
                     break;
                 default:
                     r = PostATShipping.StartShipmentOrderRequest(4711, 1, Guid.NewGuid(), "10", Sender, bad, 1m, 20, 15, 15, "100x150", "A4", m_dir, "bad.pdf", "", "", "", false, false);

@@ -1009,6 +1009,7 @@ namespace NorveTor
 		static bool downloadHTTP(Uri requestUri, string strZiel, string strUser = "", string strPassword = "")
 		{
 			FileStream writeStream = null;
+			HttpWebResponse response = null;
 			SecurityProtocolType protTypeOld = ServicePointManager.SecurityProtocol;
 			try
 			{
@@ -1023,7 +1024,8 @@ namespace NorveTor
 				if (strUser != string.Empty)
 					request.Credentials = new NetworkCredential(strUser, strPassword);
 
-				Stream readStream = ((HttpWebResponse)request.GetResponse()).GetResponseStream();
+				response = (HttpWebResponse)request.GetResponse();
+				Stream readStream = response.GetResponseStream();
 
 				int iBufferLen = 1024; //bytes
 				byte[] bytes = new byte[iBufferLen];
@@ -1056,6 +1058,9 @@ namespace NorveTor
 					writeStream.Close();
 					writeStream.Dispose();
 				}
+				// hands the connection back to later requests to the host
+				if (response != null)
+					response.Close();
 			}
 		}
 	}

@@ -80,6 +80,20 @@ namespace HIS.Tests.NorveTorClients
             Assert.Equal(2000, again.StatusCode);
         }
 
+        /// <summary>Labels the 3.x client cannot save give their connection back, so later DHL calls still go through.</summary>
+        [Fact]
+        public void Dhl_UnsavedLabels_LeaveTheServiceReachable()
+        {
+            resultStructure r = DHLShipping3X.StartShipmentOrderRequest("2222222222", "V01PAK", "01", "user", "pw", "",
+                Sender, Adr("", "Meier", "Lindenweg", "7", "50667", "Köln", "DE"), 1, 30, 20, 10, "", m_dir, "unsaved.pdf");
+            Assert.True(r.isOK, r.StatusText);
+            for (int i = 0; i < 2; i++)
+                Assert.False(DHLShipping3X.StartShipmentLabelRequest("user", "pw", r.Value, Path.Combine(m_dir, "fehlt"), "label.pdf").isOK);
+            var again = System.Threading.Tasks.Task.Run(() => DHLShipping3X.StartShipmentLabelRequest("user", "pw", r.Value, m_dir, "again.pdf"));
+            Assert.True(again.Wait(TimeSpan.FromSeconds(20)), "the DHL service is no longer reachable");
+            Assert.True(again.Result.isOK, again.Result.StatusText);
+        }
+
         [Fact]
         public void Dhl_ParcelShopReceiver_GetsLabel()
         {

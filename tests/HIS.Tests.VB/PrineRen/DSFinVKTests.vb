@@ -280,4 +280,24 @@ Public Class DSFinVKTests
         oTA.SchliesseDatei()
     End Sub
 
+    ''' <summary>
+    ''' A receipt whose signature and process data overflowed gets new, shorter ones: they are
+    ''' read back alone, without the old overflow records.
+    ''' </summary>
+    <Fact>
+    Public Sub J7_kurze_Signatur_nach_langer_bringt_keine_alten_Zusatzsaetze()
+        Dim strLang As String = New String("L"c, 600)
+        Dim oTA As New CHISDSFinVK_Bonkopf_TransaktionXXX(K)
+        oTA.OeffneDatei(True, dbf)
+        oTA.AppendBlank()
+        oTA.FeldBonID = "001/000005"
+        oTA.FeldSignatur = strLang
+        oTA.FeldProcessData = strLang
+        oTA.FeldSignatur = "kurz"
+        oTA.FeldProcessData = "Beleg^10.00:Bar"
+        Assert.Equal("kurz", oTA.FeldSignatur.TrimEnd())
+        Assert.Equal("Beleg^10.00:Bar", oTA.FeldProcessData.TrimEnd())
+        oTA.SchliesseDatei()
+    End Sub
+
 End Class

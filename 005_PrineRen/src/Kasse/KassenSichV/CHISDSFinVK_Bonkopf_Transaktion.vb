@@ -320,6 +320,17 @@ Namespace Kasse.KassenSichV
                 ' BON_ID must be set before this setter runs, because it is copied into every
                 ' overflow record. A Nothing value fails at value.Length.
                 holeLaengeFeld_TA_SIG()
+                ' Overflow records of an earlier signature of this receipt are deleted first, so
+                ' the getter does not append them to the new value.
+                If FeldSignaturZusatz > 0 Then
+                    Dim DSFinVK_Bonkopf_Transaktion_SignaturZusatzAltXXX As New CHISDSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX(m_strKasse)
+                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzAltXXX.OeffneDatei(True, cDateiPfad, False, "", False)
+                    While DSFinVK_Bonkopf_Transaktion_SignaturZusatzAltXXX.SucheBonID(FeldBonID.TrimEnd())
+                        DSFinVK_Bonkopf_Transaktion_SignaturZusatzAltXXX.SatzLoesch()
+                    End While
+                    DSFinVK_Bonkopf_Transaktion_SignaturZusatzAltXXX.SchliesseDatei(True)
+                    FeldSignaturZusatz = 0
+                End If
                 If value.Length <= m_iLaenge_TA_SIG Then
                     SetStringFeld(db, "TA_SIG", value)
                 Else
@@ -353,7 +364,7 @@ Namespace Kasse.KassenSichV
                     End While
                     DSFinVK_Bonkopf_Transaktion_SignaturZusatzXXX.SchliesseDatei(True)
 
-                    ' The count is only written when the value overflowed. The getter reads the
+                    ' The count was set to 0 above for a value that fits. The getter reads the
                     ' overflow file only when the count is above zero.
                     FeldSignaturZusatz = iAnzahlZusatz
                 End If
@@ -384,6 +395,15 @@ Namespace Kasse.KassenSichV
             End Get
             Set(ByVal value As String)
                 holeLaengeFeld_TSE_VDATEN()
+                If FeldProcessDataZusatz > 0 Then
+                    Dim DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzAltXXX As New CHISDSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX(m_strKasse)
+                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzAltXXX.OeffneDatei(True, cDateiPfad, False, "", False)
+                    While DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzAltXXX.SucheBonID(FeldBonID.TrimEnd())
+                        DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzAltXXX.SatzLoesch()
+                    End While
+                    DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzAltXXX.SchliesseDatei(True)
+                    FeldProcessDataZusatz = 0
+                End If
                 If value.Length <= m_iLaenge_TSE_VDATEN Then
                     SetStringFeld(db, "TSE_VDATEN", value)
                 Else
@@ -413,7 +433,7 @@ Namespace Kasse.KassenSichV
                     End While
                     DSFinVK_Bonkopf_Transaktion_ProcessDataZusatzXXX.SchliesseDatei(True)
 
-                    ' Only written when the value overflowed, as with FeldSignaturZusatz.
+                    ' Set as with FeldSignaturZusatz; a value that fits leaves it at 0.
                     FeldProcessDataZusatz = iAnzahlZusatz
                 End If
             End Set

@@ -497,10 +497,8 @@
                         If Not GibtEsDatei("korrdb64.bat") Then
                             MsgBox("Datei " & cPfad & cDateiName & ".dbf ist defekt und kann nicht repariert werden, da das Programm für die Korrektur unter 64-bit nicht vorhanden ist.")
                         Else
-                            ' ShellExecute does not wait for the repair to finish. The fixed pause
-                            ' is all the time it gets before the reopen at 495.
-                            ShellExecute(0, vbNullString, """dosbox.exe""", "-conf emulat64.his -c ""korrdb64.bat " & cPfad & cDateiName & """", vbNullString, vbNormalFocus)
-                            Threading.Thread.Sleep(5000)
+                            ' The repair is waited for, so the reopen below reads the repaired file.
+                            Process.Start("dosbox.exe", "-conf emulat64.his -c ""korrdb64.bat " & cPfad & cDateiName & """").WaitForExit()
                             Application.DoEvents()
                         End If
 
@@ -508,8 +506,7 @@
                         'Es ist ein 32-Bit-OS, deshalb korrdb ins Datenverzeichnis kopieren und direkt aufrufen
                         LoescheDatei(cgDateiPfad & "korrdb.exe", Nothing)
                         DateiKopieren("korrdb.exe", cgDateiPfad & "korrdb.exe", Nothing)
-                        ShellExecute(0, vbNullString, """" & cgDateiPfad & "korrdb.exe""", cDateiName, cgDateiPfad, vbNormalFocus)
-                        Threading.Thread.Sleep(1000)
+                        Process.Start(New ProcessStartInfo(cgDateiPfad & "korrdb.exe", cDateiName) With {.WorkingDirectory = cgDateiPfad}).WaitForExit()
                         Application.DoEvents()
                         LoescheDatei(cgDateiPfad & "korrdb.exe", Nothing)
                     End If

@@ -799,10 +799,8 @@ Public Module globale_HIS_Funktionen
                         ' Reparatur unter Dosbox für x64 vornehmen.
                         If Environment.Is64BitOperatingSystem Then
                             If GibtEsDatei("korrdb64.bat") Then
-                                ' ShellExecute returns without waiting, so the reopen follows the
-                                ' fixed 5-second pause whether the repair has finished or not.
-                                Call ShellExecute(0, Nothing, Chr(34) & "dosbox.exe" & Chr(34), "-conf emulat64.his -c " & Chr(34) & "korrdb64.bat " + cPfad + cDateiName & Chr(34), Nothing, vbNormalFocus)
-                                Thread.Sleep(5000)
+                                ' The repair is waited for, so the reopen below reads the repaired file.
+                                Process.Start("dosbox.exe", "-conf emulat64.his -c " & Chr(34) & "korrdb64.bat " + cPfad + cDateiName & Chr(34)).WaitForExit()
                                 Application.DoEvents()
                             Else
                                 MsgBox("Datei " & cPfad & cDateiName & ".dbf ist defekt und kann nicht repariert werden, da das Programm für die Korrektur unter 64-bit nicht vorhanden ist.")
@@ -816,9 +814,8 @@ Public Module globale_HIS_Funktionen
                             ' korrdb.exe receives only the file name, with cgDateiPfad as its
                             ' working directory. The 64-bit branch passes cPfad + cDateiName
                             ' instead.
-                            Call ShellExecute(0, Nothing, Chr(34) + cgDateiPfad & "korrdb.exe" + Chr(34), cDateiName, cgDateiPfad, vbNormalFocus)
-                            'minimum wait 1 second for execute <shell korrdb.exe cDateiname>
-                            Thread.Sleep(1000)   'sleep to process shell: before deleting the exe: 1 SECOND !!
+                            Process.Start(New ProcessStartInfo(cgDateiPfad & "korrdb.exe", cDateiName) With {.WorkingDirectory = cgDateiPfad}).WaitForExit()
+                            'korrdb.exe has finished here, so the exe can be deleted and the table reopened
                             Application.DoEvents()
                             LoescheDatei(cgDateiPfad & "korrdb.exe", Nothing)
                         End If

@@ -300,4 +300,21 @@ Public Class DSFinVKTests
         oTA.SchliesseDatei()
     End Sub
 
+    ''' <summary>
+    ''' A damaged table is repaired (by a dosbox.exe standing in for the 64-bit repair, which takes
+    ''' longer than five seconds) and opened only once the repair has finished.
+    ''' </summary>
+    <Fact>
+    Public Sub J1_defekte_Tabelle_wird_nach_der_Reparatur_geoeffnet()
+        File.WriteAllBytes(dbf & "DEFEKT.dbf", {0})
+        SchreibeDbf(dbf & "DEFEKT.gut", {"NR C 5 0"}, {New String() {"1"}})
+        File.WriteAllText(d & "korrdb.exe", "")
+        File.WriteAllText(d & "korrdb64.bat", "")
+        File.WriteAllText(d & "dosbox.exe", "#!/bin/sh" & vbLf & "sleep 6" & vbLf & "f=${4#korrdb64.bat }" & vbLf & "cp ""$f.gut"" ""$f.dbf""" & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x " & d & "dosbox.exe") With {.UseShellExecute = False}).WaitForExit()
+        Dim db As Integer = PrineRen.globale_HIS_Funktionen.Oeffne(PrineRen.globale_Variablen.cb, "DEFEKT", dbf)
+        Assert.NotEqual(0, db)
+        Assert.Equal(1, CodeBase.d4recCount(db))
+    End Sub
+
 End Class

@@ -1,6 +1,7 @@
 Imports System.IO.Compression
 
 ''' <summary>SysaZo.exe run from a data folder the test writes (netz.mem pointing at the folder itself).</summary>
+<Collection("CurrentDirectory")>
 Public Class SysaZoTests
     Implements IDisposable
 
@@ -55,6 +56,30 @@ Public Class SysaZoTests
         Assert.True(lauf.ExitCode = 255, lauf.Ausgabe.ToString()) ' -1 as a process exit code
         Assert.Equal(1, lauf.Dialoge)
         Assert.False(File.Exists(d & "QuabeTraDBUpdate.lock"))
+    End Sub
+
+    ''' <summary>
+    ''' A damaged table is repaired (here by a dosbox.exe standing in for the 64-bit repair, which
+    ''' takes longer than five seconds) and opened only once the repair has finished.
+    ''' </summary>
+    <Fact>
+    Public Sub A5_defekte_Tabelle_wird_nach_der_Reparatur_geoeffnet()
+        File.WriteAllBytes(d & "ARTIKEL.dbf", {0})
+        SchreibeDbf(d & "ARTIKEL.gut", {"NR C 5 0"}, {New String() {"1"}})
+        File.WriteAllText(d & "korrdb.exe", "")
+        File.WriteAllText(d & "korrdb64.bat", "")
+        File.WriteAllText(d & "dosbox.exe", "#!/bin/sh" & vbLf & "sleep 6" & vbLf & "f=${4#korrdb64.bat }" & vbLf & "cp ""$f.gut"" ""$f.dbf""" & vbLf)
+        Process.Start(New ProcessStartInfo("chmod", "+x " & d & "dosbox.exe") With {.UseShellExecute = False}).WaitForExit()
+        Directory.SetCurrentDirectory(d)
+        Dim cb As Integer = CodeBase.code4init()
+        Try
+            Dim db As Integer = SysaZo.globale_HIS_Funktionen.Oeffne(cb, "ARTIKEL", d)
+            Assert.NotEqual(0, db)
+            Assert.Equal(1, CodeBase.d4recCount(db))
+        Finally
+            CodeBase.code4initUndo(cb)
+            Directory.SetCurrentDirectory(Path.GetTempPath())
+        End Try
     End Sub
 
 End Class

@@ -29,11 +29,11 @@ Partial Module globale_Funktionen
         End Try
     End Function
 
-    ''' <summary>The picture drawn anew at the given size with the given drawing quality.</summary>
+    ''' <summary>The picture drawn anew at the given size with the given drawing quality, at the picture's resolution where it has one.</summary>
     Public Function ResizeImage(ByVal oBild As Drawing.Image, ByVal oGroesse As Drawing.Size, ByVal eGlaettung As Drawing.Drawing2D.SmoothingMode,
                                 ByVal eInterpolation As Drawing.Drawing2D.InterpolationMode, ByVal ePixelOffset As Drawing.Drawing2D.PixelOffsetMode) As Drawing.Image
         Dim oNeu As New Drawing.Bitmap(oGroesse.Width, oGroesse.Height)
-        oNeu.SetResolution(oBild.HorizontalResolution, oBild.VerticalResolution)
+        If oBild.HorizontalResolution > 0 AndAlso oBild.VerticalResolution > 0 Then oNeu.SetResolution(oBild.HorizontalResolution, oBild.VerticalResolution)
         Using g As Drawing.Graphics = Drawing.Graphics.FromImage(oNeu)
             g.SmoothingMode = eGlaettung
             g.InterpolationMode = eInterpolation

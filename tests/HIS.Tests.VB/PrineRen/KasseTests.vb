@@ -48,6 +48,18 @@ Public Class KasseTests
         End Using
     End Sub
 
+    ''' <summary>A picture wider than the maximum comes back scaled: 884×300 at most 442 wide is 442×150.</summary>
+    <Fact>
+    Public Sub J13_Bild_breiter_als_Maximum_wird_skaliert()
+        Dim datei As String = d & "logo.png"
+        Using bmp As New Bitmap(884, 300)
+            bmp.Save(datei, Imaging.ImageFormat.Png)
+        End Using
+        Dim bild As Image = Nothing, groesse As Size
+        PrineRen.SelviNo.createImg4BelegPNG(datei, bild, groesse, 442)
+        Assert.Equal(New Size(442, 150), bild.Size)
+    End Sub
+
     ''' <summary>Each statistics receipt code names its own receipt type: 84 the sales staff's groups, 85 the hourly sales.</summary>
     <Fact>
     Public Sub J13_Belegtyp_Statistik_je_Code_ein_Typ()

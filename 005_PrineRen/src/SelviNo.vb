@@ -971,9 +971,10 @@ Public Module SelviNo
           oImg4PNG = Drawing.Image.FromStream(stream)
           oSize4PNG = New Drawing.Size(bmp.Width, bmp.Height)
           ' Scaling keeps the aspect ratio. Example: 884×300 with a maximum of 442 becomes
-          ' 442×150.
+          ' 442×150, and so does the size returned.
           If bmp.Width > iMaxWidth Then
             oImg4PNG = globale_Funktionen.ResizeImage(oImg4PNG, New Drawing.Size(iMaxWidth, CInt(bmp.Height / bmp.Width * iMaxWidth)), Drawing.Drawing2D.SmoothingMode.HighQuality, Drawing.Drawing2D.InterpolationMode.HighQualityBicubic, Drawing.Drawing2D.PixelOffsetMode.HighQuality)
+            oSize4PNG = oImg4PNG.Size
           End If
         Catch ex As Exception
         End Try

@@ -48,7 +48,7 @@ Public Class KasseTests
         End Using
     End Sub
 
-    ''' <summary>A picture wider than the maximum comes back scaled: 884×300 at most 442 wide is 442×150.</summary>
+    ''' <summary>A picture wider than the maximum comes back scaled, and its size with it: 884×300 at most 442 wide is 442×150.</summary>
     <Fact>
     Public Sub J13_Bild_breiter_als_Maximum_wird_skaliert()
         Dim datei As String = d & "logo.png"
@@ -58,6 +58,7 @@ Public Class KasseTests
         Dim bild As Image = Nothing, groesse As Size
         PrineRen.SelviNo.createImg4BelegPNG(datei, bild, groesse, 442)
         Assert.Equal(New Size(442, 150), bild.Size)
+        Assert.Equal(New Size(442, 150), groesse)
     End Sub
 
     ''' <summary>Each statistics receipt code names its own receipt type: 84 the sales staff's groups, 85 the hourly sales.</summary>

@@ -328,6 +328,7 @@ namespace HisRenbelorImport
                         {
                             slistMergedCustProp.Add(m_WG2CUST.GetStr("ID"));
                         }
+                        m_WG2CUST.HISSkip();
                     }
 
                     // Every mandatory CustProp ID must appear among the collected IDs. In test

@@ -53,6 +53,40 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// A Renbelor model whose product group (FEDAS 1000) has a WG2CUST row is converted: the
+        /// rows of the group are read one after another, not the first one forever.
+        /// </summary>
+        [Fact]
+        public void RenbelorModellMitWG2CUSTZeileWirdKonvertiert()
+        {
+            Lege(m_strDbf, new[] { "LIEFERER", "WARGRP", "OR_LIEF", "WG2CUST" });
+            Satz("LIEFERER", "NUMMER", 12, "NAME1", "Pumpen GmbH", "ILN", "4000000000024");
+            Satz("OR_LIEF", "FIRMA", "007", "H_LIEFNR", "L1", "H_LIEFNAME", "Pumpen", "LIEFNR", "12");
+            Satz("WARGRP", "NUMMER", "1000", "TEXT", "Pumps");
+            Satz("WG2CUST", "NUMMER", "1000", "WARGRP", "1000", "ID", "0001", "KEY", "PU");
+            Ini(m_strDbf + "HisImport.ini", new Dictionary<string, Dictionary<string, string>> { { "DORRATOR", new Dictionary<string, string> { { "DORRATOR_FEDAS_07", "1" } } } });
+            string strDatei = Path.Combine(m_strOrdner, "renbelor.xml");
+            File.WriteAllText(strDatei, "<Shop Exporttype=\"FULL\"><Model><Modno>M1</Modno><Brnno>L1</Brnno><Moddeno>Pumps</Moddeno><Branddeno>Pumpen</Branddeno>" +
+                "<Fedas>1000</Fedas><Color><Colno>3</Colno><Colordeno>3 schwarz</Colordeno><Size><Columnx>01</Columnx><Sizedeno>38</Sizedeno><Ean>4012345678901</Ean>" +
+                "<Listprice>40.00</Listprice><Branch><Branchno>1</Branchno><Stockqty>2</Stockqty><Saleprice>89.95</Saleprice></Branch></Size></Color></Model></Shop>");
+
+            AI_dorraTorDataExport orData = null;
+            int iErgebnis = -9;
+            System.Threading.Thread t = new System.Threading.Thread(() =>
+            {
+                global::HISForm.Tools.AI_WaitForm wait = null;
+                using (global::HisRenbelorImport.AI_RenbelorImport import = new global::HisRenbelorImport.AI_RenbelorImport())
+                    iErgebnis = import.ToAI_dorraTorDataExport(strDatei, "7", Path.Combine(m_strOrdner, "Debug", "renbelor.txt"), out orData, ref wait);
+            }) { IsBackground = true };
+            t.Start();
+            bool bFertig = t.Join(30000);
+            if (!bFertig) t.Abort();
+
+            Assert.True(bFertig && iErgebnis == 0, iErgebnis + "\n" + Protokoll());
+            Assert.Equal(new[] { "M1-L1-3:4000000000024:1000" }, orData.Artikeldaten.Artikel.Select(a => a.ArtikelNr + ":" + a.HerstellerGLN + ":" + a.EASWarengruppenNr).ToArray());
+        }
+
+        /// <summary>
         /// HisImport.ini [DORRATOR] for company 7: import folder imp/ (the feed goes to imp/Pricat)
         /// and the feed type; returns the Pricat folder.
         /// </summary>

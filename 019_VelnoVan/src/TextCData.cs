@@ -10,17 +10,17 @@ public class TextCData
     }
 
     /// <summary>
-    /// Only MyTextCDATA is serialized, so the text always goes out as a CDATA section; both
-    /// serializers skip the plain string.
+    /// XML serializes only MyTextCDATA, so the text goes out there as a CDATA section; JSON,
+    /// which has no CDATA, takes this plain string.
     /// </summary>
     [XmlIgnore()]
-    [JsonIgnore]
     public string MyText { get; set; }
 
     /// <summary>
     /// Write the content as an XmlCDataSection children.
     /// </summary>
     [XmlElement("TextCData")]
+    [JsonIgnore]
 	public System.Xml.XmlCDataSection MyTextCDATA
 	{
 		get 

@@ -44,6 +44,17 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// The CDATA text holder keeps its text through JSON too (default settings).
+        /// </summary>
+        [Fact]
+        public void TextCDataBehaeltDenTextInJson()
+        {
+            string strJson = Newtonsoft.Json.JsonConvert.SerializeObject(new global::TextCData { MyText = "Pumps & Co" });
+
+            Assert.Equal("Pumps & Co", Newtonsoft.Json.JsonConvert.DeserializeObject<global::TextCData>(strJson).MyText);
+        }
+
+        /// <summary>
         /// The article's delivery and order dates are written as year, month, day.
         /// </summary>
         [Fact]

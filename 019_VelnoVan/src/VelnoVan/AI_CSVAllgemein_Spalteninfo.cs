@@ -460,11 +460,11 @@ namespace VelnoVan
             }
             {
                 string strKennung = "reichweiten_reichweite_anz1..n";
-                objRueckgabe.Add(new AI_CSVAllgemein_Spalteninfo(strKennung, "Artikeldaten / Reichweiten", "0", "", "Größenindex aller Größen in n+1 Feldern (n = Anzahl Größen des Artikels). Im ersten Feld steht die Anzahl in den folgenden n Feldern jeweils der Größenindex der entsprechenden Größe", ""));
+                objRueckgabe.Add(new AI_CSVAllgemein_Spalteninfo(strKennung, "Artikeldaten / Reichweiten", "0", "", "Reichweite aller Größen in n+1 Feldern (n = Anzahl Größen des Artikels). Im ersten Feld steht die Anzahl in den folgenden n Feldern jeweils die Reichweite der entsprechenden Größe", ""));
             }
             {
                 string strKennung = "reichweiten_reichweite_grindex_anz1..n";
-                objRueckgabe.Add(new AI_CSVAllgemein_Spalteninfo(strKennung, "Artikeldaten / Reichweiten", "0", "", "Reichweite aller Größen in n+1 Feldern (n = Anzahl Größen des Artikels). Im ersten Feld steht die Anzahl in den folgenden n Feldern jeweils die Reichweite der entsprechenden Größe", ""));
+                objRueckgabe.Add(new AI_CSVAllgemein_Spalteninfo(strKennung, "Artikeldaten / Reichweiten", "0", "", "Größenindex aller Größen in n+1 Feldern (n = Anzahl Größen des Artikels). Im ersten Feld steht die Anzahl in den folgenden n Feldern jeweils der Größenindex der entsprechenden Größe", ""));
             }
 
             // ab hier Erweiterungen

@@ -95,6 +95,21 @@ namespace HIS.Tests.VelnoVan
             Assert.Equal(new[] { ";;;;;;;2;;;;;;;;;4012345678901;;;;89.95;;", ";;;;;;;1;;;;;;;;;4012345678902;;;;89.95;;" }, File.ReadAllLines(strSabu));
         }
 
+        /// <summary>
+        /// The mode-0 column reference describes each range-of-coverage count form by the value it
+        /// writes.
+        /// </summary>
+        [Fact]
+        public void SpalteninfoDerReichweitenNachIhrenWerten()
+        {
+            string strModus0 = Path.Combine(m_strOrdner, "Spalten0.csv");
+            AI_CSVAllgemein_Spalteninfo.Spalteninfos_CSV(strModus0, Path.Combine(m_strOrdner, "Spalten1.csv"));
+
+            string[] zeilen = File.ReadAllLines(strModus0, System.Text.Encoding.Default);
+            Assert.StartsWith("reichweiten_reichweite_anz1..n;Artikeldaten / Reichweiten;;Reichweite aller Größen", zeilen.Single(z => z.StartsWith("reichweiten_reichweite_anz1..n;")));
+            Assert.StartsWith("reichweiten_reichweite_grindex_anz1..n;Artikeldaten / Reichweiten;;Größenindex aller Größen", zeilen.Single(z => z.StartsWith("reichweiten_reichweite_grindex_anz1..n;")));
+        }
+
         [Fact]
         public void AllgemeinerCSVExportNachSpaltenkonfiguration()
         {

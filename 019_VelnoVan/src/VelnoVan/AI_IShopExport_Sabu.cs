@@ -624,9 +624,8 @@ namespace VelnoVan
 					if (!FilialenILN.ContainsKey(_filiale.getILN()))
 					{
 						FilialenILN.Add(_filiale.getILN(), zaehler);
+						zaehler++;
 					}
-
-					zaehler++;
 				}
 			}
 

@@ -96,6 +96,28 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// Branches 001 and 002 share one ILN, branch 003 has another: one file per ILN, each with
+        /// the stock of its branches.
+        /// </summary>
+        [Fact]
+        public void SabuCSVZweiFilialenMitEinerGLN()
+        {
+            Shop(new Dictionary<string, string> { { "SABU_CSV", "1" }, { "Filialbestaende", "1" } });
+            Satz("FILIALEN", "NUMMER", "002", "NAME1", "Lager", "FIRMA", "001", "ILN", "4000000000017");
+            Satz("FILIALEN", "NUMMER", "003", "NAME1", "Filiale", "FIRMA", "001", "ILN", "4000000000031");
+            Satz("ISHOPF2S", "ISHOPNR", "001", "FILIALE", "002");
+            Satz("ISHOPF2S", "ISHOPNR", "001", "FILIALE", "003");
+            Satz("ARTDAT", "IARTNR", "000001", "FILIALE", "003", "BGR1", 4);
+            foreach (string strGroesse in new[] { "01", "02", "03" })
+                Satz("EAN_CODE", "IARTNR", "000001", "GROESSE", strGroesse, "CODE", "40123456789" + strGroesse);
+
+            Assert.Equal(1, Export(0));
+
+            Assert.Equal(new[] { ";;;;;;;2;;;;;;;;;4012345678901;;;;89.95;;", ";;;;;;;1;;;;;;;;;4012345678902;;;;89.95;;" }, File.ReadAllLines(Directory.GetFiles(m_strNetz, "full_4000000000017_*.csv").Single()));
+            Assert.Equal(new[] { ";;;;;;;4;;;;;;;;;4012345678901;;;;89.95;;" }, File.ReadAllLines(Directory.GetFiles(m_strNetz, "full_4000000000031_*.csv").Single()));
+        }
+
+        /// <summary>
         /// The mode-0 column reference describes each range-of-coverage count form by the value it
         /// writes.
         /// </summary>

@@ -382,7 +382,7 @@ TABLES = {
     "ISHOPSPR": ([("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0)], []),
     "ISHOPF2S": ([("ISHOPNR", "C", 3, 0), ("FILIALE", "C", 3, 0)], []),
     "ISHOPAKA": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("KATEGORIE", "C", 6, 0)], []),
-    "ISHOPATX": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0), ("KURZTEXT", "C", 60, 0), ("LANGTEXT", "C", 250, 0), ("AZ", "C", 4, 0)], []),
+    "ISHOPATX": ([("IARTNR", "C", 6, 0), ("ISHOPNR", "C", 3, 0), ("SPRACHE", "C", 2, 0), ("KURZTEXT", "C", 60, 0), ("LANGTEXT", "C", 250, 0), ("AZ", "C", 4, 0)], []),
     "ISHOPCS": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
     "ISHOPCS2": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),
     "ISHOPCS3": ([("IARTNR", "C", 8, 0), ("ISHOPNR", "C", 3, 0), ("CS_IARTNR", "C", 8, 0)], []),

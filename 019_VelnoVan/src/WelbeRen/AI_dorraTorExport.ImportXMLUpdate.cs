@@ -175,10 +175,8 @@ namespace WelbeRen
                                     bool bCmd = false;
                                     if (kb.Text != null && kb.Text.Trim() != String.Empty)
                                     {
-                                        // The language is read from the current ISHOPATX record
-                                        // before seeking, so the key uses whatever record was
-                                        // positioned last.
-                                        string strSprache = ISHOPATX.GetStr("SPRACHE");
+                                        // The key takes the language of the imported text.
+                                        string strSprache = kb.Sprache;
 
                                         // If no text row exists for article + shop + language, one
                                         // is appended. If it exists, it is only locked and
@@ -221,7 +219,7 @@ namespace WelbeRen
                                                 bool bCmd = false;
                                                 if (bt.Text != null && bt.Text.Trim() != String.Empty)
                                                 {
-                                                    string strSprache = ISHOPATX.GetStr("SPRACHE");
+                                                    string strSprache = bt.Sprache;
 
                                                     if (ISHOPATX.HISSeek(strIArtNr + strIShopNr + strSprache) != DBCode.__r4success)
                                                     {

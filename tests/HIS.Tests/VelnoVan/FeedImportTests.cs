@@ -384,6 +384,54 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// A Tradebyte update of article 000001, whose shop 001 has the texts Slipper / Leder alt in
+        /// language 00, with the short and long text 00 of the feed, for a supplier whose update
+        /// settings for all shops ("000") take the short (strKurz "1") and the long text (strLang
+        /// "1"); ISHOPART and ISHOPATX are opened as the import opens them. Returns the texts of
+        /// ISHOPATX as IARTNR:SPRACHE:KURZTEXT:LANGTEXT.
+        /// </summary>
+        private string[] TradebyteShopTexte(string strKurz, string strLang)
+        {
+            Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+            ZweiPumps();
+            Satz("ISHOPART", "IARTNR", "000001", "ISHOPNR", "001");
+            Satz("ISHOPATX", "IARTNR", "000001", "ISHOPNR", "001", "SPRACHE", "00", "KURZTEXT", "Slipper", "LANGTEXT", "Leder alt");
+            AI_dorraTorArtikel xml = new AI_dorraTorArtikel
+            {
+                Kurzbeschreibungen = new AI_dorraTorArtikelKurzbeschreibungen { Kurzbeschreibung = new[] { new AI_dorraTorArtikelKurzbeschreibung { Sprache = "00", Text = "Ballerina" } } },
+                Beschreibungen = new AI_dorraTorArtikelBeschreibungen { Beschreibung = new[] { new AI_dorraTorArtikelBeschreibung { Sprache = "00", Text = "Leder neu" } } }
+            };
+            System.Collections.Generic.SortedList<string, AI_dorraTorArtikeldatenUpdate> update = new System.Collections.Generic.SortedList<string, AI_dorraTorArtikeldatenUpdate>
+                { { "000", new AI_dorraTorArtikeldatenUpdate("12", "000", strKurz, strLang, "0", "0", "0") } };
+            using (global::TaldeVik.DBDatei ishopart = new global::TaldeVik.DBDatei())
+            using (global::TaldeVik.DBDatei ishopatx = new global::TaldeVik.DBDatei())
+            using (global::MiroRo.Artikel.AI_Artikel a = new global::MiroRo.Artikel.AI_Artikel("000001", true))
+            using (AI_dorraTorExport export = new AI_dorraTorExport(true))
+            {
+                Assert.True(ishopart.OpenDatei("ISHOPART") == 0 && ishopart.select("ISHOPART") == 0 && ishopatx.OpenDatei("ISHOPATX") == 0 && ishopatx.select("ISHOPATX") == 0);
+                typeof(AI_dorraTorExport).GetMethod("ImportXML_UpdateIShopDaten", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                    .Invoke(export, new object[] { ishopart, ishopatx, a, xml, update, "H-ArtikelNr 300", "" });
+                ishopart.close();
+                ishopatx.close();
+            }
+            List<string> l = new List<string>();
+            using (global::TaldeVik.DBDatei t = new global::TaldeVik.DBDatei("ISHOPATX"))
+                for (t.HISTop(); !t.eof(); t.HISSkip())
+                    l.Add(t.GetTrim("IARTNR") + ":" + t.GetStr("SPRACHE") + ":" + t.GetTrim("KURZTEXT") + ":" + t.GetTrim("LANGTEXT"));
+            return l.ToArray();
+        }
+
+        /// <summary>
+        /// The texts are updated in the feed's language, not in whatever language the text table
+        /// stood on.
+        /// </summary>
+        [Fact]
+        public void TradebyteUpdateSchreibtDieTexteInIhrerSprache()
+        {
+            Assert.Equal(new[] { "000001:00:Ballerina:Leder neu" }, TradebyteShopTexte("1", "1"));
+        }
+
+        /// <summary>
         /// A Valviza file with a header but no data rows gives no article: the import keeps it
         /// under sich_Fehler instead of backing it up as imported.
         /// </summary>

@@ -204,44 +204,42 @@ namespace WelbeRen
                                         }
                                     }
                                 }
-                                // The long-text update sits inside the short-text branch, so it
-                                // only runs when the short-text flag is "1" and short descriptions
-                                // exist.
-                                if (Shop_ArtikeldatenUpdate.m_strUpdate_IShopText == "1")
-                                {
-                                    // ISHOPATX
-                                    if (XMLArtikel.Beschreibungen != null)
-                                    {
-                                        if (XMLArtikel.Beschreibungen.Beschreibung.Length != 0)
-                                        {
-                                            foreach (AI_dorraTorArtikelBeschreibung bt in XMLArtikel.Beschreibungen.Beschreibung)
-                                            {
-                                                bool bCmd = false;
-                                                if (bt.Text != null && bt.Text.Trim() != String.Empty)
-                                                {
-                                                    string strSprache = bt.Sprache;
+                            }
+                        }
+                    }
 
-                                                    if (ISHOPATX.HISSeek(strIArtNr + strIShopNr + strSprache) != DBCode.__r4success)
-                                                    {
-                                                        if (ISHOPATX.NeuAppend() == DBCode.__r4success && ISHOPATX.HISLock())
-                                                        {
-                                                            bCmd = true;
-                                                            ISHOPATX.Put("IARTNR", strIArtNr);
-                                                            ISHOPATX.Put("ISHOPNR", strIShopNr);
-                                                            ISHOPATX.Put("SPRACHE", strSprache);
-                                                        }
-                                                    }
-                                                    else if (ISHOPATX.GetTrim("LANGTEXT") != bt.Text.Trim())
-                                                    {
-                                                        bCmd = ISHOPATX.HISLock();
-                                                    }
-                                                    if (bCmd)
-                                                    {
-                                                        ISHOPATX.Put("LANGTEXT", bt.Text.Trim());
-                                                        ISHOPATX.unlock();
-                                                    }
-                                                }
+                    if (Shop_ArtikeldatenUpdate.m_strUpdate_IShopText == "1")
+                    {
+                        // ISHOPATX
+                        if (XMLArtikel.Beschreibungen != null)
+                        {
+                            if (XMLArtikel.Beschreibungen.Beschreibung.Length != 0)
+                            {
+                                foreach (AI_dorraTorArtikelBeschreibung bt in XMLArtikel.Beschreibungen.Beschreibung)
+                                {
+                                    bool bCmd = false;
+                                    if (bt.Text != null && bt.Text.Trim() != String.Empty)
+                                    {
+                                        string strSprache = bt.Sprache;
+
+                                        if (ISHOPATX.HISSeek(strIArtNr + strIShopNr + strSprache) != DBCode.__r4success)
+                                        {
+                                            if (ISHOPATX.NeuAppend() == DBCode.__r4success && ISHOPATX.HISLock())
+                                            {
+                                                bCmd = true;
+                                                ISHOPATX.Put("IARTNR", strIArtNr);
+                                                ISHOPATX.Put("ISHOPNR", strIShopNr);
+                                                ISHOPATX.Put("SPRACHE", strSprache);
                                             }
+                                        }
+                                        else if (ISHOPATX.GetTrim("LANGTEXT") != bt.Text.Trim())
+                                        {
+                                            bCmd = ISHOPATX.HISLock();
+                                        }
+                                        if (bCmd)
+                                        {
+                                            ISHOPATX.Put("LANGTEXT", bt.Text.Trim());
+                                            ISHOPATX.unlock();
                                         }
                                     }
                                 }

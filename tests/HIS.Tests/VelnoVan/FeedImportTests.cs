@@ -422,6 +422,15 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// Update settings that take the long text but not the short text update the long text.
+        /// </summary>
+        [Fact]
+        public void TradebyteUpdateSchreibtDenLangtextOhneKurztext()
+        {
+            Assert.Equal(new[] { "000001:00:Slipper:Leder neu" }, TradebyteShopTexte("0", "1"));
+        }
+
+        /// <summary>
         /// The texts are updated in the feed's language, not in whatever language the text table
         /// stood on.
         /// </summary>

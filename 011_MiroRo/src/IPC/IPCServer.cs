@@ -262,23 +262,23 @@ namespace MiroRo.IPC
                 {
                     if (MiroRoNET.GetIni("AI_VersandBestellungCS_DummySZ", "DZVholeDokumente", 0, strUser) != 0)
                     {
-                        AI_VersandBestellungCS_DummySZ.DZVholeDokumente(
+                        oDZVVersandPapiere.m_bOK = AI_VersandBestellungCS_DummySZ.DZVholeDokumente(
                             iBestNr,
                             out oDZVVersandPapiere.m_strPDFLieferschein,
                             out oDZVVersandPapiere.m_strPDFRechnung,
                             out oDZVVersandPapiere.m_strPDFLabel,
-                            out oDZVVersandPapiere.m_strFormatLieferschein, out oDZVVersandPapiere.m_strFormatRechnung, out oDZVVersandPapiere.m_strFormatLabel);
+                            out oDZVVersandPapiere.m_strFormatLieferschein, out oDZVVersandPapiere.m_strFormatRechnung, out oDZVVersandPapiere.m_strFormatLabel) == Errorcode.ErrNone;
                     }
                     else
                     {
-                        AI_VersandBestellungCS.DZVholeDokumente(
+                        oDZVVersandPapiere.m_bOK = AI_VersandBestellungCS.DZVholeDokumente(
                             iBestNr,
                             out oDZVVersandPapiere.m_strPDFLieferschein,
                             out oDZVVersandPapiere.m_strPDFRechnung,
                             out oDZVVersandPapiere.m_strPDFLabel,
-                            out oDZVVersandPapiere.m_strFormatLieferschein, out oDZVVersandPapiere.m_strFormatRechnung, out oDZVVersandPapiere.m_strFormatLabel);
+                            out oDZVVersandPapiere.m_strFormatLieferschein, out oDZVVersandPapiere.m_strFormatRechnung, out oDZVVersandPapiere.m_strFormatLabel) == Errorcode.ER_FEHLER_KEIN;
                     }
-                    oDZVVersandPapiere.m_bOK = ((oDZVVersandPapiere.m_strPDFRechnung.Length > 0) && (oDZVVersandPapiere.m_strPDFLabel.Length > 0));
+                    oDZVVersandPapiere.m_bOK = (oDZVVersandPapiere.m_bOK && (oDZVVersandPapiere.m_strPDFRechnung.Length > 0) && (oDZVVersandPapiere.m_strPDFLabel.Length > 0));
                 }
             }
             catch (Exception exDBC)

@@ -702,6 +702,26 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void DzvPapiereOhneBekanntenDatenbankServerSindNichtOK()
+		{
+			// The papers lie ready in the folder, but the connector's database server is not in the
+			// server list: the positions cannot be marked printed, so the answer is no success.
+			string strPapiere = Path.Combine(m_strOrdner, "papiere");
+			Directory.CreateDirectory(strPapiere);
+			File.WriteAllText(Path.Combine(strPapiere, "rechnung.pdf"), "%PDF");
+			File.WriteAllText(Path.Combine(strPapiere, "label.pdf"), "%PDF");
+			File.WriteAllText(m_strDbf + "USER/HisCloudConnectorWin.ini", "[AI_VersandBestellungCS_DummySZ]\r\nDZVholeDokumente=1\r\nDZVholeDokumente_Verzeichnis=" + strPapiere +
+				"\r\nDZVholeDokumente_PDFRechnung=rechnung.pdf\r\nDZVholeDokumente_PDFLabel=label.pdf\r\n[Connection]\r\ndbserver=MariaDB2\r\n");
+			File.WriteAllText(Path.Combine(m_strOrdner, "netz.ini"), "[ini]\r\nglobal=" + Path.Combine(m_strOrdner, "hissql.ini") + "\r\n");
+			File.WriteAllText(Path.Combine(m_strOrdner, "hissql.ini"), "[SQLServer]\r\nServerList=MariaDB1\r\n[MariaDB1]\r\nDBTyp=2\r\n");
+
+			global::HisCloudLib.Versand.DZVVersandPapiere papiere = new global::MiroRo.IPC.IPCServer().DZVHisBestellungHoleDokumente(new global::HisCloudLib.DZV.AnfrageDokumente { id = "1" });
+
+			Assert.Equal(Path.Combine(strPapiere, "label.pdf"), papiere.m_strPDFLabel);
+			Assert.False(papiere.m_bOK);
+		}
+
+		[Fact]
 		public void RechnungWirdGeruestetUndGebucht()
 		{
 			using (DBDatei art = new DBDatei("ARTIKEL"))

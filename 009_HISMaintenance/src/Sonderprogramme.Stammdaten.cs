@@ -658,8 +658,10 @@ namespace HISMaintenance
                     datAEAN.select("EAN_IART");
                 if (datArt.isValid())
                     datArt.select("ARTDAT");
-                else
+                if (!datAEAN.isValid() || !datArt.isValid())
                 {
+                    datAEAN.close();
+                    datArt.close();
                     System.Windows.Forms.MessageBox.Show("Die Datendank \"EAN_CODE\" konnte nicht geöffnet werden!");
                     return;
                 }

@@ -161,18 +161,38 @@ namespace HIS.Tests.HISMaintenance
 			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRVON", 'N', 2), F("GRBIS", 'N', 2), F("VK1", 'N', 9, 2), F("PR_AKTIV", 'C', 3) },
 				t => { t.Put("MANDANT", "01"); t.Put("IARTNR", "000101"); t.Put("GRUPPE", "01"); t.Put("GRVON", 1); t.Put("GRBIS", 2); t.Put("VK1", 79.95); t.Put("PR_AKTIV", "1"); });
 			string strCsv = Path.Combine(m_strOrdner, "gtin.csv");
-			Bediener.Bediene(f => f.GetType().Name == "DialogForm", f =>
-			{
-				ComboBox cbName = Alle<ComboBox>(f).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
-				cbName.Text = strCsv;
-				Alle<Button>(f).First(b => b.Text.Replace("&", "") == "Save").PerformClick();
-			});
+			SpeichereUnter(strCsv);
 
 			Sonderprogramme.GTIN_Tabelle_Ausspielen(true);
 
 			// the 12-digit code is left out; the head office's stock and the client's active price of
 			// the size, 0 for an article without records
 			Assert.Equal(new[] { "4006381333931;5;79.95", "4006381333948;0;0.00" }, File.ReadAllLines(strCsv));
+		}
+
+		[Fact]
+		public void GTINTabelleOhneEANCodeWirdMitMeldungAbgebrochen()
+		{
+			Tabelle(m_strDbf + "ARTDAT", new[] { F("IARTNR", 'C', 6), F("FILIALE", 'C', 3), F("BGR1", 'N', 4) });
+			string strCsv = Path.Combine(m_strOrdner, "gtin.csv");
+			SpeichereUnter(strCsv);
+			bool bMeldung = false;
+			Bediener.Bediene(f => f.GetType().Name == "MessageBoxForm", f => { bMeldung = true; f.Close(); });
+
+			Sonderprogramme.GTIN_Tabelle_Ausspielen(true);
+
+			Assert.True(bMeldung);
+			Assert.False(File.Exists(strCsv));
+		}
+
+		private static void SpeichereUnter(string strDatei)
+		{
+			Bediener.Bediene(f => f.GetType().Name == "DialogForm", f =>
+			{
+				ComboBox cbName = Alle<ComboBox>(f).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);
+				cbName.Text = strDatei;
+				Alle<Button>(f).First(b => b.Text.Replace("&", "") == "Save").PerformClick();
+			});
 		}
 
 		private static IEnumerable<T> Alle<T>(Control c) where T : Control

@@ -259,10 +259,12 @@ namespace HISMaintenance
                         else
                         {
                             m_retVal = -1;
-                            // Any table that cannot be opened sets -1 and shows this message. The
-                            // loop still continues with the remaining tables and still copies this
-                            // file to NEU.
+                            // Any table that cannot be opened sets -1, shows this message and ends
+                            // the run before the remaining tables and the memo settings.
                             MessageBox.Show("Mindestens eine der benötigten Datenbanken (ARTIKEL, ARTI_ART) konnte nicht geöffnet werden. Funktion wird abgebrochen!");
+                            winfo.Close();
+                            winfo.Dispose();
+                            return m_retVal;
                         }
                         if (db1.isValid() == true)
                         {

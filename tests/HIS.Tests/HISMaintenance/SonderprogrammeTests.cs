@@ -195,6 +195,31 @@ namespace HIS.Tests.HISMaintenance
 			});
 		}
 
+		[Fact]
+		public void WarengruppenUmstellungBrichtBeiDefekterTabelleAb()
+		{
+			Tabelle(m_strDbf + "ARTIKEL", new[] { F("IARTNR", 'C', 6), F("ARTIKEL_NR", 'C', 13), F("WARGRP", 'C', 4) },
+				t => { t.Put("IARTNR", "000101"); t.Put("ARTIKEL_NR", "123-45-67890"); t.Put("WARGRP", "123"); });
+			File.Move(m_strDbf + "ARTIKEL.dbf", m_strDbf + "ARTIKEL.DBF");
+			// the next table in turn is there but damaged
+			File.WriteAllText(m_strDbf + "EAS2WG.DBF", "kein dBase");
+			SchreibeMem(m_strDbf + "ARTIKNR.MEM", new Dictionary<string, string> { { "A_MASKE", "999-99-99999" } });
+			SchreibeMem(m_strDbf + "SYSTEM.MEM", new Dictionary<string, string> { { "P_WAEHR", "EUR" } });
+			int iMeldungen = 0;
+			bool bFertig = false;
+			Action<Form> schliesse = null;
+			schliesse = f => { iMeldungen++; f.Close(); Bediener.Bediene(g => !bFertig && g.GetType().Name == "MessageBoxForm", schliesse); };
+			Bediener.Bediene(f => !bFertig && f.GetType().Name == "MessageBoxForm", schliesse);
+
+			int iErgebnis = Sonderprogramme.cyvimex_WG4();
+			bFertig = true;
+
+			// the abort is reported once, and the article numbers keep their 3-digit mask
+			Assert.Equal(-1, iErgebnis);
+			Assert.Equal(1, iMeldungen);
+			Assert.Equal("999-99-99999", DBMem.GetMemStr("ARTIKNR.MEM", "A_MASKE"));
+		}
+
 		private static IEnumerable<T> Alle<T>(Control c) where T : Control
 		{
 			foreach (Control k in c.Controls)

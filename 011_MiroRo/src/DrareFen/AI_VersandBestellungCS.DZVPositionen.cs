@@ -401,9 +401,8 @@ namespace MiroRo.DrareFen
                         }
                     }
                 }
-                // STATUS is read even when the seek failed; it then comes from whatever record the
-                // table is positioned on.
-                dzvStatus = (DZV_STATUS)m_VSP_BDZV.GetInt("STATUS");
+                // Without a request record the line counts as untreated.
+                dzvStatus = bDZV_SatzVorhanden ? (DZV_STATUS)m_VSP_BDZV.GetInt("STATUS") : DZV_STATUS.noch_nicht_behandelt;
 
                 if (intModus == AI_Filiale.DZV_Modus_DZV)
                 {

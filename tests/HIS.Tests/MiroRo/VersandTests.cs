@@ -565,6 +565,41 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void DzvZentraleNimmtEinePositionOhneAnfrageAn()
+		{
+			// The branch is in DZV mode; position 2 is shipped already, position 1 has no request record yet.
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("NAME1", 'C', 30), F("FIRMA", 'C', 3), F("WAEHRUNG", 'C', 3), F("OR_MODUS", 'N', 1) },
+				t => { t.Put("NUMMER", "001"); t.Put("NAME1", "Versand GmbH"); t.Put("FIRMA", "1"); t.Put("WAEHRUNG", "EUR"); t.Put("OR_MODUS", global::MiroRo.Basisdaten.AI_Filiale.DZV_Modus_DZV); });
+			long lBestNr = Bestelle(1, (kopf, pos) => pos.strFiliale = "001", positionen => { AI_VersandBestellung.STRUC_DOKUMENT_POS p = positionen[0].DeepCopy(); p.iPos = 2; positionen.Add(p); });
+			string strBestNr = lBestNr.ToString("D10");
+			Tabelle(m_strDbf + "VSP_BDZV", new[] { F("BESTNR", 'C', 10), F("POS", 'C', 3), F("FILIALE", 'C', 3), F("FIL_MODUS", 'N', 2), F("MENGE", 'N', 5), F("NR_ANFRAGE", 'N', 3),
+				F("STATUS", 'N', 2), F("DATUM", 'D', 8), F("ZEIT", 'C', 6), F("EXP_DATUM", 'D', 8), F("EXP_ZEIT", 'C', 6) },
+				t => { t.Put("BESTNR", strBestNr); t.Put("POS", "002"); t.Put("FILIALE", "001"); t.Put("STATUS", (int)AI_VersandBestellung.DZV_STATUS.VERSANDT); });
+			HisSqlLib.HisConnection con = DzvDatenbank();
+			Sql(con, "INSERT INTO bestellungen (masterfiliale, bestellnummer) VALUES ('001', '" + strBestNr + "')");
+			Sql(con, "INSERT INTO bestellpositionen (bestellung, position, mengesoll) VALUES (last_insert_id(), '001', 1)");
+			int iModus = AI_VersandParam.DZV.Modus;
+			AI_VersandParam.DZV.Modus = AI_VersandParam.DZV.ModusTypBestellungDezentral;
+			try
+			{
+				using (AI_VersandBestellungCS best = new AI_VersandBestellungCS(strBestNr))
+					Assert.True(best.DZVannehmenPosZentral("001"));
+			}
+			finally
+			{
+				AI_VersandParam.DZV.Modus = iModus;
+			}
+			Assert.Equal(1L, Zahl(con, "SELECT COUNT(*) FROM bestellpositionen WHERE pos_angenommen IS NOT NULL"));
+			con.close();
+			using (DBDatei bdzv = new DBDatei("VSP_BDZV"))
+			{
+				bdzv.select("VSP_BDZV");
+				Assert.Equal(0, bdzv.HISSeek(strBestNr + "001"));
+				Assert.Equal((int)AI_VersandBestellung.DZV_STATUS.zentrale_mangelfrei_bestaetigt, bdzv.GetInt("STATUS"));
+			}
+		}
+
+		[Fact]
 		public void DzvLeitetEineBestellungVonDerAnfrageBisZumVersand()
 		{
 			// The release prints the invoice; the documents carry a DHL label.

@@ -1965,7 +1965,7 @@ namespace MiroRo.Inventur {
 						}
 						break;
 					case INFO_TYP.PARAM_SIGNAL:
-						if(dbWINVABWE.GetTrim("ATTRIBUT") == string.Empty) {
+						if(dbWINVABWE.GetInt("ATTRIBUT") == 0) {
 							if(dbAUSW201.NeuAppend() == DBCode.__r4success) {
 								bDetailFound = true;
 								dbAUSW201.Put("POS", "11");

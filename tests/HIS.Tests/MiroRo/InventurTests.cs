@@ -94,6 +94,34 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void BewertungseinstellungenListenDieSignale()
+		{
+			BewertungsTabellen();
+			Tab("SIGNALE", new[] { F("NUMMER", 'C', 3), F("TEXT", 'C', 30) }, t => { t.Put("NUMMER", "5"); t.Put("TEXT", "Auslauf"); });
+			string strTemp = Dbf + "druck/";
+			Directory.CreateDirectory(strTemp);
+			using (AI_InvParam param = new AI_InvParam())
+			{
+				param.setName("Signale", false);
+				param.insert();
+				Assert.True(param.setSignaleParam(new[] { new AI_InvParam.structSignale { m_strNr = "5", m_dProzent = 20 } }));
+
+				Assert.True(AI_InvParam.druckeBewertungseinstellungen(param, strTemp));
+			}
+			using (DBDatei d = new DBDatei())
+			{
+				Assert.Equal(0, d.OpenDatei("druck/AUSW201"));
+				d.select();
+				List<string> signale = new List<string>();
+				for (d.HISTop(); !d.eof(); d.HISSkip())
+					if (d.GetTrim("POS") == "11")
+						signale.Add(d.GetTrim("NR") + "|" + d.GetTrim("BEZEICH") + "|" + d.GetDouble("PROZ1"));
+				d.close();
+				Assert.Equal(new[] { "5|Auslauf|20" }, signale);
+			}
+		}
+
+		[Fact]
 		public void BestandWirdBewertet()
 		{
 			BewertungsTabellen();

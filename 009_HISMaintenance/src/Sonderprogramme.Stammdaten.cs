@@ -888,7 +888,7 @@ namespace HISMaintenance
                                 }
                             }
                         }
-                        else
+                        else if (!bAutoModus)
                         {
                             System.Windows.Forms.MessageBox.Show("xx");
                         }

@@ -185,6 +185,27 @@ namespace HIS.Tests.HISMaintenance
 			Assert.False(File.Exists(strCsv));
 		}
 
+		[Fact]
+		public void GTINGroessenpruefungImAutomodusLaeuftOhneMeldung()
+		{
+			// a code of an article without price group records
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) },
+				t => { t.Put("IARTNR", "000102"); t.Put("GROESSE", "02"); t.Put("CODE", "4006381333948"); });
+			File.Move(m_strDbf + "EAN_CODE.dbf", m_strDbf + "EAN_CODE.DBF");
+			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2) });
+			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2) });
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("HAUPTMANDA", 'C', 1) }, t => { t.Put("NUMMER", "01"); t.Put("HAUPTMANDA", "J"); });
+			string strProtokoll = Path.Combine(m_strOrdner, "gtin.log");
+			bool bMeldung = false, bFertig = false;
+			Bediener.Bediene(f => !bFertig && f.GetType().Name == "MessageBoxForm", f => { bMeldung = true; f.Close(); });
+
+			Sonderprogramme.pruefeGTIN_GrAnf_GrEnd(true, strProtokoll);
+			bFertig = true;
+
+			Assert.False(bMeldung);
+			Assert.Equal(new[] { "Tabelle EAN_CODE ok. (Es wurden keine Einträge gelöscht)" }, File.ReadAllLines(strProtokoll));
+		}
+
 		private static void SpeichereUnter(string strDatei)
 		{
 			Bediener.Bediene(f => f.GetType().Name == "DialogForm", f =>

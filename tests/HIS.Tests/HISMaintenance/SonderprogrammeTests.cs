@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using HIS.Tests.HisGui;
 using HISMaintenance;
@@ -206,8 +207,15 @@ namespace HIS.Tests.HISMaintenance
 			Assert.Equal(new[] { "Tabelle EAN_CODE ok. (Es wurden keine Einträge gelöscht)" }, File.ReadAllLines(strProtokoll));
 		}
 
+		/// <summary>
+		/// Answers the save dialog with strDatei. Mono's dialog opens in the folder it saved from
+		/// last, and stops at a box of its own when that folder (an earlier test's) is gone, so it
+		/// is pointed at the temp folder first.
+		/// </summary>
 		private static void SpeichereUnter(string strDatei)
 		{
+			typeof(Form).Assembly.GetType("System.Windows.Forms.MWFConfig")?.GetMethod("SetValue", BindingFlags.Static | BindingFlags.Public | BindingFlags.NonPublic)
+				?.Invoke(null, new object[] { "FileDialog", "LastFolder", Path.GetTempPath() });
 			Bediener.Bediene(f => f.GetType().Name == "DialogForm", f =>
 			{
 				ComboBox cbName = Alle<ComboBox>(f).First(c => c.DropDownStyle == ComboBoxStyle.DropDown);

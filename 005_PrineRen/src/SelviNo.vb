@@ -968,7 +968,9 @@ Public Module SelviNo
       Using stream As New IO.MemoryStream
         Try
           bmp.Save(stream, Drawing.Imaging.ImageFormat.Jpeg)
-          oImg4PNG = Drawing.Image.FromStream(stream)
+          ' The picture reads from its stream for as long as it lives, so it gets its own copy,
+          ' which the Using below does not close.
+          oImg4PNG = Drawing.Image.FromStream(New IO.MemoryStream(stream.ToArray()))
           oSize4PNG = New Drawing.Size(bmp.Width, bmp.Height)
           ' Scaling keeps the aspect ratio. Example: 884×300 with a maximum of 442 becomes
           ' 442×150, and so does the size returned.

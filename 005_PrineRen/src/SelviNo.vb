@@ -737,7 +737,9 @@ Public Module SelviNo
     If strTextKopie <> String.Empty Then
       iOrder = listTexte.Count + 1
       listTexte.Add(iOrder, "%KOPIE%")
-      sizeF = g.MeasureString(strTextKopie, New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), System.Drawing.FontStyle.Bold))
+      Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), System.Drawing.FontStyle.Bold)
+        sizeF = g.MeasureString(strTextKopie, oFont)
+      End Using
       listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
     End If
 
@@ -773,7 +775,9 @@ Public Module SelviNo
           ' blend pixels, so the module edges stay sharp.
           If hasQRCode AndAlso sizeQuittungImage.Width > 200 Then
             sizeQuittungImage = New Drawing.Size(200, 200)
-            iQuittungFeldQR_Code = globale_Funktionen.ResizeImage(iQuittungFeldQR_Code, sizeQuittungImage, Drawing.Drawing2D.SmoothingMode.None, Drawing.Drawing2D.InterpolationMode.NearestNeighbor, Drawing.Drawing2D.PixelOffsetMode.None)
+            Using oQRCodeGross As Drawing.Image = iQuittungFeldQR_Code
+              iQuittungFeldQR_Code = globale_Funktionen.ResizeImage(oQRCodeGross, sizeQuittungImage, Drawing.Drawing2D.SmoothingMode.None, Drawing.Drawing2D.InterpolationMode.NearestNeighbor, Drawing.Drawing2D.PixelOffsetMode.None)
+            End Using
           End If
         End If
       End If
@@ -782,7 +786,9 @@ Public Module SelviNo
         If strElement <> String.Empty Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strElement)
-          sizeF = g.MeasureString(strElement, New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2)))
+          Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+            sizeF = g.MeasureString(strElement, oFont)
+          End Using
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
         iOrder = listTexte.Count + 1
@@ -810,7 +816,9 @@ Public Module SelviNo
         If strElement <> String.Empty Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strElement)
-          sizeF = g.MeasureString(strElement, New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2)))
+          Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+            sizeF = g.MeasureString(strElement, oFont)
+          End Using
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
         strQuittungText = strQuittungText.Substring(strQuittungText.IndexOf("~X"))
@@ -829,7 +837,9 @@ Public Module SelviNo
         If strBarCode.Length > 2 Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strBarCode)
-          sizeF = g.MeasureString("*" & strBarCode.Substring(2) & "*", New System.Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap)))
+          Using oFont As New System.Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap))
+            sizeF = g.MeasureString("*" & strBarCode.Substring(2) & "*", oFont)
+          End Using
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
       Else
@@ -844,7 +854,9 @@ Public Module SelviNo
         strElement = strQuittungText.Substring(0, strQuittungText.IndexOf("~M"))
         iOrder = listTexte.Count + 1
         listTexte.Add(iOrder, strElement)
-        sizeF = g.MeasureString(strElement, New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2)))
+        Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+          sizeF = g.MeasureString(strElement, oFont)
+        End Using
         listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         iOrder = listTexte.Count + 1
         listTexte.Add(iOrder, "~M")
@@ -858,8 +870,11 @@ Public Module SelviNo
     ' The remaining text is always added as the last segment, even when it is empty.
     iOrder = listTexte.Count + 1
     listTexte.Add(iOrder, strQuittungText)
-    sizeF = g.MeasureString(strQuittungText, New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2)))
+    Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+      sizeF = g.MeasureString(strQuittungText, oFont)
+    End Using
     listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
+    g.Dispose()
 
     Dim width As Integer = 0
     Dim height As Integer = 0
@@ -895,7 +910,7 @@ Public Module SelviNo
 
 
     Dim gQuittung As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(bitmapQuittung)
-    gQuittung.FillRectangle(New System.Drawing.SolidBrush(System.Drawing.Color.White), 0, 0, sizeTextQuittung.Width, sizeTextQuittung.Height)
+    gQuittung.FillRectangle(System.Drawing.Brushes.White, 0, 0, sizeTextQuittung.Width, sizeTextQuittung.Height)
 
     Dim posX As Integer = 0
     Dim posY As Integer = 0
@@ -928,25 +943,34 @@ Public Module SelviNo
           ' The copy label is measured and drawn at 2 points larger and bold, in red.
           If elem.Value = "%KOPIE%" Then
             ' Optional before text, because it has another font-size
-            gQuittung.DrawString(strTextKopie, New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), Drawing.FontStyle.Bold), New Drawing.SolidBrush(Drawing.Color.Red), New Drawing.PointF(posX, posY))
+            Using oFont As New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), Drawing.FontStyle.Bold)
+              gQuittung.DrawString(strTextKopie, oFont, Drawing.Brushes.Red, New Drawing.PointF(posX, posY))
+            End Using
           ElseIf elem.Value.StartsWith("~X") Then
             ' Barcode zentrieren
             If listSize(iOrder).Width < sizeTextQuittung.Width Then
               posX = CInt((sizeTextQuittung.Width - listSize(iOrder).Width) / 2)
             End If
-            gQuittung.DrawString("*" & elem.Value.Substring(2) & "*", New Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap)), New Drawing.SolidBrush(Drawing.Color.Black), New Drawing.PointF(posX, posY))
+            Using oFont As New Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap))
+              gQuittung.DrawString("*" & elem.Value.Substring(2) & "*", oFont, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
+            End Using
           Else
-            gQuittung.DrawString(elem.Value, New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2)), New Drawing.SolidBrush(Drawing.Color.Black), New Drawing.PointF(posX, posY))
+            Using oFont As New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+              gQuittung.DrawString(elem.Value, oFont, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
+            End Using
           End If
           posY += listSize(iOrder).Height
         End If
       End If
     Next
+    gQuittung.Dispose()
+    If iQuittungFeldQR_Code IsNot Nothing Then iQuittungFeldQR_Code.Dispose()
 
 
     ' Returns True whenever it gets this far. Failures such as an unwritable path surface as
     ' exceptions, not as False.
     bitmapQuittung.Save(strFileNamePNG, System.Drawing.Imaging.ImageFormat.Png)
+    bitmapQuittung.Dispose()
     Return True
 
   End Function

@@ -963,9 +963,8 @@ namespace NorveTor
 				//check for statuscode = ok
 				if (result.StatusCode == 0)
 				{
-					// downloadHTTP's return value is ignored, and isOK is never set to true in
-					// this method. Callers can rely only on StatusCode 0 as the success signal.
-					downloadHTTP(new Uri(response.ExportDocData[0].Item as string),
+					// isOK tells whether the export document was saved.
+					result.isOK = downloadHTTP(new Uri(response.ExportDocData[0].Item as string),
 								 fileName,
 								 "", "");
 				}

@@ -71,6 +71,10 @@ namespace HIS.Tests.NorveTorClients
             resultStructure l = DHLShipping.StartShipmentLabelRequest("user", "pw", r.Value, m_dir, "reprint.pdf");
             Assert.True(l.isOK, l.StatusText);
             AssertPdf(Path.Combine(m_dir, "reprint.pdf"), "Anna Meier");
+            // The export document tells whether it was saved.
+            Assert.True(DHLShipping3X.StartShipmentGetExportDocRequest("user", "pw", r.Value, Path.Combine(m_dir, "export.pdf")).isOK);
+            AssertPdf(Path.Combine(m_dir, "export.pdf"), "Anna Meier");
+            Assert.False(DHLShipping3X.StartShipmentGetExportDocRequest("user", "pw", r.Value, Path.Combine(m_dir, "fehlt", "export.pdf")).isOK);
             // A label the 3.x client cannot save (its folder is missing) is not reported as saved.
             Assert.False(DHLShipping3X.StartShipmentLabelRequest("user", "pw", r.Value, Path.Combine(m_dir, "fehlt"), "label.pdf").isOK);
 

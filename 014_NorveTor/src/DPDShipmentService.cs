@@ -406,9 +406,9 @@ namespace NorveTor
                         {
                             byte[] labelPDF = Convert.FromBase64String(SSResponse.LabelResponse.LabelPDF);
 
-                            // A trailing directory separator is added, so an empty PDFPath turns
-                            // into the root directory.
-                            if (!PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
+                            // A trailing directory separator is added to a given PDFPath. An empty
+                            // PDFPath puts the label in the current folder, as with DHL and Post.at.
+                            if (PDFPath != "" && !PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
                             string PdfFull = PDFPath;
                             // Without a PDFName the file is named after the parcel number.
                             // Example: parcel 0123 in C:\Labels gives C:\Labels\0123.pdf. An

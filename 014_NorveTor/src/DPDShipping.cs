@@ -229,7 +229,7 @@ namespace NorveTor
                         {
                             byte[] labelPDF = Convert.FromBase64String(SSResponse.LabelResponse.LabelPDF);
 
-                            if (!PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
+                            if (PDFPath != "" && !PDFPath.EndsWith(Path.DirectorySeparatorChar.ToString())) { PDFPath = PDFPath + Path.DirectorySeparatorChar; }
                             string PdfFull = PDFPath;
                             // An empty PDFName means the label is named after the parcel number,
                             // and any existing file with that name is overwritten.

@@ -148,6 +148,31 @@ namespace HIS.Tests.NorveTorClients
             Assert.True(r.isOK, r.StatusText);
         }
 
+        /// <summary>With the default empty label path the label goes to the current folder, as DHL's and Post.at's do, not to the root.</summary>
+        [Theory]
+        [InlineData(false)]
+        [InlineData(true)]
+        public void Dpd_EmptyLabelPath_SavesInCurrentFolder(bool shipmentService)
+        {
+            string name = "dpdleer" + Guid.NewGuid().ToString("N");
+            string file = Path.GetFullPath(name + ".pdf");
+            var login = new DPDZugangsdaten { BenutzerNummer = 4711 };
+            Adresse empf = Adr("", "Meier", "Lindenweg", "7", "50667", "Köln", "DE");
+            try
+            {
+                resultStructure r = shipmentService
+                    ? DPDShipmentService.StartShipmentOrderRequest(ShipServiceType.Classic, login, empf, "", "R-3", 0, PDFLabelName: name)
+                    : DPDShipping.StartShipmentOrderRequest(ShipServiceType.Classic, login, empf, "", "R-3", 0, PDFLabelName: name);
+                Assert.True(r.isOK, r.StatusText);
+                AssertPdf(file, "Anna Meier");
+            }
+            finally
+            {
+                File.Delete(file);
+                File.Delete(Path.Combine(Path.GetPathRoot(file), name + ".pdf"));
+            }
+        }
+
         static resultStructure Dpd44(string token, Adresse empf)
         {
             var auth = new global::NorveTor.DPDShipmentServiceV4_4.authentication { delisId = "delis", authToken = token, messageLanguage = "de_DE" };

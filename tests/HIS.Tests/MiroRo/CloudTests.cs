@@ -111,6 +111,36 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void UmsatzmeldungWartetSoLangeWieDieParameterVorgeben()
+		{
+			Umsatztabellen();
+			// a cloud that answers the report after 3 seconds, where the parameters allow 1
+			using (System.Net.HttpListener langsam = new System.Net.HttpListener())
+			{
+				string strUrl = "http://127.0.0.1:" + FreierPort() + "/";
+				langsam.Prefixes.Add(strUrl);
+				langsam.Start();
+				System.Threading.Tasks.Task.Run(() =>
+				{
+					byte[] antwort = System.Text.Encoding.UTF8.GetBytes("{\"errorcode\":0,\"AnzahlGesamt\":4}");
+					try
+					{
+						System.Net.HttpListenerContext ctx = langsam.GetContext();
+						System.Threading.Thread.Sleep(3000);
+						ctx.Response.OutputStream.Write(antwort, 0, antwort.Length);
+						ctx.Response.Close();
+					}
+					catch (Exception) { }
+				});
+				File.WriteAllText(m_strDbf + "global.ini", "[CloudConnector_AIIntern]\r\nURL=" + strUrl + "api/\r\n");
+				Basis_UmsatzParameter parameter = new Basis_UmsatzParameter { SendenAnzahlMax = 10, TimeOutSekundenMeldung = 1, ListeFilialen = new List<Filiale> {
+					new Filiale { FilialNr = "001", Verkauf_IDVon = 1, Verkauf_DatumVon = new DateTime(2020, 1, 1), Ruecknahme_IDVon = 1, Ruecknahme_DatumVon = new DateTime(2020, 1, 1) } } };
+
+				Assert.Equal(AIIntern_Fehlercode.FEHLER_VERBINDUNG, AI_Umsatzmeldung.MeldungUmsatz(Kennung, parameter, out Response_MeldungUmsatz antwortMeldung));
+			}
+		}
+
+		[Fact]
 		public void UnbekannteKundenkennungBekommtDenFehlercodeDerCloud()
 		{
 			Basis_UmsatzParameter parameter;

@@ -134,7 +134,10 @@ namespace MiroRo.AI_CloudConnector.AIIntern {
             string strResponse = "";
             string strReturnString = "";
             // JObject.Parse throws on invalid send data. That exception is not caught here.
+            // The request runs with the given timeout; the standard timeout is put back after it.
+            HisCloud.setTimeOut(iTimeOut);
             bool bRueckgabe = HisCloud.CloudRequest(oCloudConnection, strAIKundenkennung, strProgVersionQuabeTra, strService, Newtonsoft.Json.Linq.JObject.Parse(strSendData), ref strResponse, ref strReturnString);
+            HisCloud.setStandardTimeOut();
             if (bRueckgabe) {
                 HisCloudLib.Basis.Antwort oAntwort = null;
                 try {

@@ -141,6 +141,32 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void UmsatzAusEinemDatenordnerTraegtDenGroessentext()
+		{
+			Umsatztabellen();
+			// in a data folder the article's size table (7) is GROESSEN's record number
+			List<FIELD4INFONet> gr = new List<FIELD4INFONet> { F("GG", 'N', 4) };
+			for (int i = 1; i <= 19; i++)
+				gr.Add(F("GR" + i, 'C', 4));
+			Tabelle(m_strDbf + "GROESSEN", gr.ToArray(), Enumerable.Range(1, 7).Select(n => (Action<DBDatei>)(t => { t.Put("GG", n); t.Put("GR3", n == 7 ? "38" : "99"); })).ToArray());
+			foreach (string strTabelle in new[] { "ARTIKEL", "VERKAUF", "RCKNAHME", "VSP_BVKA", "KUNDEN" })
+				using (new DBDatei(strTabelle)) { }
+			// the folder's files under the names the program gives them
+			foreach (string strDatei in Directory.GetFiles(m_strDbf))
+				if (Path.GetExtension(strDatei) != Path.GetExtension(strDatei).ToUpper())
+					File.Copy(strDatei, Path.ChangeExtension(strDatei, Path.GetExtension(strDatei).ToUpper()));
+			Basis_UmsatzParameter parameter = new Basis_UmsatzParameter { ListeFilialen = new List<Filiale> { new Filiale { FilialNr = "001", Verkauf_IDVon = 1, Ruecknahme_IDVon = 1 } } };
+			List<Basis_Umsatz.FilialUmsatz> umsaetze = null;
+			int iAnzahl = 0;
+
+			Assert.Equal(AIIntern_Fehlercode.OK, AI_Umsatzmeldung.ermittleUmsatz(parameter, ref umsaetze, ref iAnzahl, m_strDbf));
+
+			Basis_Umsatz.Umsatz v1 = Assert.Single(umsaetze).ListeFilialUmsatz[0];
+			Assert.Equal("V1", v1.Typ + v1.ID);
+			Assert.Equal("38", v1.GroesseText);
+		}
+
+		[Fact]
 		public void UnbekannteKundenkennungBekommtDenFehlercodeDerCloud()
 		{
 			Basis_UmsatzParameter parameter;

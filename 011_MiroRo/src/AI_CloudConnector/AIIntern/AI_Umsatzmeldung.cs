@@ -580,7 +580,7 @@ namespace MiroRo.AI_CloudConnector.AIIntern {
                                 // GROESSEN, so it must lie within 1..recCount before go().
                                 if (iGroessNrArtikel > 0 && iGroessNrArtikel <= GROESSEN.recCount()) {
                                     GROESSEN.go(iGroessNrArtikel);
-                                    string strGroessen = GROESSEN.GetStr(string.Format("GR{0}", iGroessNr));
+                                    oUmsatz.GroesseText = GROESSEN.GetTrim(string.Format("GR{0}", iGroessNr));
                                 }
                             }
                         }

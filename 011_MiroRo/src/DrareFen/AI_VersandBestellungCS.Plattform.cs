@@ -451,7 +451,8 @@ namespace MiroRo.DrareFen
 
         /// <summary>
         /// Uploads the invoice PDF for the lines of an invoice. It returns false if the invoice,
-        /// its positions, the order's shipping row, the line IDs or the PDF are missing.
+        /// its positions, the order's shipping row, the line IDs or the PDF are missing, and
+        /// throws with the platform's error text if the upload fails.
         /// </summary>
         public static bool Plattform_sendeRechnung(AI_VersandParam.PlattformAPI iPlattformAPI, string strRechNr)
         {
@@ -537,9 +538,12 @@ namespace MiroRo.DrareFen
                             }
                         }
                         string strFehler = "";
-                        // The error text from the upload is not checked, so the method returns
-                        // true even if the upload reports an error.
-                        garreRelAPI_uploadInvoiceOrderId(iShopNr, lShippingId, listShippingID, strRechNr, strDoku, out strFehler);
+                        // A failed upload throws with the platform's error text, as a failed
+                        // return report does.
+                        if (!garreRelAPI_uploadInvoiceOrderId(iShopNr, lShippingId, listShippingID, strRechNr, strDoku, out strFehler))
+                        {
+                            throw new ApplicationException(strFehler);
+                        }
                         break;
                     default: throw new NotImplementedException("Plattform_sendeRechnung: default");
                 }

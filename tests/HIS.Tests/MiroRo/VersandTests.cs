@@ -305,6 +305,35 @@ namespace HIS.Tests.MiroRo
 			}
 		}
 
+		[Fact]
+		public void GarreRelRechnungsuploadDenDieBoerseAblehntGiltNichtAlsGesendet()
+		{
+			using (MarketplaceServer.MarketplaceApiServer server = new MarketplaceServer.MarketplaceApiServer(FreierPort()))
+			{
+				server.Load(Newtonsoft.Json.Linq.JObject.Parse(@"{ ""api_keys"": [ ""his-test-key"" ], ""orders"": [
+					{ ""order_id"": 7001, ""booking_id"": 8001, ""status"": ""processed"", ""items"": [ { ""lines"": [ { ""id"": 70011 } ] } ] } ] }"));
+				server.Start();
+				File.WriteAllText(m_strDbf + "USER/ValdeZa.ini", "[garreRelAPI]\r\nURL=" + server.BaseUrl.TrimEnd('/') + "\r\nAPIKey=his-test-key\r\n");
+				// the position carries a line the marketplace order does not have
+				long lBestNr = Bestelle(1, (kopf, pos) =>
+				{
+					kopf.iFremdIDTyp = (int)AI_VersandBestellung.FREMDIDTYP.GARREREL;
+					kopf.strFremdID = "7001";
+					kopf.strPlattform = "garreRel";
+					pos.strQBLineID = "70019";
+					pos.strFiliale = "001";
+				});
+				string strRechNr;
+				Assert.True(AI_VersandBestellungCS.erzeugeRechnung(lBestNr.ToString("D10"), out strRechNr, false, false, null));
+				string strPdf = AI_VersandBestellung.getPDFFilePathRech(strRechNr);
+				Directory.CreateDirectory(Path.GetDirectoryName(strPdf));
+				File.WriteAllText(strPdf, "%PDF-1.4\n%%EOF\n");
+
+				ApplicationException ex = Assert.Throws<ApplicationException>(() => AI_VersandBestellungCS.Plattform_sendeRechnung(AI_VersandParam.PlattformAPI.garreRel, strRechNr));
+				Assert.Contains("70019", ex.Message);
+			}
+		}
+
 		// The application INI (<N_USER><program>.ini) of this test process.
 		private string AppIni => m_strDbf + "USER/" + Path.GetFileName(System.Windows.Forms.Application.ExecutablePath).Split('.')[0] + ".ini";
 

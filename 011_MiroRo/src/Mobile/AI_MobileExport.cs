@@ -494,6 +494,16 @@ namespace MiroRo.Mobile
         }
 
         /// <summary>
+        /// The exports build their XML in a StringBuilder and write it with File.AppendAllText,
+        /// which writes UTF-8; this writer gives the XML declaration that encoding.
+        /// </summary>
+        private class Utf8StringWriter : StringWriter
+        {
+            public Utf8StringWriter(StringBuilder sb) : base(sb) { }
+            public override Encoding Encoding { get { return Encoding.UTF8; } }
+        }
+
+        /// <summary>
         /// ExportSettings
         /// </summary>
         /// <returns>complete filename</returns>
@@ -510,7 +520,7 @@ namespace MiroRo.Mobile
                 settings.Indent = true;
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -659,7 +669,7 @@ namespace MiroRo.Mobile
                 settings.Encoding = Encoding.ASCII;
                 Int32 tmpCounter = 0;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -726,7 +736,7 @@ namespace MiroRo.Mobile
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -790,7 +800,7 @@ namespace MiroRo.Mobile
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -858,7 +868,7 @@ namespace MiroRo.Mobile
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -985,7 +995,7 @@ namespace MiroRo.Mobile
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");
@@ -1061,7 +1071,7 @@ namespace MiroRo.Mobile
                 settings.NewLineOnAttributes = true;
                 settings.Encoding = Encoding.ASCII;
                 mydb.HISTop();
-                using (XmlWriter writer = XmlWriter.Create(sb, settings))
+                using (XmlWriter writer = XmlWriter.Create(new Utf8StringWriter(sb), settings))
                 {
                     writer.WriteStartDocument(true);
                     writer.WriteStartElement("root");

@@ -70,6 +70,22 @@ namespace HIS.Tests.MiroRo
 		}
 
 		[Fact]
+		public void StammdatenDateienLesenSichInIhrerErklaertenKodierung()
+		{
+			string strTmp = Path.Combine(Ordner, "mde");
+			Directory.CreateDirectory(strTmp);
+
+			Assert.True(new AI_MobileExport(strTmp).export4Inventur());
+
+			// read from the bytes, as the device's parser reads them: the declaration names the encoding
+			string[] dateien = Directory.GetFiles(strTmp, "*.xml.gz");
+			Assert.Equal(7, dateien.Length);
+			foreach (string strGz in dateien)
+				using (GZipStream gz = new GZipStream(File.OpenRead(strGz), CompressionMode.Decompress))
+					Assert.Equal("root", XDocument.Load(gz).Root.Name.LocalName);
+		}
+
+		[Fact]
 		public void StammdatenFuerDieInventurGehenPerMail()
 		{
 			string strTmp = Path.Combine(Ordner, "mde");

@@ -1018,7 +1018,7 @@ namespace MiroRo.MobileApp
                 }
             }
             DateTime dtDatumBis;
-            if (dtDatumVon.Month == DateTime.Now.Month)
+            if (dtDatumVon.Year == DateTime.Now.Year && dtDatumVon.Month == DateTime.Now.Month)
             {
                 dtDatumBis = DateTime.Now;
             }

@@ -66,6 +66,21 @@ namespace HIS.Tests.MiroRo
 				Assert.True(qr.Width > 100 && qr.Width == qr.Height);
 		}
 
+		[Fact]
+		public void MonatsumsatzEinesVorjahresmonatsListetDessenTage()
+		{
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("WAEHRUNG", 'C', 3) }, t => { t.Put("NUMMER", "01"); t.Put("WAEHRUNG", "EUR"); });
+			Tabelle(m_strDbf + "FILIALEN", new[] { F("NUMMER", 'C', 3), F("KURZ", 'C', 10) }, t => t.Put("NUMMER", "001"));
+			DateTime dtVon = new DateTime(DateTime.Today.Year - 1, DateTime.Today.Month, 1);
+
+			Antwort_Anfrage_UMSATZ_MONAT monat;
+			AI_MobileApp.holeUmsatz("App-001", new Anfrage_UMSATZ { datum = dtVon.ToString("dd.MM.yyyy") }, out monat);
+
+			// the days of that month, the last first
+			Assert.Equal(DateTime.DaysInMonth(dtVon.Year, dtVon.Month), monat.Monatsumsatz.Count);
+			Assert.EndsWith(dtVon.AddMonths(1).AddDays(-1).ToString("dd.MM.yyyy"), monat.Monatsumsatz[0].Datum);
+		}
+
 		private int[] Bestand(string strFiliale)
 		{
 			using (DBDatei db = new DBDatei("ARTDAT"))

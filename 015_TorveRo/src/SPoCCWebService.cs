@@ -1786,7 +1786,7 @@ namespace TorveRo
                 return null;
 
             // by changeDate
-            if (strChangeDateFromANSII.Trim().Length == 8 && strGTIN.Trim().Length != 13 && strECCID.Trim().Length == 0 && ((strChangeDateFromANSII.Trim().Length == 8 && (strSuGLN.Trim().Length != 13 || (strSuGLN.Trim().Length == 13 && ( strMfGLN.Trim().Length == 0 && strSuArticleNumber.Trim().Length == 0 && strMfArticleNumber.Trim().Length == 0 && strSearchNumber.Trim().Length == 0)))   )))
+            if (strChangeDateFromANSII.Trim().Length == 8 && strGTIN.Trim().Length != 13 && strECCID.Trim().Length == 0 && ((strChangeDateFromANSII.Trim().Length == 8 && (strSuGLN.Trim().Length != 13 || (strSuGLN.Trim().Length == 13 && ( strMfGLN.Trim().Length == 0 && strSuArticleNumber.Trim().Length == 0 && strMfArticleNumber.Trim().Length == 0 && strSearchNumber.Trim().Length == 0)))   )) && (strMfGLN.Trim().Length != 13 || (strMfArticleNumber.Trim().Length == 0 && strSearchNumber.Trim().Length == 0)))
                 return null;
 
 

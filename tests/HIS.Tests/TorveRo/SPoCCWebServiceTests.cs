@@ -71,6 +71,7 @@ namespace HIS.Tests.TorveRo
         {
             private readonly HttpListener m_Listener = new HttpListener();
             public readonly string BaseUrl;
+            public string Url;
 
             public FixedServer(int status, string body)
             {
@@ -83,6 +84,7 @@ namespace HIS.Tests.TorveRo
                     {
                         HttpListenerContext ctx;
                         try { ctx = m_Listener.GetContext(); } catch { return; }
+                        Url = ctx.Request.RawUrl;
                         ctx.Response.StatusCode = status;
                         ctx.Response.ContentType = "application/json";
                         byte[] bytes = Encoding.UTF8.GetBytes(body);
@@ -165,6 +167,18 @@ namespace HIS.Tests.TorveRo
             {
                 var ws = new SPoCCWebService("", "aHM6Z2VoZWlt", server.BaseUrl, "4711");
                 Assert.Equal(4294967301L, ws.SPOCC_GETsalesOrderIds("4056759000008", 1, 1).salesOrderNumber);
+            }
+        }
+
+        // A manufacturer's GLN with a search number and a change date is a query of its own.
+        [Fact]
+        public void CatalogSearchByManufacturerAndChangeDateIsSent()
+        {
+            using (var server = new FixedServer(200, "[]"))
+            {
+                var ws = new SPoCCWebService("aHM6Z2VoZWlt", "", server.BaseUrl, "4711");
+                ws.SPOCC_GETcatalogsItemsBySearchNumberMf("4000000000024", "PUMPS", new DateTime(2024, 3, 5));
+                Assert.Equal("/spocc-content-article/api/catalogs/items?accompanying=0&mfGln=4000000000024&searchNumber=PUMPS&changeDateFromUtc=2024-03-05T00:00:00Z", server.Url);
             }
         }
     }

@@ -1718,12 +1718,12 @@ namespace TorveRo
         }
         public catalogItemResponseList SPOCC_GETcatalogsItemsByMfArticleNumber(string strSuGLN, string strMfArticleNumber, string strChangeDateFromANSII)
         {
-            return SPOCC_GETcatalogsItems("", "", strSuGLN, "", "", strMfArticleNumber, "", strChangeDateFromANSII, 0);
+            return SPOCC_GETcatalogsItems("", "", "", strSuGLN, "", strMfArticleNumber, "", strChangeDateFromANSII, 0);
         }
         public catalogItemResponseList SPOCC_GETcatalogsItemsByMfArticleNumber(string strSuGLN, string strMfArticleNumber, DateTime dtChangeDateFrom)
         {
             string strChangeDateFromANSII = dtChangeDateFrom.Year.ToString() + dtChangeDateFrom.Month.ToString().PadLeft(2, '0') + dtChangeDateFrom.Day.ToString().PadLeft(2, '0');
-            return SPOCC_GETcatalogsItems("", "", strSuGLN, "", "", strMfArticleNumber, "", strChangeDateFromANSII, 0);
+            return SPOCC_GETcatalogsItems("", "", "", strSuGLN, "", strMfArticleNumber, "", strChangeDateFromANSII, 0);
         }
         #endregion
         #region by Lieferant (suGla), Sucheingabe (changeDateFrom)

@@ -181,5 +181,19 @@ namespace HIS.Tests.TorveRo
                 Assert.Equal("/spocc-content-article/api/catalogs/items?accompanying=0&mfGln=4000000000024&searchNumber=PUMPS&changeDateFromUtc=2024-03-05T00:00:00Z", server.Url);
             }
         }
+
+        // By manufacturer article number the GLN is the manufacturer's, with a change date as without.
+        [Fact]
+        public void CatalogSearchByManufacturerArticleNumberSendsTheManufacturerGln()
+        {
+            using (var server = new FixedServer(200, "[]"))
+            {
+                var ws = new SPoCCWebService("aHM6Z2VoZWlt", "", server.BaseUrl, "4711");
+                ws.SPOCC_GETcatalogsItemsByMfArticleNumber("4000000000024", "PUMPS-1", "20240305");
+                Assert.Equal("/spocc-content-article/api/catalogs/items?accompanying=0&mfGln=4000000000024&mfArticleNumber=PUMPS-1&changeDateFromUtc=2024-03-05T00:00:00Z", server.Url);
+                ws.SPOCC_GETcatalogsItemsByMfArticleNumber("4000000000024", "PUMPS-1", new DateTime(2024, 3, 5));
+                Assert.Equal("/spocc-content-article/api/catalogs/items?accompanying=0&mfGln=4000000000024&mfArticleNumber=PUMPS-1&changeDateFromUtc=2024-03-05T00:00:00Z", server.Url);
+            }
+        }
     }
 }

@@ -84,6 +84,32 @@ namespace HIS.Tests.VelnoVan
         }
 
         /// <summary>
+        /// A run of prices only moves only the prices' timestamp, so the next update run still
+        /// finds the articles' master data and stock changes.
+        /// </summary>
+        [Fact]
+        public void NurPreiseSetzenNurDenPreisZeitstempel()
+        {
+            using (SPoCCServer server = new SPoCCServer())
+            {
+                server.Load(JObject.FromObject(new { users = new Dictionary<string, string> { { "his", "geheim" } } }));
+                Ini(m_strDbf + "global.ini", new Dictionary<string, Dictionary<string, string>> { { "Einstellungen", new Dictionary<string, string> {
+                    { "SPoCCBaseURL", server.Url }, { "SPoCCUserToken", Token("his", "geheim") }, { "SPoCCRetailerID", "4711" } } } });
+                Lege(m_strDbf, Felder.Keys.Where(k => k != "DICTIO"));
+                ZweiPumps(true);
+
+                using (AI_SPoCCExport export = new AI_SPoCCExport(true))
+                    Assert.Equal(0, export.Uebertragung_Artikeldaten(false, false, false, true, ""));
+
+                AI_SPoCCExport_Settings settings = new AI_SPoCCExport_Settings();
+                AI_SPoCCExport_Settings.leseIni(ref settings, "", "");
+                Assert.Equal("", settings.UpdateTimeStamp_Artikeldaten_Artikel);
+                Assert.Equal("", settings.UpdateTimeStamp_Artikeldaten_Bestand);
+                Assert.Equal(14, settings.UpdateTimeStamp_Artikeldaten_Preis.Length);
+            }
+        }
+
+        /// <summary>
         /// A refused article transfer is reported and nothing is marked as sent, so the next update
         /// run sends the articles again.
         /// </summary>

@@ -1360,13 +1360,16 @@ namespace VelnoVan.TorveRo
                         ref listSPOCCART_IArtNr_Stammdaten, ref listSPOCCART_IArtNr_Bestand, ref listSPOCCART_IArtNr_Preis);
                 }
 
-                // All three timestamps move to the run start, even when only some data kinds were
-                // selected or articles were filtered by update lists; not when a batch was not sent.
+                // The timestamps of the selected data kinds move to the run start, even when
+                // articles were filtered by update lists; not when a batch was not sent.
                 if (iAnzahl == 0)
                 {
-                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Artikel(m_dtTimeStampStart, "");
-                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Bestand(m_dtTimeStampStart, "");
-                    AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Preis(m_dtTimeStampStart, "");
+                    if (bArtikel)
+                        AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Artikel(m_dtTimeStampStart, "");
+                    if (bBestaende)
+                        AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Bestand(m_dtTimeStampStart, "");
+                    if (bPreise)
+                        AI_SPoCCExport_Settings.schreibeINI_UpdateTimeStamp_Artikeldaten_Preis(m_dtTimeStampStart, "");
                 }
 
                 oWF.Close();

@@ -888,7 +888,7 @@ namespace HisValvizaImport
                             m_OR_SAIS.HISLock();
                             m_OR_SAIS.Put("FIRMA", strUebergabeFirma);
                             m_OR_SAIS.Put("H_SAISNR", "");
-                            m_OR_SAIS.Put("H_SAISNAME", artikel.SaisonBezeichnung);
+                            m_OR_SAIS.Put("H_SAISNAME", strTmp);
                             m_OR_SAIS.unlock();
                         }
                     }

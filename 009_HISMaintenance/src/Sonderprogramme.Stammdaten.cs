@@ -890,7 +890,8 @@ namespace HISMaintenance
                         }
                         else if (!bAutoModus)
                         {
-                            System.Windows.Forms.MessageBox.Show("xx");
+                            System.Windows.Forms.MessageBox.Show(string.Format("Für Artikel {0} ist weder in \"MANPRGR\" noch in \"PREISGRP\" ein Größenbereich hinterlegt. Die GTIN {1} (Größe {2}) wird nicht geprüft.",
+                                strIArtNr, datAEAN.GetTrim("CODE"), datAEAN.GetTrim("GROESSE")));
                         }
 
                         datAEAN.HISSkip();

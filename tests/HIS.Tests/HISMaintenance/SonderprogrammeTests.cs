@@ -207,6 +207,33 @@ namespace HIS.Tests.HISMaintenance
 			Assert.Equal(new[] { "Tabelle EAN_CODE ok. (Es wurden keine Einträge gelöscht)" }, File.ReadAllLines(strProtokoll));
 		}
 
+		[Fact]
+		public void GTINGroessenpruefungNenntDenArtikelOhnePreisgruppe()
+		{
+			Tabelle(m_strDbf + "EAN_CODE", new[] { F("IARTNR", 'C', 6), F("GROESSE", 'C', 2), F("CODE", 'C', 13) },
+				t => { t.Put("IARTNR", "000102"); t.Put("GROESSE", "02"); t.Put("CODE", "4006381333948"); });
+			File.Move(m_strDbf + "EAN_CODE.dbf", m_strDbf + "EAN_CODE.DBF");
+			Tabelle(m_strDbf + "PREISGRP", new[] { F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2) });
+			Tabelle(m_strDbf + "MANPRGR", new[] { F("MANDANT", 'C', 2), F("IARTNR", 'C', 6), F("GRUPPE", 'C', 2), F("GRANF", 'N', 2), F("GREND", 'N', 2) });
+			Tabelle(m_strDbf + "MANDANT", new[] { F("NUMMER", 'C', 2), F("HAUPTMANDA", 'C', 1) }, t => { t.Put("NUMMER", "01"); t.Put("HAUPTMANDA", "J"); });
+			List<string> listMeldungen = new List<string>();
+			bool bFertig = false;
+			Action<Form> schliesse = null;
+			schliesse = f =>
+			{
+				listMeldungen.Add((string)f.GetType().GetField("msgbox_text", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(f));
+				f.Close();
+				Bediener.Bediene(g => !bFertig && g.GetType().Name == "MessageBoxForm", schliesse);
+			};
+			Bediener.Bediene(f => !bFertig && f.GetType().Name == "MessageBoxForm", schliesse);
+
+			Sonderprogramme.pruefeGTIN_GrAnf_GrEnd(false, null);
+			bFertig = true;
+
+			Assert.Equal(new[] { "Für Artikel 000102 ist weder in \"MANPRGR\" noch in \"PREISGRP\" ein Größenbereich hinterlegt. Die GTIN 4006381333948 (Größe 02) wird nicht geprüft.", "OK!" },
+				listMeldungen);
+		}
+
 		/// <summary>
 		/// Answers the save dialog with strDatei. Mono's dialog opens in the folder it saved from
 		/// last, and stops at a box of its own when that folder (an earlier test's) is gone, so it

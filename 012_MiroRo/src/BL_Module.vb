@@ -430,6 +430,7 @@ Public Module BL_Module
                 listFilialen.Sort()
 
             Catch ex As Exception
+                LANVONO.Ereignisprotokoll.ZeigeFehler(0, "Ein Fehler beim Ermitteln der Filialen zum Auswertungsplan ist aufgetreten.", ex, "Fehler")
             Finally
                 ' The group file is closed only when it opened validly, but it is always disposed.
                 If oFilialenDB IsNot Nothing Then

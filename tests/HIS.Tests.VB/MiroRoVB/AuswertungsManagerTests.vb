@@ -225,6 +225,31 @@ Public Class AuswertungsManagerTests
         Assert.Equal("", oGelesen.LayoutName)
     End Sub
 
+    ''' <summary>A plan whose branch filter names a branch group while the group file FGRUPFIL is missing: the branch list cannot be built, and this is reported.</summary>
+    <Fact>
+    Public Sub Filialliste_zum_Plan_meldet_fehlende_Filialgruppen()
+        Dim strFehler As String = ""
+        Assert.True(pruefeTabellen(strFehler), strFehler)
+        Dim strOrdner = Directory.GetCurrentDirectory()
+        Dim p = Process.Start(New ProcessStartInfo("python3", """" & MakeData() & """ " & strOrdner) With {.UseShellExecute = False})
+        p.WaitForExit()
+        Assert.Equal(0, p.ExitCode)
+        For Each strDatei In Directory.GetFiles(Path.Combine(strOrdner, "DBF")).Where(Function(f) Path.GetFileNameWithoutExtension(f).ToUpper() = "FGRUPFIL")
+            File.Delete(strDatei)
+        Next
+        MiroRo.Collections.AI_CollectionsBase.TerminateGlobalCollections()
+        Dim oFilter As New AuswertungsFilter With {.FilterID = -1, .Bezeichnung = "Filialen Nord"}
+        oFilter.FilterElemente.Add(New AuswertungsFilter.FilterElement With {.InfoTyp = AuswertungsFilter.FilterInfoTyp.Filiale_Gruppe_Filigroup, .Kennung = 0, .LfdNr = 1, .Attribut = "NORD"})
+        AuswertungsFilter.SpeichereFilterMitElementen(oFilter)
+        Dim oSelektion As New AuswertungsSelektion With {.SelektionID = -1, .Typ = AuswertungsSelektion.SelektionTyp.AuswertungsPlan, .Bezeichnung = "Filialen Nord"}
+        oSelektion.FilterListe.Add(New AuswertungsSelektion.SelektionsFilter With {.Filter = oFilter, .FilterPosition = 1, .VerknuepfungsArt = AuswertungsSelektion.VerknuepfungsArt.Schnittmenge})
+        Dim lSelektion = AuswertungsSelektion.SpeichereSelektion(oSelektion)
+        Assert.True(lSelektion > 0)
+
+        Assert.Equal(1, MeldungenGeschlossen(Sub() HoleFilialListeZuPlan(New AuswertungsPlan With {.SelektionID = lSelektion}, True)))
+        MiroRo.Collections.AI_CollectionsBase.TerminateGlobalCollections()
+    End Sub
+
     ''' <summary>The data set's script data/make_data.py.</summary>
     Private Shared Function MakeData(<Runtime.CompilerServices.CallerFilePath> Optional src As String = "") As String
         Return Path.Combine(Path.GetDirectoryName(src), "..", "..", "..", "data", "make_data.py")

@@ -130,7 +130,7 @@ Partial Public Class HisConnection
             ' cast because the information schema delivers it as its own domain type, not int.
             cmd.CommandText += vbNewLine & "        SELECT pg_catalog.col_description(c.oid, cols.ordinal_position::int)"
             cmd.CommandText += vbNewLine & vbTab & vbTab & "FROM pg_catalog.pg_class c"
-            cmd.CommandText += vbNewLine & vbTab & "WHERE c.oid = (SELECT ('"" ' || cols.table_name || '""')::regclass::oid) And c.relname = cols.table_name"
+            cmd.CommandText += vbNewLine & vbTab & "WHERE c.oid = (SELECT ('""' || cols.table_name || '""')::regclass::oid) And c.relname = cols.table_name"
             cmd.CommandText += vbNewLine & ") AS column_comment"
             cmd.CommandText += vbNewLine & "FROM information_schema.columns cols"
             cmd.CommandText += vbNewLine & "WHERE"

@@ -97,6 +97,10 @@ Public Class HisSqlLibTests
             Assert.Equal("20240105", Scalar(con, "select dtos(date '2024-01-05')"))
             Assert.Equal(If(typ = MariaDB, "00012.50", "00042"), Scalar(con, If(typ = MariaDB, "select strzero(12.5, 5, 2)", "select strzero(42::bigint, 5)")))
             Assert.Equal("AB123  ", Scalar(con, "select fabtrim('AB-12/3')"))
+            If typ = Postgres Then
+                Exec(con, "drop table if exists s3; create table s3 (nr int); comment on column s3.nr is 'Nummer'")
+                Assert.Equal("Nummer", Scalar(con, "select getcolumncomment(current_database(), 'public', 's3', 'nr')"))
+            End If
             If typ = MariaDB Then
                 Assert.Equal({1L, 1L, 0L, 0L}, {"12.5", "-3", "1.2.5", "12a"}.Select(Function(w) CLng(Scalar(con, "select isnumeric('" & w & "')"))))
                 ' A database with an outdated isnumeric gets the current one and its version row.

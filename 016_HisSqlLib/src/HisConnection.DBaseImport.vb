@@ -492,7 +492,7 @@ Partial Public Class HisConnection
                                         s += "NULL"
                                         s += delimiter
                                     End If
-                                Case DotNetDBF.NativeDbType.Numeric  'Real
+                                Case DotNetDBF.NativeDbType.Numeric, DotNetDBF.NativeDbType.Float  'Real
                                     Select Case field.DecimalCounter
                                         Case 0 'Integer
                                             ' With no decimals the value is converted to Int64, so

@@ -118,9 +118,9 @@ Public Class HisSqlLibTests
         Using con = Connect(typ)
             Dim dir = Directory.GetCurrentDirectory()
             WriteDbf(Path.Combine(dir, "dictio.dbf"), {"DATEI C 12 0", "NAME C 12 0", "AUSDRUCK C 60 0"}, {"ARTIKEL", "ARTNR.NTX", "UPPER(ARTNR)"})
-            WriteDbf(Path.Combine(dir, "artikel.dbf"), {"ARTNR C 10 0", "NAME C 20 0", "TEXT M 10 0", "PREIS N 10 2", "MENGE N 5 0", "DATUM D 8 0", "AKTIV L 1 0", "BEM C 10 0"},
-                     {"A1", "Rohr 1\2", "Zeile 1" & vbCrLf & "C:\Temp", "12.50", "3", "20240105", "T", "x"},
-                     {"A2", "Mutter", "", "", "", "", "F", ""})
+            WriteDbf(Path.Combine(dir, "artikel.dbf"), {"ARTNR C 10 0", "NAME C 20 0", "TEXT M 10 0", "PREIS N 10 2", "MENGE N 5 0", "DATUM D 8 0", "AKTIV L 1 0", "BEM C 10 0", "GEWICHT F 8 2"},
+                     {"A1", "Rohr 1\2", "Zeile 1" & vbCrLf & "C:\Temp", "12.50", "3", "20240105", "T", "x", "2.25"},
+                     {"A2", "Mutter", "", "", "", "", "F", "", ""})
             WriteDbf(Path.Combine(dir, "benutzer.dbf"), {"NAME C 10 0", "PASSWORT C 10 0"}, {"hisuser1", "geheim1"}, {"o'neil", "ge'heim"})
             WriteDbf(Path.Combine(dir, "mass.dbf"), {"NR C 4 0", "WERT O 8 0"})
             Assert.True(con.prüfeFunktionen(), CStr(con.lastException?.ToString()))
@@ -140,6 +140,7 @@ Public Class HisSqlLibTests
             Assert.Equal(New Date(2024, 1, 5), CDate(Scalar(con, "select datum from artikel where artnr = 'A1'")))
             Assert.Equal(DBNull.Value, Scalar(con, "select datum from artikel where artnr = 'A2'"))
             Assert.Equal("x", Scalar(con, "select bem from artikel where artnr = 'A1'"))
+            If typ = MariaDB Then Assert.Equal(2.25, CDbl(Scalar(con, "select gewicht from artikel where artnr = 'A1'")))
             Assert.False(CBool(Scalar(con, "select aktiv from artikel where artnr = 'A2'")))
             Assert.StartsWith("A1", CStr(Scalar(con, "select ix_artnr from artikel where artnr = 'A1'")))
             Assert.Equal(1L, CLng(Scalar(con, If(typ = MariaDB, "select count(*) from mysql.user where user = 'hisuser1'", "select count(*) from pg_roles where rolname = 'hisuser1'"))))

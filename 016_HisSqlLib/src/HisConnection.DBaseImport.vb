@@ -585,8 +585,8 @@ Partial Public Class HisConnection
                 cmd.Connection = _aidbConnection
                 cmd.CommandTimeout = 0
                 ' Uses a three-part name database.schema.table, so strSchema must not be empty
-                ' here.
-                cmd.CommandText = "truncate table " + _aidbConnection.Database + "." + strSchema + "." + strTable
+                ' here. The database name is bracketed, as it may contain a dot (his.235).
+                cmd.CommandText = "truncate table [" + _aidbConnection.Database + "]." + strSchema + "." + strTable
                 cmd.ExecuteNonQuery()
             End If
 

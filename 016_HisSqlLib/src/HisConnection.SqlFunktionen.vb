@@ -181,7 +181,7 @@ Partial Public Class HisConnection
             cmd.CommandText += vbNewLine & "AS"
             cmd.CommandText += vbNewLine & "BEGIN"
             cmd.CommandText += vbNewLine & "DECLARE @ResultVar varchar(max)"
-            cmd.CommandText += vbNewLine & "SELECT @ResultVar = (select  cast(sep.value as varchar) [Description]"
+            cmd.CommandText += vbNewLine & "SELECT @ResultVar = (select  cast(sep.value as varchar(max)) [Description]"
             cmd.CommandText += vbNewLine & "from sys.tables st"
             cmd.CommandText += vbNewLine & "inner join sys.columns sc on st.object_id = sc.object_id"
             ' The left join yields NULL for a column without an MS_Description property. The

@@ -72,7 +72,7 @@ Partial Public Class HisConnection
         Dim cmd As New MySqlCommand()
         Dim field As FieldsDefinition
 
-        Dim rdr As MySqlDataReader
+        Dim rdr As MySqlDataReader = Nothing
         _lastException = Nothing
 
         Try
@@ -106,6 +106,9 @@ Partial Public Class HisConnection
         Catch ex As Exception
             _lastException = ex
             Return False
+        Finally
+            If rdr IsNot Nothing AndAlso rdr.IsClosed = False Then rdr.Close()
+            cmd.Dispose()
         End Try
 
     End Function

@@ -199,6 +199,10 @@ Public Class HisSqlLibTests
             Assert.Equal({"fk_s6"}, constraints)
             If typ = Postgres Then Return
 
+            ' A longtext column (length 4294967295): the connection takes further commands.
+            Exec(con, "drop table if exists s6l; create table s6l (id int, notiz longtext)")
+            con.getFields("s6l", felder)
+            Assert.Equal(0L, CLng(Scalar(con, "select count(*) from s6l")))
             Assert.True(con.TableExists("s6"))
             Assert.False(con.TableExists("gibtsnicht"))
             Assert.True(con.dropIndex("uq_b", "s6"), CStr(con.lastException?.ToString()))

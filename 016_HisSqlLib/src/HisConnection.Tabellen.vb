@@ -92,7 +92,7 @@ Partial Public Class HisConnection
                 field.Name = rdr.GetString(0)
                 field.Typ = rdr.GetString(1)
                 If rdr.GetValue(2) IsNot DBNull.Value Then
-                    field.Size = CInt(rdr.GetValue(2))
+                    field.Size = CInt(Math.Min(CLng(rdr.GetValue(2)), Integer.MaxValue))
                 End If
                 If rdr.GetValue(3) IsNot DBNull.Value Then
                     field.Precision = CInt(rdr.GetValue(3))

@@ -199,9 +199,11 @@ Public Class HisSqlLibTests
             Assert.Equal({"fk_s6"}, constraints)
             If typ = Postgres Then Return
 
-            ' A longtext column (length 4294967295): the connection takes further commands.
+            ' A longtext column (length 4294967295) is listed with the largest Integer as its size, and the
+            ' connection takes further commands.
             Exec(con, "drop table if exists s6l; create table s6l (id int, notiz longtext)")
-            con.getFields("s6l", felder)
+            Assert.True(con.getFields("s6l", felder), CStr(con.lastException?.ToString()))
+            Assert.Equal({"id:0", "notiz:" & Integer.MaxValue}, felder.Select(Function(f) f.Name & ":" & f.Size))
             Assert.Equal(0L, CLng(Scalar(con, "select count(*) from s6l")))
             Assert.True(con.TableExists("s6"))
             Assert.False(con.TableExists("gibtsnicht"))

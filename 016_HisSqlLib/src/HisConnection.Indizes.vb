@@ -46,14 +46,16 @@ Partial Public Class HisConnection
                     If ist.Felder.Count > 0 Then
                         query += vbNewLine & ", [" & ind & "] = concat"
                         query += vbNewLine & "("
+                        Dim erstesFeld As Boolean = True
                         For na As Integer = 0 To ist.Felder.Count - 1 Step +1
                             'Recno dient als immer letzter Sort-Eintrag - daher kann die feldliste auch unterbrochen werden
                             If Not ist.Felder.Item(na).Feld.ToLower.Contains("recno") Then
                                 query += vbNewLine & Chr(9)
                                 'Trennzeichen der einzelnen Felder
-                                If Not na = 0 Then
+                                If Not erstesFeld Then
                                     query += ","
                                 End If
+                                erstesFeld = False
                                 'Funktionsnamen ersetzen
                                 If Not ist.Felder.Item(na).Feld.ToLower.Contains("fabtrim(") = False Then
                                     ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.Replace("fabtrim(", "dbo.fabtrim(")
@@ -168,13 +170,15 @@ Partial Public Class HisConnection
 
                         query = query & vbNewLine & "concat"
                         query = query & vbNewLine & "("
+                        Dim erstesFeld As Boolean = True
                         For na As Integer = 0 To ist.Felder.Count - 1 Step +1
                             If Not ist.Felder.Item(na).Feld.ToLower.Contains("recno") Then
                                 'Recno dient als immer letzter Sort-Eintrag - daher kann die feldliste auch unterbrochen werden
                                 'Trennzeichen der einzelnen Felder
-                                If Not na = 0 Then
+                                If Not erstesFeld Then
                                     query += ","
                                 End If
+                                erstesFeld = False
                                 For Each fName In ist.Felder.Item(na).Feldnamen
                                     ist.Felder.Item(na).Feld = ist.Felder.Item(na).Feld.Replace(fName, "New.`" & fName & "`").Replace("IIF", "if")
                                     Dim ppos As Integer = 0

@@ -423,6 +423,7 @@ Partial Public Class HisConnection
             For Each index As DictioStruktur In indices
                 IndixName = "ix_" + index.Name.ToLower.Replace(".ntx", "")
                 triggerStament += vbCrLf + "new." + IndixName + "=concat("
+                Dim erstesFeld As Boolean = True
                 For i = 0 To index.Felder.Count - 1
                     index.Felder(i).Feld = index.Felder(i).Feld.ToLower()
                     For j = 0 To index.Felder(i).Feldnamen.Count - 1
@@ -430,7 +431,8 @@ Partial Public Class HisConnection
                     Next
                     If index.Felder(i).Feld.ToLower().Contains("recno") Then Continue For
                     triggerStament += vbCrLf + vbTab
-                    If i > 0 Then triggerStament += ","
+                    If Not erstesFeld Then triggerStament += ","
+                    erstesFeld = False
                     If index.Felder(i).Feld.ToLower().Contains("upper(") Then
                         index.Felder(i).Feld = index.Felder(i).Feld.ToLower().Replace("upper(", "replace(upper(concat(")
                         index.Felder(i).Feld = index.Felder(i).Feld.TrimEnd(")"c)

@@ -117,7 +117,7 @@ Public Class HisSqlLibTests
     Public Sub S4_DBaseTablesIntoSql(typ As HisSqlLib.HisConnection.DBType)
         Using con = Connect(typ)
             Dim dir = Directory.GetCurrentDirectory()
-            WriteDbf(Path.Combine(dir, "dictio.dbf"), {"DATEI C 12 0", "NAME C 12 0", "AUSDRUCK C 60 0"}, {"ARTIKEL", "ARTNR.NTX", "UPPER(ARTNR)"})
+            WriteDbf(Path.Combine(dir, "dictio.dbf"), {"DATEI C 12 0", "NAME C 12 0", "AUSDRUCK C 60 0"}, {"ARTIKEL", "ARTNR.NTX", "UPPER(ARTNR)"}, {"ARTIKEL", "RARTNR.NTX", "RECNO()+ARTNR"})
             WriteDbf(Path.Combine(dir, "artikel.dbf"), {"ARTNR C 10 0", "NAME C 20 0", "TEXT M 10 0", "PREIS N 10 2", "MENGE N 5 0", "DATUM D 8 0", "AKTIV L 1 0", "BEM C 10 0", "GEWICHT F 8 2"},
                      {"A1", "Rohr 1\2", "Zeile 1" & vbCrLf & "C:\Temp", "12.50", "3", "20240105", "T", "x", "2.25"},
                      {"A2", "Mutter", "", "", "", "", "F", "", ""})
@@ -129,7 +129,7 @@ Public Class HisSqlLibTests
             Assert.True(con.createTableFromDBaseFile("mass.dbf", "mass"), CStr(con.lastException?.ToString()))
             Assert.True(con.loadDBaseFile("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
             Assert.True(con.addFields("artikel"), CStr(con.lastException?.ToString()))
-            Assert.True(con.createDictioIndices("artikel"), CStr(con.lastException?.ToString()))
+            Assert.Equal(0, MeldungenGeschlossen(Sub() Assert.True(con.createDictioIndices("artikel"), CStr(con.lastException?.ToString()))))
             Assert.True(con.modifyBool("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
             Assert.True(con.createDBUser(dir), CStr(con.lastException?.ToString()))
 
@@ -143,6 +143,8 @@ Public Class HisSqlLibTests
             If typ = MariaDB Then Assert.Equal(2.25, CDbl(Scalar(con, "select gewicht from artikel where artnr = 'A1'")))
             Assert.False(CBool(Scalar(con, "select aktiv from artikel where artnr = 'A2'")))
             Assert.StartsWith("A1", CStr(Scalar(con, "select ix_artnr from artikel where artnr = 'A1'")))
+            ' An index whose first piece is RECNO(): the key begins with the next piece.
+            Assert.StartsWith("A1", CStr(Scalar(con, "select ix_rartnr from artikel where artnr = 'A1'")))
             Assert.Equal(1L, CLng(Scalar(con, If(typ = MariaDB, "select count(*) from mysql.user where user = 'hisuser1'", "select count(*) from pg_roles where rolname = 'hisuser1'"))))
             Assert.Equal(1L, CLng(Scalar(con, If(typ = MariaDB, "select count(*) from mysql.user where user = 'o''neil'", "select count(*) from pg_roles where rolname = 'o''neil'"))))
             Using neu As New HisSqlLib.HisConnection(typ, String.Format("Server={0};Port={1};Database={2};User ID=o'neil;Password=ge'heim", ServerOf(typ)), True)

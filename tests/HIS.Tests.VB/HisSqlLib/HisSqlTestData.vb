@@ -55,6 +55,22 @@ Friend Module HisSqlTestData
         End Using
     End Function
 
+    ''' <summary>Runs aktion, closing each message box it opens; gives how many it closed.</summary>
+    Friend Function MeldungenGeschlossen(aktion As Action) As Integer
+        Dim anzahl = 0
+        Using t As New Windows.Forms.Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToList()
+                                       anzahl += 1
+                                       f.Close()
+                                   Next
+                               End Sub
+            t.Start()
+            aktion()
+        End Using
+        Return anzahl
+    End Function
+
     Friend Sub Exec(con As HisSqlLib.HisConnection, sql As String)
         Using cmd As New HisSqlLib.HisCommand(con, sql)
             cmd.ExecuteNonQuery()

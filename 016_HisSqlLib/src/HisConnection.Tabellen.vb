@@ -248,6 +248,10 @@ Partial Public Class HisConnection
         cmd.Connection = _aidbConnection
 
         Try
+            If deleteExisting Then
+                cmd.CommandText = "delete from " + destinationSchema + "." + destinationTable
+                cmd.ExecuteNonQuery()
+            End If
             dbreader = New DBFReader(dBaseFolder + "\" + sourceFile)
             dbreader.CharEncoding = System.Text.Encoding.GetEncoding(437)
 

@@ -128,6 +128,8 @@ Public Class HisSqlLibTests
             Assert.True(con.createTableFromDBaseFile("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
             Assert.True(con.createTableFromDBaseFile("mass.dbf", "mass"), CStr(con.lastException?.ToString()))
             Assert.True(con.loadDBaseFile("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))
+            ' Loading again with deleteExisting replaces the rows (counted below).
+            Assert.True(con.loadDBaseFile("artikel.dbf", "artikel", True), CStr(con.lastException?.ToString()))
             Assert.True(con.addFields("artikel"), CStr(con.lastException?.ToString()))
             Assert.Equal(0, MeldungenGeschlossen(Sub() Assert.True(con.createDictioIndices("artikel"), CStr(con.lastException?.ToString()))))
             Assert.True(con.modifyBool("artikel.dbf", "artikel"), CStr(con.lastException?.ToString()))

@@ -290,7 +290,7 @@ Partial Public Class HisConnection
                                     Else
                                         query += "null"
                                     End If
-                                Case DotNetDBF.NativeDbType.Numeric
+                                Case DotNetDBF.NativeDbType.Numeric, DotNetDBF.NativeDbType.Float
                                     Dim decCount As Integer = field.DecimalCounter
                                     If decCount = 0 Then
                                         query += Convert.ToInt64(Recs(f)).ToString()

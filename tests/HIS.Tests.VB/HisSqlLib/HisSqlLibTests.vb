@@ -142,7 +142,7 @@ Public Class HisSqlLibTests
             Assert.Equal(New Date(2024, 1, 5), CDate(Scalar(con, "select datum from artikel where artnr = 'A1'")))
             Assert.Equal(DBNull.Value, Scalar(con, "select datum from artikel where artnr = 'A2'"))
             Assert.Equal("x", Scalar(con, "select bem from artikel where artnr = 'A1'"))
-            If typ = MariaDB Then Assert.Equal(2.25, CDbl(Scalar(con, "select gewicht from artikel where artnr = 'A1'")))
+            Assert.Equal(2.25, CDbl(Scalar(con, "select gewicht from artikel where artnr = 'A1'")))
             Assert.False(CBool(Scalar(con, "select aktiv from artikel where artnr = 'A2'")))
             Assert.StartsWith("A1", CStr(Scalar(con, "select ix_artnr from artikel where artnr = 'A1'")))
             ' An index whose first piece is RECNO(): the key begins with the next piece.

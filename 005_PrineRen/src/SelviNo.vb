@@ -730,6 +730,10 @@ Public Module SelviNo
     ' This form Graphics is only used to measure text. The drawing is done on the bitmap's own
     ' Graphics.
     Dim g As System.Drawing.Graphics = frmParent.CreateGraphics
+    ' The fonts serve measuring and drawing alike; they are disposed once the receipt is drawn.
+    Dim oFontBeleg As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
+    Dim oFontKopie As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), System.Drawing.FontStyle.Bold)
+    Dim oFontBarCode As New System.Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap))
 
     listTexte = New Generic.SortedList(Of Integer, String)
     listSize = New Generic.SortedList(Of Integer, System.Drawing.Size)
@@ -737,9 +741,7 @@ Public Module SelviNo
     If strTextKopie <> String.Empty Then
       iOrder = listTexte.Count + 1
       listTexte.Add(iOrder, "%KOPIE%")
-      Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), System.Drawing.FontStyle.Bold)
-        sizeF = g.MeasureString(strTextKopie, oFont)
-      End Using
+      sizeF = g.MeasureString(strTextKopie, oFontKopie)
       listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
     End If
 
@@ -786,9 +788,7 @@ Public Module SelviNo
         If strElement <> String.Empty Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strElement)
-          Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
-            sizeF = g.MeasureString(strElement, oFont)
-          End Using
+          sizeF = g.MeasureString(strElement, oFontBeleg)
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
         iOrder = listTexte.Count + 1
@@ -816,9 +816,7 @@ Public Module SelviNo
         If strElement <> String.Empty Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strElement)
-          Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
-            sizeF = g.MeasureString(strElement, oFont)
-          End Using
+          sizeF = g.MeasureString(strElement, oFontBeleg)
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
         strQuittungText = strQuittungText.Substring(strQuittungText.IndexOf("~X"))
@@ -837,9 +835,7 @@ Public Module SelviNo
         If strBarCode.Length > 2 Then
           iOrder = listTexte.Count + 1
           listTexte.Add(iOrder, strBarCode)
-          Using oFont As New System.Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap))
-            sizeF = g.MeasureString("*" & strBarCode.Substring(2) & "*", oFont)
-          End Using
+          sizeF = g.MeasureString("*" & strBarCode.Substring(2) & "*", oFontBarCode)
           listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         End If
       Else
@@ -854,9 +850,7 @@ Public Module SelviNo
         strElement = strQuittungText.Substring(0, strQuittungText.IndexOf("~M"))
         iOrder = listTexte.Count + 1
         listTexte.Add(iOrder, strElement)
-        Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
-          sizeF = g.MeasureString(strElement, oFont)
-        End Using
+        sizeF = g.MeasureString(strElement, oFontBeleg)
         listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
         iOrder = listTexte.Count + 1
         listTexte.Add(iOrder, "~M")
@@ -870,9 +864,7 @@ Public Module SelviNo
     ' The remaining text is always added as the last segment, even when it is empty.
     iOrder = listTexte.Count + 1
     listTexte.Add(iOrder, strQuittungText)
-    Using oFont As New System.Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
-      sizeF = g.MeasureString(strQuittungText, oFont)
-    End Using
+    sizeF = g.MeasureString(strQuittungText, oFontBeleg)
     listSize.Add(iOrder, New System.Drawing.Size(CInt(Math.Ceiling(sizeF.Width)), CInt(Math.Ceiling(sizeF.Height))))
     g.Dispose()
 
@@ -943,27 +935,24 @@ Public Module SelviNo
           ' The copy label is measured and drawn at 2 points larger and bold, in red.
           If elem.Value = "%KOPIE%" Then
             ' Optional before text, because it has another font-size
-            Using oFont As New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2 + 2), Drawing.FontStyle.Bold)
-              gQuittung.DrawString(strTextKopie, oFont, Drawing.Brushes.Red, New Drawing.PointF(posX, posY))
-            End Using
+            gQuittung.DrawString(strTextKopie, oFontKopie, Drawing.Brushes.Red, New Drawing.PointF(posX, posY))
           ElseIf elem.Value.StartsWith("~X") Then
             ' Barcode zentrieren
             If listSize(iOrder).Width < sizeTextQuittung.Width Then
               posX = CInt((sizeTextQuittung.Width - listSize(iOrder).Width) / 2)
             End If
-            Using oFont As New Drawing.Font(BARCODE_FONT, CSng(iFontSizeBarCodeBitmap))
-              gQuittung.DrawString("*" & elem.Value.Substring(2) & "*", oFont, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
-            End Using
+            gQuittung.DrawString("*" & elem.Value.Substring(2) & "*", oFontBarCode, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
           Else
-            Using oFont As New Drawing.Font(BELEG_FONT, CSng(iFontSizeQuittungBitmap2))
-              gQuittung.DrawString(elem.Value, oFont, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
-            End Using
+            gQuittung.DrawString(elem.Value, oFontBeleg, Drawing.Brushes.Black, New Drawing.PointF(posX, posY))
           End If
           posY += listSize(iOrder).Height
         End If
       End If
     Next
     gQuittung.Dispose()
+    oFontBeleg.Dispose()
+    oFontKopie.Dispose()
+    oFontBarCode.Dispose()
     If iQuittungFeldQR_Code IsNot Nothing Then iQuittungFeldQR_Code.Dispose()
 
 

@@ -255,22 +255,6 @@ Public Class AuswertungsManagerTests
         Return Path.Combine(Path.GetDirectoryName(src), "..", "..", "..", "data", "make_data.py")
     End Function
 
-    ''' <summary>Runs aktion, closing each message box it opens; gives how many it closed.</summary>
-    Private Shared Function MeldungenGeschlossen(aktion As Action) As Integer
-        Dim iAnzahl = 0
-        Using t As New Windows.Forms.Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().Where(Function(x) x.Visible AndAlso x.GetType().Name = "MessageBoxForm").ToList()
-                                       iAnzahl += 1
-                                       f.Close()
-                                   Next
-                               End Sub
-            t.Start()
-            aktion()
-        End Using
-        Return iAnzahl
-    End Function
-
 End Class
 
 ''' <summary>The next run of a schedule entry, computed by AuswertungsPlan.PruefeTermin without a database.</summary>
